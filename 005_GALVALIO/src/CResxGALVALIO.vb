@@ -1,0 +1,55 @@
+''' <summary>
+''' Looks up localised text by key and falls back to the English string given by the caller.
+''' </summary>
+Friend Class CResxGALVALIO
+    Private mclnRes As Collection
+
+    Public WriteOnly Property ResourcesCollection() As Collection
+        Set(ByVal value As Collection)
+            mclnRes = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Returns "" when the key is absent or the items lack Key or Value, because every error is
+    ''' swallowed and cleared.
+    ''' </summary>
+    Private Function GetItemFromCollection(ByRef Data As Collection, ByVal Value) As String
+        Dim objItem
+        Dim strItem As String
+        strItem = ""
+        On Error Resume Next
+        If Data IsNot System.DBNull.Value Then
+            For Each objItem In Data
+                If objItem.Key = Value Then
+                    strItem = objItem.Value
+                    Exit For
+                End If
+            Next objItem
+        End If
+
+        GetItemFromCollection = strItem
+        Err.Clear()
+    End Function
+
+    Public Function GetValue(ByVal Code As String, ByVal EngString As String, Optional ByVal StringArgs = Nothing) As String
+        Dim lngCounter As Integer
+        Dim mstrTemp As String
+        mstrTemp = GetItemFromCollection(mclnRes, Code)
+        If mstrTemp = "" Then
+            mstrTemp = EngString
+        End If
+        If Not IsNothing(StringArgs) Then
+            If Not IsArray(StringArgs) Then
+                StringArgs = New Object() {StringArgs}
+            End If
+            ' Placeholders count from 1, so element 0 fills %1. "Row %1 of %2" with {3, 9} gives
+            ' "Row 3 of 9".
+            For lngCounter = LBound(StringArgs) To UBound(StringArgs)
+                mstrTemp = Replace(mstrTemp, "%" & (lngCounter + 1), CStr(StringArgs(lngCounter)))
+            Next
+        End If
+        Return mstrTemp
+    End Function
+
+End Class

@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace Microsoft.Shell
+{
+    /// <summary>
+    /// Implemented by an application that receives command-line arguments forwarded from a second
+    /// launch.
+    /// </summary>
+    public interface ISingleInstanceApp
+    {
+        bool SignalExternalCommandLineArgs(IList<string> args);
+    }
+}

@@ -1,0 +1,8 @@
+namespace Evdavia.NET.Publishing.Interfaces
+{
+    public interface ISMSMessage
+    {
+        string To { set; get; }
+        string Body { set; get; }
+    }
+}

@@ -1,0 +1,7 @@
+namespace Evdavia.NET.Publishing.Interfaces
+{
+    public interface IWebPublishPoint
+    {
+        string Location { set; get; }
+    }
+}

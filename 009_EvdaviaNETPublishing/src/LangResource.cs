@@ -1,0 +1,28 @@
+using System;
+
+namespace Evdavia.NET.Publishing
+{
+    class LangResource
+    {
+        internal static string GetResValue(string key, string defaultValue)
+        {
+            object globalLanguageResource = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
+            if (globalLanguageResource != null)
+            {
+                object tempVal = globalLanguageResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, globalLanguageResource, new object[]{key, defaultValue}).ToString();
+                if ((tempVal != null))
+                {
+                    return tempVal.ToString();
+                }
+                else
+                {
+                    return "";
+                }
+            }
+            else
+            {
+                return defaultValue;
+            }
+        }
+    }
+}

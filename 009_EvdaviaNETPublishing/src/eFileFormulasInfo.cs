@@ -1,0 +1,43 @@
+using  System;
+using  System.Xml.Serialization;
+
+namespace  Evdavia.NET.Publishing
+{
+	namespace Interfaces
+	{
+		public enum eFileFormulas
+		{
+			PreserveFormulas,
+			ConvertFormulas
+		}
+
+		[Serializable()]
+		[XmlRoot("eFileFormulasInfo")]
+		public class eFileFormulasInfo
+		{
+
+			public string value
+			{
+				get
+				{
+					switch (fileFormulas)
+					{
+						case eFileFormulas.PreserveFormulas:
+							return "Preserve all formulas";
+						case eFileFormulas.ConvertFormulas:
+							return "Convert all formulas to values";
+						default:
+							return "";
+					}
+				}
+			}
+			public eFileFormulas fileFormulas { set; get; }
+			public eFileFormulasInfo()
+			{}
+			public eFileFormulasInfo(eFileFormulas Formulas)
+			{
+				fileFormulas = Formulas;
+			}
+		}
+	}
+}

@@ -1,0 +1,57 @@
+using System;
+using SQL_Planner;
+
+namespace Evdavia.UNISQL.SQL_Token_Types.Functions
+{
+	// CONCAT
+	public class CONCAT : SQL_Planner.Interfaces.ISQLEater, SQL_Planner.Interfaces.IFunction2Arg, SQL_Planner.Interfaces.IFunction
+	{
+		/// <summary>
+		/// Matches only when the text starts with "CONCAT(" in any letter case. "CONCAT (" with a
+		/// space does not match, and null input throws at the length check.
+		/// </summary>
+		public EatResult TryEat(string SQLDinner)
+		{
+			EatResult r = new EatResult();
+			r.Eater = this;
+			r.AteSomething = false;
+			r.AtePortion = "";
+
+			if (SQLDinner.Length >= 7 && string.Compare(SQLDinner.Substring(0, 7), "CONCAT(", true) == 0)
+			{
+				r.AteSomething = true;
+				// The bracket must be present but is not eaten. "concat(a,b)" gives AtePortion
+				// "concat" in the input's casing.
+				r.AtePortion = SQLDinner.Substring(0, 6);
+			}
+
+			AtePortion = r.AtePortion;
+			AteResult = r;
+
+			return r;
+		}
+
+		//<summary>
+		//<para>Object will be irrelevant after any Tryeat() method returns</para>
+		//<para />
+		//<para>Will only be of interest immediately after a Tryeat() Eater fails or succeeds</para>
+		//</summary>
+		public EatResult AteResult { get; set; }
+
+		//<summary>
+		//<para>AtePortion should be set by the Eater after an Eat call as follows:</para>
+		//<para>l = X.IndexOf(' ');</para>
+		//<para>X.AtePortion = X.SQLDinner.Substring(0, l);</para>
+		//<para>X.SQLDinner = X.SQLDinner.Substring(l + 1);</para>
+		//<para></para>
+		//<para>The eating need not be whitespace-terminated, could be delimited by brackets, question marks, etc</para>
+		//</summary>
+		public string AtePortion { get; set; }
+
+		public override string ToString()
+		{
+			// The name is kept unchanged in the target dialect.
+			return "CONCAT";
+		}
+	}
+}

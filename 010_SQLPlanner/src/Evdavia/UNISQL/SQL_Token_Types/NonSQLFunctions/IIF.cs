@@ -1,0 +1,40 @@
+using System;
+using SQL_Planner;
+using SQL_Planner.Interfaces;
+
+namespace Evdavia.UNISQL.SQL_Token_Types.NonSQLFunctions
+{
+    public class IIF : ISQLEater, IFunction3Arg
+    {
+
+        public EatResult TryEat(string SQLDinner)
+        {
+            EatResult er = new EatResult();
+            er.Eater = this;
+            er.AteSomething = false;
+            er.AtePortion = "";
+
+            // Needs "IIF(" in any case, but eats only the three letters and leaves the bracket for
+            // the next eater.
+            if ((SQLDinner.Length >= 4) && String.Compare(SQLDinner.Substring(0, 4), "IIF(", true) == 0)
+            {
+                er.AteSomething = true;
+                er.AtePortion = SQLDinner.Substring(0, 3);
+            }
+            AtePortion = er.AtePortion;
+            AteResult = er;
+            return er;
+        }
+        public EatResult AteResult { get; set; }
+
+        public string AtePortion { get; set; }
+
+        /// <summary>
+        /// Renders as empty text, so the name IIF itself does not appear in the output.
+        /// </summary>
+        public override string ToString()
+        {
+            return "";
+        }
+    }
+}

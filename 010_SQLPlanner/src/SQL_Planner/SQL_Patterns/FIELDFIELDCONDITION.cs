@@ -1,0 +1,17 @@
+using SQL_Planner.SQL_Patterns.DatabasePatterns;
+using SQL_Planner.SQL_Token_Types.Keywords;
+using SQL_Planner.SQL_Token_Types.OperatorsAndPunctuation;
+using SQL_Planner.SQL_Token_Types.References;
+
+namespace SQL_Planner.SQL_Patterns
+{
+    /// <summary>
+    /// Holds no state or behaviour; constructing it does nothing.
+    /// </summary>
+    class FIELDFIELDCONDITION
+    {
+        public FIELDFIELDCONDITION()
+        {
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace PLLIB
+{
+	/// <summary>
+	/// Implementers describe how they may be copied. IPasteInto targets receive the same
+	/// instructions.
+	/// </summary>
+	public interface ICopy
+	{
+		CCopyInstructions CopyInstructs{get;}
+	}
+}

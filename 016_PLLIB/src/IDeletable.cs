@@ -1,0 +1,7 @@
+namespace PLLIB
+{
+	public interface IDeletable
+	{
+		void Delete();
+	}
+}

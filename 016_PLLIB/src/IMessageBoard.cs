@@ -1,0 +1,11 @@
+using System;
+
+namespace PLLIB
+{
+	public interface IMessageBoard
+	{
+		Object MessageBoard{get;set;}
+		
+		eMessageBoardTypes MessageBoardType{get;set;}
+	}
+}

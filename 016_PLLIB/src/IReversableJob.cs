@@ -1,0 +1,11 @@
+namespace PLLIB
+{
+	public interface IReversableJob
+	{
+		void BeginTrans();
+		
+		void RollBackTrans();
+		
+		void Run();
+	}
+}

@@ -1,0 +1,7 @@
+namespace PLLIB
+{
+	public interface ISelectable
+	{
+		bool Selected{get;set;}
+	}
+}

@@ -1,0 +1,9 @@
+using System;
+
+namespace PLLIB
+{
+    public interface ISnapCheckUIDetails
+    {
+		Object AppObject{set;}
+	}
+}

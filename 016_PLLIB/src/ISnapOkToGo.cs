@@ -1,0 +1,7 @@
+namespace PLLIB
+{
+    public interface ISnapOkToGo
+    {
+		void Check();
+	}
+}

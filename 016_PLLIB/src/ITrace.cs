@@ -1,0 +1,7 @@
+namespace PLLIB
+{
+	public interface ITrace
+	{
+		bool TraceOn{get;set;}
+	}
+}

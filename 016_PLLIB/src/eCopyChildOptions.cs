@@ -1,0 +1,12 @@
+namespace PLLIB
+{
+	/// <summary>
+	/// Numbering starts at 1, so 0 is not a named option.
+	/// </summary>
+	public enum eCopyChildOptions
+	{
+		eChildrenCompulsory = 1,
+		eChildrenOptional,
+		eChildrenNotPossible
+	}
+}

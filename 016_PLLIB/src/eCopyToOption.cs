@@ -1,0 +1,11 @@
+namespace PLLIB
+{
+	/// <summary>
+	/// Numbering starts at 1. eSameParentType has the value 2.
+	/// </summary>
+	public enum eCopyToOption
+	{
+		eSameParent = 1,
+		eSameParentType
+	}
+}

@@ -1,0 +1,10 @@
+namespace PLLIB
+{
+	public enum eIxmerixWSLoginModes
+	{
+		ePrompt = 0,
+		eStandard,
+		eIntegrated,
+		eWorkstaion
+	}
+}

@@ -1,0 +1,12 @@
+namespace PLLIB
+{
+	/// <summary>
+	/// The values run 1, 2 and 3.
+	/// </summary>
+	public enum eMessageBoardTypes
+	{
+		eTextWindow = 0x1,
+		eStatusBar,
+		eMsgBoxes
+	}
+}

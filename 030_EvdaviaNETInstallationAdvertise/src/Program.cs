@@ -1,0 +1,138 @@
+using Microsoft.Win32;
+
+using System;
+using System.IO;
+using System.Reflection;
+
+using Evdavia.NET.Integration.SDK;
+
+namespace Evdavia.NET.Installation.Advertise
+{
+	class Program
+	{
+		static void Main(string[] args)
+		{
+			string keys, paths, aspath;
+			bool domerge = false,found=false,remove = false;
+			
+			string strproductguid;
+			string productguid = "";
+
+			RegistryKey rgkey;
+
+			try
+			{
+				keys = @"HKEY_LOCAL_MACHINE\SOFTWARE\Evdavia (Pty) Ltd\BICORE";
+				aspath = "AppPaths";
+
+				if(args.GetLength(0) > 0)
+				{
+					if(args[0].ToUpper() == "-U")
+					{
+						remove = true;
+					}
+					else
+					{
+						// A "-W" switch files the path under a subkey named after the product key,
+						// in the value CorePath instead of AppPaths.
+						if (args[0].ToUpper().Substring(0, 2) == "-W")
+						{
+							productguid = GetProductGUID();
+							keys += @"\" + productguid;
+							aspath = "CorePath";
+						}
+					}
+				}
+				
+
+				paths = getExecutingPath();
+
+				domerge = true;
+				
+				strproductguid = keys.Replace(@"HKEY_LOCAL_MACHINE\","");
+				
+				
+
+                rgkey = Registry.LocalMachine.CreateSubKey(strproductguid);
+				
+				// Registry.GetValue returns the "" default when the value is missing but null when
+				// the key is absent, so the key is created first to keep ee.ToString() from
+				// failing.
+				var ee = Registry.GetValue(keys,aspath,"");
+				
+
+				// CodeBase is a file URI, so its prefix is stripped to leave a plain folder path.
+				paths = paths.Replace(@"file:\","");
+
+				string r = ee.ToString();
+				if(r.Length>0)
+				{
+					// An entry counts as present only when it is the whole list or sits next to a
+					// separator, at the start, middle or end.
+					if(r == paths || r.Contains(paths+";") || r.Contains(";"+paths))
+					{
+						found = true;
+					}
+					if(domerge == true && found == false)
+					{
+						paths = r + ";" + paths;
+					}
+				}
+
+				
+				// The install run writes only when the folder is not yet listed, so repeated runs
+				// add no duplicate.
+				if(found==false && remove==false)
+				{
+					Registry.SetValue(keys,aspath,paths);
+				}
+							
+				
+				if(remove)
+				{
+					// Cutting an entry out leaves an empty slot; for example, removing "B" from
+					// "A;B;C" gives "A;;C", which becomes "A;C" after the next step.
+					paths = r.Replace(paths,"");
+					paths = paths.Replace(";;",";");
+
+					if(paths.EndsWith(";"))
+					{
+						paths = paths.Substring(0,paths.Length-1);
+					}
+
+					paths = paths.Trim();
+
+					Registry.SetValue(keys,aspath,paths);
+				}
+
+			}
+			catch(Exception ex)
+			{
+				System.Windows.Forms.MessageBox.Show("An Error Ocurred. Message: \n\r \n\r" + ex.Message.ToString() + "\n\r \n\rDetail: \n\r \n\r" + ex.ToString() + "\n\r","Installation Publish Error",System.Windows.Forms.MessageBoxButtons.OK,System.Windows.Forms.MessageBoxIcon.Warning);	
+			}
+		}
+
+		static string getExecutingPath()
+		{
+			return Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\","");
+		}
+
+		static string GetProductGUID()
+		{
+			string GUID = "";
+
+			Integrator sdkIntegrator = new Integrator();
+
+			sdkIntegrator.LoadLicenseIntegrationLibrary();
+
+            GUID = sdkIntegrator.Specifics.Licensing.IntegrationKey;
+
+			if (GUID.Length > 24)
+			{
+				GUID = GUID.Substring(0, 23);
+			}
+
+			return GUID;
+		}
+	}
+}

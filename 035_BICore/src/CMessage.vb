@@ -1,0 +1,26 @@
+''' <summary>
+''' Plain key and value pair. Neither property checks its input, and both start as Nothing.
+''' </summary>
+Friend Class CMessage
+    Private mstrValue As String
+    Private mstrKey As String
+
+    Public Property Value() As String
+        Get
+            Value = mstrValue
+        End Get
+        Set(ByVal Value As String)
+            mstrValue = Value
+        End Set
+    End Property
+
+    Public Property Key() As String
+        Get
+            Key = mstrKey
+        End Get
+        Set(ByVal Value As String)
+            mstrKey = Value
+        End Set
+    End Property
+
+End Class

@@ -1,0 +1,26 @@
+Friend Module UpgradeSupport
+	'===================================================================
+	' Module UpgradeSupport
+	'
+	' This module contains declarations that provide commonly used 
+	' VB6 elements (functions, etc.) needed by upgraded code that can
+	' be used when an exact conversion to a .NET equivalent is not
+	' possible.
+	'
+	' These declarations may also contain replacements for deprecated
+	' functions and other elements that behave differently in .NET.
+	'===================================================================
+
+	Friend PLDONGLECDongle_definst As PLDONGLE.CDongle = New PLDONGLE.CDongleClass()
+	' Create a runtime wrapper object for class:
+	' PLDONGLE.CDongle --> PLDONGLECDongle_Template
+
+	Friend PLLIBICast_definst As PLLIB.ICast = New PLLIB.ICast()
+	' Create a runtime wrapper object for class:
+	' PLLIB.ICast --> PLLIBICast_Template
+
+	Friend XtremeCommandBarsCommandBarsGlobalSettings_definst As XtremeCommandBars.CommandBarsGlobalSettings = New XtremeCommandBars.CommandBarsGlobalSettingsClass()
+	' Create a runtime wrapper object for class:
+	' XtremeCommandBars.CommandBarsGlobalSettings --> XtremeCommandBarsCommandBarsGlobalSettings_Template
+
+End Module

@@ -1,0 +1,66 @@
+Partial Class frmIxsaNixAdmin
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Public WithEvents _cmdRemove_3 As System.Windows.Forms.Button
+    Public WithEvents _cmdAdd_3 As System.Windows.Forms.Button
+    Public WithEvents _cmdUp_3 As System.Windows.Forms.Button
+    Public WithEvents _cmdDown_3 As System.Windows.Forms.Button
+    Public WithEvents _lstDisplay_3 As System.Windows.Forms.ListView
+    Public WithEvents _fraDisplay_3 As System.Windows.Forms.Panel
+    Public WithEvents _cmdDown_2 As System.Windows.Forms.Button
+    Public WithEvents _cmdUp_2 As System.Windows.Forms.Button
+    Public WithEvents _cmdAdd_2 As System.Windows.Forms.Button
+    Public WithEvents _cmdRemove_2 As System.Windows.Forms.Button
+    Public WithEvents _lstDisplay_2 As System.Windows.Forms.ListView
+    Public WithEvents _fraDisplay_2 As System.Windows.Forms.Panel
+    Public WithEvents _cmdDown_0 As System.Windows.Forms.Button
+    Public WithEvents _cmdUp_0 As System.Windows.Forms.Button
+    Public WithEvents _cmdRemove_0 As System.Windows.Forms.Button
+    Public WithEvents _cmdAdd_0 As System.Windows.Forms.Button
+    Public WithEvents _lstDisplay_0 As System.Windows.Forms.ListView
+    Public WithEvents _fraDisplay_0 As System.Windows.Forms.Panel
+    Public WithEvents imgAll As System.Windows.Forms.ImageList
+    Public WithEvents txtEditBig As System.Windows.Forms.TextBox
+    Public WithEvents chkShowAdvanced As System.Windows.Forms.CheckBox
+    Public WithEvents fraShowAdvanced As System.Windows.Forms.Panel
+    Public WithEvents scrProps As System.Windows.Forms.VScrollBar
+    Public WithEvents _cmdSelectSysVar_0 As System.Windows.Forms.Button
+    Public WithEvents _cboLookup_0 As System.Windows.Forms.ComboBox
+    Public WithEvents _picField_0 As System.Windows.Forms.PictureBox
+    Public WithEvents _txtFieldDecimal_0 As System.Windows.Forms.TextBox
+    Public WithEvents _lstField_0 As System.Windows.Forms.ListView
+    Public WithEvents _txtFieldDigits_0 As System.Windows.Forms.TextBox
+    Public WithEvents _cmdExec_0 As System.Windows.Forms.Button
+    Public WithEvents _rtfField_0 As System.Windows.Forms.RichTextBox
+    Public WithEvents _txtFieldMulti_0 As System.Windows.Forms.TextBox
+    Public WithEvents _chkField_0 As System.Windows.Forms.CheckBox
+    Public WithEvents _txtField_0 As System.Windows.Forms.TextBox
+    Public WithEvents _cmdField_0 As System.Windows.Forms.Button
+    Public WithEvents _cboField_0 As System.Windows.Forms.ComboBox
+    Public WithEvents _rtfFieldMulti_0 As System.Windows.Forms.RichTextBox
+    Public WithEvents _lblField_0 As System.Windows.Forms.Label
+    Public WithEvents lblDesc As System.Windows.Forms.Label
+    Public WithEvents fraScroll As System.Windows.Forms.Panel
+    Public WithEvents cmdUpdate As System.Windows.Forms.Button
+    Public WithEvents imgMoreProps As System.Windows.Forms.PictureBox
+    Public WithEvents fraEdit As System.Windows.Forms.Panel
+    Public WithEvents imgToolbar As System.Windows.Forms.ImageList
+    Public WithEvents prgMain As System.Windows.Forms.ProgressBar
+    Public WithEvents tabEdit As Telerik.WinControls.UI.RadPageView
+    Public WithEvents tlbMain As System.Windows.Forms.ToolStrip
+    Public WithEvents ImageManager As AxXtremeCommandBars.AxImageManager
+    Public WithEvents CommandBars As AxXtremeCommandBars.AxCommandBars
+    Public WithEvents cboField As Microsoft.VisualBasic.Compatibility.VB6.ComboBoxArray
+    Public WithEvents cboLookup As Microsoft.VisualBasic.Compatibility.VB6.ComboBoxArray
+    Public WithEvents chkField As Microsoft.VisualBasic.Compatibility.VB6.CheckBoxArray
+    Public WithEvents cmdAdd As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdCustCmd As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdDown As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdExec As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdField As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdRemove As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdSelectSysVar As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents cmdUp As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
+    Public WithEvents fraDisplay As Microsoft.VisualBasic.Compatibility.VB6.PanelArray
+#End Region
+End Class

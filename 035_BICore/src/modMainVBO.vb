@@ -1,0 +1,3 @@
+Partial Module modMain
+
+End Module

@@ -1,0 +1,5 @@
+Namespace PLSERIAL
+Public Class PLCommunityType
+
+End Class
+End Namespace

@@ -1,0 +1,6 @@
+''' <summary>
+''' Host form only; it carries the openDialog component from its designer part.
+''' </summary>
+Public Class frmCommonDialog
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Host form that carries the designer-built openDialog used by GetFileName.
+''' </summary>
+Public Class frmCommonDialog
+
+End Class

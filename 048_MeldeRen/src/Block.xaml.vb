@@ -1,0 +1,7 @@
+Public Partial Class Block
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class

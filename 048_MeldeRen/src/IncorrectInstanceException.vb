@@ -1,0 +1,9 @@
+''' <summary>
+''' Carries only a message, with no inner exception.
+''' </summary>
+Public Class IncorrectInstanceException : Inherits Exception
+
+    Public Sub New(ByVal Message As String)
+        MyBase.New(Message)
+    End Sub
+End Class

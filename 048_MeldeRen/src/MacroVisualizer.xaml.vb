@@ -1,0 +1,7 @@
+''' <summary>
+''' Interaction logic for MacroVisualizer.xaml
+''' </summary>
+
+Public Class MacroVisualizer
+
+End Class

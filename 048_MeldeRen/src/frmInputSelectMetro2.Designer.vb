@@ -1,0 +1,54 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmInputSelectMetro2
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	'Form overrides dispose to clean up the component list.
+	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+		Try
+			If Disposing Then
+				If Not components Is Nothing Then
+					components.Dispose()
+				End If
+			End If
+		Finally
+			MyBase.Dispose(Disposing)
+		End Try
+	End Sub
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer.
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.eleHostRepTreeBase = New System.Windows.Forms.Integration.ElementHost()
+		Me.inputString = New MeldeRen.InputSelectMetro2()
+		Me.SuspendLayout()
+		'
+		'eleHostRepTreeBase
+		'
+		Me.eleHostRepTreeBase.Dock = System.Windows.Forms.DockStyle.Fill
+		Me.eleHostRepTreeBase.Location = New System.Drawing.Point(0, 0)
+		Me.eleHostRepTreeBase.Name = "eleHostRepTreeBase"
+		Me.eleHostRepTreeBase.Size = New System.Drawing.Size(304, 232)
+		Me.eleHostRepTreeBase.TabIndex = 0
+		Me.eleHostRepTreeBase.Text = "ElementHost1"
+		Me.eleHostRepTreeBase.Child = Me.inputString
+		'
+		'frmInputSelect
+		'
+		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+		Me.ClientSize = New System.Drawing.Size(304, 232)
+		Me.Controls.Add(Me.eleHostRepTreeBase)
+		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+		Me.MaximizeBox = False
+		Me.Name = "frmInputSelect"
+		Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+		Me.Text = "Select a Value"
+		Me.ResumeLayout(False)
+
+	End Sub
+	Friend WithEvents eleHostRepTreeBase As System.Windows.Forms.Integration.ElementHost
+	Friend inputString As MeldeRen.InputSelectMetro2
+#End Region 
+End Class

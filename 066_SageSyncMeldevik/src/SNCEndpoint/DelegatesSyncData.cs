@@ -1,0 +1,8 @@
+namespace Sage.Sync.Meldevik.SNCEndpoint {
+
+    /// <summary>
+    /// A six-argument function whose last argument is passed by ref, so the callee can replace it.
+    /// </summary>
+    internal delegate TResult SyncDataFunctionDelegate<T1, T2, T3, T4, T5, T6, TResult>(
+        T1 p0, T2 p1, T3 p2, T4 p3, T5 p4, ref T6 p5);
+}

@@ -1,0 +1,11 @@
+''' <summary>
+''' Passes the caller's message through unchanged.
+''' </summary>
+Public Class GenieWorkbookNotLicensedException
+    Inherits System.Exception
+
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+
+End Class

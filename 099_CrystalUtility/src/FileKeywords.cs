@@ -1,0 +1,9 @@
+namespace Crystal.Utility
+{
+    public class FileKeywords
+    {
+        public string FileName { get; set; }
+
+        public string Keywords { get; set; }
+    }
+}
