@@ -63,7 +63,7 @@ namespace prjBelraTorGIF {
     [TypeLibType(TypeLibTypeFlags.FControl)]
     [ComSourceInterfaces("prjBelraTorGIF.__BelraTorGIF\0\0")]
     [Guid("409F8691-04DE-44EE-94C4-9A918385AE96")]
-    public class BelraTorGIFClass : _BelraTorGIF, BelraTorGIF, __BelraTorGIF_Event
+    public partial class BelraTorGIFClass : _BelraTorGIF, BelraTorGIF, __BelraTorGIF_Event
     {
         /// <summary>
         /// The DispId must stay equal to the one on _BelraTorGIF.ShowAbout, because the call is
@@ -350,7 +350,7 @@ namespace prjBelraTorGIF {
         }
         public void Dispose()
         {
-            Finalize();
+            ReleaseConnection();
             GC.SuppressFinalize(this);
         }
     }
@@ -359,6 +359,20 @@ namespace prjBelraTorGIF {
     [ComImport]
     public interface _BelraTorGIF
     {
+        [DispId(1745027078)]
+        string Filename { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027077)]
+        int FrameStart { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027076)]
+        int FrameEnd { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027075)]
+        int Speed { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027074)]
+        bool LoopAnimation { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027073)]
+        bool PauseAnimation { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
+        [DispId(1745027072)]
+        int CurrentFrame { [MethodImpl(MethodImplOptions.InternalCall)] get; [MethodImpl(MethodImplOptions.InternalCall)] set; }
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(-552)]
         void ShowAbout();

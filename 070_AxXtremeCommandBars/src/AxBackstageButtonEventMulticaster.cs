@@ -162,6 +162,99 @@ namespace AxXtremeCommandBars
 
     }
 
+    public class _DBackstageButtonEvents_MouseDownEvent
+    {
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageButtonEvents_MouseDownEvent(Int16 button, Int16 shift, int x, int y)
+        {
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
+    public class _DBackstageButtonEvents_MouseMoveEvent
+    {
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageButtonEvents_MouseMoveEvent(Int16 button, Int16 shift, int x, int y)
+        {
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
+    public class _DBackstageButtonEvents_MouseUpEvent
+    {
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageButtonEvents_MouseUpEvent(Int16 button, Int16 shift, int x, int y)
+        {
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
+    /// <summary>
+    /// effect stays writable: the multicaster reads it back after the handlers run.
+    /// </summary>
+    public class _DBackstageButtonEvents_OLEDragOverEvent
+    {
+        public XtremeCommandBars.DataObject data;
+        public int effect;
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+        public Int16 state;
+
+        public _DBackstageButtonEvents_OLEDragOverEvent(XtremeCommandBars.DataObject data, int effect, Int16 button, Int16 shift, int x, int y, Int16 state)
+        {
+            this.data = data;
+            this.effect = effect;
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+            this.state = state;
+        }
+    }
+
+    public class _DBackstageButtonEvents_OLEDragDropEvent
+    {
+        public XtremeCommandBars.DataObject data;
+        public int effect;
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageButtonEvents_OLEDragDropEvent(XtremeCommandBars.DataObject data, int effect, Int16 button, Int16 shift, int x, int y)
+        {
+            this.data = data;
+            this.effect = effect;
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
     /// <summary>
     /// Represents a method that will handle the KeyDown event of a XtremeCommandBars.BackstageButton.
     /// </summary>

@@ -8,7 +8,7 @@ namespace AxXtremeCommandBars
 {
     // Wrapper class for the underlying activeX control AxBackstageListBox
 	[DefaultEvent("ItemClick"), System.Windows.Forms.AxHost.ClsidAttribute("{2e3a86a4-aaaa-4fe4-8113-affedabe2712}"), DesignTimeVisible(true)]
-    public class AxBackstageListBox : System.Windows.Forms.AxHost
+    public class AxBackstageListBox : ManagedAxHost
     {
 
 		/// <summary>
@@ -18,7 +18,7 @@ namespace AxXtremeCommandBars
 
         private AxBackstageListBoxEventMulticaster eventMulticaster;
 
-        private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
+        private ConnectionPointCookie cookie;
 
 		/// <summary>
 		/// Occurs when the user clicks an item.
@@ -42,7 +42,7 @@ namespace AxXtremeCommandBars
         public AxBackstageListBox()
             : base("2e3a86a4-aaaa-4fe4-8113-affedabe2712")
         {			
-			SetAboutBoxDelegate(new System.Windows.Forms.AxHost.AboutBoxDelegate(AboutBox));
+			SetAboutBoxDelegate(new AboutBoxDelegate(AboutBox));
         }
 
 		[System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), DispId(5)]
@@ -182,7 +182,7 @@ namespace AxXtremeCommandBars
                 eventMulticaster = new AxBackstageListBoxEventMulticaster(this);
 
                 // Create a connecttion point for our event handler
-                cookie = new System.Windows.Forms.AxHost.ConnectionPointCookie(ocx, eventMulticaster, typeof(XtremeCommandBars._DBackstageListBoxEvents));
+                cookie = new ConnectionPointCookie(ocx, eventMulticaster, typeof(XtremeCommandBars._DBackstageListBoxEvents));
             }
             catch (System.Exception)
             {

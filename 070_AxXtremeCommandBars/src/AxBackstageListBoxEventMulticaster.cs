@@ -67,6 +67,38 @@ namespace AxXtremeCommandBars
     /// <summary>
     /// Represents a method that will handle the ItemClick event of a XtremeCommandBars.BackstageListBox.
     /// </summary>
+    public class _DBackstageListBoxEvents_MouseDownEvent
+    {
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageListBoxEvents_MouseDownEvent(Int16 button, Int16 shift, int x, int y)
+        {
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
+    public class _DBackstageListBoxEvents_MouseUpEvent
+    {
+        public Int16 button;
+        public Int16 shift;
+        public int x;
+        public int y;
+
+        public _DBackstageListBoxEvents_MouseUpEvent(Int16 button, Int16 shift, int x, int y)
+        {
+            this.button = button;
+            this.shift = shift;
+            this.x = x;
+            this.y = y;
+        }
+    }
+
     public delegate void _DBackstageListBoxEvents_ItemClickEventHandler(object sender, _DBackstageListBoxEvents_ItemClickEvent e);
 
     /// <summary>

@@ -8,7 +8,7 @@ namespace AxXtremeCommandBars
 {
     // Wrapper class for the underlying activeX control AxBackstageSeparator
 	[DesignTimeVisible(true), System.Windows.Forms.AxHost.ClsidAttribute("{eac50828-7686-4638-be5d-85f1c01a191f}")]
-    public class AxBackstageSeparator : System.Windows.Forms.AxHost
+    public class AxBackstageSeparator : ManagedAxHost
     {
 
 		/// <summary>
@@ -19,7 +19,7 @@ namespace AxXtremeCommandBars
 
         private AxBackstageSeparatorEventMulticaster eventMulticaster;
 
-        private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
+        private ConnectionPointCookie cookie;
 
         /// <summary>
         /// The GUID passed to the base must match the ClsidAttribute on the class.
@@ -28,7 +28,7 @@ namespace AxXtremeCommandBars
             : base("eac50828-7686-4638-be5d-85f1c01a191f")
         {			
 			// Lets the hosting designer show the control's about box through AboutBox.
-			SetAboutBoxDelegate(new System.Windows.Forms.AxHost.AboutBoxDelegate(AboutBox));
+			SetAboutBoxDelegate(new AboutBoxDelegate(AboutBox));
         }
 
 		[System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden), DispId(1)]
@@ -92,7 +92,7 @@ namespace AxXtremeCommandBars
                 eventMulticaster = new AxBackstageSeparatorEventMulticaster(this);
 
                 // Create a connecttion point for our event handler
-                cookie = new System.Windows.Forms.AxHost.ConnectionPointCookie(ocx, eventMulticaster, typeof(XtremeCommandBars._DBackstageSeparatorEvents));
+                cookie = new ConnectionPointCookie(ocx, eventMulticaster, typeof(XtremeCommandBars._DBackstageSeparatorEvents));
             }
             catch (System.Exception)
             {

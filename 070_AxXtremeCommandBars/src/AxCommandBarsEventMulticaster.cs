@@ -1,7 +1,94 @@
+using System.Runtime.InteropServices;
+
 using XtremeCommandBars;
 
 namespace AxXtremeCommandBars
 {
+    // Event binder for connection point interface _DCommandBarsEvents
+    [ClassInterface(ClassInterfaceType.None)]
+    public class AxCommandBarsEventMulticaster : XtremeCommandBars._DCommandBarsEvents
+    {
+        private AxCommandBars parent;
+
+        public AxCommandBarsEventMulticaster(AxCommandBars parent)
+        {
+            this.parent = parent;
+        }
+
+        public virtual void Execute(XtremeCommandBars.CommandBarControl control)
+        {
+            _DCommandBarsEvents_ExecuteEvent e = new _DCommandBarsEvents_ExecuteEvent(control);
+            parent.RaiseOnExecute(parent, e);
+        }
+
+        public virtual void ControlSelected(XtremeCommandBars.CommandBarControl control)
+        {
+            _DCommandBarsEvents_ControlSelectedEvent e = new _DCommandBarsEvents_ControlSelectedEvent(control);
+            parent.RaiseOnControlSelected(parent, e);
+        }
+    }
+
+    public class _DCommandBarsEvents_ExecuteEvent
+    {
+        public XtremeCommandBars.CommandBarControl control;
+
+        public _DCommandBarsEvents_ExecuteEvent(XtremeCommandBars.CommandBarControl control)
+        {
+            this.control = control;
+        }
+    }
+
+    public class _DCommandBarsEvents_ControlSelectedEvent
+    {
+        public XtremeCommandBars.CommandBarControl control;
+
+        public _DCommandBarsEvents_ControlSelectedEvent(XtremeCommandBars.CommandBarControl control)
+        {
+            this.control = control;
+        }
+    }
+
+    // Arguments of the command bars' (and command bars frame's) other events, which the stand-in control
+    // does not raise; the delegates in AxCommandBarsEventMulticaster.cs name them.
+    public class _DCommandBarsEvents_CommandBarKeyDownEvent { }
+    public class _DCommandBarsEvents_ControlNotifyEvent { }
+    public class _DCommandBarsEvents_ControlRButtonUpEvent { }
+    public class _DCommandBarsEvents_CustomizationAddToolBarEvent { }
+    public class _DCommandBarsEvents_CustomizationDeleteToolBarEvent { }
+    public class _DCommandBarsEvents_CustomizationEvent { }
+    public class _DCommandBarsEvents_CustomizationResetToolBarEvent { }
+    public class _DCommandBarsEvents_GetActiveDocumentIDEvent { }
+    public class _DCommandBarsEvents_GetClientBordersWidthEvent { }
+    public class _DCommandBarsEvents_InitCommandsPopupEvent { }
+    public class _DCommandBarsEvents_OLECompleteDragEvent { }
+    public class _DCommandBarsEvents_OLEStartDragEvent { }
+    public class _DCommandBarsEvents_RepositionAlignedControlsEvent { }
+    public class _DCommandBarsEvents_ResizeClientEvent { }
+    public class _DCommandBarsEvents_ToolBarContextMenuEvent { }
+    public class _DCommandBarsEvents_ToolBarVisibleChangedEvent { }
+    public class _DCommandBarsEvents_TrackingModeChangedEvent { }
+    public class _DCommandBarsEvents_UpdateEvent { }
+    public class _DCommandBarsFrameEvents_CommandBarKeyDownEvent { }
+    public class _DCommandBarsFrameEvents_ControlNotifyEvent { }
+    public class _DCommandBarsFrameEvents_ControlRButtonUpEvent { }
+    public class _DCommandBarsFrameEvents_ControlSelectedEvent { }
+    public class _DCommandBarsFrameEvents_CustomizationAddToolBarEvent { }
+    public class _DCommandBarsFrameEvents_CustomizationDeleteToolBarEvent { }
+    public class _DCommandBarsFrameEvents_CustomizationEvent { }
+    public class _DCommandBarsFrameEvents_CustomizationResetToolBarEvent { }
+    public class _DCommandBarsFrameEvents_ExecuteEvent { }
+    public class _DCommandBarsFrameEvents_GetActiveDocumentIDEvent { }
+    public class _DCommandBarsFrameEvents_GetClientBordersWidthEvent { }
+    public class _DCommandBarsFrameEvents_InitCommandsPopupEvent { }
+    public class _DCommandBarsFrameEvents_OLECompleteDragEvent { }
+    public class _DCommandBarsFrameEvents_OLEStartDragEvent { }
+    public class _DCommandBarsFrameEvents_RepositionAlignedControlsEvent { }
+    public class _DCommandBarsFrameEvents_ResizeClientEvent { }
+    public class _DCommandBarsFrameEvents_ToolBarContextMenuEvent { }
+    public class _DCommandBarsFrameEvents_ToolBarVisibleChangedEvent { }
+    public class _DCommandBarsFrameEvents_TrackingModeChangedEvent { }
+    public class _DCommandBarsFrameEvents_UpdateEvent { }
+
     /// <summary>
     /// Represents a method that will handle the CommandBarKeyDown event of a XtremeCommandBars.CommandBars.
     /// </summary>

@@ -9,8 +9,8 @@ namespace AxprjBelraTorGIF
   /// created by a designer double-click.
   /// </summary>
   [DesignTimeVisible(true), DefaultEvent("ClickEvent")]
-  [ClsidAttribute("{409f8691-04de-44ee-94c4-9a918385ae96}")]
-  public class AxBelraTorGIF : AxHost
+  [AxHost.ClsidAttribute("{409f8691-04de-44ee-94c4-9a918385ae96}")]
+  public class AxBelraTorGIF : AxXtremeCommandBars.ManagedAxHost
   {
     private prjBelraTorGIF._BelraTorGIF ocx;
     private AxBelraTorGIFEventMulticaster eventMulticaster;
