@@ -4,14 +4,15 @@ using Evdavia.NET.Types;
 namespace Evdavia.NET.Integration.Interfaces
 {
     /// <summary>
-    /// Each hook returns eAbort to stop the step it precedes, or eContinue to let it go ahead.
+    /// Each hook returns eAbort to stop the step it precedes, or eContinue to let it go ahead;
+    /// Continue and SystemDefault (the host's own course) let it go ahead too.
     /// </summary>
-    public enum ContinuationAction { eContinue, eAbort }
+    public enum ContinuationAction { eContinue, eAbort, Continue = eContinue, SystemDefault = eContinue }
     /// <summary>
     /// eHandled tells the caller the host dealt with the error itself; eNotHandled leaves it to the
-    /// caller.
+    /// caller, as SystemDefault does.
     /// </summary>
-    public enum ErrorHandlerContinuation { eNotHandled, eHandled }
+    public enum ErrorHandlerContinuation { eNotHandled, eHandled, SystemDefault = eNotHandled }
     //-------------------------------------------------------
     public interface IEvdaviaEvents
     //-------------------------------------------------------

@@ -4,9 +4,10 @@ using Microsoft.Office.Interop.Excel;
 namespace Evdavia.NET.Integration.Interfaces
 {
     /// <summary>
-    /// Same meaning as ContinuationAction, declared separately for the Excel contract.
+    /// Same meaning as ContinuationAction, declared separately for the Excel contract; NONE is
+    /// the answer of a hook that takes no part.
     /// </summary>
-    public enum ExcelContinuationAction { eContinue, eAbort }
+    public enum ExcelContinuationAction { eContinue, eAbort, NONE }
     public enum ExcelErrorHandlerContinuation { eNotHandled, eHandled }
 
     /// <summary>

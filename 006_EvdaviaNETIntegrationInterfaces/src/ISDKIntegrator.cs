@@ -26,23 +26,28 @@ namespace Evdavia.NET.Integration.Interfaces
         IModule Modules { get; set; }
         IIntegrator Specifics { get; }
         void Validate();
-        void Validate2();
         IDatabaseConnection DatabaseConnectionDetails { get; set; }
         ISystemUser SystemUser { get; set; }
-        long TrialDaysRemaining();
         Dictionary<string, ISessionVariable> SessionVariables { get; }
         string MachineKey { get; }
-        /// <summary>
-        /// The flag decides whether the variable is also listed among the system variables.
-        /// </summary>
-        void AddSessionVariable(string Name, string Value, bool IncludeInSystemVariables);
 
-        bool UseResourceOverriders { get; }
         /// <summary>
-        /// Typed as Object here, while IWhiteLabelling exposes these as ResourceOverrideCollection.
+        /// The folder of the core exe; the one-argument load names the folder the library is
+        /// loaded from.
         /// </summary>
-        Object ErrorMessagesResourceOverriders { get; }
-        Object LabelResourceOverriders { get; }
-        Object PromptResourceOverriders { get; }
+        string CorePath { get; }
+        void LoadLicenseIntegrationLibrary(string LoadPath);
+        int ReportManagerLicenses();
+        int GeneratorLicenses();
+        int TrialMechanismDays();
+        bool AdministratorToolLicense();
+        bool OLAPLicense();
+        bool ETLLicensed();
+        int ViewerLicenses();
+        IEventControl EventControl { get; }
+        bool MetaDataExists { get; }
+        bool IsSecurityOn { get; }
+        IDebugSettings DebugSettings { get; }
+        ISplashScreen SplashScreen { get; }
     }
 }

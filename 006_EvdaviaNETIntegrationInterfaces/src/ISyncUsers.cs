@@ -3,11 +3,10 @@ using System;
 namespace Evdavia.NET.Integration.Interfaces
 {
     /// <summary>
-    /// The overloads add a default password, then a tenant code; each returns a success flag.
+    /// The second overload adds a tenant code to the default password; each returns a success flag.
     /// </summary>
     public interface ISyncUsers
     {
-        Boolean SyncUsers(string[] UserList, string[] AdminList);
         Boolean SyncUsers(string[] UserList, string[] AdminList, string PasswordDefault);
         Boolean SyncUsers(string[] UserList, string[] AdminList, string PasswordDefault, string TenantCode);
     }

@@ -153,7 +153,15 @@ namespace Evdavia.NET.Publishing
 			SMTP,
 			EXCHANGE,
 			OUTLOOK,
-			OFFICE365
+			OFFICE365,
+			// The names the publishing engine and the distribution settings window use.
+			None = NONE,
+			Exchange = EXCHANGE,
+			Outlook = OUTLOOK,
+			MAPIorOutlook = OUTLOOK,
+			Office365 = OFFICE365,
+			Outlook365 = OFFICE365,
+			isExchangeOffice365 = OFFICE365
 		}
 		
 

@@ -2,9 +2,9 @@ using System;
 
 namespace Evdavia.NET.Publishing
 {
-    class LangResource
+    public class LangResource
     {
-        internal static string GetResValue(string key, string defaultValue)
+        public static string GetResValue(string key, string defaultValue)
         {
             object globalLanguageResource = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
             if (globalLanguageResource != null)

@@ -48,6 +48,10 @@ namespace Evdavia.NET.Publishing
 			set{_ftpDirective = (FTPDirective)value;}
 			get{return _ftpDirective;}
 		}
+
+		public ISMSMessage SMSDirective { set; get; }
+		public IWebPublishPoint WebDirective { set; get; }
+		public ISharePoint SharePointDirective { set; get; }
 		
 		#endregion
 		

@@ -12,7 +12,18 @@ namespace  Evdavia.NET.Publishing
 			Excel2007Macros,
 			PDF,
 			MHT,
-			HTML
+			HTML,
+			CSV,
+			Access2003,
+			Access2007,
+			// The names the publishing engine and the publishing window use for the formats above.
+			Excel2003 = Excel97,
+			xls97_2000 = Excel97,
+			xlsx = Excel2007,
+			xlsm = Excel2007Macros,
+			pdf = PDF,
+			xlsxmht = MHT,
+			html = HTML
 		}
 
 		[Serializable()]
@@ -36,6 +47,8 @@ namespace  Evdavia.NET.Publishing
 							return "PDF (*.pdf)";
 						case eFileFormat.MHT:
 							return "MHTML (*.mht)";
+						case eFileFormat.CSV:
+							return "CSV (Comma delimited) (*.csv)";
 						default:
 							return "";
 					}

@@ -8,7 +8,12 @@ namespace  Evdavia.NET.Publishing
 		public enum eFileFormulas
 		{
 			PreserveFormulas,
-			ConvertFormulas
+			ConvertFormulas,
+			// The names the publishing engine and the publishing window use.
+			KeepAllFormulas = PreserveFormulas,
+			Preserve = PreserveFormulas,
+			Yes = PreserveFormulas,
+			ConvertAllFormulasToStatic = ConvertFormulas
 		}
 
 		[Serializable()]

@@ -53,5 +53,18 @@ namespace Evdavia.NET.Interfaces
 		eTerminated = 5,
 		eDelivered = 6,
 		eShelled = 7,
+		/// <summary>
+		/// The names the object model uses: All (-1) asks for requests of any status; the rest
+		/// are the states above.
+		/// </summary>
+		All = -1,
+		Pending = eWaiting,
+		eWait = eWaiting,
+		eExecute = eRunning,
+		Complete = eSuccess,
+		eInvalid = eCancelled,
+		eError = eTerminated,
+		ShellExecuted = eShelled,
+		eOutputGenInProgress = eShelled,
 	}
 }

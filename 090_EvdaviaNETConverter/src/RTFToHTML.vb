@@ -6,16 +6,9 @@ Public Class RTFToHTML
 
     Public Function ConvertWithItensoConverter(sRTF As String) As String
 
-        Dim iDoc = Itenso.Rtf.Support.RtfInterpreterTool.BuildDoc(sRTF)
-        Dim converter = New Itenso.Rtf.Converter.Html.RtfHtmlConverter(iDoc)
-        ' Override the browser's default paragraph spacing so consecutive paragraphs are not
-        ' pushed apart.
-        Dim podpora = New Itenso.Rtf.Converter.Html.RtfHtmlCssStyle("P")
-
-        podpora.Properties.Add("margin", "0")
-        podpora.Properties.Add("padding", "0")
-        converter.Settings.Styles.Add(podpora)
-        Return converter.Convert
+        ' The RTF is converted by RtfPipe, which writes each paragraph with margin 0, so
+        ' consecutive paragraphs are not pushed apart.
+        Return RtfPipe.Rtf.ToHtml(sRTF)
 
     End Function
 

@@ -11,7 +11,7 @@ namespace Evdavia.NET
 	/// The EvdaviaRepository Class provides methods for working with reports designed with the Evdavia reporting tool.
 	/// </summary>
 
-	public class Repository : EvdaviaObject, IRepository
+	public class Repository : EvdaviaObject, Interfaces.IRepository
 	{
 		#region Delegates and Events
 
