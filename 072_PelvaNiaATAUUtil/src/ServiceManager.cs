@@ -12,7 +12,9 @@ namespace PelvaNia.AT_AU.Util
     /// </summary>
     public class ServiceManager
     {
-        private const string SERVICENAME = "PelvaNia.AT_AU.Service";
+        public const string SERVICENAME = "PelvaNia.AT_AU.Service";
+        /// <summary>Custom control codes the service answers (128 to 255).</summary>
+        public enum ICommands { Console = 128, Restart = 129 }
         private static readonly Logger logger = LogManager.GetCurrentClassLogger();
         public ServiceManager()
         {
