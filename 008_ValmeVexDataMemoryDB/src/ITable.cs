@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using ValmeVex.Data.MemoryDB.Index;
 
 namespace ValmeVex.Data.MemoryDB
 {
@@ -126,13 +125,5 @@ namespace ValmeVex.Data.MemoryDB
         ITableSumQuery IsEqual(string column, string value);
         ITableSumQuery IsIn(string column, string[] value);
         double Execute();
-    }
-
-    public interface IWHERE
-    {
-        ICONDITIONONLYIF ONLYIF(bool onlyIF);
-        ICONDITIONCOLUMN COLUMN(string columnName);
-        ICONDITIONTABLECOLUMN COLUMN(string tableName, string columnName);
-        ICONDITIONTABLEROWNUMBERS TABLEROWNUMBERS(string tableName);
     }
 }

@@ -701,8 +701,8 @@ namespace ValmeVex.Data.MemoryDB
                         foreach (int joinedrownumber in singleRow)
                         {
                             // Only RHS rows that passed this table's WHERE and row-number filters
-                            // are kept; the -1 marker only survives if that lookup holds a -1 key.
-                            if (fastlookupJOINRHSTable.ContainsKey(joinedrownumber))
+                            // are kept, and the -1 marker of a LEFT JOIN.
+                            if (joinedrownumber == -1 || fastlookupJOINRHSTable.ContainsKey(joinedrownumber))
                             {
                                 foreach (string tableName in tableresultrows.Keys)
                                 {
