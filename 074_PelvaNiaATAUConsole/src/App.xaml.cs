@@ -112,7 +112,7 @@ namespace PelvaNia.AT_AU.Console
                         {
                             // Any failure in the self-update or the run is logged only; Main then
                             // falls through to the single-instance cleanup.
-                            MyOutput.LogException(ex, ReflectionUtil.current_method_name, "");
+                            MyOutput.LogException(ex, ReflectionUtil.get_current_method_name(), "");
                         }
 
                         #endregion

@@ -1,4 +1,4 @@
-using PelvaNia.AT_AU.Util.ManagedProductInfo;
+using static PelvaNia.AT_AU.Util.ManagedProductInfo;
 using PelvaNia.AT_AU.Util.UpdateInfo;
 using System;
 using System.Windows.Data;

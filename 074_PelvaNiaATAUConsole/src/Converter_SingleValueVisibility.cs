@@ -1,4 +1,4 @@
-using PelvaNia.AT_AU.Util.ManagedProductInfo;
+using static PelvaNia.AT_AU.Util.ManagedProductInfo;
 using System;
 using System.Windows;
 using System.Windows.Data;

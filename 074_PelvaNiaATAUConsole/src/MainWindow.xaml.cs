@@ -244,7 +244,7 @@ namespace PelvaNia.AT_AU.Console
 
             catch (Exception ex)
             {
-                MyOutput.LogException(ex, ReflectionUtil.current_method_name, "");
+                MyOutput.LogException(ex, ReflectionUtil.get_current_method_name(), "");
             }
         }
 

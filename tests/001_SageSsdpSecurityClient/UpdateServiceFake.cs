@@ -13,6 +13,8 @@ namespace Sage.Ssdp.Security.Client.Tests
         private readonly HttpListener listener = new HttpListener();
         public string Prefix { get; }
         public string SoapBody { get; set; } = "";
+        /// <summary>When set, picks the body from the request instead of SoapBody.</summary>
+        public Func<string, string> Answer { get; set; }
         public byte[] File { get; set; } = new byte[0];
         public string LastRequest { get; private set; }
 
@@ -37,7 +39,7 @@ namespace Sage.Ssdp.Security.Client.Tests
                 {
                     using (var r = new StreamReader(ctx.Request.InputStream)) LastRequest = r.ReadToEnd();
                     body = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body>"
-                        + SoapBody + "</soap:Body></soap:Envelope>");
+                        + (Answer != null ? Answer(LastRequest) : SoapBody) + "</soap:Body></soap:Envelope>");
                     ctx.Response.ContentType = "text/xml; charset=utf-8";
                 }
                 else

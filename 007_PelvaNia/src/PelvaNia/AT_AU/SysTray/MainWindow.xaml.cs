@@ -9,6 +9,7 @@ using NLog;
 using PelvaNia.AT_AU.SysTray.Commands;
 using PelvaNia.AT_AU.Util;
 using PelvaNia.AT_AU.Util.Resources;
+using Localization = PelvaNia.AT_AU.Util.Resources.Localization;
 using WPFLocalizeExtension.Engine;
 
 namespace PelvaNia.AT_AU.SysTray
@@ -86,8 +87,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception e)
             {
-                MessageBox.Show(e.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MessageBox.Show(e.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
 
         }
@@ -106,8 +107,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(ex, ReflectionUtil.current_method_name);
+                MessageBox.Show(ex.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(ex, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -124,8 +125,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(ex, ReflectionUtil.current_method_name);
+                MessageBox.Show(ex.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(ex, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -143,8 +144,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(ex, ReflectionUtil.current_method_name);
+                MessageBox.Show(ex.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(ex, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -226,8 +227,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception e)
             {
-                MessageBox.Show(e.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MessageBox.Show(e.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -253,8 +254,8 @@ namespace PelvaNia.AT_AU.SysTray
             }
             catch (Exception e)
             {
-                MessageBox.Show(e.Message, ReflectionUtil.current_method_name);
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MessageBox.Show(e.Message, ReflectionUtil.get_current_method_name());
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
 
         }

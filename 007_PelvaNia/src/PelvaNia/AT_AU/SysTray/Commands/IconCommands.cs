@@ -30,7 +30,7 @@ namespace PelvaNia.AT_AU.SysTray.Commands
             }
             catch (Exception e)
             {
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -44,7 +44,7 @@ namespace PelvaNia.AT_AU.SysTray.Commands
             }
             catch (Exception e)
             {
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
         }
 
@@ -58,7 +58,7 @@ namespace PelvaNia.AT_AU.SysTray.Commands
             }
             catch (Exception e)
             {
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
             // Also reached when the predicate throws, so a failing predicate leaves the command
             // enabled.
@@ -76,7 +76,7 @@ namespace PelvaNia.AT_AU.SysTray.Commands
             }
             catch (Exception e)
             {
-                MyOutput.LogException(e, ReflectionUtil.current_method_name);
+                MyOutput.LogException(e, ReflectionUtil.get_current_method_name());
             }
         }
     }
