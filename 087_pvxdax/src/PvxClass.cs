@@ -5,6 +5,7 @@ using System.IO;
 using Sage.Pvx.File;
 using Sage.Pvx.File.Extensions;
 using Sage.Pvx.File.Native;
+using Enums = Sage.Pvx.File.Enums;
 
 namespace pvxdax
 {
@@ -65,7 +66,7 @@ namespace pvxdax
 
                 bool rstatus;
 
-                rstatus = _classFile.Read(out var buffer, Enums.ReadMode.First);
+                rstatus = _classFile.Read(out var buffer, Enums.ReadMode.Current);
 
                 while (rstatus)
                 {
@@ -76,7 +77,7 @@ namespace pvxdax
                     if (items.Length > 0 && !string.IsNullOrEmpty(items[0]))
                         _items.Add(items[0], new PvxClassItem(items));
 
-                    rstatus = _classFile.Read(out buffer, Enums.ReadMode.Exact);
+                    rstatus = _classFile.Read(out buffer, Enums.ReadMode.Next);
                 }
             }
             finally { _loaded = true; }

@@ -62,29 +62,29 @@ namespace Crystal.Utility
                 try
                 {
                     using (FileStream fileStream = new FileStream(file, FileMode.Open, FileAccess.Read))
-                    using (CompoundFile compoundFile = new CompoundFile(fileStream))
+                    using (RootStorage compoundFile = RootStorage.Open(fileStream, StorageModeFlags.None))
                     {
                         // This is reset for each file so one file's match does not suppress the
                         // next file's result.
                         Found = false;
 
-                        compoundFile.RootStorage.VisitEntries(target =>
+                        foreach (EntryInfo target in compoundFile.EnumerateEntries())
                         {
                             // Once one summary stream yields a note, the remaining entries of this
                             // file are skipped.
-                            if (Found == true) return;
+                            if (Found == true) break;
 
-                            var stream = target as CFStream;
-                            if (stream == null)
-                                return;
+                            if (target.Type != EntryType.Stream)
+                                continue;
 
                             // The name check looks for a substring, so any stream whose name
                             // contains Summary qualifies.
                             if (!target.Name.Contains(Reports.Summary))
-                                return;
+                                continue;
 
-                            var array3 = new byte[target.Size];
-                            stream.Read(array3, 0L, array3.Length);
+                            var array3 = new byte[target.Length];
+                            using (CfbStream stream = compoundFile.OpenStream(target.Name))
+                                stream.Read(array3, 0, array3.Length);
                             int num = Reports.ScanForPattern(array3, 0, Reports.Pattern1);
                             // The second search starts at the first match. Requiring num2 > num
                             // rejects a hit at the same offset.
@@ -101,7 +101,7 @@ namespace Crystal.Utility
                                 Found = true;
                             }
 
-                        }, false);
+                        }
 
                         // Files whose summary holds no note still appear in the results, paired
                         // with an empty string.

@@ -9,6 +9,7 @@ namespace Sage.Pvx.File.Enums {
         /// </summary>
         ReadWrite   = 0,
         ReadOnly    = 1,
-        Exclusive   = 2
+        Exclusive   = 2,
+        ClearMode   = 4
     }
 }

@@ -105,7 +105,7 @@ namespace Sage.Data.Search
 
         private IList<String> GetFiles()
         {
-            return !Lucene.Net.Index.IndexReader.IndexExists(_store) ? new List<String>() : new List<String>(_store.ListAll());
+            return !Lucene.Net.Index.DirectoryReader.IndexExists(_store) ? new List<String>() : new List<String>(_store.ListAll());
         }
 
         private static String[] GetFiles(String folderName)
@@ -140,7 +140,7 @@ namespace Sage.Data.Search
 
         private Lucene.Net.Index.IndexReader GetReader()
         {
-            return !Lucene.Net.Index.IndexReader.IndexExists(_store) ? null : Lucene.Net.Index.IndexReader.Open(_store, true);
+            return !Lucene.Net.Index.DirectoryReader.IndexExists(_store) ? null : Lucene.Net.Index.DirectoryReader.Open(_store);
         }
 
         private String GetFolder()
@@ -261,7 +261,7 @@ namespace Sage.Data.Search
                 return false;
             }
 
-            return Lucene.Net.Index.SegmentInfos.GetCurrentSegmentGeneration(fileList) != -1;
+            return Lucene.Net.Index.SegmentInfos.GetLastCommitGeneration(fileList) != -1;
         }
 
         /// <summary>Indicates whether the specified folder contains a valid encrypted index.</summary>
@@ -311,14 +311,14 @@ namespace Sage.Data.Search
         /// <returns>The index field list.</returns>
         public IList<String> GetFieldNames()
         {
-            if (!Lucene.Net.Index.IndexReader.IndexExists(_store))
+            if (!Lucene.Net.Index.DirectoryReader.IndexExists(_store))
             {
                 return new List<String>();
             }
 
-            using (var reader = Lucene.Net.Index.IndexReader.Open(_store, true))
+            using (var reader = Lucene.Net.Index.DirectoryReader.Open(_store))
             {
-                return reader.GetFieldNames(Lucene.Net.Index.IndexReader.FieldOption.ALL).ToList();
+                return Lucene.Net.Index.MultiFields.GetMergedFieldInfos(reader).Select(f => f.Name).ToList();
             }
         }
 
@@ -328,23 +328,23 @@ namespace Sage.Data.Search
         {
             var result = new List<IIndexField>();
 
-            if (!Lucene.Net.Index.IndexReader.IndexExists(_store))
+            if (!Lucene.Net.Index.DirectoryReader.IndexExists(_store))
             {
                 return result;
             }
 
-            using (var reader = Lucene.Net.Index.IndexReader.Open(_store, true))
+            using (var reader = Lucene.Net.Index.DirectoryReader.Open(_store))
             {
-                if (reader.NumDocs() == 0)
+                if (reader.NumDocs == 0)
                 {
                     return result;
                 }
 
-                var fields = reader[0].GetFields();
+                var fields = reader.Document(0).Fields;
 
                 result.AddRange(fields
-                    .Select(field => new { field, store = field.IsStored ? Lucene.Net.Documents.Field.Store.YES : Lucene.Net.Documents.Field.Store.NO })
-                    .Select(t => new { t.field, t.store, index = t.field.IsTokenized ? Lucene.Net.Documents.Field.Index.ANALYZED : Lucene.Net.Documents.Field.Index.NOT_ANALYZED })
+                    .Select(field => new { field, store = field.IndexableFieldType.IsStored ? Lucene.Net.Documents.Field.Store.YES : Lucene.Net.Documents.Field.Store.NO })
+                    .Select(t => new { t.field, t.store, index = t.field.IndexableFieldType.IsTokenized ? Lucene.Net.Documents.Field.Index.ANALYZED : Lucene.Net.Documents.Field.Index.NOT_ANALYZED })
                     .Select(t => new IndexField(new Lucene.Net.Documents.Field(t.field.Name.ToLower(), String.Empty, t.store, t.index), _analyzer))
                     .ToList());
             }
@@ -404,7 +404,7 @@ namespace Sage.Data.Search
         {
             get
             {
-                return Lucene.Net.Index.IndexReader.IndexExists(_store);
+                return Lucene.Net.Index.DirectoryReader.IndexExists(_store);
             }
         }
 

@@ -13,27 +13,12 @@ namespace Sage.Data.Search.Analysis
 
         /// <summary>
         /// The field name is ignored: every field gets the same tokenizer and the non-simple
-        /// filter.
+        /// filter. Lucene's Analyzer keeps and reuses the components per thread.
         /// </summary>
-        public override TokenStream TokenStream(string fieldName, TextReader reader)
+        protected override TokenStreamComponents CreateComponents(string fieldName, TextReader reader)
         {
-            return new IndexFilter(new IndexTokenizer(reader), _engine, false);
-        }
-
-        public override TokenStream ReusableTokenStream(string fieldName, TextReader reader)
-        {
-            // Reuse keeps one filter in PreviousTokenStream, which Lucene's Analyzer holds per
-            // thread. Later calls only reset its tokenizer to the new reader.
-            var tokenizer = (IndexFilter)PreviousTokenStream;
-            if (tokenizer == null)
-            {
-                PreviousTokenStream = tokenizer = new IndexFilter(new IndexTokenizer(reader), _engine, false);
-                return tokenizer;
-            }
-            // Not null here, since the filter was always built over an IndexTokenizer.
-            tokenizer.FilterTokenizer.Reset(reader);
-
-            return tokenizer;
+            var tokenizer = new IndexTokenizer(reader);
+            return new TokenStreamComponents(tokenizer, new IndexFilter(tokenizer, _engine, false));
         }
 
         /// <summary>

@@ -1,5 +1,5 @@
 using Lucene.Net.Analysis;
-using Lucene.Net.Analysis.Tokenattributes;
+using Lucene.Net.Analysis.TokenAttributes;
 using Lucene.Net.Util;
 using Sage.Data.Search.Interfaces;
 
@@ -11,7 +11,7 @@ namespace Sage.Data.Search.Analysis
     /// </summary>
     public sealed class IndexFilter : TokenFilter
     {
-        private readonly ITermAttribute _termAttr;
+        private readonly ICharTermAttribute _termAttr;
         private readonly Tokenizer _tokenizer;
 
         // last length of valid characters.
@@ -40,7 +40,7 @@ namespace Sage.Data.Search.Analysis
             _simple = simple;
             // Null when input is not a Tokenizer. IndexAnalyzer always passes an IndexTokenizer.
             _tokenizer = input as Tokenizer;
-            _termAttr = AddAttribute<ITermAttribute>();
+            _termAttr = AddAttribute<ICharTermAttribute>();
         }
 
         /// <summary>
@@ -53,8 +53,8 @@ namespace Sage.Data.Search.Analysis
             // We run from the rear end of the buffer so long as the
             // character is deemed punctuation and shorten the length
             // accordingly to address "trailing" punctuation.
-            var length = _length = _termAttr.TermLength();
-            var value = _termAttr.TermBuffer();
+            var length = _length = _termAttr.Length;
+            var value = _termAttr.Buffer;
 
             // Check for a single initial pattern with suffix punctuation.
             if (length == 2 && value[1] == '.' && char.IsLetter(value[0]))
@@ -65,12 +65,12 @@ namespace Sage.Data.Search.Analysis
                 if (string.IsNullOrEmpty(sub))
                 {
                     _length = 1;
-                    _termAttr.SetTermLength(_length);
+                    _termAttr.SetLength(_length);
                 }
                 else
                 {
                     _length = sub.Length;
-                    _termAttr.SetTermBuffer(sub);
+                    _termAttr.SetEmpty().Append(sub);
                 }
                 return;
             }
@@ -93,7 +93,7 @@ namespace Sage.Data.Search.Analysis
 
             // Punctuation was trimmed from buffer so update token length.
             _length = length;
-            _termAttr.SetTermLength(_length);
+            _termAttr.SetLength(_length);
         }
 
         /// <summary>
@@ -150,7 +150,7 @@ namespace Sage.Data.Search.Analysis
             // length of the token to be 10.
             _length = 10;
             // _length must match the new term so later steps see 10 characters.
-            _termAttr.SetTermBuffer(subBuffer, 0, _length);
+            _termAttr.CopyBuffer(subBuffer, 0, _length);
 
             return true;
         }
@@ -168,7 +168,7 @@ namespace Sage.Data.Search.Analysis
             }
 
             // Capture current buffer, and ensure set is validly numeric.
-            var buffer = _termAttr.TermBuffer();
+            var buffer = _termAttr.Buffer;
             for (var index = 0; index < 3; ++index)
             {
                 if (!char.IsNumber(buffer[index])) return;
@@ -182,12 +182,12 @@ namespace Sage.Data.Search.Analysis
             var state = CaptureState();
 
             // Check a look-ahead suffix pattern to determine phone number.
-            if (input.IncrementToken() && _termAttr.TermLength() == 8)
+            if (m_input.IncrementToken() && _termAttr.Length == 8)
             {
                 // Joins "800" with a following "123-4567" into "800-123-4567", which is then
                 // reduced to "8001234567".
                 _phoneBuffer[3] = '-';
-                System.Array.Copy(_termAttr.TermBuffer(), 0, _phoneBuffer, 4, 8);
+                System.Array.Copy(_termAttr.Buffer, 0, _phoneBuffer, 4, 8);
                 if (RewriteFullPhoneNumber(_phoneBuffer, 12))
                 {
                     // On success the lookahead token, now holding the ten digits, is the token
@@ -214,7 +214,7 @@ namespace Sage.Data.Search.Analysis
 
             // We found an entry in the substitution table.
             _length = substitution.Length;
-            _termAttr.SetTermBuffer(substitution);
+            _termAttr.SetEmpty().Append(substitution);
 
             return true;
         }
@@ -222,7 +222,7 @@ namespace Sage.Data.Search.Analysis
         public override bool IncrementToken()
         {
             // Consume list of reusable tokens.
-            while (input.IncrementToken())
+            while (m_input.IncrementToken())
             {
                 // Trimming comes first so the length and class checks see the term without
                 // trailing punctuation.
@@ -243,7 +243,7 @@ namespace Sage.Data.Search.Analysis
                 }
 
                 // Retest length for possibility of invalidation.
-                var buffer = _termAttr.TermBuffer();
+                var buffer = _termAttr.Buffer;
                 // Uses _length rather than the buffer size, since trimming or substitution may
                 // have changed the term.
                 var wordClass = IndexWordClass.Examine(buffer, _length);
@@ -271,7 +271,7 @@ namespace Sage.Data.Search.Analysis
                         {
                             // Only the dashed 12-character form is rewritten. Other mixed tokens
                             // pass unchanged.
-                            RewriteFullPhoneNumber(_termAttr.TermBuffer(), 12);
+                            RewriteFullPhoneNumber(_termAttr.Buffer, 12);
                         }
                         break;
                     }

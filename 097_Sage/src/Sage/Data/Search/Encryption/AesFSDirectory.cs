@@ -44,18 +44,19 @@ namespace Sage.Data.Search.Encryption
             }
         }
 
-        public override IndexOutput CreateOutput(string name)
+        public override IndexOutput CreateOutput(string name, IOContext context)
         {
-            // InitOutput runs first so the directory is ready before the file is opened with
+            // EnsureCanWrite runs first so the directory is ready before the file is opened with
             // OpenOrCreate.
-            InitOutput(name);
-            return new AesFSIndexOutput(new FileInfo(Path.Combine(internalDirectory.FullName, name)), _password);
+            EnsureOpen();
+            EnsureCanWrite(name);
+            return new AesFSIndexOutput(new FileInfo(Path.Combine(m_directory.FullName, name)), _password);
         }
 
-        public override IndexInput OpenInput(string name, int bufferSize)
+        public override IndexInput OpenInput(string name, IOContext context)
         {
             EnsureOpen();
-            return new AesFSIndexInput(new FileInfo(Path.Combine(internalDirectory.FullName, name)), bufferSize, ReadChunkSize, _password);
+            return new AesFSIndexInput(new FileInfo(Path.Combine(m_directory.FullName, name)), BufferedIndexInput.GetBufferSize(context), ReadChunkSize, _password);
         }
     }
 }

@@ -19,7 +19,7 @@ namespace Sage.Data.Search.Encryption
         private bool _isClone;
 
         public AesFSIndexInput(FileInfo path, int bufferSize, int chunkSize, string password)
-            : base(bufferSize)
+            : base("AesFSIndexInput(path=\"" + path?.FullName + "\")", bufferSize)
         {
             if (path == null)
             {
@@ -64,13 +64,13 @@ namespace Sage.Data.Search.Encryption
 
         public virtual bool IsFDValid() { return _stream != null; }
         
-        public override void ReadInternal(byte[] b, int offset, int len)
+        protected override void ReadInternal(byte[] b, int offset, int len)
         {
             lock (_lock)
             {
                 // The position is shared across clones, so every read first moves the stream to
                 // this reader's own file pointer.
-                var start = FilePointer;
+                var start = Position;
                 if (start != _stream.Position)
                 {
                     _stream.Seek(start, SeekOrigin.Begin);
@@ -94,7 +94,7 @@ namespace Sage.Data.Search.Encryption
         /// <summary>
         /// No-op because ReadInternal positions the stream itself from FilePointer.
         /// </summary>
-        public override void SeekInternal(long position) { }
-        public override long Length() { return _stream.Length; }
+        protected override void SeekInternal(long position) { }
+        public override long Length => _stream.Length;
     }
 }

@@ -42,7 +42,7 @@ namespace Sage.Data.Search.Encryption
             }
         }
 
-        public override void FlushBuffer(byte[] b, int offset, int size)
+        protected override void FlushBuffer(byte[] b, int offset, int size)
         {
             try
             {
@@ -69,11 +69,6 @@ namespace Sage.Data.Search.Encryption
             }
         }
 
-        public override void SetLength(long length)
-        {
-            _stream.SetLength(length);
-        }
-
-        public override long Length { get { return _stream.Length; } }
+        public override long Length { get { return _stream.Length; } set { _stream.SetLength(value); } }
     }
 }

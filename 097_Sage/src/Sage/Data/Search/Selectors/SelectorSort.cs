@@ -48,7 +48,7 @@ namespace Sage.Data.Search.Selectors
             }
             // Criteria apply in the order added: the first field decides, and later ones only
             // break ties.
-            _sortFields.Add(new SortField(field.Name, SortField.STRING, descending));
+            _sortFields.Add(new SortField(field.Name, SortFieldType.STRING, descending));
         }
 
         /// <summary>

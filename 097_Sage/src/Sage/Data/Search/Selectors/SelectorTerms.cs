@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 
 using Lucene.Net.Analysis;
-using Lucene.Net.QueryParsers;
+using Lucene.Net.QueryParsers.Classic;
 using Lucene.Net.Search;
 using Lucene.Net.Util;
 
@@ -124,8 +124,8 @@ namespace Sage.Data.Search.Selectors
             // With AND as the default, every word must match, each in any analyzed field. With the
             // default analyzer, "main st" becomes +(a:main b:main) +(a:street b:street). Lucene's
             // parse errors reach the caller.
-            var parser = new MultiFieldQueryParser(Lucene.Net.Util.Version.LUCENE_30, fieldNames.ToArray(), 
-                document.Analyzer ?? new IndexAnalyzer()) { DefaultOperator = QueryParser.Operator.AND };
+            var parser = new MultiFieldQueryParser(Lucene.Net.Util.LuceneVersion.LUCENE_48, fieldNames.ToArray(), 
+                document.Analyzer ?? new IndexAnalyzer()) { DefaultOperator = Operator.AND };
             _wildcardQueries.Add(parser.Parse(value));
         }
 
