@@ -31,12 +31,12 @@ namespace Sage.Ntp.Time
         /// <summary>
         /// Constant for the U.S. government time.
         /// </summary>
-        private const string GovernmentTime = "http://www.time.gov";
+        internal static string GovernmentTime = "http://www.time.gov";
 
         /// <summary>
         /// Constant for the Windows time.
         /// </summary>
-        private const string WindowsTime = "time.windows.com";
+        internal static string WindowsTime = "time.windows.com";
 
         /// <summary>
         /// Constant to set the maximum send and receive time-out period.

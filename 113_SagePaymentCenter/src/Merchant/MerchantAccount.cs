@@ -8,7 +8,7 @@ namespace Sage.PaymentCenter.Merchant
 {
     public static class MerchantAccount
     {
-        private const string BaseUrl = "https://www.sageexchange.com";
+        internal static string BaseUrl = "https://www.sageexchange.com";
         private const string StatusUrlPath = "/paymentcenter/api/v1/MerchantApplication/Status";
 
         private const string BearerHeader = "Bearer";

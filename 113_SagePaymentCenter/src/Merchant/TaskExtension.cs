@@ -14,9 +14,10 @@ namespace Sage.PaymentCenter.Merchant
             if (task == null) throw new ArgumentNullException(nameof(task));
 
             DispatcherFrame nestedFrame = new DispatcherFrame();
+            Dispatcher dispatcher = Dispatcher.CurrentDispatcher;
             // The continuation runs even if the task faults or is cancelled, so the frame always
-            // exits.
-            task.ContinueWith(t => nestedFrame.Continue = false);
+            // exits; the empty operation it posts wakes an idle pump to see Continue turn false.
+            task.ContinueWith(t => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
             Dispatcher.PushFrame(nestedFrame);
         }
     }
