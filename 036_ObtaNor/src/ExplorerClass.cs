@@ -21,6 +21,21 @@ namespace ObtaNor
             , Explorer
             , IExplorerEvents_Event
     {
+        [DispId(1)]
+        public virtual extern string Title { [return: MarshalAs(UnmanagedType.BStr)] [DispId(1)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: In] [param: MarshalAs(UnmanagedType.BStr)] [DispId(1)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+
+        [DispId(2)]
+        public virtual extern string HelpFile { [return: MarshalAs(UnmanagedType.BStr)] [DispId(2)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: In] [param: MarshalAs(UnmanagedType.BStr)] [DispId(2)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+
+        [DispId(4)]
+        public virtual extern bool Admin { [DispId(4)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: In] [DispId(4)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+
+        public virtual extern event IExplorerEvents_OnQuitEventHandler OnQuit;
+        public virtual extern event IExplorerEvents_OnViewLoadedEventHandler OnViewLoaded;
+        public virtual extern event IExplorerEvents_OnConnectEventHandler OnConnect;
+        public virtual extern event IExplorerEvents_OnDisconnectEventHandler OnDisconnect;
+        public virtual extern event IExplorerEvents_OnLaunchTaskEventHandler OnLaunchTask;
+
         /// <summary>
         /// Credentials and company name cross into the external process as BSTR strings.
         /// </summary>

@@ -7,6 +7,10 @@ namespace Sage.Erp100.Launcher.Command
     {
         Normal,
         AlternateCompany,
-        AlternateCompanyChange
+        AlternateCompanyChange,
+        None = Normal,
+        Client,
+        DoNotReplace,
+        ForceNewInstance
     }
 }

@@ -30,7 +30,6 @@ using Sage.Erp100.Launcher.Data.Elements;
 using Sage.Erp100.Launcher.Data.Interfaces;
 using Sage.Erp100.Launcher.Properties;
 using Sage.Erp100.Launcher.State;
-using Sage.Erp100.Launcher.Utils;
 using Sage.Erp100.Launcher.Command;
 using Size = System.Drawing.Size;
 

@@ -11,8 +11,6 @@ using DevExpress.XtraNavBar;
 using log4net;
 using Sage.Erp100.Common;
 using Sage.Erp100.Common.Interfaces;
-using Sage.Erp100.Common.Text;
-using Sage.Erp100.Common.Tracing;
 using Sage.Erp100.Launcher.Command;
 using Sage.Erp100.Launcher.Data;
 using Sage.Erp100.Launcher.Data.Elements;

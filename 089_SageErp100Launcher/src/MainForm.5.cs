@@ -11,7 +11,6 @@ using Sage.Erp100.Launcher.Data.Elements;
 using Sage.Erp100.Launcher.Data.Interfaces;
 using Sage.Erp100.Launcher.Properties;
 using Sage.Erp100.Launcher.State;
-using Sage.Erp100.Launcher.State.Bus.Events;
 using Sage.Erp100.Native;
 using System;
 using System.Collections.Generic;

@@ -13,6 +13,7 @@ using DevExpress.XtraBars.Ribbon;
 using DevExpress.XtraBars.Ribbon.ViewInfo;
 using DevExpress.XtraEditors.Controls;
 using DevExpress.XtraNavBar;
+using NavPaneState = DevExpress.XtraNavBar.NavPaneState;
 using DevExpress.XtraTab;
 using DevExpress.XtraTab.ViewInfo;
 using log4net;

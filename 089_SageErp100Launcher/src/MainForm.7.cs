@@ -23,17 +23,13 @@ using log4net.Appender;
 using log4net.Repository.Hierarchy;
 using Sage.Erp100.Common;
 using Sage.Erp100.Common.Interfaces;
-using Sage.Erp100.Common.WebTasks;
 using Sage.Erp100.Launcher.Data;
 using Sage.Erp100.Launcher.Data.Elements;
-using Sage.Erp100.Launcher.Data.Meta;
-using Sage.Erp100.Launcher.Data.Web;
 using Sage.Erp100.Launcher.Data.Interfaces;
 using Sage.Erp100.Launcher.Properties;
 using Sage.Erp100.Launcher.Bie;
 using Sage.Erp100.Native;
 using Sage.Erp100.Launcher.Command;
-using Sage.Erp100.Launcher.Controls;
 using Microsoft.Web.WebView2.WinForms;
 
 namespace Sage.Erp100.Launcher

@@ -332,7 +332,8 @@ public partial class MainForm : RibbonForm, ILauncher
 
 	private int SortByRect(nint value1, nint value2)
 	{
-		if (NativeMethods.GetWindowRect(value1, out var lpRect) && NativeMethods.GetWindowRect(value2, out var lpRect2))
+		NativeMethods.RECT lpRect = default, lpRect2 = default;
+		if (NativeMethods.GetWindowRect(value1, ref lpRect) && NativeMethods.GetWindowRect(value2, ref lpRect2))
 		{
 			int num = lpRect.Bottom - lpRect.Top;
 			return lpRect2.Bottom - lpRect2.Top - num;

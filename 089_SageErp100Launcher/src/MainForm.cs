@@ -4,6 +4,7 @@ using DevExpress.XtraBars.Ribbon;
 using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraNavBar;
+using NavPaneState = DevExpress.XtraNavBar.NavPaneState;
 using DevExpress.XtraNavBar.ViewInfo;
 using DevExpress.XtraTab;
 using Sage.Erp100.Common;

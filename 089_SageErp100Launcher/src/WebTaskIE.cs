@@ -173,7 +173,7 @@ namespace Sage.Erp100.Launcher
         private void OnNavigateError(object sender, NavigateErrorEventArgs e)
         {
             // Kept so that OnBeforeNavigate2 can tell an error-driven cancel page from any other.
-            _lastCode = e.StatusCode;
+            _lastCode = (int)e.StatusCode;
             _manager.Launcher.Logger.Debug($"OnNavigateError({_lastCode}) triggered for '{e.Url}'.");
         }
 

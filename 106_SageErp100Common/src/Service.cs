@@ -19,6 +19,10 @@ namespace Sage.Erp100.Common
         TechId = 0x02,
         ServerPath = 0x04,
         StateLoaded = 0x08,
+        Server = ServerPath,
+        User = UserId,
+        Terminal = TechId,
+        Support = StateLoaded,
         /// <summary>
         /// All is the mask for every load step.
         /// </summary>

@@ -8,7 +8,7 @@ namespace Sage.Erp100.Launcher.Data {
         /// <summary>
         /// Sorts in place; a null list is left alone.
         /// </summary>
-        public static void Sort(List<ILauncherElement> list, ElementSortOrder order) {
+        public static void Sort(this List<ILauncherElement> list, ElementSortOrder order) {
             if (list == null) {
                 return;
             }

@@ -3,7 +3,10 @@ namespace Sage.Erp100.Launcher.Data
     public enum ElementSortOrder
     {
         Natural,
-        Alpha
+        Alpha,
+        Default = Natural,
+        Alphabetical = Alpha,
+        ByDescription = Alpha
     }
 
     public enum ElementType
@@ -15,6 +18,26 @@ namespace Sage.Erp100.Launcher.Data
         IdList,
         Space,
         Folder,
+        Heading,
+        Separator,
+        Spacer,
+        SubItem,
+        Popup,
+        Favorite,
+        FavoriteBlank,
+        FavoriteFolder,
+        FavoriteGroup,
+        File,
+        Program,
+        Url,
+        HtmlPage,
+        LaunchTask,
+        ModuleLink,
+        Pidl,
+        PidlHandler,
+        TextHandler,
+        WebShortcut,
+        WindowsShortcut,
         /// <summary>
         /// Exception sits at int.MaxValue, far from the real kinds, and marks lines that failed to
         /// parse; loaders remove such elements.

@@ -11,9 +11,14 @@ using DevExpress.XtraBars.Ribbon;
 
 namespace DevExpress.XtraBars
 {
-    public class PopupMenu : Component
+    public class PopupMenu : Component, ISupportInitialize
     {
         private ContextMenuStrip _strip;
+
+        public void BeginInit() { }
+
+        public void EndInit() { }
+
         private int _updating;
         internal static readonly List<PopupMenu> Open = new List<PopupMenu>();
 

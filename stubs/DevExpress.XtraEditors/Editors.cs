@@ -156,8 +156,12 @@ namespace DevExpress.XtraEditors
     }
 
     /// <summary>A ListBox; with AllowHtmlDraw on, an item holding &lt;b&gt; tags is drawn bold without them.</summary>
-    public class ListBoxControl : ListBox
+    public class ListBoxControl : ListBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+
+        public void EndInit() { }
+
         private DefaultBoolean _allowHtmlDraw;
 
         public ListBoxControl()

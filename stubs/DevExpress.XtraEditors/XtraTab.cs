@@ -43,6 +43,14 @@ namespace DevExpress.XtraTab
         public bool PageVisible { get; set; } = true;
 
         public DefaultBoolean ShowCloseButton { get; set; }
+
+        /// <summary>An image shown in the tab header instead of the ImageIndex image.</summary>
+        public System.Drawing.Image Image { get; set; }
+
+        /// <summary>Animates the header image (a loading indicator) until StopAnimation.</summary>
+        public void StartAnimation() => System.Drawing.ImageAnimator.Animate(Image, (s, e) => Parent?.Invalidate());
+
+        public void StopAnimation() => System.Drawing.ImageAnimator.StopAnimate(Image, null);
     }
 
     /// <summary>The tab control's pages, typed as XtraTabPages.</summary>

@@ -107,7 +107,7 @@ namespace DevExpress.XtraNavBar
         public Image LargeImage { get; set; }
         public int SmallImageIndex { get; set; } = -1;
         public int LargeImageIndex { get; set; } = -1;
-        public bool AllowGlyphSkinning { get; set; }
+        public DefaultBoolean AllowGlyphSkinning { get; set; }
     }
 
     /// <summary>A separator line between links.</summary>

@@ -80,6 +80,11 @@ namespace Sage.Erp100.Launcher.Data.Elements
             Parent.Children.Add(this);
         }
 
+        protected override void LoadValues(string[] values)
+        {
+            throw new NotSupportedException();
+        }
+
         public ModuleElement(String value, ILog logger = null)
         {
             if (String.IsNullOrEmpty(value))
