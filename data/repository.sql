@@ -34,7 +34,8 @@ CREATE TABLE accesor (
   name VARCHAR(255),
   pswd VARCHAR(255),
   type_id INTEGER,
-  barred INTEGER
+  barred INTEGER,
+  extra_1 INTEGER
 );
 
 CREATE TABLE role (
@@ -47,7 +48,9 @@ CREATE TABLE role (
   admint_object_access_mode INTEGER,
   extra_1 VARCHAR(255),
   extra_2 VARCHAR(255),
-  extra_3 VARCHAR(255)
+  extra_3 VARCHAR(255),
+  extra_4 INTEGER,
+  extra_5 INTEGER
 );
 
 CREATE TABLE role_assign (
@@ -79,7 +82,8 @@ CREATE TABLE groups (
 CREATE TABLE group_detail (
   id INTEGER PRIMARY KEY,
   group_id INTEGER,
-  member_id INTEGER
+  member_id INTEGER,
+  member_type INTEGER
 );
 
 CREATE TABLE connection_type (
@@ -100,7 +104,8 @@ CREATE TABLE connection_type (
   date_format VARCHAR(50),
   time_format VARCHAR(50),
   datetime_format VARCHAR(50),
-  datetime_delimeter VARCHAR(10)
+  datetime_delimeter VARCHAR(10),
+  distinct_support INTEGER
 );
 
 CREATE TABLE connection_info (
@@ -206,8 +211,8 @@ CREATE TABLE report_entity (
   comparator TEXT,
   aggregator INTEGER,
   boolean_or_filter INTEGER,
-  pre_logic_breaker VARCHAR(50),
-  suf_logic_breaker VARCHAR(50),
+  pre_logic_breaker INTEGER,
+  suf_logic_breaker INTEGER,
   descending INTEGER,
   filt_type INTEGER,
   dimension_id INTEGER,
@@ -220,7 +225,8 @@ CREATE TABLE tenant (
   id INTEGER PRIMARY KEY,
   code VARCHAR(255),
   name VARCHAR(255),
-  metabase VARCHAR(255)
+  metabase VARCHAR(255),
+  integrated_app_identifier VARCHAR(255)
 );
 
 CREATE TABLE tenant_access (
@@ -249,4 +255,41 @@ CREATE TABLE request (
   executionstatus INTEGER,
   timelogged DATETIME,
   starttime DATETIME
+);
+
+CREATE TABLE tenant_roles (
+  id INTEGER PRIMARY KEY,
+  tenant_id INTEGER,
+  role_id INTEGER
+);
+
+CREATE TABLE tenant_accesors (
+  id INTEGER PRIMARY KEY,
+  tenant_id INTEGER,
+  accesor_id INTEGER
+);
+
+CREATE TABLE dataentityaudit (
+  id INTEGER PRIMARY KEY,
+  tbl VARCHAR(255),
+  fld VARCHAR(255),
+  data_type VARCHAR(1),
+  audit_date DATETIME,
+  accesor_id INTEGER,
+  entity_id INTEGER,
+  audit_action VARCHAR(1),
+  val_num INTEGER,
+  val_float FLOAT,
+  val_str VARCHAR(255),
+  val_date DATETIME
+);
+
+CREATE TABLE tenant_conn_cache (
+  id INTEGER PRIMARY KEY,
+  tenant_id INTEGER,
+  conn_type_id INTEGER,
+  db_server VARCHAR(255),
+  db_catalog VARCHAR(255),
+  db_uid VARCHAR(255),
+  db_pswd VARCHAR(255)
 );

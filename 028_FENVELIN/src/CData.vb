@@ -14,6 +14,35 @@ Public Class CData
 		eDateTime = 4
 		eDigits = 5
 		eDecimal = 6
+		' The same formats under the names the calling parts use.
+		eDateOnly = eDate
+		SQLDate = eDate
+		SQLFTDate = eDate
+		DateTime = eDateTime
+		eNoFormat = eDateTime
+		cString = eString
+		cdString = eString
+		SQLString = eString
+		SQL_STRING = eString
+		SQLFTString = eString
+		eSqlString = eString
+		FormatAsString = eString
+		StringType = eString
+		Str = eString
+		Text = eString
+		cNumeric = eNumber
+		cdNumeric = eNumber
+		eNumeric = eNumber
+		sqlNumeric = eNumber
+		SQL_NUMERIC = eNumber
+		SQL_INTEGER = eNumber
+		SQLNumber = eNumber
+		SQLFTNumber = eNumber
+		eSqlNumber = eNumber
+		FormatAsNumber = eNumber
+		Number = eNumber
+		Num = eNumber
+		eBoolean = eNumber
 	End Enum
 
 #End Region

@@ -38,7 +38,7 @@ Public MustInherit Class CDataEntity
 	Private mlstCForeignObjectExposers As List(Of CForeignObjectExposer) = New List(Of CForeignObjectExposer)
 	Private mlstCChildObjectExposers As List(Of CChildObjectExposer) = New List(Of CChildObjectExposer)
 	Private mobjPropList() As PropertyInfo
-	Private cmdGetIdentity As New OleDbCommand
+	Private cmdGetIdentity As OleDbCommand ' made by the OLE DB insert only
 
 	Private Delegate Sub delRecordObjectValueSetter(rowObject As Object, colName As String, val As Object)
 
@@ -714,6 +714,7 @@ Public MustInherit Class CDataEntity
       SetRowObjectValues(objrwNewRecord)
       dat.Rows.Add(objrwNewRecord)
 
+      cmdGetIdentity = New OleDbCommand
       cmdGetIdentity.CommandText = "SELECT @@IDENTITY"
       cmdGetIdentity.Connection = data.Connection
       objDadapter.InsertCommand.Connection = data.Connection

@@ -9,6 +9,13 @@ Public Class CDEExprJoiner
 	Public Enum Types
 		ejAND = 1
 		ejOR = 2
+		' The same joiners under the names the calling parts use.
+		eAND = ejAND
+		[And] = ejAND
+		AND_EXPR = ejAND
+		Ande = ejAND
+		eOR = ejOR
+		OR_EXPR = ejOR
 	End Enum
 
 	Public ReadOnly Property Type() As Types
@@ -41,6 +48,19 @@ Public Class CDEExprOperator
 		otGreaterThan = 7
 		otIsNull = 8
 		otIsNotNull = 9
+		' The same operators under the names the calling parts use.
+		Equal = otEqualTo
+		EqualTo = otEqualTo
+		eEqual = otEqualTo
+		eEquals = otEqualTo
+		eEqualsTo = otEqualTo
+		edeoEqual = otEqualTo
+		LessThanOrEqualTo = otLTEqualTo
+		eGreaterThanOrEquals = otGTEqualTo
+		eLessThan = otLessThan
+		[In] = otIN
+		eIn = otIN
+		IsInsideOfList = otIN
 	End Enum
 End Class
 
@@ -259,9 +279,9 @@ Public Class CDataEntityFilter
 				Dim objExpr As CDEExpr = CType(objE.ExpressionItem, CDEExpr)
 				' Null tests take no value, so RHS is ignored for these two operators.
 				If objExpr.Op.Type = CDEExprOperator.Types.otIsNull Then
-					strOut = strOut & " " & mobjBuildProvider.ParseIsNull(objExpr.LHS.Value)
+					strOut = strOut & " " & mobjBuildProvider.ParseIsNull(mobjBuildProvider.ParseExprValue(objExpr.LHS))
 				ElseIf objExpr.Op.Type = CDEExprOperator.Types.otIsNotNull Then
-					strOut = strOut & " " & mobjBuildProvider.ParseIsNotNull(objExpr.LHS.Value)
+					strOut = strOut & " " & mobjBuildProvider.ParseIsNotNull(mobjBuildProvider.ParseExprValue(objExpr.LHS))
 				Else
 					' LHS goes through ParseExprValue as a property, so it becomes a column
 					' name. An RHS property also becomes a column, giving a column-to-column

@@ -1,11 +1,13 @@
 ''' <summary>
-''' Column data types used by CFieldPropertyMap.FieldType.
+''' Column data types used by CFieldPropertyMap.FieldType. AddFieldPropertyMap converts a
+''' CData.SQLFormatEnum into this type and the SQL builders pass it back to SQLFormatVal, so the
+''' shared members carry the SQLFormatEnum numbers.
 ''' </summary>
 Public Enum FieldTypeEnum
-	eString = 1
-	eNumber = 2
-	eDate = 3
-	eDateTime = 4
+	eString = CData.SQLFormatEnum.eString
+	eNumber = CData.SQLFormatEnum.eNumber
+	eDate = CData.SQLFormatEnum.eDate
+	eDateTime = CData.SQLFormatEnum.eDateTime
 	eDateOnly = 5
 End Enum
 
@@ -68,4 +70,23 @@ Public Enum GUIEditMethodEnum
 	eBrowseListView = 102
 	eEditableBrowseListView = 103
 	eEditableChildBrowseListView = 104
+	' The same edit methods under the names the calling parts use.
+	eNone = 0
+	ReadOnly_AutoRefreshOFF = eReadOnly
+	ComboBox = eCombo
+	eSelect = eCombo
+	ForeignKey = eCombo
+	ForeignObjectLookup = eCombo
+	eEditInDropDownGUI = eDropDown
+	ListView = eBrowseListView
+	ChildListView = eEditableChildBrowseListView
+	eEditInListGUI = eEditableChildBrowseListView
+	AutoRefresh_ONE_Click = eEditableChildBrowseListView
+	FileBrowseEditTo = eFileBrowseToOrEdit
+	FileSaveBrowseTo = eFileBrowseTo
+	FolderBrowseEditTo = ePathBrowseTo
+	FolderBrowseTo = ePathBrowseToNoEdit
+	DateBox = eDate
+	DateTimeBox = eDateTime
+	TimeBox = eTime
 End Enum

@@ -399,7 +399,10 @@ Public Class SecurityManager
 
     Private Function GetConnectionString() As String
         Dim strConnectionString As String = ""
-        If Not String.IsNullOrEmpty(gStrRepositoryPath) Then
+        If gStrRepositoryPath Like "Driver=*" Then
+            ' A repository reached through an ODBC driver is named by its connection string.
+            strConnectionString = gStrRepositoryPath
+        ElseIf Not String.IsNullOrEmpty(gStrRepositoryPath) Then
             ' The Jet 4.0 OLE DB provider is only available to 32-bit processes.
             strConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & gStrRepositoryPath & ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD;"
         Else
