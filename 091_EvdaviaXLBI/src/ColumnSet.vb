@@ -368,7 +368,7 @@ Public Class ColumnSet
 
     Private Sub LoadFromString(ByVal xmlString As String)
         ' Deserialise the contents of the XMLString to load up the column set
-        Dim objSerializer As New ColumnSetSerializer
+        Dim objSerializer As New XmlSerializer(GetType(ColumnSet))
         Dim objStringReader As New IO.StringReader(xmlString)
         Dim ColSet As ColumnSet = CType(objSerializer.Deserialize(objStringReader), ColumnSet)
         objStringReader.Close()

@@ -61,7 +61,7 @@ Public Class ParameterLookup
         If xConfigDataSource Is Nothing Then
             Return Nothing
         End If
-        If xConfigDataSource.Type = ConfigDataSource.ConfigDataSourceType.ConfigQuery Then
+        If xConfigDataSource.Type = ConfigDataSource.ConfigDataSourceType.query Then
             If xConfigDataSource.Query Is Nothing Then
                 Throw New Exception("No query defined for data source " & xConfigDataSource.Name)
             End If
@@ -91,7 +91,7 @@ Public Class ParameterLookup
                 ' The saved selection is turned back into row indexes of the freshly fetched rows.
                 Return New ParameterLookupData(rs, GetValuesRowIndexesFromResultSet(_selectedvalues, rs).ToArray)
             End If
-        ElseIf xConfigDataSource.Type = ConfigDataSource.ConfigDataSourceType.ConfigDataTable Then
+        ElseIf xConfigDataSource.Type = ConfigDataSource.ConfigDataSourceType.datatable Then
             If xConfigDataSource.DataTable Is Nothing Then
                 Throw New Exception("No data table defined for data source " & xConfigDataSource.Name)
             End If

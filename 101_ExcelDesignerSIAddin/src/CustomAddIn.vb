@@ -113,7 +113,7 @@ Partial Public Class Custom
     ''' first virtual row's values and formulas. Returns "" on success or when there is nothing to
     ''' do, and "[FAIL]: message" on any exception.
     ''' </summary>
-    Public Function FinaliseRETINC(ByRef TheBook As Object, UI_Info) As String
+    Public Function FinaliseRETINC(ByRef TheBook As Object, UI_Info As Object) As String
 
         'Purpose: prepares income statement
 
@@ -478,7 +478,7 @@ Partial Public Class Custom
 
     End Function
 
-    Public Function AddNewAccounts(ByRef TheBook As Object, UI_Info) As String
+    Public Function AddNewAccounts(ByRef TheBook As Object, UI_Info As Object) As String
 
         Dim SystemCulture As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
         Try
@@ -547,7 +547,7 @@ Partial Public Class Custom
     ''' document properties. Returns "" on success or cancel, and "[FAIL]: message" on any
     ''' exception.
     ''' </summary>
-    Private Function _doMapAccountCategories(ByRef TheBook As Object, UI_Info, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0, Optional UseCustomisedLabels As Boolean = False) As String
+    Private Function _doMapAccountCategories(ByRef TheBook As Object, UI_Info As Object, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0, Optional UseCustomisedLabels As Boolean = False) As String
 
         'Purpose: Ask user to map columns
 
@@ -1005,15 +1005,15 @@ Partial Public Class Custom
     ''' Both public entry points share one implementation and differ only in which label resource
     ''' keys the form gets.
     ''' </summary>
-    Public Function MapAccountCategories(ByRef TheBook As Object, UI_Info, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0) As String
+    Public Function MapAccountCategories(ByRef TheBook As Object, UI_Info As Object, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0) As String
         Return _doMapAccountCategories(TheBook, UI_Info, MapColumnName, NewColumnMappedName, NoScreenIfNoUnmapped, False)
     End Function
 
-    Public Function MapAccountCategoriesCust(ByRef TheBook As Object, UI_Info, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0) As String
+    Public Function MapAccountCategoriesCust(ByRef TheBook As Object, UI_Info As Object, MapColumnName As String, NewColumnMappedName As String, Optional NoScreenIfNoUnmapped As Integer = 0) As String
         Return _doMapAccountCategories(TheBook, UI_Info, MapColumnName, NewColumnMappedName, NoScreenIfNoUnmapped, True)
     End Function
 
-    Public Function Sample1(ByRef TheBook As Object, UI_Info) As String
+    Public Function Sample1(ByRef TheBook As Object, UI_Info As Object) As String
 
         ' Purpose: Very simple sample code.
 
@@ -1094,7 +1094,7 @@ Partial Public Class Custom
 
     End Function
 
-    Public Function Sample2(ByRef TheBook As Object, UI_Info, TestParam As String) As String
+    Public Function Sample2(ByRef TheBook As Object, UI_Info As Object, TestParam As String) As String
 
         ' Purpose: Very simple sample code that uses a parameter.
 

@@ -12,7 +12,7 @@ Partial Public Class RDAExcelReportRenderer
         Dim strColFormula As String = ""
         Dim strColFormulaNegated As String = ""
 
-        Dim strDataBlockStyle As String = mobjReportDef.GroupDataBlockStyle
+        Dim strDataBlockStyle As StyleInfo = mobjReportDef.GroupDataBlockStyle
 
         Call LoadParamNamedRangeDetails()
         ' Screen updating is turned off during the bulk writes and set back to its previous state

@@ -32,7 +32,7 @@ Partial Public Class RDAExcelReportRenderer
                     For Each row In mobjRST.Rows
                         Dim strValue As String = ""
                         If TypeOf row Is RowSetDataRow Then
-                            If DirectCast(row, RowSetDataRow).DataLinkType = RowSetDataRow.DataLinkTypes.AccountNumber Then
+                            If DirectCast(row, RowSetDataRow).DataLinkType = RowSetDataRow.DataLinkTypes.rule Then
                                 ' The leading apostrophe makes Excel store the value as text,
                                 ' so account numbers with leading zeros are not turned into
                                 ' numbers.
@@ -83,7 +83,7 @@ Partial Public Class RDAExcelReportRenderer
                     For Each row In mobjRST.Rows
                         Dim strValue As String = ""
                         If TypeOf row Is RowSetDataRow Then
-                            If DirectCast(row, RowSetDataRow).DataLinkType = RowSetDataRow.DataLinkTypes.AccountAttribute Then
+                            If DirectCast(row, RowSetDataRow).DataLinkType = RowSetDataRow.DataLinkTypes.attribute Then
                                 strValue = "'" & DirectCast(row, RowSetDataRow).DataLink
                             Else
                                 strValue = ""
@@ -297,7 +297,7 @@ Public Class ExpressionProcessor
         ' The substitution is done on the tokenized form, so only the operand's token is
         ' matched. Every occurrence is replaced. The remaining tokens are then turned back
         ' into their actual text.
-        lstrReturnExpression = Replace(lobjTokenizer.ExpressionTokenized, lobjTokenizer.Item(operand), value)
+        lstrReturnExpression = Replace(lobjTokenizer.ExpressionTokenized, lobjTokenizer.TokenForOperand(operand), value)
 
         For Each tokenValuePair As TokenActualValuePair In lobjTokenizer.TokenActualValueMap
             lstrReturnExpression = Replace(lstrReturnExpression, tokenValuePair.Token, tokenValuePair.ActualValue)

@@ -128,7 +128,7 @@ Partial Public Class RDAExcelReportRenderer
     ''' of each calculated row.
     ''' </summary>
     Private Sub RenderCalculatedRowFormulae()
-        Dim bGroupBlockStyle As Boolean = mobjReportDef.GroupDataBlockStyle
+        Dim bGroupBlockStyle As StyleInfo = mobjReportDef.GroupDataBlockStyle
         Dim fx1 As String = ""
         Dim fx2 As String = ""
         Dim fx1Range As String = ""

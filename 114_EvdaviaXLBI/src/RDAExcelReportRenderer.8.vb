@@ -130,11 +130,11 @@ Partial Public Class RDAExcelReportRenderer
             For Each orderItem As ReportGroupOrderItem In mobjReportDef.CustomGroupOrderItems
                 ' A blank item becomes an empty text row and a root tree node that has no
                 ' attributes.
-                If orderItem.Type = ReportGroupOrderItem.ReportGroupType.Blank Then
+                If orderItem.Type = ReportGroupOrderItem.ReportGroupType.spacer Then
                     mobjRST.AddRow(New RowSetTextRow(""))
                     Dim blankNode As New KeyValuePair(Of RowSetRowBase, Dictionary(Of String, String))(New RowSetTextRow(""), Nothing)
                     mobjRowTree.Nodes.Add(New TreeNode(Of KeyValuePair(Of RowSetRowBase, Dictionary(Of String, String)))(blankNode, Nothing, mobjRowTree))
-                ElseIf orderItem.Type = ReportGroupOrderItem.ReportGroupType.Row Then
+                ElseIf orderItem.Type = ReportGroupOrderItem.ReportGroupType.normal Then
                     Dim isMissing As Boolean = False
                     For Each missingRow As RowSetRowBase In missingRows
                         If missingRow.ID = orderItem.ID Then
@@ -166,7 +166,7 @@ Partial Public Class RDAExcelReportRenderer
                                     client = New RDAIPCClient()
                                 End If
                                 Dim accounts As List(Of String())
-                                If dataRow.DataLinkType = RowSetDataRow.DataLinkTypes.Account Then
+                                If dataRow.DataLinkType = RowSetDataRow.DataLinkTypes.rule Then
                                     accounts = client.GetAccountsForLink(dataRow.DataLink)
                                 Else
                                     accounts = client.GetAccountsForAttribute(dataRow.DataLinkTypeName, dataRow.DataLink)
@@ -206,7 +206,7 @@ Partial Public Class RDAExcelReportRenderer
                                             ' Index 1 and index 0 of the account details become
                                             ' the row's first two arguments. The account row
                                             ' inherits the sign switch of its group row.
-                                            Dim accountRow As New RowSetDataRow(accountDetails(1), accountDetails(0), RowSetDataRow.DataLinkTypes.Account, "") With {.SwitchSign = CType(masterRow, RowSetDataRow).SwitchSign}
+                                            Dim accountRow As New RowSetDataRow(accountDetails(1), accountDetails(0), RowSetDataRow.DataLinkTypes.rule, "") With {.SwitchSign = CType(masterRow, RowSetDataRow).SwitchSign}
                                             Dim attributes As Object = GetAccountAttributesDictionaryFromAccountDetailsArray(accountDetails)
                                             Dim accountNode As New KeyValuePair(Of RowSetRowBase, Dictionary(Of String, String))(accountRow, CType(attributes, Dictionary(Of String, String)))
                                             ' The last root node is the one added for this master

@@ -451,7 +451,7 @@ Partial Public Class RDAExcelReportRenderer
     Private Function ReplaceDIMENSIONAttributePlaceHolders(ByVal biExcelFunction As String, ByVal dataRow As RowSetDataRow, ByVal attributeCellR1C1Address As String) As String
         If String.IsNullOrEmpty(biExcelFunction) Then Return biExcelFunction
         Dim strNewExcelFunction As String = biExcelFunction
-        If dataRow.DataLinkType = RowSetDataRow.DataLinkTypes.Dimension Then
+        If dataRow.DataLinkType = RowSetDataRow.DataLinkTypes.attribute Then
             ' This is an exact, case-sensitive text match, e.g. attribute column Region and link
             ' name Dept replace @@DIMENSION::Region[Dept]@@. dataRow must not be Nothing.
             strNewExcelFunction = strNewExcelFunction.Replace("@@DIMENSION::" & mobjCS.AccountAttributeColumnName & "[" & dataRow.DataLinkTypeName & "]@@", attributeCellR1C1Address)

@@ -290,7 +290,7 @@ Partial Public Class RDAExcelReportRenderer
                     Dim strValue As String = ""
                     Dim strDefaultValue As String = Nothing
                     If blnNoParameterValues Then
-                        If param.Lookup IsNot Nothing AndAlso param.Lookup.Type <> ParameterLookup.LookupTypes.None Then
+                        If param.Lookup IsNot Nothing AndAlso param.Lookup.Type <> ParameterLookup.LookupTypes.NOTSPECIFIED Then
                             If param.IsMandatory Then
                                 bAddValues = True
                             ElseIf DoesLayoutOptionParameterHaveInstructionToAutoPopulateFromLookupIfEmptyAndDoesItApply(param, strDefaultValue) Then
@@ -302,7 +302,7 @@ Partial Public Class RDAExcelReportRenderer
                         If objReportParam IsNot Nothing Then
                             If objReportParam.Values IsNot Nothing AndAlso objReportParam.Values.Length > 0 Then
                                 strValue = String.Join(",", objReportParam.Values)
-                            ElseIf param.Lookup IsNot Nothing AndAlso param.Lookup.Type <> ParameterLookup.LookupTypes.None AndAlso DoesLayoutOptionParameterHaveInstructionToAutoPopulateFromLookupIfEmptyAndDoesItApply(param, strDefaultValue) Then
+                            ElseIf param.Lookup IsNot Nothing AndAlso param.Lookup.Type <> ParameterLookup.LookupTypes.NOTSPECIFIED AndAlso DoesLayoutOptionParameterHaveInstructionToAutoPopulateFromLookupIfEmptyAndDoesItApply(param, strDefaultValue) Then
                                 bAddValues = True
                             End If
                         End If
@@ -419,5 +419,12 @@ Partial Public Class RDAExcelReportRenderer
     Private Function GetExcelMaxColumns() As Long
         ' 16384 is the worksheet column limit of Excel 2007 and later, column XFD.
         Return 16384
+    End Function
+
+    ''' <summary>
+    ''' The grouping description as a level shows it: two spaces per level below the first.
+    ''' </summary>
+    Friend Shared Function GetGroupingDescIndented(ByVal groupingDesc As String, ByVal level As Long) As String
+        Return Space(CInt(Math.Max(level - 1, 0)) * 2) & groupingDesc
     End Function
 End Class

@@ -103,7 +103,7 @@ Public Class RDARenderColumns
         For Each objCol As CalcColumn In mobjColumnSet.CalcColumns
             lstColsToCheck.Add(objCol)
         Next
-        objColumnCalculationParser = New ColumnCalculationParser(lstColsToCheck, ColumnCalculationParser.ColumnPropertyUsedInCalc.CalculationValue)
+        objColumnCalculationParser = New ColumnCalculationParser(lstColsToCheck, ColumnCalculationParser.ColumnPropertyUsedInCalc.ColumnName)
         For Each objMeasureCol As ReportColumn In mobjReportDef.MeasureColumns
             Dim objColumn As ColumnBase = GetNativeColumnSetColumn(objMeasureCol.Name)
             If TypeOf (objColumn) Is CalcColumn Then
@@ -200,7 +200,7 @@ Public Class RDARenderColumns
                     Dim objNewReportColumn As New ReportColumn
                     objNewReportColumn.Name = objDimCol.Name
                     objNewReportColumn.Width = "0"
-                    objNewReportColumn.Type = ReportColumn.ReportColumnType.Standard
+                    objNewReportColumn.Type = ReportColumn.ReportColumnType.normal
                     lstLeftCols.Add(objNewReportColumn)
                 Next
 
@@ -221,7 +221,7 @@ Public Class RDARenderColumns
                     Dim objNewReportColumn As New ReportColumn
                     objNewReportColumn.Name = objDimCol.Name
                     objNewReportColumn.Width = "0"
-                    objNewReportColumn.Type = ReportColumn.ReportColumnType.Standard
+                    objNewReportColumn.Type = ReportColumn.ReportColumnType.normal
                     lstMeasColsAndNeededStaticCols.Add(objNewReportColumn)
                 Next
 
@@ -290,7 +290,7 @@ Public Class RDARenderColumns
                     objRenderCol.ColumnName = objColumnDefinitionCol.Name & objRenderCol.GroupSuffix
                     objRenderCol.NativeColumnSetColumn = GetNativeColumnSetColumn(objColumnDefinitionCol.Name)
 
-                    If objColumnDefinitionCol.Type = ReportColumn.ReportColumnType.Standard Then
+                    If objColumnDefinitionCol.Type = ReportColumn.ReportColumnType.normal Then
 
                         If TypeOf (objRenderCol.NativeColumnSetColumn) Is CalcColumn Then
 

@@ -94,7 +94,7 @@ Public Class RefreshDataHandler
         End With
 
         ' Loop all report main groups
-        For Each repCoord As RowGroupCoordinate In mobjRepDataCoords.Item(1)
+        For Each repCoord As RowGroupCoordinate In mobjRepDataCoords.LevelCoordinateList(1)
             With mobjRepSheet.Cells(repCoord.StartRow, mlngFirstVisibleCol)
                 If .Value = strRepDesc Then
                     coordFound = repCoord
@@ -444,7 +444,7 @@ Public Class RefreshDataHandler
                 strClassification = mobjRepSheet.Cells(newDataCoord.StartRow, marrGroupByCols(newDataCoord.Level - 1)).Value
                 'SONAR-20214 pad the string so values don't round
                 mobjRepSheet.Cells(newDataCoord.StartRow, mlngFirstVisibleCol).Value = "'" _
-                & ExcelReportRenderer.GetGroupingDescIndented(strClassification, newDataCoord.Level)
+                & RDAExcelReportRenderer.GetGroupingDescIndented(strClassification, newDataCoord.Level)
 
                 ' Remove old text
                 mobjRepSheet.Cells(newDataCoord.StartRow, marrGroupByCols(newDataCoord.Level - 1)).Value = ""

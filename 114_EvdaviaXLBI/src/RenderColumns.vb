@@ -171,7 +171,7 @@ Public Class RenderColumns
             lstAllColumns.Add(objCC)
         Next
 
-        objCalculationParser = New ColumnCalculationParser(lstAllColumns, ColumnCalculationParser.ColumnPropertyUsedInCalc.Calculation)
+        objCalculationParser = New ColumnCalculationParser(lstAllColumns, ColumnCalculationParser.ColumnPropertyUsedInCalc.ColumnName)
 
         'based on each measure col with a %, calc which other data cols are required
         For Each objMeasure As ReportColumn In mobjReportDef.MeasureColumns
@@ -213,7 +213,7 @@ Public Class RenderColumns
     End Function
 
     Private Function GetExcelVersion() As Long
-        Return mobjSheetSource.Application.Version().ToString.Replace(".", ValmeVex.ExcelFunctions.RDAtoRDBridge.LanguageSpecifics.GetDecimalPoint)
+        Return mobjSheetSource.Application.Version().ToString.Replace(".", LanguageSpecifics.GetDecimalPoint)
     End Function
 
     Private Sub InitialiseRenderColumns()
@@ -300,7 +300,7 @@ Public Class RenderColumns
                         ' width "0" keeps them hidden. Inserting in a loop reverses order: missing
                         ' identifiers A then B end up as B, A. Modify-cell columns added last end
                         ' up leftmost.
-                        lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objIDCol.Name, .Type = ReportColumn.ReportColumnType.Column, .Width = "0"})
+                        lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objIDCol.Name, .Type = ReportColumn.ReportColumnType.normal, .Width = "0"})
                     End If
                 Next
 
@@ -317,7 +317,7 @@ Public Class RenderColumns
                     Next
                     'if not we need to add it
                     If isGroupColumn = False Then
-                        lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objGroup.Name, .Type = ReportColumn.ReportColumnType.Column, .Width = "0"})
+                        lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objGroup.Name, .Type = ReportColumn.ReportColumnType.normal, .Width = "0"})
                     End If
                 Next
 
@@ -336,7 +336,7 @@ Public Class RenderColumns
                         Next
                         'if not we need to add it
                         If isGroupColumn = False Then
-                            lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objCM.WHEREColumnName, .Type = ReportColumn.ReportColumnType.Column, .Width = "0"})
+                            lstReportColAndIDColumn.Insert(0, New ReportColumn With {.Name = objCM.WHEREColumnName, .Type = ReportColumn.ReportColumnType.normal, .Width = "0"})
                         End If
                     Next
                 End If
@@ -350,7 +350,7 @@ Public Class RenderColumns
                     Dim objMeasure As ReportColumn = New ReportColumn
                     objMeasure.Name = objnewDat.Name
                     objMeasure.Width = "0"
-                    objMeasure.Type = ReportColumn.ReportColumnType.Column
+                    objMeasure.Type = ReportColumn.ReportColumnType.normal
                     lstDataCalcColsAndOriginalMeasures.Add(objMeasure)
                 Next
                 For Each objMeasure As ReportColumn In mobjReportDef.MeasureColumns
@@ -414,7 +414,7 @@ Public Class RenderColumns
                     objColumn.NativeColumnSetColumn = GetNativeColumnSetColumn(objReportCol.Name)
 
                     'If the user specified a number format then use it....
-                    If objReportCol.Type = ReportColumn.ReportColumnType.Column Then
+                    If objReportCol.Type = ReportColumn.ReportColumnType.normal Then
                         If TypeOf (objColumn.NativeColumnSetColumn) Is CalcColumn Then
                             If String.IsNullOrEmpty(objColumn.CustomNumberFormat) Then
                                 objColumn.CustomNumberFormat = CType(objColumn.NativeColumnSetColumn, CalcColumn).CustomDefaultNumberFormat
@@ -485,7 +485,7 @@ Public Class RenderColumns
             Dim strABCMultiplier As String = ""
             For X = Me.FirstMeasureColumn.ColumnNumber To Me.LastMeasureColumn.ColumnNumber
                 If strABCMultiplier <> "" Then strABCMultiplier += "|"
-                strABCMultiplier += "1" & ValmeVex.ExcelFunctions.RDAtoRDBridge.LanguageSpecifics.GetDecimalPoint & "00"
+                strABCMultiplier += "1" & LanguageSpecifics.GetDecimalPoint & "00"
             Next
             strABCMultiplier += "|"
             Me.mobjWhatIFMultiplierCol.Value = strABCMultiplier
@@ -767,11 +767,11 @@ Public Class RenderColumns
 
         'Does this report column have a modify defined which refers to it?
         If TypeOf (renderColumn.NativeColumnSetColumn) Is StaticColumn AndAlso (mobjColumnSet.ModifyCells IsNot Nothing And False) Then
-            Dim lstVariableList As New List(Of Evdavia.Core.Parser.Variable)
-            Dim lstVariableList_Non_recursive As New List(Of Evdavia.Core.Parser.Variable)
+            Dim lstVariableList As New List(Of Variable)
+            Dim lstVariableList_Non_recursive As New List(Of Variable)
 
             For Each objReportVariable As ReportVariable In mobjColumnSet.CommonReportVariables
-                Dim objNewTempVariable As New Evdavia.Core.Parser.Variable
+                Dim objNewTempVariable As New Variable
                 objNewTempVariable.Name = objReportVariable.Name
                 objNewTempVariable.Calc = objReportVariable.Calculation
                 lstVariableList.Add(objNewTempVariable)

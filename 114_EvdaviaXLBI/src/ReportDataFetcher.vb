@@ -50,7 +50,7 @@ Public Class ReportSheetInfo
         mobjIDColRng = reportWorkSheet.Names("XLGENIE_SOURCE_ID_COL").RefersToRange
         xlgRowGroups.RefreshCoordinates()
 
-        For Each rowgroupCoord In xlgRowGroups.Item(1)
+        For Each rowgroupCoord In xlgRowGroups.LevelCoordinateList(1)
             If xlgRowGroups.CoordInnerCoordinateList(rowgroupCoord).Count Then   'if there is an inner coordinate list we have a value to refresh.
                 ' Empty label cells are skipped; repeated labels are kept in report order.
                 If reportWorkSheet.Cells(rowgroupCoord.StartRow, lngFirstCol).Value IsNot Nothing Then

@@ -1,0 +1,36 @@
+using System.Collections.Generic;
+using System.Linq;
+using Evdavia.XLBI;
+using Xunit;
+
+public class RowSetCalcTests
+{
+    static List<RowSetRowBase> Rows() => new List<RowSetRowBase>
+    {
+        new RowSetDataRow("Sales", "4000 TO 4999", RowSetDataRow.DataLinkTypes.rule, "") { RowCode = "R1" },
+        new RowSetDataRow("Costs", "5000 TO 5999", RowSetDataRow.DataLinkTypes.rule, "") { RowCode = "R2" },
+        new RowSetCalcRow("Margin", "@R1@-@R2@") { RowCode = "R3" },
+    };
+
+    [Fact]
+    public void CalcRowFindsTheRowsItUses()
+    {
+        var rows = Rows();
+        var parser = new RowSetCalcParser(rows);
+        var calc = ((RowSetCalcRow)rows[2]).Calculation;
+        Assert.True(parser.Parse(calc).Success);
+        Assert.Equal(new[] { "R1", "R2" }, parser[calc].Select(r => r.RowCode).ToArray());
+        Assert.Equal(new[] { "R2" }, parser["(@R2@*2)/@R2@"].Select(r => r.RowCode).ToArray());
+    }
+
+    [Theory]
+    [InlineData("@R1@+@R9@")]
+    [InlineData("(@R1@+@R2@")]
+    [InlineData("@R1@+")]
+    public void BadCalcIsReported(string calc)
+    {
+        var result = new RowSetCalcParser(Rows()).Parse(calc);
+        Assert.False(result.Success);
+        Assert.NotEmpty(result.Errors);
+    }
+}
