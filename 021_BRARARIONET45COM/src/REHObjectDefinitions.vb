@@ -219,6 +219,7 @@ End Class
 ''' Report definition that holds sub-reports and Power BI relationships in VB Collections, which are
 ''' indexed from 1.
 ''' </summary>
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLReportDefinition")>
 Public Class RestSQLReportDefinition
     Public FileName As String
     Public Name As String
@@ -299,6 +300,7 @@ End Class
 ''' Sub-report that stores columns, parameters and measures in 0-based arrays. Each counter also
 ''' serves as the next free slot.
 ''' </summary>
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLSubReport")>
 Public Class RestSQLSubReport
     Public Id As String
     Public Name As String
@@ -392,6 +394,7 @@ Public Class RestSQLSubReport
     End Function
 End Class
 
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLSubReportColumn")>
 Public Class RestSQLSubReportColumn
     Public Name As String
     Public TType As String
@@ -400,6 +403,7 @@ Public Class RestSQLSubReportColumn
     Private Sub Class_Initialize()
     End Sub
 End Class
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLSubReportParameter")>
 Public Class RestSQLSubReportParameter
     Public Id As String
     Public Name As String
@@ -408,6 +412,7 @@ Public Class RestSQLSubReportParameter
     Private Sub Class_Initialize()
     End Sub
 End Class
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLSubReportPowerBIDataModelRelationship")>
 Public Class RestSQLSubReportPowerBIDataModelRelationship
     Public FromTableName As String
     Public FromColumnName As String
@@ -416,6 +421,7 @@ Public Class RestSQLSubReportPowerBIDataModelRelationship
     Private Sub Class_Initialize()
     End Sub
 End Class
+<System.Runtime.InteropServices.ProgId("SI.NET45.COM.RestSQLSubReportPowerBIMeasure")>
 Public Class RestSQLSubReportPowerBIMeasure
     Public Name As String
     Public DAXExpression As String

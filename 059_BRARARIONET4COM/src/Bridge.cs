@@ -5,6 +5,7 @@ using System.Runtime.CompilerServices;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using BRARARIO.NET4.COM.My;
+using BRARARIO.NET45.COM;
 
 namespace BRARARIO.NET4.COM
 {
@@ -12,6 +13,7 @@ namespace BRARARIO.NET4.COM
     /// Hands out the product's .NET components by loading their assemblies from disk at runtime and
     /// calling them by late binding, so this project needs no compile-time reference to them.
     /// </summary>
+    [System.Runtime.InteropServices.ProgId("SI.NET4.COM.Bridge")]
     public class Bridge
     {
 
@@ -140,7 +142,7 @@ namespace BRARARIO.NET4.COM
             }
         }
 
-        public object get_SQLPlanner(string Path)
+        public object SQLPlanner(string Path)
         {
             // The constructor takes the parent by ref, so a local copy is needed. Every planner
             // shares this Bridge's GetObject.

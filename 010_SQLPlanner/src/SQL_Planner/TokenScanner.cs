@@ -7,7 +7,6 @@ using Evdavia.UNISQL.SQL_Token_Types.Keywords;
 using SQL_Planner.SQL_Token_Types.Unknown;
 using SQL_Planner.SQL_Token_Types.Literals;
 using SQL_Planner.SQL_Token_Types.Database;
-using SQL_Planner.SQL_Token_Types.NonSQLFunctions;
 using Evdavia.UNISQL.SQL_Token_Types.Database;
 using Evdavia.UNISQL.SQL_Token_Types.DataTypes;
 using Evdavia.UNISQL.SQL_Token_Types.Functions;

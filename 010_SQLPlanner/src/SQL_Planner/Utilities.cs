@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using UNISQLPrototype;
 using SQL_Planner.Interfaces;
 using System.Reflection;
 using FENVELIN;

@@ -71,6 +71,21 @@ namespace SQL_Planner
 
 
         /// <summary>
+        /// Token-list form of TryGetJoin: the tokens are matched from their start.
+        /// </summary>
+        public static PatternEatResult TryEat(IJOIN patternEater, string JOINType, List<ISQLEater> sqlParts)
+        {
+            PatternEatResult result = new PatternEatResult { PatternEater = patternEater, OriginalBeforEat = sqlParts, AtePortion = new List<ISQLEater>(), Remaining = sqlParts };
+            if (TryGetJoin(patternEater, JOINType, sqlParts.ConvertAll(part => (object)part), null, 0))
+            {
+                result.AteSomething = true;
+                result.AtePortion = sqlParts.GetRange(0, patternEater.ConsumedParts.Count);
+                result.Remaining = sqlParts.GetRange(patternEater.ConsumedParts.Count, sqlParts.Count - patternEater.ConsumedParts.Count);
+            }
+            return result;
+        }
+
+        /// <summary>
         /// Returns true and fills patternEater only if one of four token shapes matches at index
         /// itsp; otherwise Parts is set to an empty list and false is returned.
         /// </summary>

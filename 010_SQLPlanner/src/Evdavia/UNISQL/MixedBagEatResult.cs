@@ -1,4 +1,4 @@
-using Evdavia.SQL_Planner.Interfaces;
+using SQL_Planner.Interfaces;
 using System;
 using System.Collections.Generic;
 

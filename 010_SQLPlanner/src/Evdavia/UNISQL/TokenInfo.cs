@@ -1,5 +1,5 @@
 using System;
-using Evdavia.SQL_Planner.Interfaces;
+using SQL_Planner.Interfaces;
 
 namespace Evdavia.UNISQL
 {

@@ -125,27 +125,27 @@ namespace SQL_Planner.SELECTStatement
                     tableName = ((FIRSTTABLE)pattern).Table.TableName;
                     tableNameAlias = ((FIRSTTABLE)pattern).Table.AliasName;
 
-                    // In the old join style under the IS_GRAPHQL context, tables are listed
+                    // In the old join style in the native context, tables are listed
                     // comma-separated with no join syntax. Otherwise they are chained with join
                     // text. The same test must hold at the end to pick which buffer is used.
-                    if (Utilities.Utilities.IsOldSQLJoinStyle() && Utilities.Utilities.CurrentSQLExecutionContext == SQLExecutionContext.IS_GRAPHQL)
+                    if (Utilities.IsOldSQLJoinStyle() && Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                     {
                         if (prependClassicJoin != "")
                         {
                             prependClassicJoin += ",";
                         }
-                        prependClassicJoin += Utilities.Utilities.WrapSQLTableOrField(tableName);
+                        prependClassicJoin += Utilities.WrapSQLTableOrField(tableName);
                         if (!string.IsNullOrEmpty(tableNameAlias))
                         {
-                            prependClassicJoin += " AS " + Utilities.Utilities.WrapSQLTableOrField(tableNameAlias);
+                            prependClassicJoin += " AS " + Utilities.WrapSQLTableOrField(tableNameAlias);
                         }
                     }
                     else
                     {
-                        joinStringBuff += Utilities.Utilities.WrapSQLTableOrField(tableName);
+                        joinStringBuff += Utilities.WrapSQLTableOrField(tableName);
                         if (!string.IsNullOrEmpty(tableNameAlias))
                         {
-                            joinStringBuff += " AS " + Utilities.Utilities.WrapSQLTableOrField(tableNameAlias);
+                            joinStringBuff += " AS " + Utilities.WrapSQLTableOrField(tableNameAlias);
                         }
                     }
 
@@ -156,16 +156,16 @@ namespace SQL_Planner.SELECTStatement
                 {
                     tableName = ((IJOIN)pattern).Table.TableName;
                     tableNameAlias = ((IJOIN)pattern).Table.AliasName;
-                    if (Utilities.Utilities.IsOldSQLJoinStyle() && Utilities.Utilities.CurrentSQLExecutionContext == SQLExecutionContext.IS_GRAPHQL)
+                    if (Utilities.IsOldSQLJoinStyle() && Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                     {
                         if (prependClassicJoin != "")
                         {
                             prependClassicJoin += ",";
                         }
-                        prependClassicJoin += Utilities.Utilities.WrapSQLTableOrField(tableName);
+                        prependClassicJoin += Utilities.WrapSQLTableOrField(tableName);
                         if (!string.IsNullOrEmpty(tableNameAlias))
                         {
-                            prependClassicJoin += " AS " + Utilities.Utilities.WrapSQLTableOrField(tableNameAlias);
+                            prependClassicJoin += " AS " + Utilities.WrapSQLTableOrField(tableNameAlias);
                         }
                     }
                     else
@@ -199,7 +199,7 @@ namespace SQL_Planner.SELECTStatement
                     }
                 }
             }
-            if (Utilities.Utilities.IsOldSQLJoinStyle() && Utilities.Utilities.CurrentSQLExecutionContext == SQLExecutionContext.IS_GRAPHQL)
+            if (Utilities.IsOldSQLJoinStyle() && Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
             {
                 retVal = "FROM " + prependClassicJoin;
             }

@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-using Utilities;
+using static SQL_Planner.Utilities;
 using SQL_Planner.Interfaces;
 
 using SQL_Planner.SQL_Patterns;
@@ -95,7 +95,7 @@ namespace SQL_Planner.SELECTStatement
             string retVal = "";
             foreach (ISQLPatternEater pattern in _HAVINGparts)
             {
-                retVal += Utilities.Utilities.GetCorrectToString(pattern, renamer);
+                retVal += Utilities.GetCorrectToString(pattern, renamer);
             }
             if (retVal != "")
             {

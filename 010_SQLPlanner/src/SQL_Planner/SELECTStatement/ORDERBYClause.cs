@@ -1,7 +1,7 @@
 using SQL_Planner.Interfaces;
 using System.Collections.Generic;
 
-using Utilities;
+using static SQL_Planner.Utilities;
 
 namespace SQL_Planner.SELECTStatement
 {
@@ -41,7 +41,7 @@ namespace SQL_Planner.SELECTStatement
                 {
                     retVal += ",";
                 }
-                retVal += Utilities.Utilities.GetCorrectToString(pattern, renamer);
+                retVal += Utilities.GetCorrectToString(pattern, renamer);
             }
             if (retVal != "")
             {

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using SQL_Planner.SQL_Patterns.DatabasePatterns;
-using UNISQLPrototype;
 using SQL_Planner.SELECTStatement;
 using SQL_Planner.Interfaces;
 

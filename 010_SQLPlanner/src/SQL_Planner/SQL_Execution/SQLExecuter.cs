@@ -982,11 +982,11 @@ namespace SQL_Planner.SQL_Execution
                 var physicalTableName = tableAndFields.Item1;
                 var tableFields = tableAndFields.Item2;
 
-                var table = new Table(physicalTableName);
+                var table = new FENLEVIO.Table(physicalTableName);
 
                 foreach (var field in tableFields)
                 {
-                    table.Fields.Add(new Field(field));
+                    table.Fields.Add(new FENLEVIO.Field(field));
                 }
                 cache.AddTable(table);
             }

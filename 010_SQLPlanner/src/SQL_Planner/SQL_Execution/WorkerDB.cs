@@ -1717,8 +1717,8 @@ namespace SQL_Planner.SQL_Execution
                 }
             }
 
-            Type connType = Type.GetTypeFromProgID("ADODB.Connection");
-            Type recordsetType = Type.GetTypeFromProgID("ADODB.Recordset");
+            Type connType = typeof(ADODB.Connection);
+            Type recordsetType = typeof(ADODB.Recordset);
 
             //Create a connection object
             object connection = Activator.CreateInstance(connType);

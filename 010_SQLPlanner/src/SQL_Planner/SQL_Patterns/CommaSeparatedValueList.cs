@@ -3,10 +3,7 @@ using System.Collections.Generic;
 using SQL_Planner.Interfaces;
 using SQL_Planner.SQL_Patterns.DatabasePatterns;
 using SQL_Planner.SQL_Token_Types.Keywords;
-using SQL_Planner.SQL_Token_Types.NonReferenceValues;
-using SQL_Planner.SQL_Token_Types.OperatorsAndPunctuation;
-using SQL_Planner.SQL_Token_Types.References;
-using Utilities;
+using static SQL_Planner.Utilities;
 
 namespace SQL_Planner.SQL_Patterns
 {

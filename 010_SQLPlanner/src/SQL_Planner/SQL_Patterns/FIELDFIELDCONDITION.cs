@@ -1,7 +1,5 @@
 using SQL_Planner.SQL_Patterns.DatabasePatterns;
 using SQL_Planner.SQL_Token_Types.Keywords;
-using SQL_Planner.SQL_Token_Types.OperatorsAndPunctuation;
-using SQL_Planner.SQL_Token_Types.References;
 
 namespace SQL_Planner.SQL_Patterns
 {

@@ -1,5 +1,4 @@
 using SQL_Planner.Interfaces;
-using SQL_Planner.SQL_Token_Types.Feilds;
 using SQL_Planner.SQL_Token_Types.Keywords;
 using SQL_Planner.SQL_Token_Types.Literals;
 using SQL_Planner.SQL_Token_Types.Unknown;

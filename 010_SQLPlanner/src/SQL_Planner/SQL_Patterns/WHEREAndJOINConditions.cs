@@ -4,9 +4,7 @@ using System.Linq;
 using SQL_Planner.Interfaces;
 using System.Reflection;
 using SQL_Planner.SQL_Patterns.DatabasePatterns;
-using SQL_Planner.SQL_Token_Types.NonReferenceValues;
-using SQL_Planner.SQL_Token_Types.OperatorsAndPunctuation;
-using Utilities;
+using static SQL_Planner.Utilities;
 
 namespace SQL_Planner.SQL_Patterns
 {
@@ -163,7 +161,7 @@ namespace SQL_Planner.SQL_Patterns
             if (oldStyleLeftJoin)
             {
                 if (Utilities.EvdaviaSQLStandardID == 1 || Utilities.EvdaviaSQLStandardID == 6)
-                    if (this.Comparator.ToString() == "=" && Utilities.CurrentSQLExecutionContext == SQLExecutionContexts.WHERE)
+                    if (this.Comparator.ToString() == "=" && Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                         retValue += " *= ";
                     else
                         retValue += " = ";
@@ -174,7 +172,7 @@ namespace SQL_Planner.SQL_Patterns
             if (oldStyleRightJoin)
             {
                 if (Utilities.EvdaviaSQLStandardID == 1 || Utilities.EvdaviaSQLStandardID == 6)
-                    if (this.Comparator.ToString() == "=" && Utilities.CurrentSQLExecutionContext == SQLExecutionContexts.WHERE)
+                    if (this.Comparator.ToString() == "=" && Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                         retValue += " =* ";
                     else
                         retValue += " = ";
@@ -194,7 +192,7 @@ namespace SQL_Planner.SQL_Patterns
             if (oldStyleLeftJoin)
             {
                 if (Utilities.EvdaviaSQLStandardID == 4 || Utilities.EvdaviaSQLStandardID == 7)
-                    if (Utilities.CurrentSQLExecutionContext == SQLExecutionContexts.WHERE)
+                    if (Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                         retValue += " (+) ";
                 if (Utilities.EvdaviaSQLStandardID == 5)
                     retValue += " + ";
@@ -202,7 +200,7 @@ namespace SQL_Planner.SQL_Patterns
             if (oldStyleRightJoin)
             {
                 if (Utilities.EvdaviaSQLStandardID == 4 || Utilities.EvdaviaSQLStandardID == 7)
-                    if (Utilities.CurrentSQLExecutionContext == SQLExecutionContexts.WHERE)
+                    if (Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
                         retValue += " (+) ";
                 if (Utilities.EvdaviaSQLStandardID == 5)
                     retValue += " + ";

@@ -2,7 +2,6 @@ using SQL_Planner.Interfaces;
 using SQL_Planner.SQL_Patterns.DatabasePatterns;
 using SQL_Planner.SQL_Token_Types;
 using SQL_Planner.SQL_Token_Types.Aggregate_Functions;
-using SQL_Planner.SQL_Token_Types.Feilds;
 using SQL_Planner.SQL_Token_Types.Unknown;
 using System;
 using System.Collections.Generic;

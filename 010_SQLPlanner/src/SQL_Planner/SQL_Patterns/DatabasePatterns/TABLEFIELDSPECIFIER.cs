@@ -1,5 +1,6 @@
 using SQL_Planner.Interfaces;
 using SQL_Planner.SQL_Token_Types;
+using SQL_Planner.SQL_Token_Types.Literals;
 using SQL_Planner.SQL_Token_Types.Unknown;
 using System;
 using System.Collections.Generic;
@@ -127,11 +128,11 @@ namespace SQL_Planner.SQL_Patterns.DatabasePatterns
             {
                 return renamer(this);
             }
-            // The alias is dropped when it is empty or in the EVRIVO context; ConnectionID is
+            // The alias is dropped when it is empty or in the worker database context; ConnectionID is
             // never written back.
             return Utilities.WrapSQLTableOrField(TableName) + "." +
                        Utilities.WrapSQLTableOrField(FieldName) +
-                       ((string.IsNullOrEmpty(Alias) || Utilities.CurrentSQLExecutionContext == Utilities.SQL_EXECUTION_CONTEXT.EVRIVO) ? "" : " AS " + Alias);
+                       ((string.IsNullOrEmpty(Alias) || Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.WorkerDB) ? "" : " AS " + Alias);
         }
 
         public List<object> TryEatMixed(List<object> tokensOrPatterns, object leftNeighbour, int itsp)

@@ -1,6 +1,5 @@
 using SQL_Planner.Interfaces;
 using SQL_Planner.SQL_Token_Types;
-using SQL_Planner.SQL_Token_Types.Feilds;
 using SQL_Planner.SQL_Token_Types.Literals;
 using SQL_Planner.SQL_Token_Types.Unknown;
 using System;

@@ -2,7 +2,7 @@ using SQL_Planner.Interfaces;
 using SQL_Planner.SQL_Token_Types.Database;
 using SQL_Planner.SQL_Token_Types.Unknown;
 
-using Utilities;
+using static SQL_Planner.Utilities;
 
 namespace SQL_Planner.SQL_Token_Types.Keywords
 {
@@ -22,7 +22,7 @@ namespace SQL_Planner.SQL_Token_Types.Keywords
             retVal.AteSomething = false;
             retVal.AtePortion = "";
 
-            if (Utilities.Utilities.IsBeginMatchAndFollowedByWhiteSpace("FULL", SQLDinner))
+            if (Utilities.IsBeginMatchAndFollowedByWhiteSpace("FULL", SQLDinner))
             {
                 retVal.AteSomething = true;
                 retVal.AtePortion = SQLDinner.Substring(0, 4);

@@ -5,7 +5,7 @@ using System;
 namespace SQL_Planner.SQL_Token_Types.Literals
 {
     /// <summary>
-    /// Reads a #...# date literal. When not under IS_GRAPHQL, it is written back as an ODBC {ts}
+    /// Reads a #...# date literal. When not in the native context, it is written back as an ODBC {ts}
     /// timestamp.
     /// </summary>
     class ACCESSDateLiteral : ISQLEater, IArgument, IValue
@@ -61,7 +61,7 @@ namespace SQL_Planner.SQL_Token_Types.Literals
 
         public override string ToString()
         {
-            if (Utilities.Utilities.CurrentSQLExecutionContext == SQLExecutionContext.IS_GRAPHQL)
+            if (Utilities.CurrentSQLExecutionContext == Utilities.SQLExecutionContext.Native)
             {
                 return AtePortion;
             }

@@ -21,7 +21,7 @@ namespace SQL_Planner.SQL_Token_Types.Literals
             bool lastIsWhitespace = false;
 
             // Rule: Before a null there has to be a space
-            if (Utilities.Utilities.LastEaten != null && (Utilities.Utilities.LastEaten.GetType() == typeof(WhiteSpace)))
+            if (Utilities.LastEaten != null && (Utilities.LastEaten.GetType() == typeof(WhiteSpace)))
             {
                 lastIsWhitespace = true;
             }
@@ -29,7 +29,7 @@ namespace SQL_Planner.SQL_Token_Types.Literals
             {
                 // The length of at least 5 covers the four letters plus the whitespace that must
                 // follow them. Only those four letters are taken.
-                if (SQLDinner.Length >= 5 && Utilities.Utilities.IsBeginMatchAndFollowedByWhiteSpace("NULL", SQLDinner))
+                if (SQLDinner.Length >= 5 && Utilities.IsBeginMatchAndFollowedByWhiteSpace("NULL", SQLDinner))
                 {
                     retVal.AteSomething = true;
                     retVal.AtePortion = SQLDinner.Substring(0, 4);

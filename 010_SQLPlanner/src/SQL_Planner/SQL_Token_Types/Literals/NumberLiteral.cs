@@ -26,13 +26,13 @@ namespace SQL_Planner.SQL_Token_Types.Literals
 
             bool doEat = true;
 
-            if (Utilities.Utilities.LastEaten != null)
+            if (Utilities.LastEaten != null)
             {
-                if (Utilities.Utilities.LastEaten.GetType() == typeof(UNKNOWNChar))
+                if (Utilities.LastEaten.GetType() == typeof(UNKNOWNChar))
                 {
                     doEat = false;
                 }
-                if (Utilities.Utilities.LastEaten.GetType() == typeof(UNKOWNWord))
+                if (Utilities.LastEaten.GetType() == typeof(UNKOWNWord))
                 {
                     doEat = false;
                 }

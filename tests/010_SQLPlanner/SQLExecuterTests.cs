@@ -1,0 +1,76 @@
+using System;
+using System.Data;
+using System.Data.Odbc;
+using System.IO;
+using System.Linq;
+using Evdavia.UNISQL;
+using SQL_Planner;
+using SQL_Planner.SQL_Execution;
+using Xunit;
+
+public class SQLExecuterTests
+{
+    // A source database over the ODBC data host, and the extractor application's "running" marks.
+    static string MakeSource()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "src_" + Guid.NewGuid().ToString("N") + ".db");
+        using (var c = new OdbcConnection("Driver=SQLite3;Database=" + file))
+        {
+            c.Open();
+            foreach (string sql in new[] {
+                "CREATE TABLE Emp (EmpId INTEGER, Name TEXT, DeptId INTEGER, Salary DOUBLE)",
+                "CREATE TABLE Dept (DeptId INTEGER, DeptName TEXT)",
+                "INSERT INTO Emp VALUES (1,'Ann',10,100.0)", "INSERT INTO Emp VALUES (2,'Bob',10,200.0)",
+                "INSERT INTO Emp VALUES (3,'Cid',20,50.0)", "INSERT INTO Dept VALUES (10,'Sales')", "INSERT INTO Dept VALUES (20,'Ops')" })
+                new OdbcCommand(sql, c).ExecuteNonQuery();
+        }
+        string ret = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + @"\Sage_Insight\ReturnData\";
+        Directory.CreateDirectory(ret);
+        File.WriteAllText(ret + "VPLIBX.PAY", ""); File.WriteAllText(ret + "VPLIBX.vix", "");
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + @"\Sage_Insight\SourceData\");
+        return "Driver=SQLite3;Database=" + file;
+    }
+
+    [Fact]
+    public void TokenScanner2_SplitsKeywordsNamesAndLiterals()
+    {
+        var tokens = new TokenScanner2().Parse("SELECT Emp.Name FROM Emp WHERE Emp.Salary >= 100.5 AND Emp.Name <> 'O''Hara'");
+        var words = tokens.Where(t => t.GetType().Name != "WhiteSpaceSequence").Select(t => t.GetType().Name + ":" + t.AtePortion).ToArray();
+        Assert.Contains("SELECT:SELECT", words);
+        Assert.Contains("NumberLiteral:100.5", words);
+        Assert.Contains("SingleQuoteStringLiteral:'O''Hara'", words);
+        Assert.Contains("Comparator:>=", words);
+    }
+
+    [Fact]
+    public void Execute_Union_ReturnsRowsOfBothSelects()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp UNION SELECT Dept.DeptName FROM Dept");
+        Assert.Equal(5, dt.Rows.Count);
+    }
+
+    [Fact]
+    public void Execute_BadHints_Throws()
+    {
+        var e = Assert.Throws<Exception>(() => new SQLExecuter(MakeSource(), false).Execute("<hints><workertables>SELECT Emp.Name FROM Emp"));
+        Assert.StartsWith("Error processing hints", e.Message);
+    }
+
+    [Fact]
+    public void Hints_AddFilter_LimitsWorkerTable()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("<hints><workertables><table name=\"Emp\"><addfilter>Emp.Salary &gt; 60</addfilter></table></workertables></hints>SELECT Emp.Name FROM Emp");
+        Assert.Equal(new[] { "Ann", "Bob" }, dt.Rows.Cast<DataRow>().Select(r => (string)r[0]).OrderBy(n => n).ToArray());
+    }
+
+    [Fact]
+    public void Execute_JoinGroupByOrderBy_ReturnsDataTable()
+    {
+        var ex = new SQLExecuter(MakeSource(), false);
+        var dt = (DataTable)ex.Execute("SELECT Dept.DeptName, SUM(Emp.Salary) AS Total FROM Emp INNER JOIN Dept ON Emp.DeptId = Dept.DeptId GROUP BY Dept.DeptName ORDER BY Dept.DeptName DESC");
+        Assert.Equal(2, dt.Rows.Count);
+        Assert.Equal("Sales", dt.Rows[0][0]);
+        Assert.Equal(300.0, Convert.ToDouble(dt.Rows[0][1]));
+        Assert.Equal(50.0, Convert.ToDouble(dt.Rows[1][1]));
+    }
+}
