@@ -38,6 +38,11 @@ Partial Friend Class AccSet
         End Get
     End Property
 
+    Public Function Match(ByRef pos As Integer, ByRef chars() As Char, ByRef instanceifmatch As IToken, ByRef toadvancebyiffound As Integer) As Boolean Implements IToken.Match
+        ' The scanner builds this token from the tokens it matched, so it never matches characters itself.
+        Return False
+    End Function
+
     Public ReadOnly Property TokenEndPosition() As Integer Implements IToken.TokenEndPosition
         Get
             Return mintTokenEnd

@@ -22,8 +22,8 @@ Partial Class BudgetCodesUC
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
-        Me.budgetsMenu = New ValmeVex.ExcelFunctions.BudgetCodesMenu()
-        Me.BudgetsData = New ValmeVex.ExcelFunctions.BudgetCodeData()
+        Me.budgetsMenu = New Global.ValmeVex.ExcelFunctions.BudgetCodesMenu()
+        Me.BudgetsData = New Global.ValmeVex.ExcelFunctions.BudgetCodeData()
         Me.SuspendLayout()
         '
         'budgetsMenu

@@ -25,8 +25,8 @@ Partial Class BudgetCodes_CodesExist
         Me.tblBudgetCodesExist = New System.Windows.Forms.TableLayoutPanel()
         Me.lblCurrentBudget = New System.Windows.Forms.Label()
         Me.lblHeading = New System.Windows.Forms.Label()
-        Me.DDBudgetCodes = New ValmeVex.ExcelFunctions.DropDownListSelection()
-        Me.CodesList = New ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.DDBudgetCodes = New Global.ValmeVex.ExcelFunctions.DropDownListSelection()
+        Me.CodesList = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
         Me.tblBudgetCodesExist.SuspendLayout()
         Me.SuspendLayout()
         '

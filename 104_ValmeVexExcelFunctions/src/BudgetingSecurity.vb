@@ -179,7 +179,7 @@ Public Class BudgetingSecurity
 
     Private Sub CloseAllOpenInputs()
 
-        For Each input In _inputControlsConfig
+        For Each input As KeyValuePair(Of DropDownListSelection, ConfigParameter) In _inputControlsConfig
             If input.Key.isOpen Then
                 input.Key.ForceClose()
             End If

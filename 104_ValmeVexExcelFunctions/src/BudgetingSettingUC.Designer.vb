@@ -22,7 +22,7 @@ Partial Class BudgetingSettingUC
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.settings = New ValmeVex.ExcelFunctions.budgetingSettings()
+        Me.settings = New Global.ValmeVex.ExcelFunctions.budgetingSettings()
         Me.SuspendLayout()
         '
         'settings

@@ -68,7 +68,7 @@ Friend Class DrillDownManager
                 Dim abdd As AccountTransactionDrillDownBase = FinancialReportingBase.GetTransactionDrillDown()
                 abdd.Execute()
             Else
-                Dim AccountBalanceDrill = New ValmeVex.ExcelFunctions.AccountBalanceDrillDown(_excelApp, _memstore)
+                Dim AccountBalanceDrill = New Global.ValmeVex.ExcelFunctions.AccountBalanceDrillDown(_excelApp, _memstore)
                 AccountBalanceDrill.Execute()
             End If
         Finally

@@ -5,7 +5,7 @@ Imports System.Reflection
 Imports System.Text
 Imports System.Threading
 Imports System.Windows.Forms
-Imports ExcelDNA = ExcelDna.Integration
+Imports ExcelDna.Integration
 Imports System.Drawing
 Imports System.IO.Pipes
 Imports ValmeVex.ExcelFunctions.RDAtoRDBridge
@@ -200,52 +200,52 @@ Class IPCServer
             'we are reading a string but we do not know its length. so make the client send the byte size of the upcoming string.
             Dim req As Request = RDAtoRDBridge.Protocol.GetRequest(_npserver)
             Select Case req.RequestType
-                Case RDAtoRDBridge.Request.RequestTypes.ExecuteIMDBXMLQuery
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, ExecuteIMDBXMLQueryRequestAndGetSerializedResultSet(req.Data))
-                Case RDAtoRDBridge.Request.RequestTypes.ShowRDATaskPane
+                Case RDAtoRDBridge.Request.RequestTypes.ExecuteXMLQuery
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ExecuteIMDBXMLQueryRequestAndGetSerializedResultSet(req.Data))
+                Case RDAtoRDBridge.Request.RequestTypes.ShowTaskPane
                     ' Work that touches the workbook or the task pane goes through
                     ' ThisAddIn.Invoke/Invoke2, not straight from this pipe thread.
                     ThisAddIn.Invoke(New MethodInvoker(AddressOf ShowRDATaskPane))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.GetConfigXML
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                Case RDAtoRDBridge.Request.RequestTypes.GetConfigFileText
                     ' The config file is read on the pipe thread, and resource ID templates are
                     ' replaced with localized text before sending.
                     Dim ConfigXML As String = IO.File.ReadAllText(ThisAddIn.CurrentWorkbookRDAConfigFilePath)
                     ConfigXML = IntegratedStringResourceTable.ReplaceTemplateStringResourceID(ConfigXML)
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, ConfigXML)
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ConfigXML)
                 Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForLink
                     Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForLink), req.Data))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, res)
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
                 Case RDAtoRDBridge.Request.RequestTypes.GetMaxSizeInBytesForAllAccountsLink
                     Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetMaxSizeInBytesForAllAccountsLink), " "))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, res)
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
                 Case RDAtoRDBridge.Request.RequestTypes.StartRDAddInDataLoad
                     ThisAddIn.Invoke(New MethodInvoker(AddressOf StartRDAddInDataLoad))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.SetAutoLoadDataFlagOn
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                Case RDAtoRDBridge.Request.RequestTypes.TurnOnAutoDataLoad
                     ThisAddIn.AutoLoadData = True
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.SetAutoLoadDataFlagOff
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                Case RDAtoRDBridge.Request.RequestTypes.TurnOffAutoDataLoad
                     ThisAddIn.AutoLoadData = False
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
                 Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForAttribute
                     Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForAttribute), req.Data))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, res)
-                Case RDAtoRDBridge.Request.RequestTypes.UpdateListOfLayouts
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
+                Case RDAtoRDBridge.Request.RequestTypes.UpdateLayoutsList
                     ' The client gets OK before the layouts are fetched, so errors raised while
                     ' updating the list never reach this client.
                     Dim clt As New Thread(AddressOf BeginUpdateListOfLayouts)
                     clt.SetApartmentState(ApartmentState.STA)
                     clt.Start()
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
                 Case RDAtoRDBridge.Request.RequestTypes.AddNewAccounts
                     ThisAddIn.Invoke(New MethodInvoker(AddressOf AddNewAccounts))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.OK, " ")
+                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
                 Case Else
                     Throw New Exception("Unhandled IPC request type " & req.RequestType.ToString())
             End Select
         Catch ex As Exception
-            responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.Err, ex.Message)
+            responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.FAIL, ex.Message)
         End Try
         _npserver.Write(responseMsg, 0, responseMsg.Length)
         Call _npserver.WaitForPipeDrain()

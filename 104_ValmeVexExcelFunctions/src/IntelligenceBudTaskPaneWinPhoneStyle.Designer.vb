@@ -39,12 +39,12 @@ Partial Friend Class IntelligenceBudTaskPaneWinPhoneStyle
         Me.lblRefresh = New System.Windows.Forms.Label()
         Me.cmdBack = New System.Windows.Forms.Button()
         Me.cmdRefresh = New System.Windows.Forms.Button()
-        Me.metddlMissingAccountsQueryType = New ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
-        Me.metcboCompanies = New ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
-        Me.Functions = New ValmeVex.ExcelFunctions.IntelligenceFunctions()
-        Me.Lists = New ValmeVex.ExcelFunctions.IntelligenceLists()
+        Me.metddlMissingAccountsQueryType = New Global.ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
+        Me.metcboCompanies = New Global.ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
+        Me.Functions = New Global.ValmeVex.ExcelFunctions.IntelligenceFunctions()
+        Me.Lists = New Global.ValmeVex.ExcelFunctions.IntelligenceLists()
         Me.lblNewAccountsHeading = New System.Windows.Forms.Label()
-        Me.metddlNewAccountsDetail = New ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
+        Me.metddlNewAccountsDetail = New Global.ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
         Me.SuspendLayout()
         '
         'lblListsTab

@@ -23,7 +23,7 @@ Partial Class IntelligenceLayouts
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.lblNoLayouts = New System.Windows.Forms.Label()
-        Me.metlstLayouts = New ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.metlstLayouts = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
         Me.SuspendLayout()
         '
         'lblNoLayouts

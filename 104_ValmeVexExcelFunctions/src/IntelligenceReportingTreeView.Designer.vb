@@ -26,7 +26,7 @@ Partial Class IntelligenceReportingTreeView
         Me.cmdBack = New System.Windows.Forms.Button()
         Me.lblTreeName = New System.Windows.Forms.Label()
         Me.lblFinancialsHeading = New System.Windows.Forms.Label()
-        Me.mettvwReportingTree = New ValmeVex.ExcelFunctions.MetroStyleTreeView()
+        Me.mettvwReportingTree = New Global.ValmeVex.ExcelFunctions.MetroStyleTreeView()
         Me.SuspendLayout()
         '
         'cmdBack

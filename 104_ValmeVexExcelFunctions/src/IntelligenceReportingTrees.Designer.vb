@@ -23,7 +23,7 @@ Partial Class IntelligenceReportingTrees
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.lblNoTrees = New System.Windows.Forms.Label()
-        Me.metlstReportingTrees = New ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.metlstReportingTrees = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
         Me.SuspendLayout()
         '
         'lblNoTrees

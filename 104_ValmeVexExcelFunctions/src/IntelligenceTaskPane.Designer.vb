@@ -27,12 +27,12 @@ Partial Class IntelligenceTaskPane
         Me.lblFunctionsHeading = New System.Windows.Forms.Label()
         Me.lblAccountSetsHeading = New System.Windows.Forms.Label()
         Me.cmdManageAccountSets = New System.Windows.Forms.Button()
-        Me.metpgbProgress = New ValmeVex.ExcelFunctions.MetroStyleProgressPanel()
-        Me.metcboCompanies = New ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
-        Me.metlstFunctions = New ValmeVex.ExcelFunctions.MetroStyleList()
-        Me.metlstLists = New ValmeVex.ExcelFunctions.MetroStyleList()
-        Me.metlstLayouts = New ValmeVex.ExcelFunctions.MetroStyleList()
-        Me.meterrError = New ValmeVex.ExcelFunctions.MetroStyleErrorPanel()
+        Me.metpgbProgress = New Global.ValmeVex.ExcelFunctions.MetroStyleProgressPanel()
+        Me.metcboCompanies = New Global.ValmeVex.ExcelFunctions.MetroStyleDropDownPicker()
+        Me.metlstFunctions = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.metlstLists = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.metlstLayouts = New Global.ValmeVex.ExcelFunctions.MetroStyleList()
+        Me.meterrError = New Global.ValmeVex.ExcelFunctions.MetroStyleErrorPanel()
         Me.SuspendLayout()
         '
         'lblIntelligenceHeading

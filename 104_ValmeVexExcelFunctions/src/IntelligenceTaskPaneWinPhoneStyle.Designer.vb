@@ -38,20 +38,20 @@ Partial Class IntelligenceTaskPaneWinPhoneStyle
         Me.pnlDesigners = New System.Windows.Forms.Panel()
         Me.btnHelp = New System.Windows.Forms.Button()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-        Me.intelliBudTaskPane = New ValmeVex.ExcelFunctions.IntelligenceBudTaskPaneWinPhoneStyle()
-        Me.intelliFinTaskPane = New ValmeVex.ExcelFunctions.IntelligenceFinTaskPaneWinPhoneStyle()
+        Me.intelliBudTaskPane = New Global.ValmeVex.ExcelFunctions.IntelligenceBudTaskPaneWinPhoneStyle()
+        Me.intelliFinTaskPane = New Global.ValmeVex.ExcelFunctions.IntelligenceFinTaskPaneWinPhoneStyle()
         Me.tblBudgeting = New System.Windows.Forms.TableLayoutPanel()
-        Me.intelliBudgetingTaskPane = New ValmeVex.ExcelFunctions.IntelligenceBudetingTaskPane()
+        Me.intelliBudgetingTaskPane = New Global.ValmeVex.ExcelFunctions.IntelligenceBudetingTaskPane()
         Me.tblBudgetCodes = New System.Windows.Forms.TableLayoutPanel()
-        Me.BudgetCodes = New ValmeVex.ExcelFunctions.BudgetCodesUC()
+        Me.BudgetCodes = New Global.ValmeVex.ExcelFunctions.BudgetCodesUC()
         Me.tblBudgetingSecurity = New System.Windows.Forms.TableLayoutPanel()
-        Me.BudgetingSecurity = New ValmeVex.ExcelFunctions.BudgetingSecurity()
+        Me.BudgetingSecurity = New Global.ValmeVex.ExcelFunctions.BudgetingSecurity()
         Me.tmrSlideOut = New System.Windows.Forms.Timer(Me.components)
         Me.tblSignIn = New System.Windows.Forms.TableLayoutPanel()
-        Me.BudgetingSignInSettings = New ValmeVex.ExcelFunctions.BudgetingSignInSettings()
-        Me.NotificationPanel = New ValmeVex.ExcelFunctions.MetroStyleNotificationPanel()
-        Me.metpgbProgress = New ValmeVex.ExcelFunctions.MetroStyleProgressPanel()
-        Me.meterrError = New ValmeVex.ExcelFunctions.MetroStyleErrorPanel()
+        Me.BudgetingSignInSettings = New Global.ValmeVex.ExcelFunctions.BudgetingSignInSettings()
+        Me.NotificationPanel = New Global.ValmeVex.ExcelFunctions.MetroStyleNotificationPanel()
+        Me.metpgbProgress = New Global.ValmeVex.ExcelFunctions.MetroStyleProgressPanel()
+        Me.meterrError = New Global.ValmeVex.ExcelFunctions.MetroStyleErrorPanel()
         Me.panHome.SuspendLayout()
         Me.pnlBudgetingButton.SuspendLayout()
         Me.pnlDesignerButton.SuspendLayout()
@@ -467,9 +467,9 @@ Partial Class IntelligenceTaskPaneWinPhoneStyle
     Private WithEvents pnlDesignerButton As System.Windows.Forms.Panel
     Friend WithEvents lblBudgeting As System.Windows.Forms.Label
     Friend WithEvents lblDesigner As System.Windows.Forms.Label
-    Friend WithEvents meterrError As ValmeVex.ExcelFunctions.MetroStyleErrorPanel
-    Friend WithEvents metpgbProgress As ValmeVex.ExcelFunctions.MetroStyleProgressPanel
-    Friend WithEvents NotificationPanel As ValmeVex.ExcelFunctions.MetroStyleNotificationPanel
+    Friend WithEvents meterrError As Global.ValmeVex.ExcelFunctions.MetroStyleErrorPanel
+    Friend WithEvents metpgbProgress As Global.ValmeVex.ExcelFunctions.MetroStyleProgressPanel
+    Friend WithEvents NotificationPanel As Global.ValmeVex.ExcelFunctions.MetroStyleNotificationPanel
     Friend WithEvents intelliBudgetingTaskPane As IntelligenceBudetingTaskPane
     Friend WithEvents tblBudgeting As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents tblBudgetCodes As System.Windows.Forms.TableLayoutPanel

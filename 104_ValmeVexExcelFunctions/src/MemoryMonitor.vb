@@ -6,6 +6,7 @@
 Class MemoryMonitor
     Private Shared MEMORYRECLAIM_THRESHOLD_PERCENTAGE As Long = 50
     Private Shared MAXMEMORY_THRESHOLD_PERCENTAGE As Long = 70
+    Private Shared mobjExcelMemInfo As Diagnostics.ExcelMemInfo
 
     Friend Shared Sub Initialise()
         mobjExcelMemInfo = New Diagnostics.ExcelMemInfo(ExcelDna.Integration.ExcelDnaUtil.Application)

@@ -425,7 +425,7 @@ Friend Class MetroStyleDropDownPicker
 
     Private Sub mlbxItems_ItemSelected(s As Object, eargs As EventArgs)
         ' Throws if the sender is not a MetroStyleListItem. The item's Value becomes SelectedText.
-        Me.SelectItem(CType(s, ValmeVex.ExcelFunctions.MetroStyleListItem).Value)
+        Me.SelectItem(CType(s, Global.ValmeVex.ExcelFunctions.MetroStyleListItem).Value)
     End Sub
 
     ''' <summary>

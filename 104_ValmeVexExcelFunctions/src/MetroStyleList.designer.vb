@@ -23,8 +23,8 @@ Partial Class MetroStyleList
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.pnlScrollBar = New System.Windows.Forms.Panel()
-        Me.VerticalScrollBar1 = New ValmeVex.ExcelFunctions.MetroStyleVerticalScrollBar()
-        Me.pnlContainer = New ValmeVex.ExcelFunctions.MetroStylePanel()
+        Me.VerticalScrollBar1 = New Global.ValmeVex.ExcelFunctions.MetroStyleVerticalScrollBar()
+        Me.pnlContainer = New Global.ValmeVex.ExcelFunctions.MetroStylePanel()
         Me.pnlScrollBar.SuspendLayout()
         Me.SuspendLayout()
         '

@@ -46,7 +46,7 @@ Friend Class NewAccountAdder
 				' Formulas with identical text are expanded only once. processedFormulas is keyed
 				' by the original text, and Dictionary.Add throws on a duplicate key.
 				If processedFormulas.ContainsKey(dynamicRangeFormula.CurrentFormula) Then
-					TheSheet.Cells(dynamicRangeFormula.CurrentRow, dynamicRangeFormula.CurrentColumn).CurrentFormula = dynamicRangeFormula.CurrentFormula
+					TheSheet.Cells(dynamicRangeFormula.CurrentRow, dynamicRangeFormula.CurrentColumn).Formula = processedFormulas(dynamicRangeFormula.CurrentFormula)
 				Else
 					Dim arguments As GLMasterDetailBlockArguments = GetDynamicRangeFormulaArguments(TheSheet, dynamicRangeFormula)
 

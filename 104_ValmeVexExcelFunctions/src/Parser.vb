@@ -33,13 +33,13 @@ Friend Class Parser
     ''' </summary>
     Public Function Parse(ByVal GLLink As String, ByRef expressionTree As GLLinkExpressionTree) As Parser.ParseResult
 
-        Dim tokens As List(Of ValmeVex.ExcelFunctions.IToken)
-        Dim strippedtokens As List(Of ValmeVex.ExcelFunctions.IToken)
+        Dim tokens As List(Of Global.ValmeVex.ExcelFunctions.IToken)
+        Dim strippedtokens As List(Of Global.ValmeVex.ExcelFunctions.IToken)
 
         ' In this mode none of the checks run. The whole text, brackets and spaces included,
         ' becomes one account number spanning 0 to Length - 1, and the result is always Valid.
         If ThisAddIn.CurrentWorkbookFinancialEngineConfig.UseFullAccountNumbersOnly = True Then
-            strippedtokens = New List(Of ValmeVex.ExcelFunctions.IToken)()
+            strippedtokens = New List(Of Global.ValmeVex.ExcelFunctions.IToken)()
             strippedtokens.Add(New AccNrFullOrPartial(0, GLLink.Length - 1, GLLink))
         Else
             Dim sc As New Scanner

@@ -264,7 +264,7 @@ Friend Class ReportingTreeUnitMatcher
                     selectFromList = valueColumns
                 End If
 
-                Dim theseRows() As Integer = table.FilterAndGetRowNumbersList(selectFromList.ToArray, whereClause.ToArray)
+                Dim theseRows As List(Of Integer) = table.FilterAndGetRowNumbersList(selectFromList.ToArray, whereClause.ToArray)
                 allMatchingRows.AddRange(theseRows)
             Next
         Next
@@ -378,7 +378,7 @@ Friend Class ReportingTreeUnitMatcher
                             whereClause.Add(New Object() {treeEntity.CompanyCode})
                             selectWhichList = selectFromListWhenCompanySpecified
                         End If
-                        Dim theseRows() As Integer = table.FilterAndGetRowNumbersList(selectWhichList.ToArray, whereClause.ToArray)
+                        Dim theseRows As List(Of Integer) = table.FilterAndGetRowNumbersList(selectWhichList.ToArray, whereClause.ToArray)
                         rowsMatchingDimValue.AddRange(theseRows)
                     Next
                     'we gather all matching rows for all columns and if first pass, we add them to the rulepartmatches list.

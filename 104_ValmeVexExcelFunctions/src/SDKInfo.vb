@@ -21,8 +21,8 @@ Friend Class SDKInfo
         mobjWB = workbook
         mstrIntegrationPath = integrationSDKPath
 
-        If ValmeVex.ExcelFunctions.modPreBICoreRaltaza.IsPreBICoreRaltaza(workbook) Then
-            mstrMetadataPath = IOUtilities.WrapPath(ValmeVex.ExcelFunctions.modPreBICoreRaltaza.GetRaltazaSharedDataLocation(True)) + "BXDATA"
+        If Global.ValmeVex.ExcelFunctions.modPreBICoreRaltaza.IsPreBICoreRaltaza(workbook) Then
+            mstrMetadataPath = IOUtilities.WrapPath(Global.ValmeVex.ExcelFunctions.modPreBICoreRaltaza.GetRaltazaSharedDataLocation(True)) + "BXDATA"
             mstrIntegrationKey = ""
         Else
             Dim objCOMBridge As Object
@@ -45,7 +45,7 @@ Friend Class SDKInfo
 
         End If
 
-        If ValmeVex.ExcelFunctions.modPreBICoreRaltaza.IsPreBICoreRaltaza(workbook) AndAlso Not String.IsNullOrEmpty(mstrMetadataPath) Then
+        If Global.ValmeVex.ExcelFunctions.modPreBICoreRaltaza.IsPreBICoreRaltaza(workbook) AndAlso Not String.IsNullOrEmpty(mstrMetadataPath) Then
             If dbtypeFromWorkbookNamedRange = 5 OrElse dbtypeFromWorkbookNamedRange = 19 Then
                 If dbtypeFromWorkbookNamedRange = 5 Then
                     mstrMetadataPath = IOUtilities.WrapPath(mstrMetadataPath) + "SQL"

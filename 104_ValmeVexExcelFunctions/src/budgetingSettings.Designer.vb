@@ -22,8 +22,8 @@ Partial Class budgetingSettings
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.BudgetingSecurity = New ValmeVex.ExcelFunctions.ButtonItem()
-        Me.BudgetCodes = New ValmeVex.ExcelFunctions.ButtonItem()
+        Me.BudgetingSecurity = New Global.ValmeVex.ExcelFunctions.ButtonItem()
+        Me.BudgetCodes = New Global.ValmeVex.ExcelFunctions.ButtonItem()
         Me.tblBudgetSettings = New System.Windows.Forms.TableLayoutPanel()
         Me.tblBudgetSettings.SuspendLayout()
         Me.SuspendLayout()

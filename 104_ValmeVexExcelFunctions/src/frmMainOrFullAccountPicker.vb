@@ -1,9 +1,9 @@
 Friend Class frmMainOrFullAccountPicker
-    Private mlstMainAccounts As List(Of ValmeVex.Data.MainAccount)
-    Private mlstFullAccounts As List(Of ValmeVex.Data.Account)
+    Private mlstMainAccounts As List(Of MainAccount)
+    Private mlstFullAccounts As List(Of Account)
     Private mstrSelectedMainAccountOrFullAccountNumber As String
 
-    Public Sub New(mainAccounts As List(Of ValmeVex.Data.MainAccount), fullAccounts As List(Of ValmeVex.Data.Account))
+    Public Sub New(mainAccounts As List(Of MainAccount), fullAccounts As List(Of Account))
         InitializeComponent()
         mlstMainAccounts = mainAccounts
         mlstFullAccounts = fullAccounts

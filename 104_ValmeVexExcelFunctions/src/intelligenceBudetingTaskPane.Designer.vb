@@ -29,8 +29,8 @@ Partial Class IntelligenceBudetingTaskPane
         Me.cmdBack = New System.Windows.Forms.Button()
         Me.lblSettingsTab = New System.Windows.Forms.Label()
         Me.holdingPanel = New System.Windows.Forms.Panel()
-        Me.tools = New ValmeVex.ExcelFunctions.BudgetingToolsUC()
-        Me.settings = New ValmeVex.ExcelFunctions.BudgetingSettingUC()
+        Me.tools = New BudgetTools()
+        Me.settings = New Global.ValmeVex.ExcelFunctions.BudgetingSettingUC()
         Me.lblBudgetingHeading = New System.Windows.Forms.Label()
         Me.holdingPanel.SuspendLayout()
         Me.SuspendLayout()
@@ -157,6 +157,6 @@ Partial Class IntelligenceBudetingTaskPane
     Friend WithEvents lblSettingsTab As Label
     Friend WithEvents holdingPanel As Panel
     Friend WithEvents settings As BudgetingSettingUC
-    Friend WithEvents tools As BudgetingToolsUC
+    Friend WithEvents tools As BudgetTools
     Friend WithEvents lblBudgetingHeading As Label
 End Class

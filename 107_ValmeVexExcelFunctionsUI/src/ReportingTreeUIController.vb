@@ -33,11 +33,11 @@ Friend Class ReportingTreeUIController
         ' An empty path stays empty instead of being wrapped, so the check before creating the
         ' tree manager can still detect it.
         If Not String.IsNullOrEmpty(reportingTreesPath) Then
-            mstrReportingTreesPath = WrapPath(reportingTreesPath)
+            mstrReportingTreesPath = modCommon.WrapPath(reportingTreesPath)
         Else
             mstrReportingTreesPath = ""
         End If
-        mstrPublishingDirectivePath = WrapPath(publishingDirectivePath)
+        mstrPublishingDirectivePath = modCommon.WrapPath(publishingDirectivePath)
         mlstCompanies = companies
 
         mblnIsDimensionalReportingTree = isDimenensionalReportingTree
@@ -160,7 +160,7 @@ Friend Class ReportingTreeUIController
             objPreviewTable.Columns.Add(strColumn, GetType(String))
         Next
 
-        For Each objRow As ValmeVex.Data.MemoryDB.IResultSetRow In objResultSet.Rows
+        For Each objRow As Global.ValmeVex.Data.MemoryDB.IResultSetRow In objResultSet.Rows
             objPreviewTable.Rows.Add(objRow.Values)
         Next
         Return objPreviewTable

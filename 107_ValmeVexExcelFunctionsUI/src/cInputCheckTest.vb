@@ -53,7 +53,7 @@ Public Class cInputCheckTest
 
         Dim PublishingDirectivesManager As New Evdavia.NET.Publishing.PublishingDirectivesManager(Current.Controller.PublishingDirectivePath)
         For Each dir In PublishingDirectivesManager.FileList
-            strFileName = GetFileNameFromPath(dir)
+            strFileName = modReportingManagement.GetFileNameFromPath(dir)
             ' Drops the extension after the last dot; every file name must contain a dot.
             strFileName = strFileName.Substring(0, strFileName.LastIndexOf("."))
             blnChecked = False

@@ -23,7 +23,7 @@ Partial Class frmManageReportingTrees
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.ElementHost2 = New System.Windows.Forms.Integration.ElementHost()
-        Me.PublishingDirectives1 = New Evdavia.NET.WpfUi.Publishing.PublishingDirectives()
+        Me.PublishingDirectives1 = New PublishingDirectives()
         Me.SuspendLayout()
         '
         'ElementHost2
@@ -50,5 +50,5 @@ Partial Class frmManageReportingTrees
     End Sub
 
     Friend WithEvents ElementHost2 As System.Windows.Forms.Integration.ElementHost
-    Friend PublishingDirectives1 As Evdavia.NET.WpfUi.Publishing.PublishingDirectives
+    Friend PublishingDirectives1 As PublishingDirectives
 End Class

@@ -260,7 +260,7 @@ Class frmManageReportingTrees
                     If Not String.IsNullOrEmpty(treeName) Then
 
                         Dim selTree As TreeMeta = ucManageTrees.SelectedReportingTree
-                        Dim newtreePathFile As String = WrapPath(mobjController.ReportingTreesPath) & treeName & ".tre"
+                        Dim newtreePathFile As String = modCommon.WrapPath(mobjController.ReportingTreesPath) & treeName & ".tre"
 
                         ' The tree is renamed only when no tree with the new name exists.
                         ' Otherwise the tree is left as it was and an information box is shown.
@@ -302,7 +302,7 @@ Class frmManageReportingTrees
                     AssertNoInvalidFileNameChars(treeName)
 
                     Dim selTree As TreeMeta = ucManageTrees.SelectedReportingTree
-                    Dim newtreePathFile As String = WrapPath(mobjController.ReportingTreesPath) & treeName & ".tre"
+                    Dim newtreePathFile As String = modCommon.WrapPath(mobjController.ReportingTreesPath) & treeName & ".tre"
 
                     ' The selected tree is copied under the new name only when that name is free.
                     If Not mobjController.ReportTreeManager.DoesTreeExist(treeName) Then

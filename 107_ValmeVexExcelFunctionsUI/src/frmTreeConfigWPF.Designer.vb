@@ -23,7 +23,7 @@ Partial Class frmTreeConfigWPF
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.eleHostRepTreeBase = New System.Windows.Forms.Integration.ElementHost()
-        Me.reportingTreeBase = New Evdavia.NET.ReportingTrees.ReportingTreeBase()
+        Me.reportingTreeBase = New ReportingTreeBase()
         Me.SuspendLayout()
         '
         'eleHostRepTreeBase
@@ -49,5 +49,5 @@ Partial Class frmTreeConfigWPF
 
     End Sub
     Friend WithEvents eleHostRepTreeBase As System.Windows.Forms.Integration.ElementHost
-    Friend reportingTreeBase As Evdavia.NET.ReportingTrees.ReportingTreeBase
+    Friend reportingTreeBase As ReportingTreeBase
 End Class

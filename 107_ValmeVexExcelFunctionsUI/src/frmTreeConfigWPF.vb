@@ -141,9 +141,9 @@ Friend Class frmTreeConfigWPF
         ' A new tree gets a fresh entity that uses the relative name as both arguments. An
         ' existing tree is loaded by name from the folder.
         If mblnCreateNewTree Then
-            mucReportingTree = New ucReportingTree(mobjController, strReportTreePath, New Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(mstrTreeFileName, mstrTreeFileName), True, False)
+            mucReportingTree = New ucReportingTree(strReportTreePath, New Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(mstrTreeFileName, mstrTreeFileName), True, False)
         Else
-            mucReportingTree = New ucReportingTree(mobjController, strReportTreePath, mstrTreeFileName, True, False)
+            mucReportingTree = New ucReportingTree(strReportTreePath, mstrTreeFileName, True, False)
         End If
 
         Me.mucReportingTree.Font = GetSegoeFont()

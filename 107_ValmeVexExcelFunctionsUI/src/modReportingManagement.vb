@@ -143,7 +143,7 @@ Friend Module modReportingManagement
         Dim reportManager = New ReportManager(controller.ExcelApplication.ActiveWorkbook)
 
         Dim layouts As List(Of String) = reportManager.GetReportNameList()
-        For Each layout In layouts
+        For Each layout As String In layouts
             Dim rptDef As ReportDefinition = reportManager.GetExistingReport(layout)
             ' The match ignores case and accepts the name with or without ".tre". For example,
             ' "Sales" and "SALES.TRE" both match a stored "sales.tre".
@@ -174,7 +174,7 @@ Friend Module modReportingManagement
         ' The following code is a stopgap measure to remove layouts from old reporting trees. 
         ' We're not sure that this method is appropriate to be implemented in business logic.
         Dim layouts As List(Of String) = reportManager.GetReportNameList()
-        For Each layout In layouts
+        For Each layout As String In layouts
             Dim rptDef As ReportDefinition = reportManager.GetExistingReport(layout)
             ' Uses the same case-insensitive, extension-tolerant match. Each matching layout has
             ' its tree name cleared and is saved to the workbook one at a time.
@@ -261,7 +261,7 @@ Friend Module modReportingManagement
 
         ' DirName may include ".rul" or not. For example, ("C:\Dist", "Weekly") and ("C:\Dist",
         ' "Weekly.rul") both test "C:\Dist\Weekly.rul".
-        If File.Exists(WrapPath(publishingDirectivePath) + DirName.Replace(".rul", "") + ".rul") Then Return True
+        If File.Exists(modCommon.WrapPath(publishingDirectivePath) + DirName.Replace(".rul", "") + ".rul") Then Return True
         Return False
     End Function
 

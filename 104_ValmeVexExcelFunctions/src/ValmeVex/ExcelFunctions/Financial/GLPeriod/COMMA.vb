@@ -30,7 +30,7 @@ Namespace ValmeVex.ExcelFunctions.Financial.GLPeriod
         ''' comma is one character, so on a hit the start and end are both pos and the caller
         ''' advances by 1. On a miss, instanceifmatch is Nothing and the advance is 0.
         ''' </summary>
-        Public Function Match(ByRef pos As Integer, ByRef chars() As Char, ByRef instanceifmatch As ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken, ByRef toadvancebyiffound As Integer) As Boolean Implements ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.Match
+        Public Function Match(ByRef pos As Integer, ByRef chars() As Char, ByRef instanceifmatch As Global.ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken, ByRef toadvancebyiffound As Integer) As Boolean Implements Global.ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.Match
             If chars(pos) = "," Then
                 toadvancebyiffound = 1
                 ' This instance's own fields are overwritten too, so afterwards it reports the
@@ -47,19 +47,19 @@ Namespace ValmeVex.ExcelFunctions.Financial.GLPeriod
             End If
         End Function
 
-        Public ReadOnly Property TokenEndPosition As Integer Implements ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenEndPosition
+        Public ReadOnly Property TokenEndPosition As Integer Implements Global.ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenEndPosition
             Get
                 Return mintTokenEnd
             End Get
         End Property
 
-        Public ReadOnly Property TokenStartPosition As Integer Implements ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenStartPosition
+        Public ReadOnly Property TokenStartPosition As Integer Implements Global.ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenStartPosition
             Get
                 Return mintTokenStart
             End Get
         End Property
 
-        Public ReadOnly Property TokenString As String Implements ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenString
+        Public ReadOnly Property TokenString As String Implements Global.ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Financial.GLPeriod.IToken.TokenString
             Get
                 Return mstrTokenString
             End Get
