@@ -1,4 +1,4 @@
-Imports Ionic.Utils.Zip
+Imports Ionic.Zip
 Imports System.IO
 
 ''' <summary>

@@ -12,4 +12,7 @@ Public Enum DBAddFlagsEnum As Integer
     eSRV = 5
     eOLAPDB = 6
     ePVDBAUTOCREATEPATH = 7
+    ' The same entry methods under the names the calling parts use.
+    TextAdd = eType
+    FileAdd = eFile
 End Enum

@@ -20,6 +20,11 @@ Public Class UcDataGrid
         DateTimeBoth
         TimeOnly
         CheckBox
+        ' The same data types under the names the calling parts use.
+        DataText = Text
+        ValTypeString = Text
+        ValTypeInteger = NumInt
+        ValTypeDate = DateTime
     End Enum
     ''' <summary>
     ''' The extender type decides which editing column replaces the plain text column in

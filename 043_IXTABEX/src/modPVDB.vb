@@ -11,7 +11,7 @@ Module modPVDB
     ''' Errors from CreateDBName are discarded, so DisConnect runs after a successful Connect.
     ''' </summary>
     Public Sub TryCreateSAASPVDB(ByVal DDFPath As String, ByVal DATPath As String, ByVal PVSDBName As String)
-        Dim MyVar As New ALPVSSRV.CPVSServer
+        Dim MyVar As Object = CreateObject("ALPVSSRV.CPVSServer")
         MyVar.Connect()
         Try
 
@@ -29,7 +29,7 @@ Module modPVDB
     ''' Errors from DropDBName are discarded, so DisConnect runs after a successful Connect.
     ''' </summary>
     Public Sub TryDropSAASPVDB(ByVal PVSDBName As String)
-        Dim MyVar As New ALPVSSRV.CPVSServer
+        Dim MyVar As Object = CreateObject("ALPVSSRV.CPVSServer")
         MyVar.Connect()
         Try
 

@@ -19,7 +19,7 @@ Public Class ucDataEntitySelector
             lstObjects.View = View.Details
         End If
         'Carga los objetos en el listview
-        Dim theDataentity As CDataEntity
+        Dim theDataentity As Object
         Dim LVI As ListViewItem
         Dim theCollection As ArrayList
 
@@ -126,7 +126,7 @@ Public Class ucDataEntitySelectorAuditor
     ''' returns them. The source is queried once for each pass.
     ''' </summary>
     Friend Overrides Sub Build(ByRef objDataEntity As CDataEntity, Optional ByVal SearchList As Object = Nothing, Optional ByVal OrderByProperty As String = "", Optional ByVal IncludeID As Boolean = False)
-        Dim theDataentity As CDataEntity
+        Dim theDataentity As Object
         Dim LVI As ListViewItem
         If SearchList Is Nothing Then
             'Los pastel primero

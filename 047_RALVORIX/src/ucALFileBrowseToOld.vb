@@ -136,7 +136,7 @@ Public Class ucALFileBrowseToOld
         Dim strPath As String
 
         ' A Nothing result is taken as no selection.
-        varRval = GetFileName(mstrFilter, mstrInitialDir, mstrDialogTitle, mstrDefaultExt, mstrDefaultFileName, mblnMapToUNC, mblnCheckFileExists, mblnCheckPathExists)
+        varRval = modCommonDialog.GetFileName(mstrFilter, mstrInitialDir, mstrDialogTitle, mstrDefaultExt, mstrDefaultFileName, mblnMapToUNC, mblnCheckFileExists, mblnCheckPathExists)
         If Not IsNothing(varRval) Then
             varRval = CStr(varRval)
             'What's the current directory?
@@ -154,7 +154,7 @@ Public Class ucALFileBrowseToOld
                 Exit Sub
             End If
             'Now we have to ensure that the directory changed isn't the one that has been initially specified
-            If PathToUNC(UCase(strStrippedFileName)) = PathToUNC(UCase(mstrInitialDir)) Then
+            If modCommonDialog.PathToUNC(UCase(strStrippedFileName)) = modCommonDialog.PathToUNC(UCase(mstrInitialDir)) Then
                 'We didn't change directory - are we allowed absolute pathing?
                 If mblnAbsolutePathing = True Then
                     'Yes we are - set the textbox text to just the filename

@@ -56,11 +56,11 @@ Public Class ucProperties
                             oTxt.Editable = True
                             oTxt.MyValue = mobjEdit.ValueField(ofld.PropertyName)
                         Case GUIEditMethodEnum.FolderBrowseEditTo
-                            oTxt = New ucALPathBrowseToObsolete(CStr(mobjEdit.ValueField(ofld.PropertyName)), "Select Folder", False, False, False, "")
+                            oTxt = New ucALPathBrowseTo(CStr(mobjEdit.ValueField(ofld.PropertyName)), "Select Folder", False, False, False, "")
                             oTxt.Editable = True
                             oTxt.MyValue = mobjEdit.ValueField(ofld.PropertyName)
                         Case GUIEditMethodEnum.FolderBrowseTo
-                            oTxt = New ucALPathBrowseToObsolete
+                            oTxt = New ucALPathBrowseTo
                             oTxt.MyValue = mobjEdit.ValueField(ofld.PropertyName)
                         Case GUIEditMethodEnum.DateBox
                             oTxt = New ucALDate

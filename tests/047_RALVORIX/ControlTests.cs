@@ -1,0 +1,147 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data.Odbc;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using RALVORIX;
+using Xunit;
+
+namespace ALTest
+{
+    // An entity the explorer creates from a node tag: "ALTest.Folder.<n>" has n Items below it.
+    public class Folder : ALLIB.ALInheritableBase
+    {
+        public override string Name => "Folder " + UniqueIdentifier;
+        public override IEnumerable Children =>
+            Enumerable.Range(1, Convert.ToInt32(UniqueIdentifier)).Select(i => new Item { UniqueIdentifier = i.ToString() }).ToList();
+    }
+
+    public class Item : ALLIB.ALInheritableBase, ALLIB.IACustomMethods
+    {
+        public static readonly List<string> Calls = new List<string>();
+        public override string Name => "Item " + UniqueIdentifier;
+        public Array MethodCallList => new[] { "Refresh", "Archive" };
+        public Array MethodDescList => new[] { "Refresh the item", "Archive the item" };
+        public void ExecMethod(string MethodName) { lock (Calls) Calls.Add(MethodName + ":" + UniqueIdentifier); }
+    }
+}
+
+namespace RALVORIX.Tests
+{
+    public class ControlTests
+    {
+        [Theory]
+        [InlineData("ALTest.Folder.3", "ALTest.Folder", "3")]
+        [InlineData("a.b.c.d", "a.b", "c.d")]
+        public void TreeIdentifierSplitsAtSecondDot(string tag, string classId, string uniqueId)
+        {
+            var id = new CTreeObjIdentifier(tag);
+            Assert.Equal(classId, id.ClassID);
+            Assert.Equal(uniqueId, id.UniqueID);
+        }
+
+        [Fact]
+        public void TreeIdentifierWithOneDotHasNoClass()
+        {
+            Assert.ThrowsAny<ArgumentException>(() => new CTreeObjIdentifier("Folder.3").ClassID);
+        }
+
+        // ucExplorer's own tree runs these module calls; the control itself needs its image list
+        // resource, which this runtime cannot read.
+        [Fact]
+        public void ExplorerTreeListsChildrenAndRunsCustomMethod()
+        {
+            var tree = new TreeView();
+            modNETEntityInterface.ShowAIEntityTreeNode(ref tree, new CTreeObjIdentifier("ALTest.Folder.2"), false, ref Unused, "");
+            var root = tree.Nodes[0];
+            Assert.Equal("Folder 2", root.Text);
+            Assert.Equal("ALTest.Folder.2", root.Tag);
+
+            modNETEntityInterface.ShowAIEntityTreeNode(ref tree, new CTreeObjIdentifier((string)root.Tag), true, ref root, "");
+            Assert.Equal(new[] { "Item 1", "Item 2" }, root.Nodes.Cast<TreeNode>().Select(n => n.Text));
+
+            var child = root.Nodes[1];
+            var methods = (ALLIB.IACustomMethods)modNETEntityInterface.GetAEntityObjectFromNode(ref child, "");
+            Assert.Equal(new[] { "Archive the item" }, new[] { (string)methods.MethodDescList.GetValue(1) });
+            methods.ExecMethod((string)methods.MethodCallList.GetValue(1));
+            Assert.Contains("Archive:2", ALTest.Item.Calls);
+        }
+
+        static TreeNode Unused;
+
+        [Fact]
+        public void UnknownEntityClassIsNotCreated()
+        {
+            Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
+        }
+
+        [Fact]
+        public void EnterCheckAndPasswordControlsKeepTheirValues()
+        {
+            var text = new ucALEnterText("Number of Years", "5");
+            var check = new ucALCheck("Drop table");
+            var pwd = new ucALEnterPassword("Password", "secret");
+            Assert.Equal("5", text.MyValue);
+            Assert.True(text.MyDataChanged);
+            Assert.False(check.MyValue);
+            check.MyValue = true;
+            Assert.Equal(true, check.Value);
+            Assert.True(check.MyDataChanged);
+            Assert.Equal("secret", pwd.MyValue);
+            Assert.True(pwd.TextBox1.UseSystemPasswordChar);
+        }
+
+        [Fact]
+        public void DatePickerReturnsTheChosenDay()
+        {
+            var picker = new ucALSelectDate("From Date");
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var dlg = Application.OpenForms.OfType<frmPickDate>().FirstOrDefault();
+                if (dlg == null) return;
+                timer.Stop();
+                dlg.MonthCalendar1.SetDate(new DateTime(2024, 3, 1));
+                dlg.Close();
+            };
+            timer.Start();
+            picker.SelectData();
+            Assert.Equal(new DateTime(2024, 3, 1).ToString("dd MMM yyyy"), picker.MyValue);
+        }
+
+        [Fact]
+        public void JoinerLoadsTablesAndRoundTripsJoins()
+        {
+            string db = Path.Combine(Path.GetTempPath(), "joiner_" + Guid.NewGuid().ToString("N") + ".db");
+            string conn = "Driver=SQLite3;Database=" + db;
+            try
+            {
+                using (var c = new OdbcConnection(conn))
+                {
+                    c.Open();
+                    foreach (var sql in new[] { "CREATE TABLE customers (id INTEGER, name TEXT)", "CREATE TABLE orders (id INTEGER, cust_id INTEGER, total REAL)" })
+                        using (var cmd = new OdbcCommand(sql, c)) cmd.ExecuteNonQuery();
+                }
+                using (var form = new Form())
+                {
+                    var joiner = new ucJoiner(0, false);
+                    form.Controls.Add(joiner);
+                    form.Show();
+                    joiner.SetJoinSource(conn);
+                    var names = joiner.pnlHolder.Controls.OfType<ucJoinableEntity>().Select(e => e.EntityName).OrderBy(n => n).ToList();
+                    Assert.Equal(new[] { "customers", "orders" }, names);
+
+                    string persisted = "1:<:>:orders:<:>:cust_id:<:>:customers:<:>:id:<:>:0:<:>:0:<:>:1:<:>:150:<:>:0:<:>:120:<:>:120";
+                    joiner.DePersist(persisted);
+                    string text = joiner.PersistJoinString();
+                    var fields = text.Split(new[] { ucJoiner.PERSIST_FIELD_DELIMITER }, StringSplitOptions.None);
+                    // The right table was saved further right, so the join comes back reversed.
+                    Assert.Equal(new[] { "1", "customers", "id", "orders", "cust_id" }, fields.Take(5));
+                }
+            }
+            finally { File.Delete(db); }
+        }
+    }
+}
