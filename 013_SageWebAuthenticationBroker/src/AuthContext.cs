@@ -491,7 +491,7 @@ namespace Sage.WebAuthenticationBroker
 
         private string BuildRequest()
         {
-            var builder = new EndpointBuilder(AuthorizationEndpoint);
+            IEndpointBuilder builder = new EndpointBuilder(AuthorizationEndpoint);
             builder = builder.ResponseType(CodeName)
                 .ClientId(ClientId)
                 .RedirectUri(RedirectUri);

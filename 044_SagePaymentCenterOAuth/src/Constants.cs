@@ -15,15 +15,15 @@ namespace Sage.PaymentCenter.OAuth
         /// TokensUrl must stay equal to BaseUrl + TokensPath. The request goes to the path, but the
         /// signature covers the full URL.
         /// </summary>
-        public const string BaseUrl = "https://www.paygate.example";
+        public static string BaseUrl = "https://www.paygate.example";
         public const string TokensPath = "/webservices/oauth/tokens";
-        public const string AuthorizeUrl = "https://www.paygate.example/webservices/oauth/authorize";
+        public static string AuthorizeUrl = "https://www.paygate.example/webservices/oauth/authorize";
         /// <summary>
         /// {0} is the numeric HTTP status. For example, 404 gives "Unable to authenticate, HTTP
         /// status code 404."
         /// </summary>
         public const string NavError = "Unable to authenticate, HTTP status code {0}.";
-        public const string TokensUrl = "https://www.paygate.example/webservices/oauth/tokens";
+        public static string TokensUrl = "https://www.paygate.example/webservices/oauth/tokens";
 
         public const string PostVerb = "POST";
         public const string FormMediaType = "application/x-www-form-urlencoded";

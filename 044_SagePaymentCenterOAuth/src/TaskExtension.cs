@@ -17,7 +17,8 @@ namespace Sage.PaymentCenter.OAuth
                 throw new ArgumentNullException("task");
             }
             var nestedFrame = new DispatcherFrame();
-            task.ContinueWith(t => nestedFrame.Continue = false);
+            var dispatcher = Dispatcher.CurrentDispatcher;
+            task.ContinueWith(t => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
             Dispatcher.PushFrame(nestedFrame);
         }
     }

@@ -14,8 +14,9 @@ namespace Sage.WebAuthenticationBroker.Extensions
             // ends the frame when the task completes, faults or is cancelled. A task's exception
             // is not rethrown here.
             var nestedFrame = new DispatcherFrame();
+            var dispatcher = Dispatcher.CurrentDispatcher;
 
-            task.ContinueWith(t => nestedFrame.Continue = false);
+            task.ContinueWith(t => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
             Dispatcher.PushFrame(nestedFrame);
         }
     }

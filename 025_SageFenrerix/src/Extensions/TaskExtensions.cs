@@ -24,9 +24,10 @@ namespace Sage.Fenrerix.Extensions
             // A nested dispatcher frame keeps the calling thread pumping messages while the task
             // runs, so a UI thread stays responsive.
             var nestedFrame = new DispatcherFrame();
+            var dispatcher = Dispatcher.CurrentDispatcher;
             // The continuation runs when the task ends in any state, faulted or cancelled
             // included, and ends the frame.
-            task.ContinueWith(_ => nestedFrame.Continue = false);
+            task.ContinueWith(_ => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
             // Blocks here until the continuation sets Continue to false. The task's exceptions are
             // not observed; callers read them from the returned task.
             Dispatcher.PushFrame(nestedFrame);
@@ -48,9 +49,11 @@ namespace Sage.Fenrerix.Extensions
             }
 
             var nestedFrame = new DispatcherFrame();
+
+            var dispatcher = Dispatcher.CurrentDispatcher;
             // Same pattern as the non-generic overload. The caller reads Result only after the
             // frame exits.
-            task.ContinueWith(t => nestedFrame.Continue = false);
+            task.ContinueWith(t => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
             Dispatcher.PushFrame(nestedFrame);
 
             return task;

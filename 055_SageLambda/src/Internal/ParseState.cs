@@ -535,11 +535,11 @@ namespace Sage.Lambda.Internal
             }
             else if ((charPre == 'U' || charPre == 'u') && !_isBin)
             {
-                // "UL" gives a Ulong token and a single "U" gives a Uint. The second suffix letter
+                // "UL" gives a ULong token and a single "U" gives a UInt. The second suffix letter
                 // is skipped here and the first is skipped by ParseNext.
                 var isLong = charPost == 'L' || charPost == 'l';
 
-                _tokenList.Add(new Token(StartPos, isLong ? TokenType.Ulong : TokenType.Uint, null, n));
+                _tokenList.Add(new Token(StartPos, isLong ? TokenType.ULong : TokenType.UInt, null, n));
                 _tokenType = TokenType.None;
 
                 if (isLong)
@@ -549,10 +549,10 @@ namespace Sage.Lambda.Internal
             }
             else if ((charPre == 'L' || charPre == 'l') && !_isBin)
             {
-                // "L" alone is stored as Uint, and only "LU" is stored as Ulong.
+                // "L" alone is stored as Long, and "LU" as ULong.
                 var isLong = charPost == 'U' || charPost == 'u';
 
-                _tokenList.Add(new Token(StartPos, isLong ? TokenType.Ulong : TokenType.Uint, null, n));
+                _tokenList.Add(new Token(StartPos, isLong ? TokenType.ULong : TokenType.Long, null, n));
                 _tokenType = TokenType.None;
 
                 if (isLong)

@@ -1,0 +1,77 @@
+using System;
+using System.Collections.Generic;
+using Sage.Lambda;
+using Sage.Lambda.Exceptions;
+using Xunit;
+
+namespace Sage.Lambda.Tests
+{
+    public class ParserTests
+    {
+        [Theory]
+        [InlineData("return 2 + 3 * 4 - 10 / 5;", 12)]
+        [InlineData("return (2 + 3) * 4 % 7;", 6)]
+        [InlineData("return -3 + 10 << 1;", 14)]
+        [InlineData("int a = 5; a += 2; a *= 3; a++; --a; return a;", 21)]
+        [InlineData("return 7 > 3 && !(2 == 3) ? 1 : 0;", 1)]
+        [InlineData("return 5L > int.MaxValue ? 1 : 2;", 2)]
+        public void Run_Arithmetic(string script, long expected)
+        {
+            Assert.Equal(expected, Convert.ToInt64(new Parser().Run(script)));
+        }
+
+        [Fact]
+        public void Run_LoopsLambdaTryAndOutput()
+        {
+            var parser = new Parser();
+            var output = new List<string>();
+            parser.OnWrite += (s, e) => output.Add(e.Text);
+            var script = @"() => {
+                int total = 0;
+                for (int i = 1; i <= 10; i++) { if (i % 2 == 0) continue; total += i; }
+                int n = 0;
+                while (true) { n++; if (n == 3) break; }
+                Func<int, int> twice = ((int x) => x * 2);
+                var list = new List<int> { 1, 2, 3 };
+                int sum = 0;
+                foreach (var item in list) { sum += twice(item); }
+                string caught = ""none"";
+                try { throw new InvalidOperationException(""bad""); }
+                catch (InvalidOperationException ex) { caught = ex.Message; }
+                finally { this.WriteLine(""done""); }
+                this.WriteLine($""{total}/{n}/{sum}/{caught}"");
+                return total + n + sum; }";
+            Assert.Equal(25 + 3 + 12, parser.RunAs<int>(script));
+            Assert.Equal(new[] { "done" + Environment.NewLine, "25/3/12/bad" + Environment.NewLine }, output);
+        }
+
+        [Fact]
+        public void Run_ParametersAndSwitch()
+        {
+            var parser = new Parser();
+            parser.Parameters.Add("grade", "B");
+            Assert.Equal("good", parser.Run(@"switch (grade) { case ""A"": return ""best""; case ""B"": return ""good""; default: return ""other""; }"));
+            Assert.Equal(9, parser.Run("(int x, int y) => x * y", 3, 3));
+        }
+
+        [Theory]
+        [InlineData("int a = 1; int a = 2;")]
+        [InlineData("break;")]
+        [InlineData("if (1) return 2;")]
+        [InlineData("goto nowhere;")]
+        public void Parse_RejectsBadScripts(string script)
+        {
+            Assert.Throws<ParserException>(() => new Parser().Parse(script));
+        }
+
+        [Fact]
+        public void Run_MissingParameterValue_Throws()
+        {
+            var parser = new Parser();
+            var lambda = parser.ParseAs<Func<int, int>>("(int v) => v + 1");
+            parser.Parameters.Add("v", 1);
+            Assert.Equal(2, parser.Run(lambda));
+            Assert.Throws<ApplicationException>(() => new Parser().Run(lambda));
+        }
+    }
+}
