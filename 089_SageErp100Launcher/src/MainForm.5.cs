@@ -80,9 +80,9 @@ namespace Sage.Erp100.Launcher
                     // not shown as navigable in the same way.
                     if (_favoriteElement == null && elem.Id.Equals("PublicFavorites"))
                         item.Caption += "...";
-                    if (elem.ElementType == ElementType.Task)
+                    if (elem.ElementType == ElementType.IdList)
                     {
-                        // For task items, the shell icon of the command is cached by element Id,
+                        // For shell items, the icon of the id list is cached by element Id,
                         // so it is extracted only the first time.
                         using (PidlObject pidl = new PidlObject(elem.TaskCommand))
                         {
@@ -383,7 +383,7 @@ namespace Sage.Erp100.Launcher
                     // subfolder view.
                     if (elem.Id.Equals("PublicFavorites"))
                         item.Caption += "...";
-                    if (elem.ElementType == ElementType.Task)
+                    if (elem.ElementType == ElementType.IdList)
                     {
                         using (PidlObject pidl = new PidlObject(elem.TaskCommand))
                         {

@@ -184,7 +184,7 @@ namespace Sage.Erp100.Launcher
                                         BarButtonItem childItem = folderChild.AttachUi(new BarButtonItem());
                                         BarItemLink link;
 
-                                        if (folderChild.ElementType == ElementType.Task)
+                                        if (folderChild.ElementType == ElementType.IdList)
                                         {
                                             using (PidlObject pidlObject = new PidlObject(folderChild.TaskCommand))
                                             {
@@ -243,7 +243,7 @@ namespace Sage.Erp100.Launcher
 
                             BarButtonItem item = child.AttachUi(new BarButtonItem());
                             BarItemLink link2;
-                            if (child.ElementType == ElementType.Task)
+                            if (child.ElementType == ElementType.IdList)
                             {
                                 using (PidlObject pidlObject = new PidlObject(child.TaskCommand))
                                 {

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text;
 
 namespace Sage.Erp100.Common
 {
@@ -37,7 +38,8 @@ namespace Sage.Erp100.Common
     }
 
     /// <summary>
-    /// A read-only ini file: "[section]" lines, "key=value" lines, ';' comment lines.
+    /// A read-only ini file in the Windows ANSI code page: "[section]" lines, "key=value" lines, ';'
+    /// comment lines.
     /// </summary>
     public sealed class IniFile
     {
@@ -46,7 +48,7 @@ namespace Sage.Erp100.Common
         public IniFile(string fileName)
         {
             IniSection section = null;
-            foreach (var raw in File.ReadAllLines(fileName))
+            foreach (var raw in File.ReadAllLines(fileName, Encoding.GetEncoding(1252)))
             {
                 var line = raw.Trim();
                 if (line.Length == 0 || line.StartsWith(";")) continue;
