@@ -78,7 +78,7 @@ namespace Sage.Sync.Meldevik.Helpers
                 {
                     try
                     {
-                        m_comObject = Activator.CreateInstance(Type.GetTypeFromProgID(ProgId));
+                        m_comObject = Microsoft.VisualBasic.Interaction.CreateObject(ProgId);
                     }
                     catch (Exception ex)
                     {

@@ -13,7 +13,7 @@ namespace Sage.Sync.Meldevik.Helpers
         /// </summary>
         public static void AddError(this ResultInfo info, Int64 ErrNumber, string ErrDescription, string CallStack)
         {
-            info.Status = (int)ResultStatus.Error;
+            info.Status = (int)ResultStatus.Fail;
             info.Severity = (int)ResultSeverity.Error;
 
             try
