@@ -54,7 +54,10 @@ namespace ADODB
                 bool sqlite = Odbc.Driver.IndexOf("sqlite", StringComparison.OrdinalIgnoreCase) >= 0;
                 Properties["DBMS Name"].Value = sqlite ? "SQLite" : Odbc.Driver;
                 Properties["DBMS Version"].Value = Odbc.ServerVersion;
-                Properties["Data Source Name"].Value = Odbc.DataSource;
+                // The DSN comes from the connection string: Mono's OdbcConnection.DataSource overruns
+                // its buffer on a long name, and the SQLite driver answers with the file's path.
+                var keys = new OdbcConnectionStringBuilder(Odbc.ConnectionString);
+                Properties["Data Source Name"].Value = keys.ContainsKey("DSN") ? keys["DSN"] : "";
                 DefaultDatabase = Odbc.Database;
             }
             catch (Exception ex)
@@ -155,17 +158,28 @@ namespace ADODB
         internal static COMException Raise(Error e) => new COMException(e.Description, e.Number);
 
         // The ODBC part of an ADO connection string: the OLE DB provider key goes, MSDASQL's
-        // "Data Source" names a DSN, and a user and password given to Open are added.
+        // "Data Source" names a DSN, and a user and password given to Open are added. The SQL
+        // Server Compact provider's file is a SQLite file here (the SqlServerCe stand-in): it is
+        // opened through the SQLite driver under the full path that stand-in opens, and the compact
+        // engine's "SSCE:" settings go.
         internal static string ToOdbc(string cs, string uid, string pwd)
         {
             var b = new OdbcConnectionStringBuilder();
-            bool msdasql = true;
+            bool msdasql = true, sqlce = false;
             foreach (string part in cs.Split(';'))
             {
                 int eq = part.IndexOf('=');
                 if (eq < 0) continue;
                 string key = part.Substring(0, eq).Trim(), val = part.Substring(eq + 1).Trim();
-                if (key.Equals("Provider", StringComparison.OrdinalIgnoreCase)) { msdasql = val.StartsWith("MSDASQL", StringComparison.OrdinalIgnoreCase); continue; }
+                if (key.Equals("Provider", StringComparison.OrdinalIgnoreCase))
+                {
+                    msdasql = val.StartsWith("MSDASQL", StringComparison.OrdinalIgnoreCase);
+                    sqlce = val.StartsWith("Microsoft.SQLSERVER.CE.OLEDB", StringComparison.OrdinalIgnoreCase);
+                    if (sqlce) b["Driver"] = "SQLite3";
+                    continue;
+                }
+                if (sqlce && key.StartsWith("SSCE:", StringComparison.OrdinalIgnoreCase)) continue;
+                if (sqlce && key.Equals("Data Source", StringComparison.OrdinalIgnoreCase)) { key = "Database"; val = System.IO.Path.GetFullPath(val); }
                 if (key.Equals("Extended Properties", StringComparison.OrdinalIgnoreCase)) { return ToOdbc(val.Trim('"', '\''), uid, pwd); }
                 if (key.Equals("Data Source", StringComparison.OrdinalIgnoreCase) && msdasql) key = "DSN";
                 if (key.Equals("User ID", StringComparison.OrdinalIgnoreCase)) key = "UID";

@@ -73,4 +73,55 @@ public class SQLExecuterTests
         Assert.Equal(300.0, Convert.ToDouble(dt.Rows[0][1]));
         Assert.Equal(50.0, Convert.ToDouble(dt.Rows[1][1]));
     }
+
+    [Fact]
+    public void Execute_ReturnADODBRecordset_GivesRowsAsRecordset()
+    {
+        var ex = new SQLExecuter(MakeSource(), false) { ReturnADODBRecordset = true };
+        var rs = (ADODB.Recordset)ex.Execute("SELECT Emp.Name, Emp.Salary FROM Emp WHERE Emp.DeptId = 10");
+        Assert.Equal(2, rs.RecordCount);
+        rs.MoveFirst();
+        var names = new System.Collections.Generic.List<string>();
+        while (!rs.EOF) { names.Add((string)rs.Fields["Name"].Value); rs.MoveNext(); }
+        Assert.Equal(new[] { "Ann", "Bob" }, names.OrderBy(n => n).ToArray());
+    }
+
+    [Theory]
+    [InlineData("SELECT Emp.Name AS T FROM Emp", "UNKOWNWord:T", "FROM:FROM")]
+    [InlineData("SELECT T.Name FROM Emp T", "UNKOWNWord:T", "Period:.")]
+    [InlineData("SELECT Emp.Name FROM Emp WHERE Emp.Salary<>5", "Comparator:<>", "NumberLiteral:5")]
+    public void TokenScanner2_KeepsOneLetterWordsApart(string sql, string word, string next)
+    {
+        var words = new TokenScanner2().Parse(sql).Where(t => t.GetType().Name != "WhiteSpaceSequence").Select(t => t.GetType().Name + ":" + t.AtePortion).ToList();
+        Assert.Equal(next, words[words.IndexOf(word) + 1]);
+        Assert.Equal(sql.Split(' ').Last().Split('>').Last(), words.Last().Split(':')[1]);
+    }
+
+    [Fact]
+    public void Execute_JoinGroupByHaving_KeepsGroupsOverTheLimit()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Dept.DeptName, SUM(Emp.Salary) AS Total FROM Emp INNER JOIN Dept ON Emp.DeptId = Dept.DeptId GROUP BY Dept.DeptName HAVING SUM(Emp.Salary) > 100");
+        Assert.Equal("Sales", Assert.Single(dt.Rows.Cast<DataRow>())[0]);
+    }
+
+    [Fact]
+    public void Execute_CaseInSelectList_GivesBands()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name, CASE WHEN Emp.Salary > 100 THEN 'High' ELSE 'Low' END AS Band FROM Emp");
+        Assert.Equal(new[] { "Ann:Low", "Bob:High", "Cid:Low" }, dt.Rows.Cast<DataRow>().Select(r => r["Name"] + ":" + r["Band"]).OrderBy(n => n).ToArray());
+    }
+
+    [Fact]
+    public void Execute_OneLetterTableAlias_ReadsTheTable()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT T.Name AS N FROM Emp AS T WHERE T.Salary >= 100");
+        Assert.Equal(new[] { "Ann", "Bob" }, dt.Rows.Cast<DataRow>().Select(r => (string)r["N"]).OrderBy(n => n).ToArray());
+    }
+
+    [Fact]
+    public void Execute_UnparsableClause_Throws()
+    {
+        var e = Assert.Throws<Exception>(() => new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 1 BETWEEN 2"));
+        Assert.StartsWith("Invalid sql query near", e.Message);
+    }
 }

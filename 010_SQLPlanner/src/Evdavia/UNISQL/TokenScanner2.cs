@@ -308,7 +308,7 @@ namespace Evdavia.UNISQL
 					//accumulate any unknown type into a character buffer
 					//once we find a character that stops the unknown buffering
 					//dump the accumulated unknown buffer into a TokenInfo structure
-					if(chList.Count > 1 && IsUnknownBufferingStopChar(toscan[i]))
+					if((chList.Count > 1 || (chList.Count == 1 && !IsUnknownBufferingStopChar(chList[0]))) && IsUnknownBufferingStopChar(toscan[i]))
 					{
 						sb.Length = 0;
 						for(int ax = 0; ax < chList.Count; ax++)
@@ -437,7 +437,7 @@ namespace Evdavia.UNISQL
 
 			//if we got to the end of the sql statement and we didnt receive a full token
             //dump the buffer to an unknown token
-            if (chList.Count > 1)
+            if (chList.Count > 0)
 			{
                 sb.Length = 0;
                 for (int jx = 0; jx < chList.Count; jx++)

@@ -11,7 +11,7 @@ namespace SQL_Planner.Interfaces
     public interface IFunction3Arg : IFunction { }
     public interface IAggregateFunc { }
     public interface IArgument { }
-    public interface IValue { }
+    public interface IValue : IOperand { }
     public interface IBooleanOperator { }
     public interface IConditionContainerOperand { }
 }

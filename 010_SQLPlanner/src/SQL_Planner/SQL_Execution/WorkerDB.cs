@@ -1731,14 +1731,14 @@ namespace SQL_Planner.SQL_Execution
             connType.InvokeMember("ConnectionString", System.Reflection.BindingFlags.SetProperty, null, connection, parameters);
 
             // open the connection
-            connType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod, null, connection, null);
+            connType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod | System.Reflection.BindingFlags.OptionalParamBinding, null, connection, null);
 
             // client-side cursor
-            recordsetType.InvokeMember("CursorLocation", System.Reflection.BindingFlags.SetProperty, null, recordset, new object[] { 2 });
+            recordsetType.InvokeMember("CursorLocation", System.Reflection.BindingFlags.SetProperty, null, recordset, new object[] { (ADODB.CursorLocationEnum)2 });
 
             // The ADODB Open arguments are source, connection, cursor type 3 (static), lock type 1
             // (read-only) and options -1. They are passed positionally to the COM method.
-            object[] parameters2 = new object[] { SQL, connection, 3, 1, -1 };
+            object[] parameters2 = new object[] { SQL, connection, (ADODB.CursorTypeEnum)3, (ADODB.LockTypeEnum)1, -1 };
 
             recordsetType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod, null, recordset, parameters2);
 

@@ -230,6 +230,14 @@ namespace SQL_Planner.SQL_Patterns
                     }
                 }
 
+                // "AS alias" after the table gives the alias the FROM clause and the alias look-ups read.
+                int a = itsp + this.ConsumedParts.Count;
+                if (this.Table != null && lstParts.Count > 0 && a + 4 <= tokensOrPatterns.Count &&
+                    Utilities.DoesMixedSQLPatternMatch(new[] { typeof(WhiteSpaceSequence), typeof(AS), typeof(WhiteSpaceSequence), typeof(UNKOWNWord) }, tokensOrPatterns, a))
+                {
+                    this.Table.AliasName = ((UNKOWNWord)tokensOrPatterns[a + 3]).AtePortion;
+                    this.ConsumedParts.AddRange(tokensOrPatterns.GetRange(a, 4));
+                }
             }
 
             this.Parts = lstParts;
