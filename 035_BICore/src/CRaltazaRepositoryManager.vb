@@ -29,10 +29,10 @@ Friend Class CRaltazaRepositoryManager
 	Private Property _IRepositoryManager_BasePath As String Implements _IRepositoryManager.BasePath
 
 		Set(value As String)
-
+			mstrBasePath = value
 		End Set
 		Get
-
+			Return mstrBasePath
 		End Get
 	End Property
 	
@@ -62,22 +62,33 @@ Friend Class CRaltazaRepositoryManager
 	
 	Private ReadOnly Property _IRepositoryManager_Exists As Boolean Implements _IRepositoryManager.Exists
 		Get
-			
+			Return System.IO.Directory.Exists(_IRepositoryManager_DefaultFolder)
 		End Get
 	End Property
 	
 	Private Property _IRepositoryManager_UseCodeForSubFolder As Boolean Implements _IRepositoryManager.UseCodeForSubFolder
 
 		Set(value As Boolean)
-
+			mblnUseCodeForSubFolder = value
 		End Set
 		Get
-
+			Return mblnUseCodeForSubFolder
 		End Get
 	End Property
 	
 	Private Sub _IRepositoryManager_Create() Implements _IRepositoryManager.Create
-		
+		System.IO.Directory.CreateDirectory(_IRepositoryManager_DefaultFolder)
 	End Sub
+
+	''' <summary>
+	''' The base path (the program's Repositories folder when none is set), with the repository
+	''' code as a subfolder when UseCodeForSubFolder is on.
+	''' </summary>
+	Private ReadOnly Property _IRepositoryManager_DefaultFolder As String Implements _IRepositoryManager.DefaultFolder
+		Get
+			Dim strBase As String = IIf(mstrBasePath > "", mstrBasePath, WrapPath(My.Application.Info.DirectoryPath) & "Repositories")
+			Return WrapPath(strBase) & IIf(mblnUseCodeForSubFolder And mstrCode > "", mstrCode & "\", "")
+		End Get
+	End Property
 #End Region 
 End Class

@@ -128,6 +128,22 @@ Friend Class CSession
         End Set
     End Property
 
+    ''' <summary>
+    ''' The session variable by name, as the default property reads and sets it.
+    ''' </summary>
+    Public Property Item(ByVal Name As String) As Object
+        Get
+            Return SessionVariable(Name)
+        End Get
+        Set(ByVal Value)
+            SessionVariable(Name) = Value
+        End Set
+    End Property
+
+    Public Sub Add(ByVal Name As String, ByVal Value As Object)
+        SessionVariable(Name) = Value
+    End Sub
+
     '(10/06/2014) - VB6 Bug Fix for Defect #14896
     Private ReadOnly Property SessionVariableRegistryIfMissing(ByVal Name As String) As Object
         Get

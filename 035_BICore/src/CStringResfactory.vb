@@ -143,6 +143,17 @@ Partial Friend Class CStringResfactory
     End Property
 
 
+    ''' <summary>
+    ''' Switches to the language's folder under BIRES and, for a language other than the system's
+    ''' own (en), loads its resource files.
+    ''' </summary>
+    Private WriteOnly Property _IStringResourceFactory_LangaugeCode As String Implements _IStringResourceFactory.LangaugeCode
+        Set(value As String)
+            mstrLangID = value
+            If Not _IStringResourceFactory_RunningInSystemLocale Then LoadAllResources(True)
+        End Set
+    End Property
+
     Public ReadOnly Property ResourceCollection() As Collection
         Get
             ResourceCollection = mclnResources

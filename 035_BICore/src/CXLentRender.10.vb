@@ -7,7 +7,6 @@ Imports Microsoft.VisualBasic.Compatibility
 
 Partial Friend Class CXLentRender
 
-	Event ETLStatusEvent As ETLStatusEventHandler
 
     ''' <summary>
     ''' Runs the pre-load scripts, then either clones tables or pumps the rows of Data into the
@@ -97,9 +96,9 @@ Partial Friend Class CXLentRender
 
         If strSQLString > "" Then
             varSplitStmts = Split(RemoveScriptComments(oRep.DataPumpDDL), strSQLSplit)
-            RaiseEvent ETLStatusEvent("Executing SQL Statements")
+            RaiseEvent ETLStatus("Executing SQL Statements")
             oDataFetched.ExecConditionalTransactionBatch(varSplitStmts, Not gblnUnattendedExec, GLOB.AXLentAdmin.GetLabel("STAT_APPLY_PRE_DATA_TRANSFORM"), Tracing, "", False, True, 0, vTranslateETLAccessToSQL)
-            RaiseEvent ETLStatusEvent("SQL Statements Executed")
+            RaiseEvent ETLStatus("SQL Statements Executed")
         End If
         ' Later steps fetch the report again through ThisReport(RepID).
         oRep = Nothing
@@ -129,9 +128,9 @@ Partial Friend Class CXLentRender
         ElseIf blnIsETLScript = False And blnIsDBCloner = False Then
             With ThisReport(RepID)
 
-                RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_OPEN_TARGET"))
+                RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_OPEN_TARGET"))
                 targetData = oDataFetched.GetUpdateableRecordset(.DataPumpTargetSQL, "")
-                RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_TARGET_OPENED"))
+                RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_TARGET_OPENED"))
 
                 ' Fields are matched by position, up to the smaller of the two field counts. With
                 ' 12 source fields and 10 target fields, only the first 10 are copied.
@@ -144,17 +143,17 @@ Partial Friend Class CXLentRender
                 ' The target is emptied row by row through the open recordset, so every row is
                 ' deleted before any load starts.
                 If .DataPumpTruncateFirst Then
-                    RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_EMPTYING_TARGET"))
+                    RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_EMPTYING_TARGET"))
                     Do While Not targetData.EOF
                         targetData.Delete()
                         targetData.Update()
                         targetData.MoveNext()
                     Loop
-                    RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_TARGET_EMPTIED"))
+                    RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_TARGET_EMPTIED"))
                 End If
             End With
 
-            RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_EXTRACT_AND_LOAD"))
+            RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_EXTRACT_AND_LOAD"))
 
             nRecUpdated = 0
 
@@ -247,7 +246,7 @@ Partial Friend Class CXLentRender
                     ' Progress is reported, and cancelling is checked, only once every 1000 rows.
                     ' Both totals are reported again after the loop.
                     If (nRecUpdated Mod 1000) = 0 Then
-                        RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_INSERTED", New Object() {nRecUpdated}))
+                        RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_INSERTED", New Object() {nRecUpdated}))
                         CancelIfNeeded(False) 'Check for CancelKey
                     End If
                 ElseIf vPKeyActionUPD Then
@@ -262,17 +261,17 @@ Partial Friend Class CXLentRender
                     Next
                     targetData.Update()
                     If (nTotalUpdated Mod 1000) = 0 Then
-                        RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_UPDATED", New Object() {nTotalUpdated}))
+                        RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_UPDATED", New Object() {nTotalUpdated}))
                         CancelIfNeeded(False) 'Check for CancelKey
                     End If
                 End If
                 Data.MoveNext()
             Loop
 
-            RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_INSERTED", New Object() {nRecUpdated}))
-            RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_UPDATED", New Object() {nTotalUpdated}))
+            RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_INSERTED", New Object() {nRecUpdated}))
+            RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_UPDATED", New Object() {nTotalUpdated}))
             On Error Resume Next 'this has to be here because for some reason it takes exception to closing a Recordset
-            RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_CLOSING_TARGET"))
+            RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_CLOSING_TARGET"))
             If targetData.State = 1 Then targetData.Close()
             targetData = Nothing
 
@@ -284,10 +283,10 @@ Partial Friend Class CXLentRender
         On Error GoTo goHandler
         With ThisReport(RepID)
             If strPostLoadSQL > "" Then
-                RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_APPLYING_DATA_TRANSFORMS"))
+                RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_APPLYING_DATA_TRANSFORMS"))
                 varSplitStmts = Split(RemoveScriptComments(strPostLoadSQL), strSQLSplit)
                 oDataFetched.ExecConditionalTransactionBatch(varSplitStmts, Not gblnUnattendedExec, "Applying Data Transformations", Tracing, "", False, True, 0, vTranslateETLAccessToSQL)
-                RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_DATA_TRANSFORMS_APPLIED"))
+                RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_DATA_TRANSFORMS_APPLIED"))
             End If
 
             If Len(.FunctionalGUID) > 0 Then
@@ -406,7 +405,7 @@ goHandler:
                 If Err.Number <> 0 Then
                     MsgBox(Err.Description, MsgBoxStyle.OkOnly, "", "", 0)
                 Else
-                    RaiseEvent ETLStatusEvent(GLOB.AXLentAdmin.GetLabel("STAT_ETL_OPENED_SOURCE", New Object() {tablesA(t)}))
+                    RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_OPENED_SOURCE", New Object() {tablesA(t)}))
                     On Error GoTo 0
                     CloneTableExist(TargetConn, tablesA(t), Source, numColsAllowed)
                 End If

@@ -855,7 +855,7 @@ getContainer:
             TypeName = GLL("OBJ_REP_ENT_TYPE_GROUP", ID)
         End Get
     End Property
-    Public ReadOnly Property AllowDelete() As Boolean Implements IDeletable.AllowDelete
+    Public ReadOnly Property AllowDelete() As Boolean Implements IDeletable.AllowDelete, _IDeleteableOverride.AllowDelete
         Get
             ' The source-container group cannot be deleted; every other group can.
             If ID = modMetaData.enumRptEntityGroups.eSourceContainer Then 'eSourceConnection

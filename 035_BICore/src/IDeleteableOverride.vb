@@ -1,4 +1,11 @@
 ''' <summary>
+''' An object that decides for itself whether it may be deleted.
+''' </summary>
+Friend Interface _IDeleteableOverride
+    ReadOnly Property AllowDelete As Boolean
+End Interface
+
+''' <summary>
 ''' AllowDelete has no return statement, so it always yields False.
 ''' </summary>
 Friend Class IDeleteableOverride

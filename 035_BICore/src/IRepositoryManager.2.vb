@@ -15,6 +15,10 @@ Friend Interface _IStringResourceFactory
     ''' Write-only, so callers can set the language but never read it back.
     ''' </summary>
     WriteOnly Property LangaugeCode As String
+    ''' <summary>
+    ''' The text of the resource ObjectTypeID:ID in the current language, or MissingDefault.
+    ''' </summary>
+    Default ReadOnly Property Item(ObjectTypeID As String, ID As String, MissingDefault As String) As String
     ReadOnly Property RunningInSystemLocale As Boolean
 
 End Interface

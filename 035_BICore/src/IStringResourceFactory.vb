@@ -14,9 +14,9 @@ Friend Class IStringResourceFactory
 	End Property
 
     ''' <summary>
-    ''' Not part of the interface. It always returns Nothing and ignores MissingDefault.
+    ''' The interface's Item. It always returns Nothing and ignores MissingDefault.
     ''' </summary>
-    Public ReadOnly Property ResourceString(ByVal ObjectTypeID As String, ByVal ID As String, ByVal MissingDefault As String) As String
+    Public ReadOnly Property ResourceString(ByVal ObjectTypeID As String, ByVal ID As String, ByVal MissingDefault As String) As String Implements _IStringResourceFactory.Item
         Get
 
         End Get

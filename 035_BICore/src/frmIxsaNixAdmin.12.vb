@@ -673,7 +673,7 @@ Partial Friend Class frmIxsaNixAdmin
       .Enabled = EditScrollMax <> 0
     End With
 
-    fraScroll.Height = Me(EditScrollMax) + oLastCntl.Height
+    fraScroll.Height = EditScrollMax + oLastCntl.Height
 
     ' Applies the new scroll range and re-lays out the frame once all controls exist.
     Call scrProps_Change(0)

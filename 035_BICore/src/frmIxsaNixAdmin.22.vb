@@ -13,26 +13,13 @@ Partial Friend Class frmIxsaNixAdmin
 	Private Const DARK_GREEN As Integer = &H8000
     Private Const FONT_DEFAULT As String = "MS Sans Serif"
     Private mblnInObjectSeekMode As Boolean
-	Private mstrResLockedReports As String
 	Private mstrReportNameAndDesc As String
-	Private mstrReportTitleAndDesc As String
 	Private mstrReportLocked As String
-	Public Mode As frmIxsaNixAdmin.enumModes 'CURRENT MODE - IXSANIX VS OLAP VS.....
 	Private LeftPanePercent As Single
 	Private Dragging As Boolean
 	Private dy As String
 	
 	
-	Public WithEvents cmdToggleSort As System.Windows.Forms.Button
-	Public WithEvents lstExplore As System.Windows.Forms.ListView
-	Public WithEvents picExplore As System.Windows.Forms.Panel
-	Public WithEvents chkShowAdvanced As System.Windows.Forms.CheckBox
-	Public WithEvents cmdUpdate As System.Windows.Forms.Button
-	Public WithEvents CommandBars As AxXtremeCommandBars.AxCommandBars
-	Public WithEvents cmdAdd As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
-	Public WithEvents cmdDown As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
-	Public WithEvents cmdRemove As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
-	Public WithEvents cmdUp As Microsoft.VisualBasic.Compatibility.VB6.ButtonArray
 
 	''' <summary>
 	''' Walks a dotted path through the explorer list one segment at a time, starting from the
@@ -498,7 +485,7 @@ PROC_ERR:
 
         'Does oBrowse allow deletes
         If TypeOf oBrowse Is PLLIB.IDeletable Then
-            If TypeOf oBrowse Is IDeleteableOverride Then
+            If TypeOf oBrowse Is _IDeleteableOverride Then
                 If (CType(oBrowse, _IDeleteableOverride)).AllowDelete Then
                     AllowObjectDelete = True
                 Else

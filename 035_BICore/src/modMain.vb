@@ -43,7 +43,7 @@ Partial Module modMain
 
         Public GProfiler As CProfilerPrivate
 
-        Public GResourceManager As PLLIB._IStringResourceFactory
+        Public GResourceManager As _IStringResourceFactory
         '---------------------------------------------------------------------
         ' Name: GIntegrator
         ' Desc: GLOBAL Integrator Object, created using factory...

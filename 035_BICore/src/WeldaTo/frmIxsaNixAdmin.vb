@@ -20,7 +20,6 @@ Imports System.Windows
 Imports WeldaTo.modGlobalisation
 Imports WeldaTo.modGUILookups
 
-Namespace Global.WeldaTo
 Partial Friend Class frmIxsaNixAdmin
     Inherits System.Windows.Forms.Form
 	
@@ -615,4 +614,3 @@ EvtErr:
 
     End Sub
 End Class
-End Namespace

@@ -1,0 +1,42 @@
+Option Strict Off
+Option Explicit On
+
+''' <summary>
+''' Localised text: labels of the admin module's catalogue (GLL), and resources of the string
+''' resource factory by object type and key (GRR, TranslateCaption).
+''' </summary>
+Friend Module modGlobalisation
+
+    ''' <summary>
+    ''' The admin module's label for Key, with %1, %2, ... filled from Substitutions.
+    ''' </summary>
+    Public Function GLL(ByVal Key As String, Optional ByVal Substitutions As Object = Nothing) As String
+        Return GLOB.AXLentAdmin.GetLabel(Key, Substitutions)
+    End Function
+
+    ''' <summary>
+    ''' The resource ObjectTypeID:ID of the current language, or MissingDefault when the language
+    ''' has none; %1, %2, ... are then filled from Substitutions (one value or an array).
+    ''' </summary>
+    Public Function GRR(ByVal ObjectTypeID As String, ByVal ID As String, ByVal MissingDefault As String, Optional ByVal Substitutions As Object = Nothing) As String
+        Dim strText As String = GResourceManager(ObjectTypeID, ID, MissingDefault)
+        If Not IsNothing(Substitutions) Then
+            If Not IsArray(Substitutions) Then Substitutions = New Object() {Substitutions}
+            Dim lngSub As Integer = 1
+            For Each vntValue As Object In Substitutions
+                strText = Replace(strText, "%" & lngSub, MapNull(vntValue, ""))
+                lngSub = lngSub + 1
+            Next
+        End If
+        Return strText
+    End Function
+
+    ''' <summary>
+    ''' A caption as the current language has it under the object type; the caption itself when
+    ''' the language has no entry.
+    ''' </summary>
+    Public Function TranslateCaption(ByVal Caption As String, ByVal ObjectTypeID As String) As String
+        Return GResourceManager(ObjectTypeID, Caption, Caption)
+    End Function
+
+End Module
