@@ -141,7 +141,7 @@ Public Class PLGenericChild
 
         Get
             ' The ?. passes Nothing to the converter instead of throwing when the key has no icon.
-            Return CType(AxHostConverter.ImageToPictureDisp(Key.TryGetIcon?.ToBitmap), stdole.StdPicture)
+            Return CType(AxHostConverter.ImageToPictureDisp(TryGetIcon(Key)?.ToBitmap), stdole.StdPicture)
 
         End Get
     End Property

@@ -211,7 +211,7 @@ Public Class PLGenericParentNode
     Private ReadOnly Property PLLIB_ICustomMethods_Item(Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
 
         Get
-            Return CType(AxHostConverter.ImageToPictureDisp(Key.TryGetIcon?.ToBitmap), stdole.StdPicture)
+            Return CType(AxHostConverter.ImageToPictureDisp(TryGetIcon(Key)?.ToBitmap), stdole.StdPicture)
 
         End Get
     End Property

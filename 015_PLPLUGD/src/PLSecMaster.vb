@@ -240,7 +240,7 @@ Public Class PLSecMaster
     End Property
 
 
-    Private ReadOnly Property ICustomMethods_Pictures(ByVal Key As String) As stdole.StdPicture Implements ICustomMethods.Pictures
+    Private ReadOnly Property ICustomMethods_Pictures(ByVal Key As String) As stdole.StdPicture Implements ICustomMethods.Item
         Get
             ' A missing icon passes Nothing to the converter instead of failing on ToBitmap.
             ICustomMethods_Pictures = AxHostConverter.ImageToPictureDisp(TryGetIcon(Key)?.ToBitmap)

@@ -225,7 +225,7 @@ Module modPLGUI
                                 ' text, the Name, so FieldsAsSubItems is expected to start at
                                 ' index 0. A new item has only subitem 0, so each field is
                                 ' inserted; otherwise the existing subitem's text is overwritten.
-                                ' Names starting with "." are read through Data.DerivedField
+                                ' Names starting with "." are read through Data.Item
                                 ' without the dot, keeping underscores. Other names are read from
                                 ' RawData.Fields.
                                 If VB.Left(FieldsAsSubItems(i), 1) <> "." Then
@@ -238,9 +238,9 @@ Module modPLGUI
                                     End If
                                 Else
                                     If objItem.SubItems.Count > i + 1 Then
-                                        objItem.SubItems(i + 1).Text = CType(MapNull(Data.DerivedField(Mid(FieldsAsSubItems(i), 2)), MapNullChar), String)
+                                        objItem.SubItems(i + 1).Text = CType(MapNull(Data.Item(Mid(FieldsAsSubItems(i), 2)), MapNullChar), String)
                                     Else
-                                        objItem.SubItems.Insert(i + 1, New ListViewItem.ListViewSubItem(Nothing, CType(MapNull(Data.DerivedField(Mid(FieldsAsSubItems(i), 2)), MapNullChar), String)))
+                                        objItem.SubItems.Insert(i + 1, New ListViewItem.ListViewSubItem(Nothing, CType(MapNull(Data.Item(Mid(FieldsAsSubItems(i), 2)), MapNullChar), String)))
                                     End If
                                 End If
 

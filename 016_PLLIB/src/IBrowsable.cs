@@ -15,10 +15,8 @@ namespace PLLIB
 		IBrowsable Children{get;}
 
 		/// <summary>
-		/// The indexer is exposed to COM and Visual Basic under the name DerivedField. Renaming the
-		/// attribute changes that public name.
+		/// The indexer is exposed to COM and Visual Basic under the default name Item.
 		/// </summary>
-		[System.Runtime.CompilerServices.IndexerName("DerivedField")]
 		Object this[String Name]{get;}
 		
 		bool EOF{get;}

@@ -10,9 +10,8 @@ namespace PLLIB
 		Object MethodDescList{get;}
 		
 		/// <summary>
-		/// The indexer is exposed as ToolbarPic, keyed by a string key.
+		/// The indexer is exposed as Item, keyed by a string key.
 		/// </summary>
-		[System.Runtime.CompilerServices.IndexerName("ToolbarPic")]
 		StdPicture this[String Key]{get;}
 		
 		bool UsesToolbar{get;}

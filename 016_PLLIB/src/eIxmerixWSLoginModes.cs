@@ -5,6 +5,14 @@ namespace PLLIB
 		ePrompt = 0,
 		eStandard,
 		eIntegrated,
-		eWorkstaion
+		eWorkstaion,
+		/// <summary>
+		/// A login kept for an application or connector: matched on name, password and type.
+		/// </summary>
+		eAPP,
+		eLoginModeConnector = eAPP,
+		WSLM_USERPSWD = eStandard,
+		WSLM_INTEGRATED_OS = eIntegrated,
+		WSLM_WORKSTATION = eWorkstaion
 	}
 }

@@ -7,6 +7,11 @@ namespace PLLIB
 	{
 		eTextWindow = 0x1,
 		eStatusBar,
-		eMsgBoxes
+		eMsgBoxes,
+		ePipeLine,
+		MB_Hierarchical,
+		ePermissionRequired,
+		eMessageBox = eMsgBoxes,
+		eMessagePanel = eTextWindow
 	}
 }

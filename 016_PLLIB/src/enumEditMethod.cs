@@ -64,6 +64,33 @@ namespace PLLIB
 		eSelectLookup,
 		eGenerateGUID,
 		eUpDown,
-		eAutoChangeGenerateGUIDOnApply
+		eAutoChangeGenerateGUIDOnApply,
+		/// <summary>
+		/// The names below are further names the implementers use for the members above.
+		/// </summary>
+		eEditMethodText = eText,
+		emText = eText,
+		TextEdit = eText,
+		enumTextEntry = eText,
+		ecViewThenEditTextBox = eText,
+		eReadWriteOnInsert = eText,
+		NumericEdit = eNumber,
+		eYesNo = eCheck,
+		Combo = eCombo,
+		ecEditCombo = eCombo,
+		enumDropdownList = eCombo,
+		eEditMethodComboWithRef = eCombo,
+		eEditMethodComboLBWithRef = eComboLocked,
+		ecViewOnly = eReadOnly,
+		Display = eReadOnly,
+		emNone = eReadOnly,
+		Hidden = eNotSupportedByConsole,
+		NotUsed = eNotSupportedByConsole,
+		eImageSelector = eImageAssign,
+		emDirPath = ePathBrowseTo,
+		emButton = eCommandButton,
+		DummyEdit = eCommandButton,
+		Custom = eCommandButton,
+		Launchable = eHyperlink
 	}
 }

@@ -1,13 +1,13 @@
 Imports ADODB
 
 Friend Module modCommonExtensionsII
-    Public Function IsInCollection(ByRef Data As Microsoft.VisualBasic.Collection, Value) As Boolean
+    Public Function IsInCollection(ByRef Data As Microsoft.VisualBasic.Collection, Value As Object) As Boolean
         If Data Is Nothing Then Return False
 
         Return Data.Contains(Value)
 
     End Function
-    Public Function IsInObjectCollection(ByRef Data As Microsoft.VisualBasic.Collection, Value) As Boolean
+    Public Function IsInObjectCollection(ByRef Data As Microsoft.VisualBasic.Collection, Value As Object) As Boolean
         On Error Resume Next
 
         Dim v As Object = Data.Item(Value)
@@ -18,7 +18,7 @@ Friend Module modCommonExtensionsII
         Err.Clear()
 
     End Function
-    Public Function IsInFieldsCollection(ByRef Data As Object, Value) As Boolean
+    Public Function IsInFieldsCollection(ByRef Data As Object, Value As Object) As Boolean
         On Error Resume Next
 
         Dim v As Object = Data.Fields(Value)
@@ -28,7 +28,7 @@ Friend Module modCommonExtensionsII
         Err.Clear()
 
     End Function
-    Public Function IsInCollectionII(ByRef Data As Object, Value) As Boolean
+    Public Function IsInCollectionII(ByRef Data As Object, Value As Object) As Boolean
 
         'Tal como en IsInCollection pero para otros objetos (Por ejemplo Fields)
         On Error Resume Next

@@ -189,7 +189,7 @@ Module modIBrowsableExtensions
     ''' The bounds check uses IDArray only, so DescArray must have the same bounds. When not found
     ''' and no error is raised, the result is Nothing.
     ''' </summary>
-    Function GetDescOfID(ByVal Value, ByVal DescArray, ByVal IDArray, Optional ByVal RaiesErrorOnFail As Boolean = True)
+    Function GetDescOfID(ByVal Value As Object, ByVal DescArray As Object, ByVal IDArray As Object, Optional ByVal RaiesErrorOnFail As Boolean = True)
         '***********************************************************************************
         'Routine:       GetDescOfID
         'Description:   Given a database ID, return the appropriate description
@@ -240,7 +240,7 @@ Module modIBrowsableExtensions
         Next i
     End Sub
 
-    Function GetEditPropertyValueOrDefault(ByRef EditFields As Collection, ByVal Name As String, ByVal DefaultValue) As Object
+    Function GetEditPropertyValueOrDefault(ByRef EditFields As Collection, ByVal Name As String, ByVal DefaultValue As Object) As Object
         ' A missing field returns DefaultValue. A present field's value goes through MapNull with
         ' the same default.
         If IsInEditsCollection(EditFields, Name) Then

@@ -1,0 +1,48 @@
+using System;
+using System.IO;
+using PLLIB;
+using PLPLUGC;
+using Xunit;
+
+public class HelperTests
+{
+    [Fact]
+    public void LogFileCollectsMessagesInOrder()
+    {
+        var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".log");
+        File.WriteAllText(file, "old");
+        var log = new CLogging();
+        log.SetLogFile(file, true);
+        log.LogMessage("first;");
+        log.LogMessage("second");
+        Assert.Equal("first;second", File.ReadAllText(file));
+        File.Delete(file);
+    }
+
+    [Fact]
+    public void ErrorStackRaisesNewestAndPops()
+    {
+        int n1 = 5, n2 = 7; string s = "src", d1 = "one", d2 = "two", h = "", c = "";
+        Assert.True(modCommonExtensions.PushError(ref n1, ref s, ref d1, ref h, ref c));
+        Assert.True(modCommonExtensions.PushError(ref n2, ref s, ref d2, ref h, ref c));
+        var ex = Assert.ThrowsAny<Exception>(() => modCommonExtensions.PopError(CError.RaiseActions.eRaiseAndClear));
+        Assert.Contains("two", ex.Message);
+        ex = Assert.ThrowsAny<Exception>(() => modCommonExtensions.PopError(CError.RaiseActions.eRaiseAndClear));
+        Assert.Contains("one", ex.Message);
+        int zero = 0;
+        Assert.False(modCommonExtensions.PushError(ref zero, ref s, ref d1, ref h, ref c));
+    }
+
+    [Theory]
+    [InlineData(false)]
+    [InlineData(true)]
+    public void ComboFieldNeedsMatchingReferenceArrays(bool mismatched)
+    {
+        string n = "f", a = "Field"; int t = 200, l = 10; var m = enumEditMethod.eEditMethodComboWithRef;
+        bool adv = false; object ids = mismatched ? new object[] { 1, 2 } : null, descs = new object[] { "x" }; string ot = "";
+        Assert.ThrowsAny<Exception>(() => modIBrowsableExtensions.FieldFactory(ref n, ref a, ref t, ref l, ref m, ref adv, ref ids, ref descs, ref ot));
+        ids = new object[] { 1 };
+        var f = modIBrowsableExtensions.FieldFactory(ref n, ref a, ref t, ref l, ref m, ref adv, ref ids, ref descs, ref ot);
+        Assert.Equal(enumEditMethod.eCombo, f.EditMethod);
+    }
+}
