@@ -26,6 +26,7 @@ namespace Evdavia.NET.WpfUi.Publishing
         public ucRichTextWithToolbar rtwtBodyPublic => rtwtBody;
 
         private TextBox _rangeSelTextbox;
+        private RangeSelector _rangeSel;
         public Workbook ExcelBook
         {
             set => _ExcelBook = value;

@@ -24,6 +24,7 @@ namespace Evdavia.NET.WpfUi.Publishing
 		private System.Windows.Forms.RichTextBox _rtfMain;
 
 		private Microsoft.Office.Interop.Excel.Workbook _ExcelBook;
+		private RangeSelector _rangeSel;
 
 		private System.Windows.Forms.Form _mainForm;
 

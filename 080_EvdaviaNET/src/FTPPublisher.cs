@@ -152,7 +152,7 @@ namespace Evdavia.NET
                             }
                         case eFileFormat.html:
                             {
-                                b = WorkbookPublisher.GetHTMLStream(_iterationWritesheetsList);
+                                b = WorkbookPublisher.GetHTMLStream(sheet);
                                 fileExtension = ".html";
                                 break;
                             }
@@ -189,7 +189,7 @@ namespace Evdavia.NET
         public void Publish()
         {
 
-            FileDetails fileDetails = _directive.FileDetails;
+            FileOutput fileDetails = _directive.FileDetails;
 
             string ftpFolder = _directive.Folder;
             string ftpServer = _directive.Server;

@@ -12,7 +12,7 @@ Public Class frmRangeSelector
     Public Parent As System.Windows.Forms.Form
     Public ParentTextBox As System.Windows.Forms.TextBox
 
-    Private meRangeSelectType As eRangeSelectType
+    Private meRangeSelectType As eRangeSelectType = eRangeSelectType.eBlock
     Private mblnDisplayFriendlyNames As Boolean
     Private mblnBypassExcelSelectEvent As Boolean
     Private mblnActive As Boolean
@@ -115,7 +115,7 @@ Public Class frmRangeSelector
         objRangeText.Left = 0
         objActiveButton.Left = objRangeText.Width
     End Sub
-    Private Sub moBook_SheetSelectionChange1(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Range)
+    Private Sub moBook_SheetSelectionChange1(ByVal Sh As Object, ByVal Target As Microsoft.Office.Interop.Excel.Range) Handles moBook.SheetSelectionChange
         Dim lngSheetCount As Integer
         Dim strRangeAddress As String
         Dim strRangeAddressF As String

@@ -123,7 +123,7 @@ Friend Module modExcelProcs
         If eRangeType = eRangeSelectType.eRow Then GetTypedRange = Source.Rows.Item(1).EntireRow
     End Function
 
-    Public Function GetTypedRangeAddress(ByVal Source As Excel.Range, ByVal eRangeType As eRangeSelectType, ByVal ReturnFriendlyName As String) As String
+    Public Function GetTypedRangeAddress(ByVal Source As Excel.Range, ByVal eRangeType As eRangeSelectType, Optional ByVal ReturnFriendlyName As String = "True") As String
         ' Stays Nothing when eRangeType is not one of the four enum values.
         Dim sValue As String
         If eRangeType = eRangeSelectType.eBlock Then sValue = Source.Address

@@ -35,6 +35,9 @@ namespace Microsoft.Office.Interop.Excel
         [System.Runtime.CompilerServices.IndexerName("_Default")]
         public Name this[object Index] => Item(Index);
 
+        /// <summary>Item(n), as late-bound callers reach it by reflection.</summary>
+        public Name Item(int Index) => Item((object)Index, null, null);
+
         public Name Item(object Index = null, object IndexLocal = null, object RefersTo = null)
         {
             var key = Index ?? IndexLocal;

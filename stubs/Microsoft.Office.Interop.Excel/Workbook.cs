@@ -239,9 +239,22 @@ namespace Microsoft.Office.Interop.Excel
         internal void OnBeforeSave(bool saveAsUI, ref bool cancel) => BeforeSave?.Invoke(saveAsUI, ref cancel);
     }
 
-    public class Workbook : _Workbook
+    public class Workbook : _WorkbookSheetIndex
     {
         internal Workbook(Application app, string name) : base(app, name) { }
+
+        /// <summary>CustomXMLParts(i), as late-bound callers reach it by reflection.</summary>
+        [System.Runtime.CompilerServices.IndexerName("CustomXMLParts")]
+        public new Office.Core.CustomXMLPart this[object Index] => CustomXMLParts[Index];
+    }
+
+    /// <summary>Worksheets(i), as late-bound callers reach it by reflection.</summary>
+    public class _WorkbookSheetIndex : _Workbook
+    {
+        internal _WorkbookSheetIndex(Application app, string name) : base(app, name) { }
+
+        [System.Runtime.CompilerServices.IndexerName("Worksheets")]
+        public object this[object Index] => Worksheets[Index];
     }
 
     /// <summary>A set of sheets of one workbook: the workbook's Worksheets/Sheets, or a selection of them by an array of names.</summary>

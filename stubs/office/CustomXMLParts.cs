@@ -28,7 +28,8 @@ namespace Microsoft.Office.Core
             }
         }
 
-        public CustomXMLPart Add(string XML = "", object SchemaCollection = null)
+        /// <summary>SchemaCollection is a parameter array so that late-bound callers reach Add(XML) by reflection.</summary>
+        public CustomXMLPart Add(string XML = "", params object[] SchemaCollection)
         {
             var part = new CustomXMLPart(this, XML);
             _parts.Add(part);
@@ -76,7 +77,14 @@ namespace Microsoft.Office.Core
         }
     }
 
-    public class CustomXMLNode
+    /// <summary>Attributes(i), as late-bound callers reach it by reflection.</summary>
+    public abstract class _CustomXMLNode
+    {
+        [System.Runtime.CompilerServices.IndexerName("Attributes")]
+        public CustomXMLNode this[object Index] => ((CustomXMLNode)this).Attributes[Index];
+    }
+
+    public class CustomXMLNode : _CustomXMLNode
     {
         private readonly XmlNode _node;
         internal CustomXMLNode(XmlNode node) { _node = node; }
