@@ -23,11 +23,12 @@ namespace Sage.Pep.Thread
             }
 
             var nestedFrame = new DispatcherFrame();
+            var dispatcher = Dispatcher.CurrentDispatcher;
 
             // The continuation must be registered before PushFrame, which blocks until Continue is
             // false. If the task has already finished, the continuation still runs and ends the
-            // frame.
-            task.ContinueWith(t => nestedFrame.Continue = false);
+            // frame; the empty operation it posts wakes an idle pump to see Continue turn false.
+            task.ContinueWith(t => { nestedFrame.Continue = false; dispatcher.BeginInvoke(DispatcherPriority.Send, new Action(() => { })); });
 
             // Runs a nested message loop on the calling thread, so the screen keeps handling
             // messages until the task ends.
