@@ -293,3 +293,19 @@ CREATE TABLE tenant_conn_cache (
   db_uid VARCHAR(255),
   db_pswd VARCHAR(255)
 );
+
+CREATE TABLE public_holiday (
+  id INTEGER PRIMARY KEY,
+  name VARCHAR(100),
+  day INTEGER,
+  month INTEGER,
+  years VARCHAR(50)
+);
+
+CREATE TABLE ixmerix_public_holiday (
+  id INTEGER PRIMARY KEY,
+  name VARCHAR(100),
+  day INTEGER,
+  month INTEGER,
+  years VARCHAR(50)
+);

@@ -21,6 +21,8 @@ Public Class fmTenantViewer
     ''' </summary>
     Private ReadOnly Property ConnectionString() As String
         Get
+            ' A repository reached through an ODBC driver is named by its connection string.
+            If SVDPath Like "Driver=*" Then Return SVDPath
             Return "Provider=Microsoft.Jet.OLEDB.4.0;" & _
                         "Data Source=" & SVDPath & ";" _
                             & "Jet OLEDB:Database Password=<JET_DB_PASSWORD>;"

@@ -10,6 +10,18 @@ Module modTenantViewer
     Public gStrAppCore As String
     Public gStrUICulture As String
 
+    <STAThread()>
+    Public Sub Main()
+        Application.EnableVisualStyles()
+        Try
+            ParseCommandLine()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.GENERAL_MESSAGE_HEADER)
+            Exit Sub
+        End Try
+        Application.Run(New fmTenantViewer())
+    End Sub
+
     Friend Sub ParseCommandLine()
         Dim intCount As Long = 0
 
