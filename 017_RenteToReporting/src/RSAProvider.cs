@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.Runtime.InteropServices;
+using System.Security.Cryptography;
 
 namespace RenteTo.Reporting
 {
@@ -46,6 +47,10 @@ namespace RenteTo.Reporting
         private IntPtr _hProvider = IntPtr.Zero;
         private IntPtr _hKeyPair = IntPtr.Zero;
 
+        // Away from Windows there is no CryptoAPI: .NET's RSA provider keeps the key pair in the
+        // same named container and gives the same PUBLICKEYBLOB.
+        private RSACryptoServiceProvider _managedProvider;
+
         #region RSA constants
 
         private const int PROV_RSA_AES = 24;
@@ -65,6 +70,12 @@ namespace RenteTo.Reporting
 
         public RSAProvider()
         {
+            if (!Win32.OnWindows)
+            {
+                _managedProvider = new RSACryptoServiceProvider(KEY_LENGTH, new CspParameters(_providerType, null, _containerName));
+                return;
+            }
+
             // On Windows XP the provider name carries a prototype suffix.
             if (Environment.OSVersion.Version.Major == 5 && Environment.OSVersion.Version.Minor == 1)
             {
@@ -119,6 +130,11 @@ namespace RenteTo.Reporting
         /// </summary>
         public byte[] GetPublicKey()
         {
+            if (_managedProvider != null)
+            {
+                return _managedProvider.ExportCspBlob(false);
+            }
+
             if (_hKeyPair != IntPtr.Zero)
             {
                 return ExportPublicKey();
@@ -200,6 +216,14 @@ namespace RenteTo.Reporting
 
         public byte[] DecryptData(byte[] data)
         {
+            // CryptDecrypt takes the cipher text least significant byte first, .NET most
+            // significant byte first.
+            if (_managedProvider != null)
+            {
+                Array.Reverse(data);
+                return _managedProvider.Decrypt(data, false);
+            }
+
             // Loads or creates the key pair if GetPublicKey was not called first.
             if (_hKeyPair == IntPtr.Zero)
             {
@@ -225,6 +249,11 @@ namespace RenteTo.Reporting
 
         public void Dispose()
         {
+            if (_managedProvider != null)
+            {
+                _managedProvider.Dispose();
+            }
+            _managedProvider = null;
             // Zeroing both handles makes a second Dispose do nothing. The key is destroyed before
             // its context is released.
             if (_hKeyPair != IntPtr.Zero)

@@ -40,8 +40,10 @@ namespace RenteTo.Reporting
 
         // This wrapper of pinvoke is here to keep the pinvoke dll from being evaluated,
         // and restored when this assembly is used from VBScript.
-        [DllImport("kernel32.dll")]
-        static extern uint SetErrorMode(uint uMode);
+        [DllImport("kernel32.dll", EntryPoint = "SetErrorMode")]
+        static extern uint SetErrorModeWin32(uint uMode);
+
+        static uint SetErrorMode(uint uMode) => Win32.OnWindows ? SetErrorModeWin32(uMode) : 0;
         #endregion Externals
 
         #region Members

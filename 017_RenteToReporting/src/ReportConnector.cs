@@ -9,6 +9,7 @@ using CrystalDecisions.ReportAppServer.Controllers;
 using CrystalDecisions.ReportAppServer.ClientDoc;
 using CrystalDecisions.ReportAppServer.DataDefModel;
 using CrystalDecisions.ReportAppServer.ReportDefModel;
+using Group = CrystalDecisions.ReportAppServer.DataDefModel.Group;
 
 namespace RenteTo.Reporting
 {
@@ -672,8 +673,12 @@ namespace RenteTo.Reporting
 
         #region Database objects conversion
 
-        [DllImport("kernel32.dll", CharSet = CharSet.Auto)]
-        static extern uint GetPrivateProfileString(string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, uint nSize, string lpFileName);
+        [DllImport("kernel32.dll", CharSet = CharSet.Auto, EntryPoint = "GetPrivateProfileString")]
+        static extern uint GetPrivateProfileStringWin32(string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, uint nSize, string lpFileName);
+
+        static uint GetPrivateProfileString(string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, uint nSize, string lpFileName) =>
+            Win32.OnWindows ? GetPrivateProfileStringWin32(lpAppName, lpKeyName, lpDefault, lpReturnedString, nSize, lpFileName)
+                : (uint)Win32.GetPrivateProfileString(lpAppName, lpKeyName, lpDefault, lpReturnedString, (int)nSize, lpFileName);
 
         /// <summary>
         /// Files are tried in order and the first non-blank value wins, so earlier files override

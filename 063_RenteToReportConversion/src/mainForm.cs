@@ -36,8 +36,12 @@ namespace RenteTo.ReportConversion {
         private bool _resizingColumns;
 
 		// Reads a value from an INI file
-		[DllImport("kernel32.dll", CharSet=CharSet.Auto)]
-		static extern int GetPrivateProfileString( string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, int nSize, string lpFileName);
+		[DllImport("kernel32.dll", CharSet=CharSet.Auto, EntryPoint="GetPrivateProfileString")]
+		static extern int GetPrivateProfileStringWin32( string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, int nSize, string lpFileName);
+
+		static int GetPrivateProfileString( string lpAppName, string lpKeyName, string lpDefault, StringBuilder lpReturnedString, int nSize, string lpFileName) =>
+			Win32.OnWindows ? GetPrivateProfileStringWin32(lpAppName, lpKeyName, lpDefault, lpReturnedString, nSize, lpFileName)
+				: Win32.GetPrivateProfileString(lpAppName, lpKeyName, lpDefault, lpReturnedString, nSize, lpFileName);
 
         private int _panelNumber;
         /// <summary>
