@@ -8,7 +8,8 @@ CREATE TABLE master (
   pswd VARCHAR(255),
   node_name VARCHAR(255),
   oem_system_id VARCHAR(255),
-  last_newreport_autoimportdate DATETIME
+  last_newreport_autoimportdate DATETIME,
+  def_login_mode INTEGER
 );
 
 CREATE TABLE company (
@@ -309,3 +310,18 @@ CREATE TABLE ixmerix_public_holiday (
   month INTEGER,
   years VARCHAR(50)
 );
+
+CREATE TABLE licence (
+  id INTEGER PRIMARY KEY,
+  name VARCHAR(255),
+  lic_type INTEGER,
+  login_mode INTEGER
+);
+
+-- Folder columns the group entity (CSAASGroup) maps.
+ALTER TABLE groups ADD COLUMN type VARCHAR(255);
+ALTER TABLE groups ADD COLUMN input_mask VARCHAR(255);
+ALTER TABLE groups ADD COLUMN add_dt_stamp DATETIME;
+ALTER TABLE groups ADD COLUMN mod_dt_stamp DATETIME;
+ALTER TABLE groups ADD COLUMN sys_module VARCHAR(255);
+ALTER TABLE groups ADD COLUMN system_code VARCHAR(255);

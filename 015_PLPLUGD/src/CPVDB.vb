@@ -16,7 +16,7 @@ Public Class CPVDB
             .InSnapInMode = False
         End With
 
-        With oServ
+        With DirectCast(oServ, IBrowsable)
             .Refresh()
             .Children.Refresh()
             ' A placeholder row with id -1. Sorting on id puts it ahead of any row with a higher
@@ -45,8 +45,8 @@ Public Class CPVDB
                     Else
                         ' Seeks to the new child so the name returned is the one stored on the
                         ' server.
-                        oServ.Children.SSeek(NewName)
-                        NewName = oServ.Children.Name
+                        DirectCast(oServ, IBrowsable).Children.SSeek(NewName)
+                        NewName = DirectCast(oServ, IBrowsable).Children.Name
                     End If
                 End If
             Else

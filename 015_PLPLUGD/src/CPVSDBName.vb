@@ -17,7 +17,7 @@ Public Class CPVSDBName
         ' On Error Resume Next above keeps teardown from raising even if the recordset is already
         ' closed.
         If (rstData Is Nothing) = False Then
-            If rstData.State = adModeRead Then
+            If rstData.State = ConnectModeEnum.adModeRead Then
                 rstData.Close()
             End If
         End If
@@ -126,7 +126,7 @@ Public Class CPVSDBName
             Level = 0
         End If
         If rstData Is Nothing = False Then
-            If rstData.State = adModeRead Then
+            If rstData.State = ConnectModeEnum.adModeRead Then
                 rstData.Close()
             End If
         End If
@@ -163,7 +163,7 @@ Public Class CPVSDBName
     ''' scans forward from the current position. False means no row has this ID.
     ''' </summary>
     Public Function SSeek(ByVal ID As Integer) As Boolean Implements PLLIB.IBrowsable.SSeek
-        rstData.Filter = adFilterNone
+        rstData.Filter = FilterGroupEnum.adFilterNone
         rstData.MoveFirst()
         rstData.Find(" ID = " & ID)
         SSeek = Not rstData.EOF
@@ -275,13 +275,13 @@ Public Class CPVSDBName
         Get
             EditFields = New Collection
             With EditFields
-                .Add(FieldFactory("id", "ID", 200, 100, enumEditMethod.emText, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "ID")
-                .Add(FieldFactory("name", "Name", 200, 255, enumEditMethod.emText, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "name")
-                .Add(FieldFactory("DDF", "DDF File Path", 200, 1000, enumEditMethod.emDirPath, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "DDF")
+                .Add(FieldFactory("id", "ID", 200, 100, enumEditMethod.emText), "ID")
+                .Add(FieldFactory("name", "Name", 200, 255, enumEditMethod.emText), "name")
+                .Add(FieldFactory("DDF", "DDF File Path", 200, 1000, enumEditMethod.emDirPath), "DDF")
                 ' The key matches the ExecMethod name so the button can run the check.
-                .Add(FieldFactory("CheckDDFFilePath", "Verify DDF File Path", 200, 10, enumEditMethod.emButton, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "CheckDDFFilePath")
-                .Add(FieldFactory("DAT", "DAT File PAth", 200, 1000, enumEditMethod.emDirPath, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "DAT")
-                .Add(FieldFactory("CheckDATFilePath", "Verify DAT File Path", 200, 10, enumEditMethod.emButton, blnRequired:=False, objDefault:=Nothing, aParams:=Nothing, Tip:=""), "CheckDATFilePath")
+                .Add(FieldFactory("CheckDDFFilePath", "Verify DDF File Path", 200, 10, enumEditMethod.emButton), "CheckDDFFilePath")
+                .Add(FieldFactory("DAT", "DAT File PAth", 200, 1000, enumEditMethod.emDirPath), "DAT")
+                .Add(FieldFactory("CheckDATFilePath", "Verify DAT File Path", 200, 10, enumEditMethod.emButton), "CheckDATFilePath")
             End With
         End Get
     End Property

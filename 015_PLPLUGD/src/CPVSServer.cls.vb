@@ -82,12 +82,12 @@ Public Class CPVSServer
         If IsArray(strResponse) Then
             ' Only the first entry of the response is used, trimmed.
             strResponse = Trim$(strResponse(LBound(strResponse)))
-            DDFPath0 = modCommonDialog.GetUserSelectPath("Select DDF File Path", 0, BIF_RETURNONLYFSDIRS, False)
+            DDFPath0 = GetUserSelectPath("Select DDF File Path", 0, , False)
             ' A cancelled folder dialog gives an empty string, which fails this test.
             If DDFPath0 > "" Then
                 ' Paths go to the engine in UNC form.
                 DDFPath0 = PathToUNC(DDFPath0)
-                DataPath = modCommonDialog.GetUserSelectPath("Select DAT File Path", 0, BIF_RETURNONLYFSDIRS, False)
+                DataPath = GetUserSelectPath("Select DAT File Path", 0, , False)
                 If DataPath > "" Then
                     DataPath = PathToUNC(DataPath)
                     ' The name is created on the engine first, so the local row is only added once

@@ -241,7 +241,7 @@ Public Class PLGenericChild
         Get
 
             ' A Null name is shown as "[NULL]" instead of failing the string conversion.
-            Return rstData.Fields("Name").MapNull("[NULL]")
+            Return MapNull(rstData.Fields("Name").Value, "[NULL]")
 
         End Get
     End Property
@@ -382,7 +382,7 @@ Public Class PLGenericChild
 
         Get
 
-            Return Me.TypeKEY.TryGetIcon
+            Return TryGetIcon(Me.TypeKEY)
 
         End Get
     End Property

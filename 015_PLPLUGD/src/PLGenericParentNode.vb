@@ -252,7 +252,7 @@ Public Class PLGenericParentNode
 
         Get
 
-            Return Me.TypeKEY.TryGetIcon
+            Return TryGetIcon(Me.TypeKEY)
 
         End Get
     End Property
@@ -302,7 +302,7 @@ Public Class PLGenericParentNode
 
         Get
 
-            Return mstrTypeKey.TryGetIcon.ToBitmap
+            Return TryGetIcon(mstrTypeKey).ToBitmap
 
         End Get
     End Property

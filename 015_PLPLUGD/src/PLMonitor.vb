@@ -311,7 +311,7 @@ Public Class PLMonitor
         Dim lintOption As Integer = UserSelectOption(l_aopt, l_astrItems, l_strTitle, "", "", "OK", "Cancel")
         If lintOption = -1 Then
             ' Cancel leaves the previous mode untouched and is reported as USER_CANCELLED.
-            gGLOB.PLSecurity.Errors("USER_CANCELLED").RaiseMe()
+            GLOB.PLSecurity.Errors("USER_CANCELLED").RaiseMe()
         Else
             ' Option Strict Off converts the option to Boolean: 0 gives False (active view) and 1
             ' gives True (archive view).

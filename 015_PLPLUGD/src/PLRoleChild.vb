@@ -119,13 +119,13 @@ Partial Public Class PLRoleChild
     End Get
   End Property
 
-  Private ReadOnly Property IBrowsable_ID() As Integer Implements IBrowsable.ID
+  Private ReadOnly Property ID() As Integer Implements IBrowsable.ID
     Get
       Return rstData.Fields("ID").Value
     End Get
   End Property
 
-  Private Property IBrowsable_Level() As Integer Implements IBrowsable.Level
+  Private Property Level() As Integer Implements IBrowsable.Level
     Get
       Return mlngExplorerLevel
     End Get
@@ -155,13 +155,13 @@ Partial Public Class PLRoleChild
     End Set
   End Property
 
-  Private ReadOnly Property IBrowsable_RawData() As Recordset Implements IBrowsable.RawData
+  Private ReadOnly Property RawData() As Recordset Implements IBrowsable.RawData
     Get
       Return rstData
     End Get
   End Property
 
-  Private ReadOnly Property IBrowsable_TypeKEY() As String Implements IBrowsable.TypeKEY
+  Private ReadOnly Property TypeKEY() As String Implements IBrowsable.TypeKEY
     Get
       ' This key is constant, so every row shows the same small icon. PLSecurity differs because
       ' its key includes the row ID.

@@ -197,7 +197,7 @@ Public Class PLSecMaster
             .MoveFirst()
 
             ' Adore - unlike SQL OLEDB and DAO - requires numbers to work nice in seek expressions.
-            .Find(" ID = " & ID, , SearchDirectionEnum.adSearchForward)
+            .Find(" ID = " & ID, , ADODB.SearchDirectionEnum.adSearchForward)
 
             ' A Find with no match leaves the cursor at EOF, so EOF means the ID is absent.
             If .EOF Then

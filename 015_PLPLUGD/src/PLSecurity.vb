@@ -177,13 +177,13 @@ Partial Public Class PLSecurity
     End Get
   End Property
 
-  Private ReadOnly Property IBrowsable_ID() As Integer Implements IBrowsable.ID
+  Private ReadOnly Property ID() As Integer Implements IBrowsable.ID
     Get
       Return rstData.Fields("ID").Value
     End Get
   End Property
 
-  Private Property IBrowsable_Level() As Integer Implements IBrowsable.Level
+  Private Property Level() As Integer Implements IBrowsable.Level
     Get
       Return mlngExplorerLevel
     End Get
@@ -213,13 +213,13 @@ Partial Public Class PLSecurity
     End Set
   End Property
 
-  Private ReadOnly Property IBrowsable_RawData() As Recordset Implements IBrowsable.RawData
+  Private ReadOnly Property RawData() As Recordset Implements IBrowsable.RawData
     Get
       Return rstData
     End Get
   End Property
 
-  Private ReadOnly Property IBrowsable_TypeKEY() As String Implements IBrowsable.TypeKEY
+  Private ReadOnly Property TypeKEY() As String Implements IBrowsable.TypeKEY
     Get
       ' Varies with the current row, for example "PLSecurity3" for ID 3, so SmallIcon can show a
       ' different icon per category.

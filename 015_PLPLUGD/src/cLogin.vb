@@ -13,6 +13,14 @@ Partial Public Class cLogin
         WrappedLogin = New Object() {udtLoginCreds.User, udtLoginCreds.Pswd, udtLoginCreds.Cancelled}
     End Function
 
+    Private Function Login(ByVal Mode As Integer, Optional ByVal Caption As String = "") As CSession
+        Dim arrCreds As Object = WrappedLogin(Mode, Caption)
+        Login = New CSession
+        Login.Item("User") = arrCreds(0)
+        Login.Item("Pswd") = arrCreds(1)
+        Login.Item("Cancelled") = arrCreds(2)
+    End Function
+
     Public Enum eIxmerixLoginModes
         eUserPswd = 1
         ePasswordOnly

@@ -62,7 +62,7 @@ Partial Public Class CSystemVariable
 			'Return Result
 			SupportedVariables = ConvertToStringArray(arrAllVars)
 		Else
-			SupportedVariables = CType(arrAllVars, String())
+			SupportedVariables = ConvertToStringArray(arrAllVars)
 		End If
 	End Function
 
@@ -135,6 +135,65 @@ ErrHandler:
 		'Default: blnIsDateValue = FALSE
 	End Function
 
+
+	''' <summary>
+	''' Replaces every supported variable found in Code by its value. TType comes back 1 when Code
+	''' is a built-in variable, 2 when it is one added by the INI file or ContainerVars, else 0.
+	''' ForSQL doubles single quotes, except in a value that is itself a wrapped date.
+	''' </summary>
+	Private Function GetValue(ByVal Code As String, ByRef TType As Integer, ByVal ForSQL As Boolean) As String
+		Dim strVar As String
+		Dim strVal As String
+		Dim blnBuiltIn As Boolean
+
+		TType = 0
+		GetValue = Code
+		For Each strVar In SupportedVariables()
+			If InStr(1, GetValue, strVar, CompareMethod.Text) > 0 Then
+				blnBuiltIn = Array.IndexOf(CType(arrSysVars, String()), UCase(strVar)) >= 0
+				If StrComp(Code, strVar, CompareMethod.Text) = 0 Then TType = IIf(blnBuiltIn, 1, 2)
+				strVal = VariableValue(UCase(strVar))
+				If ForSQL And Not IsSQLStringAWrappedDate(strVal) Then strVal = Replace(strVal, "'", "''")
+				GetValue = Replace(GetValue, strVar, strVal, , , CompareMethod.Text)
+			End If
+		Next
+	End Function
+
+	''' <summary>
+	''' The value of one variable. Those not worked out here (the INI file's own and the
+	''' connection and worksheet ones) are read from the INI file's [GlobalSysVars] section, once.
+	''' </summary>
+	Private Function VariableValue(ByVal VarName As String) As String
+		Dim dtNow As Date = Now
+		Select Case VarName
+			Case "@DATE@" : Return Format(dtNow, PREFERRED_DATE_FORMAT)
+			Case "@YEAR@" : Return CStr(Year(dtNow))
+			Case "@MONTH@" : Return CStr(Month(dtNow))
+			Case "@DAY@" : Return CStr(DateAndTime.Day(dtNow))
+			Case "@MONTHNAME@" : Return MonthName(Month(dtNow))
+			Case "@WEEKDAY@" : Return CStr(Weekday(dtNow))
+			Case "@DAYNAME@" : Return WeekdayName(Weekday(dtNow))
+			Case "@MONTHSTART@" : Return Format(DateSerial(Year(dtNow), Month(dtNow), 1), PREFERRED_DATE_FORMAT)
+			Case "@MONTHEND@" : Return Format(DateSerial(Year(dtNow), Month(dtNow) + 1, 0), PREFERRED_DATE_FORMAT)
+			Case "@PRIORYEAR@" : Return CStr(Year(dtNow) - 1)
+			Case "@NEXTYEAR@" : Return CStr(Year(dtNow) + 1)
+			Case "@TIME@" : Return Format(dtNow, "HH:mm:ss")
+			Case "@QUARTER@" : Return CStr(DatePart(DateInterval.Quarter, dtNow))
+			Case "@SYSTEMUSER@" : Return Environment.UserName
+			Case "@WORKSTATION@" : Return GetWorkstationName()
+			Case "@LOGINNAME@" : Return gstrLoggedInUser
+			Case "@APPPATH@" : Return AppDomain.CurrentDomain.BaseDirectory
+			Case "@APPEXE@" : Return IO.Path.GetFileName(Environment.GetCommandLineArgs()(0))
+			Case "@APPVERSION@" : Return AppVersion()
+			Case "@DLLPATH@" : Return IO.Path.GetDirectoryName(GetType(CSystemVariable).Assembly.Location)
+			Case "@RANDOM_GUID@" : Return GetGUID()
+			Case "@RANDOM_INTEGER@" : Return CStr(New Random().Next())
+		End Select
+		If VarName Like "@PRIORYEAR#@" Then Return CStr(Year(dtNow) - CInt(Mid(VarName, 11, 1)))
+		If VarName Like "@NEXTYEAR#@" Then Return CStr(Year(dtNow) + CInt(Mid(VarName, 10, 1)))
+		If mobjCachedVars(VarName) Is Nothing Then mobjCachedVars(VarName) = MapNull(GetINIString("GlobalSysVars", VarName, SysVarINIFile), "")
+		Return mobjCachedVars(VarName)
+	End Function
 
 	Public Function value(ByVal Code As String, Optional ByRef TType As Integer = 0) As String
 		Return GetValue(Code, TType, False)

@@ -793,7 +793,7 @@ Friend Class frmPicker
         If Me.cboYear.SelectedIndex > 0 And Me.cboMonth.SelectedIndex > 0 Then
             ' BuildDays gives day n the label index n, so Day(DDate) is also the label index; for
             ' 17 March the label with index 17 is clicked.
-            Call lblDay_Click(Me.lblDay.Item(Day(DDate)), New System.EventArgs())
+            Call lblDay_Click(Me.lblDay.Item(DateAndTime.Day(DDate)), New System.EventArgs())
         End If
     End Sub
 

@@ -26,6 +26,11 @@ Module modPLGUI
         ePickDateTime = 9
         ePickPath = 10
         eInputSinglePassword = 11
+        ' further names callers use for the modes above
+        eText = eInputSingle
+        SELECT_TEXT = eInputSingle
+        SS_SINGLE_SELECT_WITH_SELECTFROMLIST = eSingle
+        eSelectUpdateParent = eSingle
     End Enum
     
     Public Enum LookupButtonMode

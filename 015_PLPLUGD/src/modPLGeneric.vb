@@ -133,7 +133,7 @@ Module modPLGeneric
                 Case "OCD", "OCD_P", "OCD_R"
                     DeleteOCD(oBrowse.ID)
                 Case Else
-                    oBrowse.DeleteIBrowsableAndChildren(Nothing)
+                    DeleteIBrowsableAndChildren(oBrowse, Nothing)
             End Select
         Else
             GLOB.PLGeneric.Errors("CANT_DELETE").RaiseMe(New Object() {oBrowse.TypeKEY})

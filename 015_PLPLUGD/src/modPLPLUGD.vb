@@ -16,6 +16,8 @@ Module modPLPLUGD
 
 
     Public gblnTrialVer As Boolean
+    Public gblnPastelLowVer As Boolean
+    Public gblnPastelHighVer As Boolean
 
     Public gblnUsingSQLServerSVD As Boolean
 

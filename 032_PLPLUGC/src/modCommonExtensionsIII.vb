@@ -199,7 +199,7 @@ Partial Module modCommonExtensionsIII
     ''' </summary>
     Public Function KillProcess(ByVal ProcessID As Integer, ByVal ExitCode As Integer) As Boolean
         Try
-            Process.GetProcessById(ProcessID).Kill()
+            System.Diagnostics.Process.GetProcessById(ProcessID).Kill()
             Return True
         Catch
             Return False
@@ -210,7 +210,7 @@ Partial Module modCommonExtensionsIII
     ''' Opens the address in the user's browser.
     ''' </summary>
     Public Sub LaunchWebPage(ByVal URL As String)
-        Process.Start(URL)
+        System.Diagnostics.Process.Start(URL)
     End Sub
 
     ''' <summary>

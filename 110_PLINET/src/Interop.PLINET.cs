@@ -536,7 +536,7 @@ namespace PLINET
     [Guid("21F3D586-C7B7-4F3A-AB56-A7588AD9F6B4")]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ComSourceInterfaces("PLINET.__PLCOMMS\0\0")]
-    public class PLCOMMSClass : _PLCOMMS, PLCOMMS, __PLCOMMS_Event
+    public partial class PLCOMMSClass : _PLCOMMS, PLCOMMS, __PLCOMMS_Event
     {
         /// <summary>
         /// The DispIds on the class must match the ones on PLCOMMS___v0, because calls are

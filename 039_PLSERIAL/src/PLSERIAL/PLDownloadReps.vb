@@ -380,7 +380,7 @@ Public Class PLDownloadReps
         End Get
     End Property
 
-    Private ReadOnly Property ICustomMethods_Methods(ByVal Key As String) As stdole.StdPicture Implements ICustomMethods.Methods
+    Private ReadOnly Property ICustomMethods_Methods(ByVal Key As String) As stdole.StdPicture Implements ICustomMethods.Item
         Get
             Return AxHostConverter.ImageToPictureDisp(modIBrowsableExtensions.TryGetIcon(Key).ToBitmap)
         End Get

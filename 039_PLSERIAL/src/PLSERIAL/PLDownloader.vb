@@ -88,13 +88,13 @@ Public Class PLDownloader
     Private mstrWebServicePage As String
     Private mblnByPassAuthenticate As Boolean
 
-    Public WriteOnly Property WebServicePage As String Implements ISnapDetails.WebServicePage
+    Public WriteOnly Property WebServicePage As String
         Set(Value As String)
             mstrWebServicePage = Value
         End Set
     End Property
 
-    Public WriteOnly Property ByPassAuthenticate As Boolean Implements ISnapDetails.ByPassAuthenticate
+    Public WriteOnly Property ByPassAuthenticate As Boolean
         Set(Value As Boolean)
             mblnByPassAuthenticate = Value
         End Set
@@ -442,7 +442,7 @@ Public Class PLDownloader
             IBrowsable_NoData = rstData.EOF And rstData.BOF
         End Get
     End Property
-    Private ReadOnly Property IBrowsable_GetProperty(ByVal Name As String) As Object Implements PLLIB.IBrowsable.GetProperty
+    Private ReadOnly Property IBrowsable_GetProperty(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
             ' Only CLSID is recognised; any other name returns Nothing.
             Select Case UCase(Name)

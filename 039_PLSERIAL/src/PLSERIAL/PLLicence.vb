@@ -76,7 +76,7 @@ Public Class PLLicence
   ''' Only "CLSID" is answered, for example "&lt;assembly&gt;.PLLicence". Any other name returns
   ''' Nothing.
   ''' </summary>
-  ReadOnly Property CurrentData(ByVal Name As String) As Object Implements IBrowsable.CurrentData
+  ReadOnly Property CurrentData(ByVal Name As String) As Object Implements IBrowsable.Item
     Get
 
       Select Case UCase(Name)
@@ -351,7 +351,7 @@ Public Class PLLicence
     End Get
   End Property
 
-  Private ReadOnly Property iCustomMethods_Menu(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Menu
+  Private ReadOnly Property iCustomMethods_Menu(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
     Get
       Return CType(AxHostConverter.ImageToPictureDisp(TryGetIcon(Key).ToBitmap()), stdole.StdPicture)
     End Get

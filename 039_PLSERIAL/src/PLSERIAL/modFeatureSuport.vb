@@ -8,7 +8,7 @@ Imports ADOR
 
 Namespace PLSERIAL
 ''' <summary>
-''' Every probe here goes through modSerial.GData, so answers describe whichever database that
+''' Every probe here goes through GData, so answers describe whichever database that
 ''' object reaches when a feature is first checked. Adding a feature needs five things: a new
 ''' constant, a cache field, a branch in FeatureSupported, a Case in GetFeatureSupportState and a
 ''' Case in GetFeatureOrUnsupportedValue. An ID missing from the probe Select is always reported
@@ -138,6 +138,12 @@ Module modFeatureSuport
 	Public Const F_SQL_PLANNER_HINTS As Integer = 50
 	
 	Public Const F_REST_BASED_UQE As Integer = 51
+
+	' The features other modules test by name.
+	Public Enum eFeatureSupportFlags
+		eOEMSolutionSupported = F_OEM_ID
+		eTenancy = F_OBJECT_TENANTING
+	End Enum
 	
 	''' <summary>
 	''' One cached state per feature ID. Each starts as eUninitialised and is set once by
@@ -608,7 +614,7 @@ Module modFeatureSuport
                 ' FeatureSupported for the rest of the process.
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [output_to] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [output_to] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -618,7 +624,7 @@ Module modFeatureSuport
             Case 2
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [close_on_completion] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [close_on_completion] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -628,7 +634,7 @@ Module modFeatureSuport
             Case 3
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [post_macros] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [post_macros] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -638,7 +644,7 @@ Module modFeatureSuport
             Case 4
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [consolidator] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [consolidator] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -648,7 +654,7 @@ Module modFeatureSuport
             Case 5
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [add_flags] FROM [connection_type];")
+                GData.GetDataValue("SELECT TOP 1 [add_flags] FROM [connection_type];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -658,7 +664,7 @@ Module modFeatureSuport
             Case 6
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [run_addins]  FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [run_addins]  FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -668,7 +674,7 @@ Module modFeatureSuport
             Case 7
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [filt_type] FROM [report_entity];")
+                GData.GetDataValue("SELECT TOP 1 [filt_type] FROM [report_entity];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -678,7 +684,7 @@ Module modFeatureSuport
             Case 8
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [lic_type] FROM [licence];")
+                GData.GetDataValue("SELECT TOP 1 [lic_type] FROM [licence];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -688,7 +694,7 @@ Module modFeatureSuport
             Case 9
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [description] FROM [groups];")
+                GData.GetDataValue("SELECT TOP 1 [description] FROM [groups];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -698,7 +704,7 @@ Module modFeatureSuport
             Case F_LOGIN_MODE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [login_mode] FROM [licence];")
+                GData.GetDataValue("SELECT TOP 1 [login_mode] FROM [licence];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -708,7 +714,7 @@ Module modFeatureSuport
             Case F_REP_BOOK_PSWD
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [book_pswd] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [book_pswd] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -718,7 +724,7 @@ Module modFeatureSuport
             Case F_SECURITY_MODULE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [sec_licenses] FROM [company];")
+                GData.GetDataValue("SELECT TOP 1 [sec_licenses] FROM [company];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -728,7 +734,7 @@ Module modFeatureSuport
             Case F_EXPR_LOOKUP_EXTRA
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [lookup] FROM [expression];")
+                GData.GetDataValue("SELECT TOP 1 [lookup] FROM [expression];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -738,7 +744,7 @@ Module modFeatureSuport
             Case F_CONTAINER_PROTECTION
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [prot_stamp] FROM [container];")
+                GData.GetDataValue("SELECT TOP 1 [prot_stamp] FROM [container];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -748,7 +754,7 @@ Module modFeatureSuport
             Case F_COMSERVER_MODULE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [id] FROM [request];")
+                GData.GetDataValue("SELECT TOP 1 [id] FROM [request];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -758,7 +764,7 @@ Module modFeatureSuport
             Case F_CON_TYP_SUPPORT_FLAGS
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [literals_support] FROM [connection_type];")
+                GData.GetDataValue("SELECT TOP 1 [literals_support] FROM [connection_type];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -768,7 +774,7 @@ Module modFeatureSuport
             Case F_CON_USE_DATE_TIME_FORMAT
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [use_date_time_format] FROM [connection_info];")
+                GData.GetDataValue("SELECT TOP 1 [use_date_time_format] FROM [connection_info];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -778,7 +784,7 @@ Module modFeatureSuport
             Case F_PVS_AUTO_CONNECT
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [is_pvs_auto_connect] FROM [connection_info];")
+                GData.GetDataValue("SELECT TOP 1 [is_pvs_auto_connect] FROM [connection_info];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -788,7 +794,7 @@ Module modFeatureSuport
             Case F_SYS_CALSSIFICATION
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [system_code] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [system_code] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -798,7 +804,7 @@ Module modFeatureSuport
             Case F_METABASE_VERSION
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [metabase_version] FROM [master];")
+                GData.GetDataValue("SELECT TOP 1 [metabase_version] FROM [master];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -808,7 +814,7 @@ Module modFeatureSuport
             Case F_OLAP_MODULE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [olap_type_id] FROM [connection_type];")
+                GData.GetDataValue("SELECT TOP 1 [olap_type_id] FROM [connection_type];")
                 ' Both conditions must hold: the olap_type_id column must be readable, and the
                 ' running application's major version must be at least 6. For example, version 5.4
                 ' against a database that has the column still gets eNotSupported, and
@@ -822,7 +828,7 @@ Module modFeatureSuport
             Case F_OEM_ID
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [oem_system_id] FROM [master];")
+                GData.GetDataValue("SELECT TOP 1 [oem_system_id] FROM [master];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -832,7 +838,7 @@ Module modFeatureSuport
             Case F_REP_ACCESS_LEVEL
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [access_level] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [access_level] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -843,7 +849,7 @@ Module modFeatureSuport
             Case F_SECURITY_PARADIGM
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [security_paradigm] FROM [master];")
+                GData.GetDataValue("SELECT TOP 1 [security_paradigm] FROM [master];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -853,7 +859,7 @@ Module modFeatureSuport
             Case F_GROUP_BY_ALIAS
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [use_group_by_alias] FROM [connection_type];")
+                GData.GetDataValue("SELECT TOP 1 [use_group_by_alias] FROM [connection_type];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -863,7 +869,7 @@ Module modFeatureSuport
             Case F_REP_UDF_SET1
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [udf_int_1] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [udf_int_1] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -880,7 +886,7 @@ Module modFeatureSuport
             Case F_USE_EXTERNAL_DATA_FILE_FOR_REQUEST
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [ExternalDataFile] FROM [request];")
+                GData.GetDataValue("SELECT TOP 1 [ExternalDataFile] FROM [request];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -889,7 +895,7 @@ Module modFeatureSuport
             Case F_DATA_PUMP
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [pump_targ_sql] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [pump_targ_sql] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -898,7 +904,7 @@ Module modFeatureSuport
             Case F_REPORT_VERSIONING
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [functional_guid] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [functional_guid] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -907,7 +913,7 @@ Module modFeatureSuport
             Case F_RENDER_METHOD
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [render_method] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [render_method] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -917,7 +923,7 @@ Module modFeatureSuport
             Case F_ETL_LICENCE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [etl_licenses] FROM [company];")
+                GData.GetDataValue("SELECT TOP 1 [etl_licenses] FROM [company];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -927,7 +933,7 @@ Module modFeatureSuport
             Case F_SAAS_LICENCE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [saas_licenses] FROM [company];")
+                GData.GetDataValue("SELECT TOP 1 [saas_licenses] FROM [company];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -936,7 +942,7 @@ Module modFeatureSuport
             Case F_LAST_NEWREPORT_AUTOIMPORTDATE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [last_newreport_autoimportdate] FROM [master];")
+                GData.GetDataValue("SELECT TOP 1 [last_newreport_autoimportdate] FROM [master];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -946,7 +952,7 @@ Module modFeatureSuport
             Case F_UNLOCKREPORTONCOPY
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [unlock_report_on_copy] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [unlock_report_on_copy] FROM [report];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -958,7 +964,7 @@ Module modFeatureSuport
                 ' straight to ErrTag and never reaches the eSupported assignment below it.
                 On Error GoTo ErrTag
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [importfile_filetimestamp] FROM [report];")
+                GData.GetDataValue("SELECT TOP 1 [importfile_filetimestamp] FROM [report];")
                 GetFeatureSupportState = eFeatureSupportedState.eSupported
                 ' Exit Function is required on the success path. Without it, execution would fall
                 ' through into ErrTag and overwrite eSupported with eNotSupported.
@@ -971,7 +977,7 @@ ErrTag:
             Case F_USE_VARIABLE_CACHING
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [use_variable_caching] FROM [connection_info];")
+                GData.GetDataValue("SELECT TOP 1 [use_variable_caching] FROM [connection_info];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -981,7 +987,7 @@ ErrTag:
             Case F_OBJECT_TENANTING
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [id] FROM [tenant_access];")
+                GData.GetDataValue("SELECT TOP 1 [id] FROM [tenant_access];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -991,7 +997,7 @@ ErrTag:
             Case F_GENIE_LICENCE
                 On Error Resume Next
                 'UPGRADE_WARNING: Couldn't resolve default property of object modSerial.GData.GetDataValue(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                modSerial.GData.GetDataValue("SELECT TOP 1 [genie_licenses] FROM [company];")
+                GData.GetDataValue("SELECT TOP 1 [genie_licenses] FROM [company];")
                 If Err.Number = 0 Then 'No Error - Supported
                     GetFeatureSupportState = eFeatureSupportedState.eSupported
                 Else 'Not Supported
@@ -1207,5 +1213,19 @@ Handler:
 	End Function
 	
 	
+	''' <summary>
+	''' The running program's version, e.g. 1.0.0.0.
+	''' </summary>
+	Public Function AppVersion() As String
+		AppVersion = My.Application.Info.Version.ToString()
+	End Function
+
+	''' <summary>
+	''' Always False: a .NET build never runs inside the VB6 IDE.
+	''' </summary>
+	Public Function RunningInIDE() As Boolean
+		RunningInIDE = False
+	End Function
+
 End Module
 End Namespace

@@ -727,7 +727,7 @@ Module modMetaData
 
     Public Function GetBICoreObject() As Object
         Dim objBICore As Object
-        objBICore = New ALBICORE.BICore()
+        objBICore = CreateObject("ALBICORE.BICore")
         objBICore.EntryPassword = "<BICORE_ENTRY_PASSWORD>"
         GetBICoreObject = objBICore
     End Function
