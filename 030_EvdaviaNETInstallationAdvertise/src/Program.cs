@@ -114,7 +114,7 @@ namespace Evdavia.NET.Installation.Advertise
 
 		static string getExecutingPath()
 		{
-			return Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\","");
+			return Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\","").Replace("file:/", "/");
 		}
 
 		static string GetProductGUID()

@@ -63,7 +63,7 @@ namespace Evdavia.NET.Trial.Reset
 
         static string getExecutingPath()
         {
-            return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "");
+            return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "").Replace("file:/", "/");
         }
 
         static string GetProcessorID()

@@ -11,6 +11,8 @@ Public Module AppPath
         sPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
         Dim bIsLocalFile As Boolean = sPath.ToLower.StartsWith("file:\")
         sPath = sPath.Replace("file:\", "")
+        ' Where / separates folders the URI leaves file: before the path.
+        If sPath.StartsWith("file:/") Then sPath = sPath.Substring(5)
         ' Without the prefix, a share path reads server\share\App and is not found, so the UNC \\
         ' is put back.
         If bIsLocalFile And Not System.IO.Directory.Exists(sPath) Then
@@ -52,6 +54,15 @@ Public Module AppPath
             strTmp = ""
         End If
         StripPathFromFile = strTmp
+    End Function
+
+    ''' <summary>
+    ''' The Jet OLE DB provider that opens the repository file exists on Windows only; elsewhere the
+    ''' file is a SQLite database reached through the SQLite ODBC driver. Nothing on Windows.
+    ''' </summary>
+    Friend Function RepositoryODBCConnectionString(ByVal RepositoryFolder As String) As String
+        If Environment.OSVersion.Platform <> PlatformID.Unix Then Return Nothing
+        Return "Driver=SQLite3;Database=" & RepositoryFolder.Replace("\", "/") & "/evdavia.svd"
     End Function
 
 End Module

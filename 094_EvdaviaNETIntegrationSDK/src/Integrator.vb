@@ -478,6 +478,8 @@ Public Class Integrator
         Launcher.EnsureMetaDataExists()
 
         objSecurity = New Evdavia.NET.Security.SecurityManager(Me.Specifics.Repository.Path & "\evdavia.svd")
+        ' A repository reached through ODBC is named to the security manager by its connection string.
+        If _ConnectionString() Like "Driver=*" Then objSecurity.RepositoryPath = _ConnectionString()
 
         ' Only Nothing skips this. The overloads without a tenant pass an empty string, which is
         ' still handed to EnsureTenant.
@@ -735,6 +737,7 @@ Public Class Integrator
 
     Private Function _ConnectionString() As String
         Dim lstrConnectionString As String
+        If AppPath.RepositoryODBCConnectionString(Me.Specifics.Repository.Path) IsNot Nothing Then Return AppPath.RepositoryODBCConnectionString(Me.Specifics.Repository.Path)
         ' The repository file evdavia.svd is opened from Repository.Path through the Jet OLEDB
         ' provider, so a library must be loaded first.
         lstrConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Me.Specifics.Repository.Path & "\evdavia.svd;Jet OLEDB:Database Password=@@SVD_PASSWORD@@;"

@@ -78,14 +78,17 @@ Public Class Launcher
     Public Function LaunchViewer() As Integer Implements Interfaces.ILauncher.LaunchViewer
 
         Dim lngProcessID As Long
-        Dim frmViewer As Evdavia.NET.WinUI.ReportViewer
+        Dim frmViewer As Object
 
         EnsureMetaDataExists()
         CreateRequiredIntegratedEntities()
 
         If Parent.Specifics.AppEvents.BeforeReportViewerLaunch(False, _ConnectionString(), IntegratedDatabaseConnectionString) = ContinuationAction.Continue Then
-            frmViewer = New Evdavia.NET.WinUI.ReportViewer()
-            AddHandler frmViewer.ReportSelected, AddressOf RunReport
+            ' The viewer's assembly is reached late-bound, as it reaches back to this one.
+            frmViewer = CreateObject("Evdavia.NET.WinUI.ReportViewer")
+            Dim evtReportSelected As Reflection.EventInfo = frmViewer.GetType().GetEvent("ReportSelected")
+            Dim dlgRunReport As Action(Of Long) = Sub(lngRepId As Long) RunReport(lngRepId)
+            evtReportSelected.AddEventHandler(frmViewer, [Delegate].CreateDelegate(evtReportSelected.EventHandlerType, dlgRunReport.Target, dlgRunReport.Method))
             With frmViewer
                 .CultureCode = Parent.LanguageCode
                 .TenantCode = Parent.TenantCode
@@ -513,6 +516,7 @@ Public Class Launcher
     End Function
 
     Private Function _ConnectionString() As String
+        If AppPath.RepositoryODBCConnectionString(Parent.Specifics.Repository.Path) IsNot Nothing Then Return AppPath.RepositoryODBCConnectionString(Parent.Specifics.Repository.Path)
         Return ("Provider=Microsoft.Jet.OLEDB.4.0;" & _
             "Data Source=" & Parent.Specifics.Repository.Path & "\evdavia.svd;" & _
             "Jet OLEDB:Database Password=@@SVD_PASSWORD@@;").Replace("@@SVD_PASSWORD@@", "<SVD_PASSWORD>")

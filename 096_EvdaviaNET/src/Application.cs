@@ -133,6 +133,23 @@ namespace Evdavia.NET
         }
 
         /// <summary>
+        /// Restores without prompting, so the contents of an existing RestorePath are replaced.
+        /// </summary>
+        public void RestoreRepository(string BackupFile, string RestorePath)
+        {
+            RestoreRepository(BackupFile, RestorePath, true);
+        }
+
+        /// <summary>
+        /// Without OverwriteExistingFiles the user is asked before an existing RestorePath is emptied.
+        /// </summary>
+        public void RestoreRepository(string BackupFile, string RestorePath, bool OverwriteExistingFiles)
+        {
+            BackupRoutines bkRoutines = new BackupRoutines();
+            bkRoutines.Restore(BackupFile, RestorePath, !OverwriteExistingFiles);
+        }
+
+        /// <summary>
         /// This function will copy the specified repository from one location to another.
         /// This includes the <evdavia.mdb>, templates and the _logs folder.
         /// </summary>

@@ -1,4 +1,3 @@
-using Evdavia.NET.InternalData;
 using Evdavia.NET.Interfaces;
 using Evdavia.NET.InternalObjects;
 namespace Evdavia.NET

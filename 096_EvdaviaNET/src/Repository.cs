@@ -438,7 +438,7 @@ namespace Evdavia.NET
 			InternalConnectivity.Connectivity.EnsureMetaDataExists(GlobalSessionState.SessionVariables);
 			// Archive, purge, limit and kill calls read Application.CorePath, which throws
 			// NullReferenceException when this Repository has no parent.
-			InternalRequestObjects.RequestObjectDataInterface.ArchiveRequestsOlderThan(this, this.Application.CorePath, numberOfDays);
+			InternalRequestObjects.RequestObjectDataInterface.ArchiveRequestsOlderThan(this, ((Application)this.Application).CorePath, numberOfDays);
 		}
 
 		/// <summary>
@@ -448,7 +448,7 @@ namespace Evdavia.NET
 		public void PurgeArchivedRequestsOlderThan(int numberOfDays)
 		{
 			InternalConnectivity.Connectivity.EnsureMetaDataExists(GlobalSessionState.SessionVariables);
-			InternalRequestObjects.RequestObjectDataInterface.PurgeRequestsArchiveOlderThan(this, this.Application.CorePath, numberOfDays);
+			InternalRequestObjects.RequestObjectDataInterface.PurgeRequestsArchiveOlderThan(this, ((Application)this.Application).CorePath, numberOfDays);
 		}
 
 		/// <summary>
@@ -460,7 +460,7 @@ namespace Evdavia.NET
 		public void ApplyRequestTableLimit(int limit)
 		{
 			InternalConnectivity.Connectivity.EnsureMetaDataExists(GlobalSessionState.SessionVariables);
-			InternalRequestObjects.RequestObjectDataInterface.ApplyRequestTableLimit(this, this.Application.CorePath, limit);
+			InternalRequestObjects.RequestObjectDataInterface.ApplyRequestTableLimit(this, ((Application)this.Application).CorePath, limit);
 		}
 
 		/// <summary>
@@ -472,7 +472,7 @@ namespace Evdavia.NET
 		public void ApplyRequestArchiveTableLimit(int limit)
 		{
 			InternalConnectivity.Connectivity.EnsureMetaDataExists(GlobalSessionState.SessionVariables);
-			InternalRequestObjects.RequestObjectDataInterface.ApplyRequestArchiveTableLimit(this, this.Application.CorePath, limit);
+			InternalRequestObjects.RequestObjectDataInterface.ApplyRequestArchiveTableLimit(this, ((Application)this.Application).CorePath, limit);
 		}
 
 		/// <summary>
@@ -506,7 +506,7 @@ namespace Evdavia.NET
 		public void KillHangingShelledRequests()
 		{
 			InternalConnectivity.Connectivity.EnsureMetaDataExists(GlobalSessionState.SessionVariables);
-			InternalRequestObjects.RequestObjectDataInterface.KillHangingShelledRequests(this, this.Application.CorePath);
+			InternalRequestObjects.RequestObjectDataInterface.KillHangingShelledRequests(this, ((Application)this.Application).CorePath);
 		}
 
 		/// <summary>

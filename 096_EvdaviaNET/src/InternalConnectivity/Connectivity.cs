@@ -23,6 +23,8 @@ namespace Evdavia.NET.InternalConnectivity
                 }
                 strConn += "Jet OLEDB:Database Password=@@SVD_PASSWORD@@;";
                 strConn = strConn.Replace("@@SVD_PASSWORD@@", "<SVD_PASSWORD>");
+                // The Jet OLE DB provider exists on Windows only; elsewhere the repository file is a SQLite database reached through the SQLite ODBC driver.
+                if (Environment.OSVersion.Platform == PlatformID.Unix) strConn = "Driver=SQLite3;Database=" + Repository.Replace('\\', '/');
                 GlobalSessionState.RebuildConnectionStringRequired = false;
             }
             return strConn;
