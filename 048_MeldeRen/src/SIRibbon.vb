@@ -891,7 +891,7 @@ Partial Public Class SIRibbon
                     For Each classType As Type In classTypes
                         ' Only types whose direct base is Evdavia.NET.Integration.Excel.Base
                         ' qualify, and only the first such type in each assembly is loaded.
-                        If classType.BaseType IsNot Nothing AndAlso classType.BaseType Is GetType(Evdavia.NET.Integration.Excel.Base) Then
+                        If classType.BaseType IsNot Nothing AndAlso classType.BaseType Is GetType(Global.Evdavia.NET.Integration.Excel.Base) Then
                             If Not integrationClassFound Then
                                 LoadExcelIntegrationLibrary(assemblyPath, classType.FullName)
                                 integrationClassFound = True

@@ -777,10 +777,10 @@ Public Class ThisAddIn
             End If
 
             ''Determine if Genie & Master Data Range exists. Do not check for the rest of the ranges here.
-            If Evdavia.XLBI.WorkbookInspector.DoesGenieMasterDataExist(Workbook) Then
+            If Global.Evdavia.XLBI.WorkbookInspector.DoesGenieMasterDataExist(Workbook) Then
                 ''We know that if we reach this point the Genie Mode is active.
                 Globals.Ribbons.SIRibbon.Loaded = True
-                If Evdavia.XLBI.SecurityChecker.IsGenieAllowedForWorkbook(Workbook) Then
+                If Global.Evdavia.XLBI.SecurityChecker.IsGenieAllowedForWorkbook(Workbook) Then
                     ''Attempt to open the Workbook.
                     If IsGenieCompatibleFormat(Workbook.FileFormat) Then
                         Globals.Ribbons.SIRibbon.menuGenerate.Enabled = LoadGenerateMenu(Globals.Ribbons.SIRibbon.menuGenerate)
@@ -827,7 +827,7 @@ Public Class ThisAddIn
                         ''We want to save the window handle to the integration in the WorkbookHandle property.
                         WorkbookHandle = Globals.ThisAddIn.Application.Hwnd
                         ' The active sheet decides whether the sheet-level tools start enabled.
-                        Me.ToggleGenieSheet(Evdavia.XLBI.WorkbookInspector.WasWorksheetGeneratedByGenie(Workbook, Workbook.ActiveSheet.Name))
+                        Me.ToggleGenieSheet(Global.Evdavia.XLBI.WorkbookInspector.WasWorksheetGeneratedByGenie(Workbook, Workbook.ActiveSheet.Name))
                     Else
                         Dim msg = modResource.GetResValue("EVDAVIAWIZARD_THISADDIN_RUNSTARTUPCHECKS_UNSUPPORTED_WORKBOOK_FORMAT", "Unsupported Workbook Format")
                         Globals.Ribbons.SIRibbon.labNotLoaded.Label = msg
@@ -1021,7 +1021,7 @@ Public Class ThisAddIn
             ' This tests and changes ActiveWorkbook, not wb.
             If Not IsCurrentWorkbookSaved() Then
                 ''For RDA only, condition where workbook is not licensed
-                Evdavia.XLBI.WorkbookInspector.UnlicenseWorkbook(Application.ActiveWorkbook)
+                Global.Evdavia.XLBI.WorkbookInspector.UnlicenseWorkbook(Application.ActiveWorkbook)
             End If
 
             RunStartupChecks(wb, True)

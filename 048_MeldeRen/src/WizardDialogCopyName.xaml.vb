@@ -90,7 +90,7 @@ Partial Public Class WizardDialogCopyName
                 MsgBox(ex.Message, MsgBoxStyle.Critical, GetResValue("ERROR_ACQUIRING_EXCEL_WIZARDDIALOGNEWNAME_LOADIDSELECTOR", "Error Acquiring Excel"))
             End Try
             If App IsNot Nothing Then
-                Dim mgr As New Evdavia.XLBI.ReportManager(App.ActiveWorkbook)
+                Dim mgr As New Global.Evdavia.XLBI.ReportManager(App.ActiveWorkbook)
 
                 ' The name is checked before CopyReport so a duplicate is never written to the
                 ' workbook.

@@ -19,8 +19,8 @@ Partial Public Class WizardDialogNewNameMetro
 #Region "Private variables"
     Private gObjXLApp As Object
     Private gObjWB As Object
-    Private gObjCS As Evdavia.XLBI.ColumnSet
-    Private gObjCSManager As Evdavia.XLBI.ColumnSetManager
+    Private gObjCS As Global.Evdavia.XLBI.ColumnSet
+    Private gObjCSManager As Global.Evdavia.XLBI.ColumnSetManager
     Private gBlnIDColumnNeeded As Boolean
 #End Region
 
@@ -146,7 +146,7 @@ Partial Public Class WizardDialogNewNameMetro
                     End Try
                     If objXLApp IsNot Nothing Then
                         ' The clash check looks at the ActiveWorkbook of the acquired application.
-                        Dim reportManager As New Evdavia.XLBI.ReportManager(objXLApp.ActiveWorkbook)
+                        Dim reportManager As New Global.Evdavia.XLBI.ReportManager(objXLApp.ActiveWorkbook)
                         If reportManager.DoesReportExist(strReportName) Then
                             ShowValidationError(GetResValue("NAME_ALREADY_EXISTS_WIZARDDIALOGNEWNAME_CHECKLAYOUTNAME", "Name Already Exists"))
                         Else

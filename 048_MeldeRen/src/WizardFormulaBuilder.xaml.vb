@@ -36,7 +36,7 @@ Public Class WizardFormulaBuilder
     Private gBlnVariance As Boolean
     Private gRndRandom As Random
 
-    Public Event ButtonClicked() Implements iMenuChild.ButtonClicked
+    Public Event ButtonClicked(ByVal Operation As String, ByVal Args As String) Implements iMenuChild.ButtonClicked
     Public Event CloseClick()
     Public Event SaveClick(Formula As String, Id As String, Name As String, NewFormula As Boolean, Percentage As Boolean, Variance As Boolean)
     Private myRootParent As WizardHome

@@ -104,7 +104,7 @@ Partial Public Class WizardLoad
 
   End Sub
 
-  Public Function ReturnHelpTopic() As String
+  Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
     Return ""
   End Function
 

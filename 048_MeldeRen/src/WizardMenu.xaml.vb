@@ -5,7 +5,7 @@ Imports System.Windows.Media.Animation
 Public Class WizardMenu
     Implements iMenuChild
 
-    Public Event ButtonClicked(ByVal tag As Object, ByVal para1 As Object) Implements iMenuChild.ButtonClicked
+    Public Event ButtonClicked(ByVal tag As String, ByVal para1 As String) Implements iMenuChild.ButtonClicked
 
     'new theme stuff
     Public Event ImageSetRequired()
@@ -38,7 +38,7 @@ Public Class WizardMenu
 
     End Sub
 
-    Public Function ReturnHelpTopic() As String
+    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
         Return ""
     End Function
 

@@ -237,7 +237,7 @@ Partial Public Class WizardReportLayout
     ''' <summary>
     ''' An empty topic means this screen has no help page.
     ''' </summary>
-    Public Function ReturnHelpTopic() As String
+    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
 
         Return ""
 

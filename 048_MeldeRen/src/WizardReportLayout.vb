@@ -1,7 +1,6 @@
 Imports System.Windows
 
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class WizardReportLayout
     Inherits System.Windows.Controls.UserControl
     Implements iMenuChild

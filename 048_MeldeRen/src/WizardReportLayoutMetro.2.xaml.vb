@@ -221,7 +221,7 @@ Partial Public Class WizardReportLayoutMetro
 
     End Sub
 
-    Public Function ReturnHelpTopic() As String
+    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
         Dim strHelpTopic As String = ""
 
         ' Any tab other than the first always gives the row sets topic.

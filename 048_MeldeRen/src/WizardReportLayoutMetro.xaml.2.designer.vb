@@ -64,6 +64,12 @@ Partial Public Class WizardReportLayoutMetro
 
     <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
+    Sub System_Windows_Markup_IComponentConnector_Connect(ByVal connectionId As Integer, ByVal target As Object) Implements System.Windows.Markup.IComponentConnector.Connect
+        Me._contentLoaded = True
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
     Friend Function _CreateDelegate(ByVal delegateType As System.Type, ByVal handler As String) As System.Delegate
         Return System.Delegate.CreateDelegate(delegateType, Me, handler)
     End Function

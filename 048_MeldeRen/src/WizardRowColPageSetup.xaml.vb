@@ -37,7 +37,7 @@ Public Class WizardRowColPageSetup
         DataSource.InitEngine()
     End Sub
 
-    Public Function ReturnHelpTopic() As String
+    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
         Return ""
     End Function
 

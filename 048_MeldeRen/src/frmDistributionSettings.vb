@@ -8,8 +8,8 @@ Imports MeldeRen.modHelpTopics
 ''' </summary>
 Public Class frmDistributionSettings
 
-    Private _ucDistributionSettings As Evdavia.NET.WpfUi.Publishing.ucDistributionSettings
-    Private _mailSettings As Evdavia.NET.Publishing.EmailSettings
+    Private _ucDistributionSettings As Global.Evdavia.NET.WpfUi.Publishing.ucDistributionSettings
+    Private _mailSettings As Global.Evdavia.NET.Publishing.EmailSettings
 
     Public Sub New()
 
@@ -41,8 +41,8 @@ Public Class frmDistributionSettings
             AddHandler .btnCancel.Click, AddressOf Me.Cancel_Click
         End With
 
-        _mailSettings = New Evdavia.NET.Publishing.EmailSettings("")
-        _ucDistributionSettings = New Evdavia.NET.WpfUi.Publishing.ucDistributionSettings(_mailSettings)
+        _mailSettings = New Global.Evdavia.NET.Publishing.EmailSettings("")
+        _ucDistributionSettings = New Global.Evdavia.NET.WpfUi.Publishing.ucDistributionSettings(_mailSettings)
         Me.PublishingDirectives1.gridMain.Children.Add(_ucDistributionSettings)
 
         _ucDistributionSettings.HorizontalAlignment = Windows.HorizontalAlignment.Stretch

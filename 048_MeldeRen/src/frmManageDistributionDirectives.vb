@@ -3,7 +3,7 @@ Imports Evdavia.NET.ReportingTrees
 
 Public Class frmManageDistributionDirectives
 
-    Dim ucManageDistDirectives As Evdavia.NET.WpfUi.Publishing.ucManageDistDirectives
+    Dim ucManageDistDirectives As Global.Evdavia.NET.WpfUi.Publishing.ucManageDistDirectives
 
     Public Sub New()
         InitializeComponent()
@@ -72,7 +72,7 @@ Public Class frmManageDistributionDirectives
         ' it.
         PublishingDirectives1.gridMain.Children.Clear()
 
-        ucManageDistDirectives = New Evdavia.NET.WpfUi.Publishing.ucManageDistDirectives(Globals.ThisAddIn.Application.ActiveWorkbook, GetPublishingDirectivePath)
+        ucManageDistDirectives = New Global.Evdavia.NET.WpfUi.Publishing.ucManageDistDirectives(Globals.ThisAddIn.Application.ActiveWorkbook, GetPublishingDirectivePath)
 
         ' The inner buttons reuse the host's OK button template and foreground so they match it,
         ' even though that OK button is collapsed.
@@ -136,7 +136,7 @@ Public Class frmManageDistributionDirectives
 
     Private Sub ucEdit_Click(sender As Object, e As EventArgs)
         Try
-            Dim namedDir As Evdavia.NET.WpfUi.Publishing.DistMeta
+            Dim namedDir As Global.Evdavia.NET.WpfUi.Publishing.DistMeta
 
             namedDir = ucManageDistDirectives.SelectedDirective
 
@@ -156,7 +156,7 @@ Public Class frmManageDistributionDirectives
 
     Private Sub ucDelete_Click(sender As Object, e As EventArgs)
         Try
-            Dim namedDir As Evdavia.NET.WpfUi.Publishing.DistMeta
+            Dim namedDir As Global.Evdavia.NET.WpfUi.Publishing.DistMeta
 
             namedDir = ucManageDistDirectives.SelectedDirective
 
@@ -166,7 +166,7 @@ Public Class frmManageDistributionDirectives
                     ' Steps run in this order: delete the directive file, remove the name from
                     ' reporting trees, remove workbook links, then rebuild the list. Every step
                     ' uses the name captured before the rebuild.
-                    Dim DistMgr = New Evdavia.NET.Publishing.PublishingDirectivesManager(GetPublishingDirectivePath())
+                    Dim DistMgr = New Global.Evdavia.NET.Publishing.PublishingDirectivesManager(GetPublishingDirectivePath())
                     DistMgr.DeleteDirective(namedDir.Name)
                     DeleteDirectiveFromAllFoundReportingTrees(namedDir.Name)
                     RemoveLinksFromWorkbook(namedDir.Name)
@@ -182,7 +182,7 @@ Public Class frmManageDistributionDirectives
     Private Sub ucRename_Click(sender As Object, e As EventArgs)
         Try
 
-            Dim namedDir As Evdavia.NET.WpfUi.Publishing.DistMeta
+            Dim namedDir As Global.Evdavia.NET.WpfUi.Publishing.DistMeta
 
             namedDir = ucManageDistDirectives.SelectedDirective
 
@@ -193,7 +193,7 @@ Public Class frmManageDistributionDirectives
 
                 If namedDir IsNot Nothing Then
 
-                    Dim dpm = New Evdavia.NET.Publishing.PublishingDirectivesManager(GetPublishingDirectivePath())
+                    Dim dpm = New Global.Evdavia.NET.Publishing.PublishingDirectivesManager(GetPublishingDirectivePath())
                     Dim newName As String = InputValue.InputValue
 
                     If SupportingFunctions.ContainsIllegalFileNameChars2(newName) Then

@@ -23,7 +23,7 @@ Partial Class frmManageReportingTrees
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.ElementHost2 = New System.Windows.Forms.Integration.ElementHost()
-        Me.PublishingDirectives1 = New Evdavia.NET.WpfUi.Publishing.PublishingDirectives()
+        Me.PublishingDirectives1 = New Global.MeldeRen.PublishingDirectives()
         Me.SuspendLayout()
         '
         'ElementHost2
@@ -49,6 +49,6 @@ Partial Class frmManageReportingTrees
 
     End Sub
     Friend WithEvents ElementHost2 As System.Windows.Forms.Integration.ElementHost
-    Friend PublishingDirectives1 As Evdavia.NET.WpfUi.Publishing.PublishingDirectives
+    Friend PublishingDirectives1 As Global.MeldeRen.PublishingDirectives
 
 End Class

@@ -4,7 +4,7 @@ Imports Evdavia.NET.ReportTreeInterfaces
 
 Public Class frmManageReportingTrees
 
-    Dim ucManageTrees As Evdavia.NET.WpfUi.Publishing.ucManageTrees
+    Dim ucManageTrees As Global.Evdavia.NET.WpfUi.Publishing.ucManageTrees
 
     Public Sub New()
         InitializeComponent()
@@ -85,7 +85,7 @@ Public Class frmManageReportingTrees
 
         PublishingDirectives1.gridMain.Children.Clear()
 
-        ucManageTrees = New Evdavia.NET.WpfUi.Publishing.ucManageTrees(Globals.ThisAddIn.Application.ActiveWorkbook, _
+        ucManageTrees = New Global.Evdavia.NET.WpfUi.Publishing.ucManageTrees(Globals.ThisAddIn.Application.ActiveWorkbook, _
                                                                         GetReportingTreesPath)
 
         ucManageTrees.SetButtonTemplates(PublishingDirectives1.btnOK.Template, _
@@ -141,7 +141,7 @@ Public Class frmManageReportingTrees
 
     Private Sub ucEdit_Click(sender As Object, e As EventArgs)
         Try
-            Dim namedDir As Evdavia.NET.WpfUi.Publishing.TreeMeta
+            Dim namedDir As Global.Evdavia.NET.WpfUi.Publishing.TreeMeta
 
             namedDir = ucManageTrees.SelectedReportingTree
 
@@ -161,7 +161,7 @@ Public Class frmManageReportingTrees
     Private Sub ucDelete_Click(sender As Object, e As EventArgs)
 
         Try
-            Dim selectedTree As Evdavia.NET.WpfUi.Publishing.TreeMeta
+            Dim selectedTree As Global.Evdavia.NET.WpfUi.Publishing.TreeMeta
             selectedTree = ucManageTrees.SelectedReportingTree
 
             If selectedTree IsNot Nothing AndAlso MsgBox(GetResValue("SURE_DEL_REP_TREE_FRMMANAGEREPORTINGTREES_UCDELETE_CLICK", "Are you sure you want to delete this Reporting Tree?"), MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo, GetResValue("DEL_REP_TREE1_FRMMANAGEREPORTINGTREES_UCDELETE_CLICK", "Delete Reporting Tree")) = MsgBoxResult.Yes Then
@@ -208,7 +208,7 @@ Public Class frmManageReportingTrees
         Try
             If ucManageTrees.SelectedReportingTree IsNot Nothing Then
                 Dim InputValue As New frmInputString(GetResValue("NEW_TREE_NAME_FRMMANAGEREPORTINGTREES_UCRENAME_CLICK", "Enter New Reporting Tree Name"), Me.ucManageTrees.SelectedReportingTree.Name)
-                Dim origTree As Evdavia.NET.WpfUi.Publishing.TreeMeta
+                Dim origTree As Global.Evdavia.NET.WpfUi.Publishing.TreeMeta
 
                 InputValue.ShowDialog()
 
@@ -268,7 +268,7 @@ Public Class frmManageReportingTrees
         Try
             If ucManageTrees.SelectedReportingTree IsNot Nothing Then
                 Dim InputValue As New frmInputString(GetResValue("NEW_TREE_NAME_FRMMANAGEREPORTINGTREES_UCDUPLICATE_CLICK", "Enter New Reporting Tree Name"), GetResValue("COPY_OF_FRMMANAGEREPORTINGTREES_UCDUPLICATE_CLICK", "Copy of ") & ucManageTrees.SelectedReportingTree.Name)
-                Dim origTree As Evdavia.NET.WpfUi.Publishing.TreeMeta
+                Dim origTree As Global.Evdavia.NET.WpfUi.Publishing.TreeMeta
 
                 InputValue.ShowDialog()
 

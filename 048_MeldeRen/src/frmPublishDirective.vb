@@ -4,10 +4,10 @@ Public Class frmPublishDirective
     Private mblnCreateNew As Boolean
     Private mstrPublishFileName As String
     Dim WithEvents rangeSel As RangeSelector
-    Dim pd As Evdavia.NET.Publishing.PublishingDirective
+    Dim pd As Global.Evdavia.NET.Publishing.PublishingDirective
     Private mblnAlreadyClosing As Boolean
 
-    Private ucPublishDirective As Evdavia.NET.WpfUi.Publishing.ucPublishingDirective
+    Private ucPublishDirective As Global.Evdavia.NET.WpfUi.Publishing.ucPublishingDirective
 
     Public Sub New(ByVal PublishFileName As String, ByVal CreateNew As Boolean)
         MyBase.New()
@@ -111,7 +111,7 @@ Public Class frmPublishDirective
             ' bare file name.
             If System.IO.File.Exists(strPublishingDirectivePath & mstrPublishFileName) Then
                 'Load the publishing object
-                Me.ucPublishDirective = New Evdavia.NET.WpfUi.Publishing.ucPublishingDirective(strPublishingDirectivePath & mstrPublishFileName)
+                Me.ucPublishDirective = New Global.Evdavia.NET.WpfUi.Publishing.ucPublishingDirective(strPublishingDirectivePath & mstrPublishFileName)
 
                 'Assign the workbook to the publishing object so you can select ranges
                 Me.ucPublishDirective.EmailDirective.rtwtBodyPublic.ExcelBook = wb
@@ -121,7 +121,7 @@ Public Class frmPublishDirective
                 Me.ucPublishDirective.EmailDirective.rtwtBodyPublic.setMainForm(Me)
             Else
                 'Create the object since it's new
-                Me.ucPublishDirective = New Evdavia.NET.WpfUi.Publishing.ucPublishingDirective(mstrPublishFileName)
+                Me.ucPublishDirective = New Global.Evdavia.NET.WpfUi.Publishing.ucPublishingDirective(mstrPublishFileName)
 
                 'Assign the workbook to the publishing object so you can select ranges
                 Me.ucPublishDirective.EmailDirective.rtwtBodyPublic.ExcelBook = wb

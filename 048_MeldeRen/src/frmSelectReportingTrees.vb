@@ -17,7 +17,7 @@ Public Class frmSelectReportingTrees
 	''' <summary>
 	''' Created in Load, so UserSelections is Nothing-backed until the form has loaded.
 	''' </summary>
-	Private mucReportingTree As Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
+	Private mucReportingTree As Global.Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
 	Public Sub New(TreeFileName As String)
 		' This call is required by the Windows Form Designer. 
 		Me.InitializeComponent()

@@ -79,7 +79,7 @@ Public Class frmSetupDist
             Dim strPath As String = GetPublishingDirectivePath()
             'Create directory if it doesn't exist
             If Not Directory.Exists(strPath) Then Directory.CreateDirectory(strPath)
-            ucSetupDist = New Evdavia.NET.WpfUi.Publishing.ucSetupDistribution(
+            ucSetupDist = New Global.Evdavia.NET.WpfUi.Publishing.ucSetupDistribution(
                 DirectCast(Globals.ThisAddIn.Application.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook),
                 strPath
             )

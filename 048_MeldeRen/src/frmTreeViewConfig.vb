@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' filtered by that tree.
 ''' </summary>
 Public Class frmTreeViewConfig
-    Dim mucReportingTree As Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
+    Dim mucReportingTree As Global.Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
     Dim mblnCreateNewTree As Boolean
     Dim mstrTreeFileName As String
 
@@ -29,12 +29,12 @@ Public Class frmTreeViewConfig
         ' A new tree starts from an entity built from the file name, while an existing tree is
         ' loaded by its file name.
         If mblnCreateNewTree = True Then
-            mucReportingTree = New Evdavia.NET.WinUI.ReportingTrees.ucReportingTree(strTreePath, _
-                                                                                      (New Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(mstrTreeFileName, mstrTreeFileName)), _
+            mucReportingTree = New Global.Evdavia.NET.WinUI.ReportingTrees.ucReportingTree(strTreePath, _
+                                                                                      (New Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(mstrTreeFileName, mstrTreeFileName)), _
                                                                                       True, False)
 
         Else
-            mucReportingTree = New Evdavia.NET.WinUI.ReportingTrees.ucReportingTree(strTreePath, mstrTreeFileName, _
+            mucReportingTree = New Global.Evdavia.NET.WinUI.ReportingTrees.ucReportingTree(strTreePath, mstrTreeFileName, _
                                                                                       True, False)
         End If
 
@@ -49,7 +49,7 @@ Public Class frmTreeViewConfig
         mucReportingTree.Dock = DockStyle.Fill
         ' The preview is bound to the tree control, so it must be built after mucReportingTree is
         ' set.
-        Dim cuePreview = New Evdavia.NET.WinUI.ReportingTrees.ucPreviewFilteredData(mucReportingTree, _
+        Dim cuePreview = New Global.Evdavia.NET.WinUI.ReportingTrees.ucPreviewFilteredData(mucReportingTree, _
                         xlApp.ActiveWorkbook.Worksheets(1), Nothing)
 
         Me.pnlPreview.Controls.Add(cuePreview)

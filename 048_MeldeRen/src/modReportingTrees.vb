@@ -1,7 +1,7 @@
 Imports Evdavia.NET
 Imports System.Windows.Forms
 Module modReportingTrees
-    Dim ucReportTreeSelections As Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
+    Dim ucReportTreeSelections As Global.Evdavia.NET.WinUI.ReportingTrees.ucReportingTree
 
     ''' <summary>
     ''' Reads the metadata folder from the workbook name ENG_BI_REPOS_PATH. Returns "" when Excel or
@@ -124,7 +124,7 @@ Module modReportingTrees
     ''' <summary>
     ''' Returns Nothing when the dialog is cancelled.
     ''' </summary>
-    Public Function GetUserSelectedReportTreeUnit(ByVal TreenameOnly As String) As Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity
+    Public Function GetUserSelectedReportTreeUnit(ByVal TreenameOnly As String) As Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity
         Dim reportTree = GetReportingTreeManager.GetExistingReportingTree(TreenameOnly)
 
         Dim dlg = New frmSelectReportingTreeUnit(reportTree)
@@ -224,12 +224,12 @@ Module modReportingTrees
 
         If ObjectType = eDesignerObjectType.eReportTree Then
             listPath = GetReportingTreesPath()
-            Dim treeManager As New Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(listPath)
+            Dim treeManager As New Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(listPath)
             TreeListItem = treeManager.TreeList
 
         ElseIf ObjectType = eDesignerObjectType.ePublishingDirect Then
             listPath = GetPublishingDirectivePath()
-            Dim treeManager As New Evdavia.NET.Publishing.PublishingDirectivesManager(listPath)
+            Dim treeManager As New Global.Evdavia.NET.Publishing.PublishingDirectivesManager(listPath)
             TreeListItem = treeManager.FileList
         End If
 
@@ -261,12 +261,12 @@ Module modReportingTrees
     ''' Loads the tree info stored in the active workbook. It is rebuilt from the add-in's column
     ''' settings when none is stored or when any of the three columns is Nothing.
     ''' </summary>
-    Public Function GetReportTreeInfo(ByRef ExcelApp As Object) As Evdavia.XLBI.ReportTreeInfo
+    Public Function GetReportTreeInfo(ByRef ExcelApp As Object) As Global.Evdavia.XLBI.ReportTreeInfo
         Dim GotNewReportTreeInfo As Boolean = False
         Dim xlBook As Microsoft.Office.Interop.Excel.Workbook = ExcelApp.ActiveWorkbook
-        Dim ri As Evdavia.XLBI.ReportTreeInfo
+        Dim ri As Global.Evdavia.XLBI.ReportTreeInfo
         Try
-            ri = New Evdavia.XLBI.ReportTreeInfo(xlBook)
+            ri = New Global.Evdavia.XLBI.ReportTreeInfo(xlBook)
             If ri Is Nothing Then
                 ' The info object is empty so we need to create it
                 GotNewReportTreeInfo = True
@@ -277,13 +277,13 @@ Module modReportingTrees
                 ' The info object is not empty so no change needs to be made.
                 GotNewReportTreeInfo = False
             End If
-        Catch ex As Evdavia.XLBI.NoXMLReportInfoException
+        Catch ex As Global.Evdavia.XLBI.NoXMLReportInfoException
             GotNewReportTreeInfo = True
         End Try
 
         ' Create a blank tree if needed.
         If GotNewReportTreeInfo Then
-            ri = New Evdavia.XLBI.ReportTreeInfo(xlBook, Globals.ThisAddIn.ColumnToApplyMatchRuleTo, Globals.ThisAddIn.ColumnToSimpleFilterForValue,
+            ri = New Global.Evdavia.XLBI.ReportTreeInfo(xlBook, Globals.ThisAddIn.ColumnToApplyMatchRuleTo, Globals.ThisAddIn.ColumnToSimpleFilterForValue,
                                                   Globals.ThisAddIn.OtherDisplayColumnsInDesignMode, Globals.ThisAddIn.ColumnToDescribeAccount)
 
             ' The throw happens before Save, so an incomplete rebuild writes nothing to the
@@ -303,13 +303,13 @@ Module modReportingTrees
     ''' <summary>
     ''' Without a metadata folder the manager is built on the active workbook instead.
     ''' </summary>
-    Public Function GetReportingTreeManager() As Evdavia.NET.ReportTreeInterfaces.ReportTreeManager
+    Public Function GetReportingTreeManager() As Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeManager
         Dim ReportTreesPath As String = GetReportingTreesPath2()
 
         If Not String.IsNullOrEmpty(ReportTreesPath) Then
-            Return New Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(ReportTreesPath)
+            Return New Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(ReportTreesPath)
         Else
-            Return New Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(Globals.ThisAddIn.Application.ActiveWorkbook)
+            Return New Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(Globals.ThisAddIn.Application.ActiveWorkbook)
         End If
     End Function
 

@@ -92,7 +92,7 @@ Module modResource
     ''' </summary>
     Public Function Strings(ByVal FileName As String) As String(,)
         Try
-            Dim csv As New Evdavia.NET.IO.CSV
+            Dim csv As New Global.Evdavia.NET.IO.CSV
             Return csv.ToArray(FileName)
         Catch ex As Exception
             Throw New Exception(String.Format("Load of resource file {0} failed. The error was {1}", FileName, ex.ToString))
