@@ -14,7 +14,7 @@ Friend Class CResxGALVALIO
     ''' Returns "" when the key is absent or the items lack Key or Value, because every error is
     ''' swallowed and cleared.
     ''' </summary>
-    Private Function GetItemFromCollection(ByRef Data As Collection, ByVal Value) As String
+    Private Function GetItemFromCollection(ByRef Data As Collection, ByVal Value As Object) As String
         Dim objItem
         Dim strItem As String
         strItem = ""
@@ -32,7 +32,7 @@ Friend Class CResxGALVALIO
         Err.Clear()
     End Function
 
-    Public Function GetValue(ByVal Code As String, ByVal EngString As String, Optional ByVal StringArgs = Nothing) As String
+    Public Function GetValue(ByVal Code As String, ByVal EngString As String, Optional ByVal StringArgs As Object = Nothing) As String
         Dim lngCounter As Integer
         Dim mstrTemp As String
         mstrTemp = GetItemFromCollection(mclnRes, Code)

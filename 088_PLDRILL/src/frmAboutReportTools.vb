@@ -27,6 +27,7 @@ Partial Friend Class frmAboutReportTools
             ByVal hKey As Integer) As Integer
 
     Const READ_CONTROL As Integer = &H20000
+    Const SYNCHRONIZE As Integer = &H100000
     Const KEY_QUERY_VALUE As Integer = &H1
     Const KEY_SET_VALUE As Integer = &H2
     Const KEY_CREATE_SUB_KEY As Integer = &H4

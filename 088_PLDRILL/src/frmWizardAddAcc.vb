@@ -285,7 +285,7 @@ LocalError:
         ElseIf mlngStep = 2 Then
 
             RangeSelectStep(mlngStep, GRES.MSG_SELECT_TARGET_SHEET, CRangeSelector.eRangeSelectType.eColumn, GRES.MSG_SELECT_TARGET_SHEET_HEADER, ParentObject.TargetAccSheet, False, ParentObject.TargetAccRange, ParentObject.TargetAccRangeFriendly, New Object() {"Lookup"}, mlngManualNavigate)
-            If Not IsIn(New Object() {"Lookup", ""}, cboSourceSheet.Text) And arsRange.RangeAddress = "$A:$A" And mlngDirectionForward And Not mlngManualNavigate Then cmdOk_Click(cmdOk, New System.EventArgs())
+            If Not modGeneral.IsIn(New Object() {"Lookup", ""}, cboSourceSheet.Text) And arsRange.RangeAddress = "$A:$A" And mlngDirectionForward And Not mlngManualNavigate Then cmdOk_Click(cmdOk, New System.EventArgs())
             '''''''''''''''''
             '   STEP #3
             '''''''''''''''''

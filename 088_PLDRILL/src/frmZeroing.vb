@@ -27,6 +27,40 @@ Friend Class frmZeroing
     arsColumn.Active = False
   End Sub
 
+  ''' <summary>
+  ''' Hides each row of the row selection whose cells in the chosen columns are all zero or empty.
+  ''' </summary>
+  Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOk.Click
+    Dim sRowRange As String = arsRowSelection.RangeAddress
+    Dim oRow As Microsoft.Office.Interop.Excel.Range
+    Dim vCol As Object
+    Dim vValue As Object
+    Dim bZero As Boolean
+
+    On Error GoTo errhand
+    AdjustRowRangeIfExcelGenieSheet(sRowRange)
+    If sRowRange <> "GENIE_SKIP_HIDE_ZEROES" Then
+      If chkUnhideFirst.CheckState = System.Windows.Forms.CheckState.Checked Then moBook.ActiveSheet.Range(sRowRange).EntireRow.Hidden = False
+      For Each oRow In moBook.ActiveSheet.Range(sRowRange).Rows
+        bZero = True
+        For Each vCol In Split(MakeColumnList(arsColumn.RangeAddress), ",")
+          vValue = moBook.ActiveSheet.Cells(oRow.Row, vCol).Value
+          If IsNumeric(vValue) Then
+            If CDbl(vValue) <> 0 Then bZero = False
+          ElseIf CStr(vValue & "") <> "" Then
+            bZero = False
+          End If
+        Next
+        If bZero Then oRow.EntireRow.Hidden = True
+      Next
+    End If
+    Me.Close()
+    Exit Sub
+
+errhand:
+    MsgBox("An error occurred. The error was: - " & vbCrLf & vbCrLf & Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
+  End Sub
+
   Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
     Me.Close()
   End Sub

@@ -71,7 +71,7 @@ Module modAddAccounts
 
             If Microsoft.VisualBasic.IsArray(IgnoreThese) = True Then
                 ' The ignore list can only remove a row from the result, never add one.
-                If IsPresent = False Then IsPresent = IsIn(IgnoreThese, tMatchString)
+                If IsPresent = False Then IsPresent = modGeneral.IsIn(IgnoreThese, tMatchString)
             End If
 
             If IsPresent = False Then

@@ -224,7 +224,7 @@ Module modDrillBuild
 
     End Function
 
-    Private Function GetReports(ByVal ReturnPropertyType As eReportReturnProperty, ByVal TheBook) As Object
+    Private Function GetReports(ByVal ReturnPropertyType As eReportReturnProperty, ByVal TheBook As Object) As Object
 
         Dim varReportID
         Dim varReportName
@@ -451,7 +451,7 @@ LinkBookToReport_Error:
 
     Public Sub AboutEvdavia()
         Dim frmX As System.Windows.Forms.Form
-        frmX = New frmAbout
+        frmX = New frmAboutReportTools
         frmX.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         If IsRunningInHostedProcessOtherThanExcel() Then
             frmX.Show()
@@ -472,7 +472,7 @@ LinkBookToReport_Error:
     End Sub
 
 
-    Public Sub FillComboWithSheets(ByRef oBook As Excel.Workbook, ByRef cboX As System.Windows.Forms.ComboBox, ByVal DefaultSheet As String, Optional ByVal OmmitSheets = Nothing, Optional ByVal AddExtraItems = Nothing)
+    Public Sub FillComboWithSheets(ByRef oBook As Excel.Workbook, ByRef cboX As System.Windows.Forms.ComboBox, ByVal DefaultSheet As String, Optional ByVal OmmitSheets As Object = Nothing, Optional ByVal AddExtraItems As Object = Nothing)
         Dim oSht As Excel.Worksheet
         Dim lngLoop As Integer
         Dim lngExtra As Integer
@@ -484,7 +484,7 @@ LinkBookToReport_Error:
         lngLoop = 0
 
         For Each oSht In oBook.Worksheets
-            If Not IsIn(OmmitSheets, oSht.Name) Then
+            If Not modGeneral.IsIn(OmmitSheets, oSht.Name) Then
                 cboX.Items.Add(oSht.Name)
 
                 If UCase(oSht.Name) = UCase(DefaultSheet) Then

@@ -1,6 +1,6 @@
 Friend Module modExcelExtensions
 Private Declare Function FindWindow Lib "User32.dll" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
-Public Declare Function SetParent Lib "User32.dll" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
+Private Declare Function SetParent Lib "User32.dll" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
 Public Structure RECT
 Public Left As Integer
 Public Top As Integer
@@ -312,7 +312,7 @@ Dim rng As Object
 For nt = StartCol To EndCol
 PreviousVal = TheSheet.Cells(RowNum, nt).value
 If PreviousVal > "" Then
-If Not IsIn(OmmitCols, nt) Then
+If Not modGeneral.IsIn(OmmitCols, nt) Then
 rng = TheSheet.Range(TheSheet.Cells(RowNum, nt), TheSheet.Cells(RowNum, nt))
 If BorderMerge = True Then
 BlockRangeWithBorder(rng, BorderThickness, , , , FontColorIndex, , HeadIteriorColorIndex)
@@ -403,7 +403,7 @@ End Function
 ''' <summary>
 ''' Example: 7 gives "$7:$7".
 ''' </summary>
-Public Function GetRowRangeName(ByVal Row As Integer) As String
+<System.Runtime.CompilerServices.Extension()> Public Function GetRowRangeName(ByVal Row As Integer) As String
 GetRowRangeName = "$" & Row & ":$" & Row
 End Function
 ''' <summary>
@@ -758,11 +758,11 @@ If .Position <> oPT.RowFields.count Then
 If SubTotalRows = False Then
 ' Twelve flags, one per subtotal function; only the first (Automatic) is set when subtotals are
 ' wanted. The innermost row field is not touched.
-.Subtotals = Array(False, False, False, False, False, False, False, False, False, False, False, False)
+.Subtotals = New Object() {False, False, False, False, False, False, False, False, False, False, False, False}
 Else
 If lCurFld <> lFldCount Then
 On Error Resume Next
-.Subtotals = Array(True, False, False, False, False, False, False, False, False, False, False, False)
+.Subtotals = New Object() {True, False, False, False, False, False, False, False, False, False, False, False}
 ' Total rows are bolded only if selecting them succeeded.
 oPT.PivotSelect(.Name & "[All;Total]")
 If Err.Number = 0 Then
@@ -932,7 +932,7 @@ End Sub
 ''' <summary>
 ''' An unmatched eRangeType returns Nothing.
 ''' </summary>
-Public Function GetTypedRange(ByVal Source As Microsoft.Office.Interop.Excel.Range, ByVal eRangeType As CRangeSelector.eRangeSelectType) As Microsoft.Office.Interop.Excel.Range
+<System.Runtime.CompilerServices.Extension()> Public Function GetTypedRange(ByVal Source As Microsoft.Office.Interop.Excel.Range, ByVal eRangeType As CRangeSelector.eRangeSelectType) As Microsoft.Office.Interop.Excel.Range
 If eRangeType = CRangeSelector.eRangeSelectType.eBlock Then
 GetTypedRange = Source
 ElseIf eRangeType = CRangeSelector.eRangeSelectType.eCell Then
@@ -945,7 +945,7 @@ ElseIf eRangeType = CRangeSelector.eRangeSelectType.eMultipleColumns Then
 GetTypedRange = Source.Columns
 End If
 End Function
-Public Function GetTypedRangeAddress(ByVal Source As Microsoft.Office.Interop.Excel.Range, ByVal eRangeType As CRangeSelector.eRangeSelectType, ByVal ReturnFriendlyName As String) As String
+<System.Runtime.CompilerServices.Extension()> Public Function GetTypedRangeAddress(ByVal Source As Microsoft.Office.Interop.Excel.Range, ByVal eRangeType As CRangeSelector.eRangeSelectType, ByVal ReturnFriendlyName As String) As String
 GetTypedRangeAddress = ""
 If eRangeType = CRangeSelector.eRangeSelectType.eBlock Then
 GetTypedRangeAddress = Source.Address(,  , Microsoft.Office.Interop.Excel.XlReferenceStyle.xlA1)

@@ -679,7 +679,7 @@ ErrHand:
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         ' Only digits and control keys pass. 22 is Ctrl+V, so pasting is refused. Saved settings
         ' can still place other text here, which is why the OK handler tests IsNumeric.
-        If (IsDigit(KeyAscii) Or IsControlKey(KeyAscii)) And KeyAscii <> 22 Then
+        If (modGeneral.IsDigit(KeyAscii) Or modGeneral.IsControlKey(KeyAscii)) And KeyAscii <> 22 Then
             'Nothing to do
         Else
             KeyAscii = 0
