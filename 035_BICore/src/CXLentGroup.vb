@@ -1523,7 +1523,7 @@ errorout:
             ' typed name.
             If IsConsolidationReport = enumReportTypes.eExcelLinkReport Then
 
-                vntSel = modCommonDialog.GetFileName _
+                vntSel = GetFileName _
                 ("OPEN", .GetLabel("EXCEL_WRKBOOK") & " (*.xls)|*.xls|Excel Workbook(*.xlsx)|*.xlsx|Excel Macro-Enabled Workbook(*.xlsm)|*.xlsm|Excel Binary Workbook(*.xlsb)|*.xlsb", _
                  "", GLL("PROMPT_SELECT_FILE"), "xls,xlsx,xlsm,xlsb", "", False)
 

@@ -26,6 +26,9 @@ Partial Friend Class frmIxsaNixAdmin
     Public ResetPreCloseFlagsOnClose As Boolean
 
     Private mblnNonMDI As Boolean
+    ' Caption height (twips) and button height, measured when the window loads.
+    Private FORM_CAPTION_HEIGHT As Single
+    Private BUTTON_HEIGHT As Integer
     Private mblnStillLoading As Boolean
     Private mlngLastPropBottom As Integer
     Private mlngWindowLocked As Integer
@@ -103,5 +106,12 @@ Partial Friend Class frmIxsaNixAdmin
             Return marrScrollPosSteps(UBound(marrScrollPosSteps))
         End Get
     End Property
+
+    ''' <summary>
+    ''' True when the window's menu bar is the ribbon rather than the old toolbar.
+    ''' </summary>
+    Private Function IsRibbonAsOpposedToOldToolbarInUse() As Boolean
+        Return TypeOf CommandBars.ActiveMenuBar Is XtremeCommandBars.RibbonBar
+    End Function
 
 End Class

@@ -1163,9 +1163,9 @@ HandleError:
         ' This version requires the posting of both the Data and Other Update Files
         ' in all concurrent releases after version  based thereon
         Dim strMetaBaseVersion As String
-        If FeatureSupported(DonglePasswordsClass.FeatureSet.eAutoAggregationPrecisionSetting) Then
+        If FeatureSupported(FeatureSet.eAutoAggregationPrecisionSetting) Then
             strMetaBaseVersion = CStr(MapNull(GData.GetDataValue("SELECT MAX([metabase_version]) FROM [master];"), ""))
-        ElseIf FeatureSupported(DonglePasswordsClass.FeatureSet.eCachedExpressions) Then
+        ElseIf FeatureSupported(FeatureSet.eCachedExpressions) Then
             strMetaBaseVersion = "5.0.0"
         End If
 

@@ -149,4 +149,23 @@ Module modTracing
 
     End Function
 
+    ''' <summary>
+    ''' Whether tracing is on for this run; the trace snap-in mode turns it on.
+    ''' </summary>
+    Public Property Tracing() As Boolean
+        Get
+            Return gblnTracing
+        End Get
+        Set(ByVal Value As Boolean)
+            gblnTracing = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Writes a window or control event to the trace log.
+    ''' </summary>
+    Public Sub TraceEvent(ByVal msg As String)
+        TraceLogMsg(msg, "EVENT")
+    End Sub
+
 End Module
