@@ -104,4 +104,16 @@ Partial Public Class CubeButton
     '''contentPresenter6 control.
     '''</summary>
     Friend WithEvents contentPresenter6 As Global.System.Windows.Controls.ContentPresenter
+
+    Private _contentLoaded As Boolean
+
+    ''' <summary>
+    ''' Loads the view's markup, as the XAML compiler writes it for a view.
+    ''' </summary>
+    Public Sub InitializeComponent()
+        If _contentLoaded Then Return
+        _contentLoaded = True
+        System.Windows.Application.LoadComponent(Me, New System.Uri("/MeldeRen;component/cubebutton.xaml", System.UriKind.Relative))
+    End Sub
+
 End Class

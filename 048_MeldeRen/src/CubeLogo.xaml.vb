@@ -4,7 +4,7 @@ Imports System.Windows.Media.Media3D
 Imports System.Windows.Media.Animation
 Imports System.ComponentModel
 
-Public Class CubeLogo
+Partial Public Class CubeLogo
     Inherits UserControl
     Implements INotifyPropertyChanged
 

@@ -27,27 +27,27 @@ Class IPCServer
         _npserver.ReadMode = PipeTransmissionMode.Byte
         Dim responseBytes() As Byte = New Byte() {}
         Try
-            Dim ipcRequest As Request = Protocol.GetRequest(_npserver)
+            Dim ipcRequest As FenlaVan.Request = FenlaVan.Protocol.GetRequest(_npserver)
             Select Case ipcRequest.RequestType
-                Case Request.RequestTypes.StartWizardDataLoad
+                Case FenlaVan.Request.RequestTypes.StartWizardDataLoad
                     Globals.Ribbons.SIRibbon.chkShowActionPanel.Checked = False
                     Try
                         Dim ts As New System.Threading.ThreadStart(AddressOf (New RDAIPCClient).StartRDAddInDataLoad)
                         Dim t As New System.Threading.Thread(ts)
                         t.IsBackground = True
                         t.Start()
-                        responseBytes = Protocol.MakeResponseMessage(Response.ResponseTypes.ExitedOK, " ")
+                        responseBytes = FenlaVan.Protocol.MakeResponseMessage(FenlaVan.Response.ResponseTypes.ExitedOK, " ")
                     Catch ex As Exception
                         Debug.Print(ex.ToString)
                     End Try
-                Case Request.RequestTypes.EditorGetAllCategories
-                    responseBytes = Protocol.MakeResponseMessage(Response.ResponseTypes.ExitedOK, " ")
-                Case Request.RequestTypes.EditorGetSelectedItems
-                    responseBytes = Protocol.MakeResponseMessage(Response.ResponseTypes.ExitedOK, " ")
-                Case Request.RequestTypes.SyracuseB2BModeRequest
+                Case FenlaVan.Request.RequestTypes.EditorGetAllCategories
+                    responseBytes = FenlaVan.Protocol.MakeResponseMessage(FenlaVan.Response.ResponseTypes.ExitedOK, " ")
+                Case FenlaVan.Request.RequestTypes.EditorGetSelectedItems
+                    responseBytes = FenlaVan.Protocol.MakeResponseMessage(FenlaVan.Response.ResponseTypes.ExitedOK, " ")
+                Case FenlaVan.Request.RequestTypes.SyracuseB2BModeRequest
                     Globals.Ribbons.SIRibbon.ToggleX3ConnectedMode(True)
-                    responseBytes = Protocol.MakeResponseMessage(Response.ResponseTypes.ExitedOK, " ")
-                Case Request.RequestTypes.ConnectToX3
+                    responseBytes = FenlaVan.Protocol.MakeResponseMessage(FenlaVan.Response.ResponseTypes.ExitedOK, " ")
+                Case FenlaVan.Request.RequestTypes.ConnectToX3
                     Globals.Ribbons.SIRibbon.X3RibbonLoaded = True
                     Globals.Ribbons.SIRibbon.btnConnect.Enabled = True
                     Try
@@ -56,12 +56,12 @@ Class IPCServer
                         Dim t As New System.Threading.Thread(ts)
                         t.IsBackground = True
                         t.Start()
-                        responseBytes = Protocol.MakeResponseMessage(Response.ResponseTypes.ExitedOK, " ")
+                        responseBytes = FenlaVan.Protocol.MakeResponseMessage(FenlaVan.Response.ResponseTypes.ExitedOK, " ")
                     Catch ex As Exception
                     End Try
-                Case Request.RequestTypes.ExcelFunctionsOK
+                Case FenlaVan.Request.RequestTypes.ExcelFunctionsOK
                     Globals.Ribbons.SIRibbon.EnableDisableSaveToX3(True)
-                Case Request.RequestTypes.ExcelFunctionsNotInTemplate
+                Case FenlaVan.Request.RequestTypes.ExcelFunctionsNotInTemplate
                     Globals.Ribbons.SIRibbon.EnableDisableSaveToX3(False)
                 Case Else
                     Throw New Exception("Unhandled IPC request type " & ipcRequest.RequestType.ToString)

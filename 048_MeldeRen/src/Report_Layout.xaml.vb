@@ -217,7 +217,7 @@ Partial Public Class WizardReportLayout
     ''' Both are "" on cancel or when nothing is checked. If several items are checked, the last one
     ''' wins.
     ''' </summary>
-    Private Function CloseSelectionPanel(Rows As Boolean, Optional Cancel As Boolean = False) As String()
+    Private Function CloseSelectionPanel(Optional Rows As Boolean = False, Optional Cancel As Boolean = False) As String()
         Dim rOpacityAnimation As Media.Animation.DoubleAnimation
         Dim strProperty(1) As String
         strProperty(0) = "" : strProperty(1) = ""

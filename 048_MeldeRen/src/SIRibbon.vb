@@ -42,7 +42,7 @@ Partial Public Class SIRibbon
         End Set
     End Property
 
-    Private Sub SIRibbon_Load(ByVal sender As System.Object, ByVal e As RibbonUIEventArgs)
+    Private Sub SIRibbon_Load(ByVal sender As System.Object, ByVal e As RibbonUIEventArgs) Handles MyBase.Load
         'Do not change this order of execution in Load (work from general environment settings outwards to UI settings) !!
         Try
             '0. Set Excel interface mode x3 connection setting, from config file

@@ -74,4 +74,16 @@ Partial Public Class WizardFormulaBuilder
     Friend WithEvents borderVariance As System.Windows.Controls.Border
 
     Friend WithEvents btnToggleVariance As System.Windows.Controls.Primitives.ToggleButton
+
+    Private _contentLoaded As Boolean
+
+    ''' <summary>
+    ''' Loads the view's markup, as the XAML compiler writes it for a view.
+    ''' </summary>
+    Public Sub InitializeComponent()
+        If _contentLoaded Then Return
+        _contentLoaded = True
+        System.Windows.Application.LoadComponent(Me, New System.Uri("/MeldeRen;component/wizardformulabuilder.xaml", System.UriKind.Relative))
+    End Sub
+
 End Class

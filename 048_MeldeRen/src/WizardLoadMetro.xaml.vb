@@ -22,6 +22,8 @@ Partial Public Class WizardLoadMetro
 #End Region
 
 #Region "Private Subs"
+  Private manageL As ucManageLayouts
+
   Private Sub ShowLayoutManager()
     ' Bound to whichever workbook is active when the panel is built; later changes of active
     ' workbook are not followed.

@@ -108,4 +108,16 @@ Partial Public Class WizardPaneUI
     '''修改這個欄位的宣告時，請將它從設計工具移至程式碼檔案。
     '''</remarks>
     Friend WithEvents imagePartner As Global.System.Windows.Controls.Image
+
+    Private _contentLoaded As Boolean
+
+    ''' <summary>
+    ''' Loads the view's markup, as the XAML compiler writes it for a view.
+    ''' </summary>
+    Public Sub InitializeComponent()
+        If _contentLoaded Then Return
+        _contentLoaded = True
+        System.Windows.Application.LoadComponent(Me, New System.Uri("/MeldeRen;component/wizardpaneui.xaml", System.UriKind.Relative))
+    End Sub
+
 End Class

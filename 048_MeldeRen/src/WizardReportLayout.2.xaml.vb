@@ -584,7 +584,7 @@ Partial Public Class WizardReportLayout
 
     End Sub
 
-    Private Sub ToggleButtonsEnabled(ByVal sender As Object, ByVal Switch As Boolean)
+    Private Sub ToggleButtonsEnabled(Optional ByVal sender As Object = Nothing, Optional ByVal Switch As Boolean = False)
 
     End Sub
 

@@ -425,7 +425,7 @@ Partial Public Class WizardReportLayoutMetro
     End Sub
 
     Private Sub doShowHelpFile(ByVal sender As Object, ByVal e As EventArgs)
-        ShowHelpMetro()
+        manageRSHelp_Click(sender, e)
     End Sub
 
     Private Sub backClicked(sender As Object, e As EventArgs)

@@ -178,7 +178,7 @@ Partial Public Class WizardReportLayoutMetro
 
         rootParent = myParent
 
-        Dim RTS As ReportingTrees.Engines.cReportingTreeSelector = ReportTreeSelector
+        Dim RTS As System.Windows.Controls.Border = ReportTreeSelector
         ' The reporting tree selector always starts collapsed on this screen.
         RTS.Visibility = Visibility.Collapsed
         Dim Available As Boolean = Globals.ThisAddIn.ReportingTreesAvailable

@@ -51,6 +51,9 @@ Partial Public Class WizardReportLayoutMetro
         RowSets = 2
         OthersMaybeTheseAreColumns = 1
         GroupByFields = 3
+        ' Row groupings and the period filter pick from the data items as well
+        RowGrouping = OthersMaybeTheseAreColumns
+        PeriodsForFilter = OthersMaybeTheseAreColumns
 
     End Enum
 

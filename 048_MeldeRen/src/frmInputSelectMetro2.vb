@@ -48,7 +48,7 @@ Public Class frmInputSelectMetro2
         Next
         For x = 0 To values.Rows.Count - 1
             Dim rowValues As List(Of Tuple(Of String)) = New List(Of Tuple(Of String))
-            For Each val In values.Rows(x).Values
+            For Each val As Object In values.Rows(x).Values
                 If val Is Nothing Then
                     rowValues.Add(New Tuple(Of String)(""))
                 Else

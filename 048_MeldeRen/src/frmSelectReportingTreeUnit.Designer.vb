@@ -25,7 +25,7 @@ Partial Class frmSelectReportingTreeUnit
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.ElementHost2 = New System.Windows.Forms.Integration.ElementHost()
-        Me.PublishingDirectives1 = New Syracuse.WPFUI.DialogPublisher.PublishingDirectives()
+        Me.PublishingDirectives1 = New PublishingDirectives()
         Me.SuspendLayout()
         '
         'ElementHost2

@@ -41,6 +41,8 @@ Public Class frmSetupDist
     ''' Puts the form on top for about one second; the tick then clears TopMost so it does not stay
     ''' above other windows.
     ''' </summary>
+    Private ucSetupDist As Global.Evdavia.NET.WpfUi.Publishing.ucSetupDistribution
+
     Private Sub BringFormToFront()
         Me.TopMost = True
         Dim tTopMost As New Timer()

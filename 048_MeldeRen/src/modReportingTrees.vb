@@ -200,7 +200,7 @@ Module modReportingTrees
             If blnCreateNew Then
                 frmReportingTreeConfig = New frmPublishDirective(strGetFileName, True)
             Else
-                frmReportingTreeConfig = New frmPublishDirective(strGetFileName)
+                frmReportingTreeConfig = New frmPublishDirective(strGetFileName, False)
             End If
 
             frmReportingTreeConfig.Show()

@@ -28,9 +28,9 @@ Namespace Global.Evdavia.NET.WpfUi.Publishing
             EmailDirective = New ucEmailMessage(CType(_directive.EmaileDirective, EmailMessage)) With {.EmailIsEnabled = _directive.EmaileDirective.isEnabled}
             _fileSave = New ucFileSaveDirective(CType(_directive.DirectoryDirective, DirectoryFileSaveDirective)) With {.FileSaveIsEnabled = _directive.DirectoryDirective.isEnabled}
             _fileTransfer = New ucFileTransfer(CType(_directive.FTPDirective, FTPDirective)) With {.FileTransferIsEnabled = _directive.FTPDirective.isEnabled}
-            _tabs.Items.Add(New TabItem With {.Header = GetResValue("PUBLISHUI_TAB_EMAIL", "E-mail"), .Content = EmailDirective})
-            _tabs.Items.Add(New TabItem With {.Header = GetResValue("PUBLISHUI_TAB_FILE", "File"), .Content = _fileSave})
-            _tabs.Items.Add(New TabItem With {.Header = GetResValue("PUBLISHUI_TAB_FTP", "FTP"), .Content = _fileTransfer})
+            _tabs.Items.Add(New TabItem With {.Header = MeldeRen.modResource.GetResValue("PUBLISHUI_TAB_EMAIL", "E-mail"), .Content = EmailDirective})
+            _tabs.Items.Add(New TabItem With {.Header = MeldeRen.modResource.GetResValue("PUBLISHUI_TAB_FILE", "File"), .Content = _fileSave})
+            _tabs.Items.Add(New TabItem With {.Header = MeldeRen.modResource.GetResValue("PUBLISHUI_TAB_FTP", "FTP"), .Content = _fileTransfer})
             _tabs.SelectedIndex = 0
             Content = _tabs
         End Sub

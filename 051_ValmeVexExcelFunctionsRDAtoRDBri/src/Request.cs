@@ -29,7 +29,13 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
             TurnOffAutoDataLoad = 8,
             GetAccountsForAttribute = 9,
             UpdateLayoutsList = 10,
-            AddNewAccounts = 11
+            AddNewAccounts = 11,
+            // What the report designer's pipe server reads from RDIPCClient's RDAToRDRequest frames
+            ReloadRDAddIn = (int)RDAToRDRequest.RequestTypes.ReloadRDAAddIn,
+            GetRDAddInObjectFormsOnWorkbook = (int)RDAToRDRequest.RequestTypes.ReloadRDAAddIn_GetMultiVerConfigNameToActivate,
+            LaunchWizard = (int)RDAToRDRequest.RequestTypes.OpenManageLayouts,
+            GetListOfLayout = (int)RDAToRDRequest.RequestTypes.GetListOfLayouts,
+            GenerateReportLayout = (int)RDAToRDRequest.RequestTypes.GenerateThisLayout
         }
 
         /// <summary>

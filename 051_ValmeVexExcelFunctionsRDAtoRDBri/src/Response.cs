@@ -16,7 +16,9 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
             /// counts as success.
             /// </summary>
             SUCCESS = 1,
-            FAIL = 2
+            FAIL = 2,
+            SuccessReply = SUCCESS,
+            Error = FAIL
         }
 
         /// <summary>

@@ -121,6 +121,11 @@ Public Class ColumnCalculationParser
         ID = 1
         ColumnAlias = 2
         ColumnName = 3
+        ' The report designer's formulas and filters name their columns by name
+        Formula = ColumnName
+        Filter = ColumnName
+        DesignTimeCurrentValue = ColumnName
+        RunTimeResult = ColumnName
     End Enum
 
     Public Function Parse(ByVal columnCalculation As String) As ExpressionParser.ParseResult

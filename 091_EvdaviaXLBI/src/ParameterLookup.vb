@@ -153,6 +153,12 @@ Public Class ParameterLookup
         SingleValueSelect = 2
         MultiValueSelect = 3
         ReportingTreeUnitSelect = 4
+        ' The names the report designer's wizard uses
+        SingleListLookup = SingleValueSelect
+        MultipleListLookup = MultiValueSelect
+        ReportingTreeLookup = ReportingTreeUnitSelect
+        Month = 5
+        cbigINTEGERGRID = 6
     End Enum
 
 

@@ -7,6 +7,12 @@ Public Class ReportColumn
     Public Enum ReportColumnType
         normal = 1
         spacer = 2
+        ' The names the report designer's wizard uses
+        RegularColumn = normal
+        rctNormal = normal
+        Text = normal
+        SpacerColumn = spacer
+        rctSpacer = spacer
     End Enum
 
 #Region "Private Member Data"

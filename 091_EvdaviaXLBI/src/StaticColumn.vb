@@ -13,6 +13,7 @@ Public Class StaticColumn
         na
         dimension
         measure
+        MonetaryDW = measure
     End Enum
 
     ''' <summary>

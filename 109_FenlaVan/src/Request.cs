@@ -54,7 +54,15 @@ namespace FenlaVan
             DisableSaveToX3Button,
             EnableSaveToX3Button,
             IsX3RibbonLoaded,
-            IsX3Connected
+            IsX3Connected,
+            // What the report designer's pipe server reads from RDAddInIPCClient's frames
+            StartWizardDataLoad = DataDumpOnExcelComplete,
+            SyracuseB2BModeRequest = Connected,
+            ConnectToX3 = X3RibbonLoaded,
+            ExcelFunctionsOK = EnableSaveToX3Button,
+            ExcelFunctionsNotInTemplate = DisableSaveToX3Button,
+            EditorGetAllCategories = IsX3Connected + 1,
+            EditorGetSelectedItems
         }
 
         public Request(RequestTypes requestType, string data)

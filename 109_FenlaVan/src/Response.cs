@@ -7,7 +7,8 @@ namespace FenlaVan
             /// <summary>
             /// SUCCESS is 1 and FAIL is 2 on the wire; a zero code maps to neither.
             /// </summary>
-            SUCCESS = 1, FAIL
+            SUCCESS = 1, FAIL,
+            ExitedOK = SUCCESS
         }
 
         public Response(ResponseTypes responseType, string data)

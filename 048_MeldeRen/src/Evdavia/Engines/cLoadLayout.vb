@@ -76,7 +76,7 @@ Public Class cLoadLayout
     Private Sub LoadLayouts()
 
         If Not Me.gObjXLApp Is Nothing Then
-            Dim lLayouts As List(Of String) = New Global.Evdavia.XLBI.ReportManager(CODETABLE, gObjXLApp.ActiveWorkbook).GetReportNameList()
+            Dim lLayouts As List(Of String) = New Global.Evdavia.XLBI.ReportManager(gObjXLApp.ActiveWorkbook).GetReportNameList()
             Dim strReport As String
 
             ' The add-in is updated before the sort, so UpdateLayoutsList sees the order

@@ -466,7 +466,7 @@ Namespace Evdavia.Engines
                     Next
                     Errors = strTmp
                 End If
-                ParseCalculation = Results.Success()
+                ParseCalculation = Results.Success
             End If
         End Function
         ''' <summary>
@@ -488,7 +488,7 @@ Namespace Evdavia.Engines
                     Next
                     Errors = strTmp
                 End If
-                ParseRowCalculation = Results.Success()
+                ParseRowCalculation = Results.Success
             End If
         End Function
         ''' <summary>
@@ -1001,7 +1001,7 @@ Namespace Evdavia.Engines
 
                 FilterField = objFilter.FilterColumn
 
-                For Each val In objFilter.FilterValues
+                For Each val As Object In objFilter.FilterValues
                     FilterValues.Add(val.Value)
                 Next
             End If
