@@ -130,9 +130,17 @@ Partial Class CGlobals
 	End Property
 	Public ReadOnly Property AXLentAdmin() As CModule
 		Get
-			' This uses the same ID as PLSecurity, so both properties return the same descriptor
-			' contents.
-			AXLentAdmin = GetModule(MOD_ID_SECURITY)
+			' The security module, with the application's messages, questions, errors and labels
+			' filed on it; built once and kept. The Build routines fill oModule, the module
+			' under construction.
+			If sobjModule Is Nothing Then
+				sobjModule = GetModule(MOD_ID_SECURITY)
+				BuildMessageCollection()
+				BuildYesNoQuestionsCollection()
+				BuildErrorsCollection()
+				BuildLablesCollection()
+			End If
+			AXLentAdmin = sobjModule
 		End Get
 	End Property
 

@@ -195,6 +195,14 @@ ErrHandler:
 		Return mobjCachedVars(VarName)
 	End Function
 
+	''' <summary>
+	''' Holds the value of a variable the caller works out (session, connection and worksheet
+	''' ones); VariableValue gives it back in place of the INI file's.
+	''' </summary>
+	Public Sub CacheSysVar(ByVal VarName As String, ByVal Value As Object)
+		mobjCachedVars(UCase(VarName)) = CStr(MapNull(Value, ""))
+	End Sub
+
 	Public Function value(ByVal Code As String, Optional ByRef TType As Integer = 0) As String
 		Return GetValue(Code, TType, False)
 	End Function

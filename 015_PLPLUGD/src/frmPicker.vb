@@ -26,6 +26,7 @@ Friend Class frmPicker
     Public UseTimeControlWithDates As Boolean
 
     Public UseSQLPlannerOnLookup As Boolean
+    Public SQLPlannerObject As Object
 
     Public CustomSize As Object
     Public LongPrompt As String

@@ -42,6 +42,14 @@ namespace PLPLUGD.Tests
         }
 
         [Fact]
+        public void SecurityManagerRefusesToStartWithoutASecurityLicence()
+        {
+            // The fresh metabase has no company row, so no security licence count.
+            var ex = Assert.ThrowsAny<Exception>(() => ((PLLIB.ISnapOkToGo)new PLSecMaster()).Check());
+            Assert.Contains("not licensed to allow use of the Security Manager", ex.Message);
+        }
+
+        [Fact]
         public void SystemVariableIsReadFromTheIniFile()
         {
             string ini = Path.Combine(Path.GetTempPath(), "sysvars-" + Guid.NewGuid().ToString("N") + ".ini");

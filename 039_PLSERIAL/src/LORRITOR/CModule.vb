@@ -17,7 +17,7 @@ Class CModule
         'return based on key
         Dim intResult As MsgBoxResult
         Dim strMsg As String
-        strMsg = YesNoQuestions.Item(Key)
+        strMsg = YesNoQuestions.Item(Key).Value
         'setup substitutions in msg
         intResult = MsgBox(StringSubstitutions(strMsg, Substitutions), vbYesNo + vbInformation, Title)
         AskYesNoQuestion = intResult

@@ -199,7 +199,7 @@ Friend Class CASPQuery
 		Exit Function
 Errors: 
 		' Any other failure, such as an HTTP error from the request, ends here.
-		ErrorModuleStub.Errors.MeRaiseError()
+		Err.Raise(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext)
 	End Function
 	
 	''' <summary>

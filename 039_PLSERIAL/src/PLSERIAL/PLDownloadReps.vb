@@ -253,7 +253,7 @@ Public Class PLDownloadReps
 #Region " IEditable Implementation "
 
     Private Sub IEditable_Update(ByVal Fields As VB.Collection) Implements IEditable.Update
-        Call modIBrowsableExtensions.msub_IEditable_Update(Fields, Me, False, False, "", Nothing, True)
+        Call msub_IEditable_Update(Fields, Me, False, False, "", Nothing, True)
     End Sub
 
 #End Region
@@ -797,7 +797,7 @@ Public Class PLDownloadReps
         ' Something has been commmited to the DB and if it fails it must be backed out of.
         If Not colDBUpdates Is Nothing Then
             PostMessage("DB Commits")
-            Call modIBrowsableExtensions.msub_IEditable_Update(colDBUpdates, Me, False, False, "", Nothing, True)
+            Call msub_IEditable_Update(colDBUpdates, Me, False, False, "", Nothing, True)
             AddTXStep(_arrDeepThroat, TXSteps.eUpdatedCoRecord)
         End If
 

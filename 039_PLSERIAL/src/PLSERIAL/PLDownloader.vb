@@ -309,7 +309,7 @@ Public Class PLDownloader
 
     Private ReadOnly Property ISnapDetails_Icon() As System.Drawing.Image Implements PLLIB.ISnapDetails.Icon
         Get
-            Return (PLSERIAL.modIBrowsableExtensions.TryGetIcon("COMMUNITY")).ToBitmap
+            Return (modIBrowsableExtensions.TryGetIcon("COMMUNITY")).ToBitmap
 
         End Get
     End Property
@@ -367,7 +367,7 @@ Public Class PLDownloader
 
     Private ReadOnly Property IDisplay_SmallIcon() As Icon Implements PLLIB.IDisplay.SmallIcon
         Get
-            Return PLSERIAL.modIBrowsableExtensions.TryGetIcon(Me.TypeKEY)
+            Return modIBrowsableExtensions.TryGetIcon(Me.TypeKEY)
 
         End Get
     End Property

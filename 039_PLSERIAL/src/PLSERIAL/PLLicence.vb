@@ -43,6 +43,16 @@ Public Class PLLicence
   End Enum
 
   ''' <summary>
+  ''' Solution IDs, as the launcher numbers them, of the products whose registration the company
+  ''' name for the update server and for import is read from.
+  ''' </summary>
+  Public Enum eSolutionType
+    eSolutionTypeWageEasy = 24
+    ePac3
+    eSolutionTypeSybizVision5 = 52
+  End Enum
+
+  ''' <summary>
   ''' LicTypeIDs and LicTypeDescs are parallel arrays for the lic_type combo, so both must keep the
   ''' same order. For example, item 3 pairs eRMNGLicense (value 4) with "Report Manager (RMG)".
   ''' eDisabledLicense is not listed, so it cannot be chosen there.

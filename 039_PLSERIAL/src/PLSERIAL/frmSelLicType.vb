@@ -6,7 +6,7 @@ Friend Class frmSelLicType
 	Public Cancelled As Boolean
 
 	Private moCompany As PLCompany
-	Private mlngSelectedLicType As PLLIB.PLLicence.eLicenseType
+	Private mlngSelectedLicType As PLLicence.eLicenseType
 	
 	
 	

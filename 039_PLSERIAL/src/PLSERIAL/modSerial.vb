@@ -1,7 +1,7 @@
 Imports ADOR
 Imports ObvoLor.CommonExtensionsIII
 Imports ADOX
-Imports PLLicence.PLLicence
+Imports PLSERIAL.PLLicence.eSolutionType
 Imports ObvoLor.IBrowsableExtensions
 Imports ObvoLor.CommonExtensions
 Imports PLLIB.ALBICORE
@@ -23,6 +23,9 @@ Module modSerial
    Public gstrCompanyName As String
    Public gstrHTTPServer As String
    Public gstrUpdateServer As String
+   Public gblnPastelLowVer As Boolean
+   Public gblnPastelHighVer As Boolean
+   Public GRES As New CResxPLPLUGD
 
    Public Const EVDAVIA_SOLUTION_ID As Short = 0
    Public Const PARTNER_2005_SOLUTION_ID As Short = 1
@@ -339,6 +342,15 @@ Module modSerial
       Else
          GetPasswordForSystemID = strSystemID
       End If
+   End Function
+
+   ''' <summary>
+   ''' Runs a command line, waits for it and returns its exit code.
+   ''' </summary>
+   Public Function ShellAndWait(ByVal CommandLine As String, ByVal WindowStyle As AppWinStyle) As Integer
+      Dim oProc As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(Shell(CommandLine, WindowStyle))
+      oProc.WaitForExit()
+      ShellAndWait = oProc.ExitCode
    End Function
 
    Public Function CompanyExists() As Boolean
