@@ -7,6 +7,12 @@ namespace PLLIB
 	{
 		eChildrenCompulsory = 1,
 		eChildrenOptional,
-		eChildrenNotPossible
+		eChildrenNotPossible,
+		/// <summary>
+		/// Further names the implementers use for the members above.
+		/// </summary>
+		CopyAllChildren = eChildrenCompulsory,
+		eCopyChildrenAlso = eChildrenCompulsory,
+		eCreateCopyFromIDInFieldX = eChildrenOptional
 	}
 }

@@ -6,6 +6,11 @@ namespace PLLIB
 	public enum eCopyToOption
 	{
 		eSameParent = 1,
-		eSameParentType
+		eSameParentType,
+		/// <summary>
+		/// Further names the implementers use for the members above.
+		/// </summary>
+		GroupOptions = eSameParent,
+		eOneLevelDown = eSameParentType
 	}
 }

@@ -3,12 +3,13 @@ Option Explicit On
 
 ''' <summary>
 ''' The catalogue helpers of modCommonExtensionsIII: each files one error, label, message or yes/no
-''' question of a module under its key. Compiled where a catalogue (CGlobals with CModule, CErrorII,
-''' CLabel, CMessage and CYesNoQuest) is built.
+''' question of a module under its key; a key already filed keeps its first entry. Compiled where
+''' a catalogue (CGlobals with CModule, CErrorII, CLabel, CMessage and CYesNoQuest) is built.
 ''' </summary>
 Partial Module modCommonExtensionsIII
 
-    Public Sub AppendError(ByVal Errors As Collection, ByVal Key As String, ByVal Number As Integer, ByVal Source As String, ByVal Description As String, ByVal HelpFile As String, ByVal HelpContext As String)
+    Public Sub AppendError(ByVal Errors As Collection, ByVal Key As String, ByVal Number As Integer, ByVal Source As String, ByVal Description As String, Optional ByVal HelpFile As String = "", Optional ByVal HelpContext As String = "")
+        If IsInCollection(Errors, Key) Then Exit Sub
         Dim oErr As New CErrorII
         With oErr
             .Key = Key
@@ -22,6 +23,7 @@ Partial Module modCommonExtensionsIII
     End Sub
 
     Public Sub AppendLabel(ByVal oModule As CModule, ByVal Value As String, ByVal Key As String)
+        If IsInCollection(oModule.Labels, Key) Then Exit Sub
         Dim oLbl As New CLabel
         oLbl.Key = Key
         oLbl.Value = Value
@@ -29,6 +31,7 @@ Partial Module modCommonExtensionsIII
     End Sub
 
     Public Sub AppendMessage(ByVal oModule As CModule, ByVal Value As String, ByVal Key As String)
+        If IsInCollection(oModule.Messages, Key) Then Exit Sub
         Dim oMsg As New CMessage
         oMsg.Key = Key
         oMsg.Value = Value
@@ -36,6 +39,7 @@ Partial Module modCommonExtensionsIII
     End Sub
 
     Public Sub AppendYesNoQuest(ByVal oModule As CModule, ByVal Value As String, ByVal Key As String)
+        If IsInCollection(oModule.YesNoQuestions, Key) Then Exit Sub
         Dim oQuest As New CYesNoQuest
         oQuest.Key = Key
         oQuest.Value = Value

@@ -224,6 +224,37 @@ Partial Module modCommonExtensionsIII
         Return Control.FromHandle(New IntPtr(hWnd)).PointToScreen(Point.Empty).Y
     End Function
 
+    ''' <summary>
+    ''' Waits the given milliseconds. With AllowEvents the wait is cut into slices of Interval
+    ''' milliseconds with the window messages handled between them.
+    ''' </summary>
+    Public Sub DelaySleep(ByVal Milliseconds As Integer, Optional ByVal AllowEvents As Boolean = False, Optional ByVal Interval As Integer = 10)
+        If Not AllowEvents Then
+            System.Threading.Thread.Sleep(Milliseconds)
+            Exit Sub
+        End If
+        Dim swWait As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
+        Do While swWait.ElapsedMilliseconds < Milliseconds
+            System.Windows.Forms.Application.DoEvents()
+            System.Threading.Thread.Sleep(Math.Max(1, Math.Min(Interval, Milliseconds - CInt(swWait.ElapsedMilliseconds))))
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Swaps the two dimensions of a 2D array: (a, b) becomes (b, a).
+    ''' </summary>
+    Public Function Array2DMirror(ByVal Data As Object) As Object
+        If Not IsArray(Data) Then Return Data
+        Dim Mirror(UBound(Data, 2), UBound(Data, 1)) As Object
+        Dim a As Integer, b As Integer
+        For a = LBound(Data, 1) To UBound(Data, 1)
+            For b = LBound(Data, 2) To UBound(Data, 2)
+                Mirror(b, a) = Data(a, b)
+            Next
+        Next
+        Return Mirror
+    End Function
+
 End Module
 
 ''' <summary>

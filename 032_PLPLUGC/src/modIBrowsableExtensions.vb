@@ -23,7 +23,7 @@ Module modIBrowsableExtensions
     Public Const eSelectMYOBODBCDriver As Short = 64
     Public Const eSelectTextItemFromFile As Short = 65
 
-    Function FieldFactory(ByRef Name As String, ByRef [Alias] As String, ByRef TType As Integer, ByRef Length As Integer, ByRef EditMethod As enumEditMethod, Optional ByRef AdvancedOption As Boolean = False, Optional ByRef ComboIDArray As Object = Nothing, Optional ByRef ComboDescArray As Object = Nothing, Optional ByRef ObjectTypeID As String = "") As Cfield
+    Function FieldFactory(ByRef Name As String, ByRef [Alias] As String, ByRef TType As Integer, ByRef Length As Integer, Optional ByRef EditMethod As enumEditMethod = enumEditMethod.eText, Optional ByRef AdvancedOption As Boolean = False, Optional ByRef ComboIDArray As Object = Nothing, Optional ByRef ComboDescArray As Object = Nothing, Optional ByRef ObjectTypeID As String = "") As Cfield
         ' *************************************************************************************************
         ' Routine:      FieldFactory
         ' Description:  Creates a Variant of type Cfield, populates it and returns it

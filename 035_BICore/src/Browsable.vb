@@ -30,7 +30,7 @@ Public Class Browsable
     ''' <summary>
     ''' Returns Nothing for any Name.
     ''' </summary>
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
 
 

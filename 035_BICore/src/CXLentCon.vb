@@ -137,7 +137,7 @@ Friend Class CXLentCon
 
 
 
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
         End Get
     End Property
@@ -337,7 +337,7 @@ Friend Class CXLentCon
         End Get
     End Property
 
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.IBrowsable.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             On Error Resume Next
             ToolbarPic = UpgradeHelpers.System_Drawing_Icon.IconToPicture(Key)
@@ -345,7 +345,7 @@ Friend Class CXLentCon
         End Get
     End Property
 
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.IBrowsable.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
 
             UsesToolbar = True

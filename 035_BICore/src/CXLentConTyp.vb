@@ -104,7 +104,7 @@ WHMQCL:
         End Get
     End Property
 	
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
 
         End Get
@@ -209,14 +209,14 @@ WHMQCL:
         End Get
     End Property
 
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.IDisplay.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             On Error Resume Next
             ToolbarPic = UpgradeHelpers.System_Drawing_Icon.IconToPicture(Key)
         End Get
     End Property
 	
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.IDisplay.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
             Return True
         End Get
@@ -734,7 +734,7 @@ WHMQCL:
         End If
 
 	End Sub
-	Public Function SSeek(ByVal ID As Integer) As Boolean
+	Public Function SSeek(ByVal ID As Integer) As Boolean Implements PLLIB.IBrowsable.SSeek
         ' Find searches forward from the current record, so the search always restarts at the
         ' first row. A miss leaves the recordset at EOF, which is what the return value reports.
         rstData.MoveFirst()

@@ -35,6 +35,7 @@ Friend Class CXLentContainer
         eStoredProc = 4    '4 Stored Procedure as container
         eSQLQuery = 5    '5 SQL Query which is parsed to create the source for the container
         eCube = 6
+        eOLAPContainer = eCube
     End Enum
 
     Private Const ENCRYPT_KEY As String = "<ENCRYPTION_KEY>"
@@ -122,7 +123,7 @@ Friend Class CXLentContainer
         End Get
     End Property
 
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.Item
         Get
         End Get
     End Property
@@ -304,14 +305,14 @@ Friend Class CXLentContainer
         End Get
     End Property
 
-    Public ReadOnly Property ToolbarPic(ByVal [Key] As String) As stdole.StdPicture Implements IBrowsable.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal [Key] As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             On Error Resume Next
             ToolbarPic = UpgradeHelpers.System_Drawing_Icon.IconToPicture([Key])
         End Get
     End Property
 
-    Public ReadOnly Property UsesToolbar() As Boolean Implements IBrowsable.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
             UsesToolbar = True
         End Get
@@ -1339,7 +1340,7 @@ Friend Class CXLentContainer
 
     End Sub
 
-    Public Sub IsInFilter(ByVal FilterField As String, ByVal AllowedValues As Object) Implements IBrowsable.IsInFilter
+    Public Sub IsInFilter(ByVal FilterField As String, ByVal AllowedValues As Object)
 
         Dim strNewFilter As String
 

@@ -72,7 +72,7 @@ Friend Class CXLentExpr
             Children = moChildren
         End Get
     End Property
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.Item
         '== NOTES: This Property used by the FieldFormat class to obtain
         '== 'Derived Field' values. This way the class can provide dynmically
         '== calculated fields.
@@ -202,7 +202,7 @@ Friend Class CXLentExpr
             TypeName = "Expression"
         End Get
     End Property
-    Public ReadOnly Property CopyInstructs() As PLLIB.CCopyInstructions Implements PLLIB.ICopy.CopyInstructions
+    Public ReadOnly Property CopyInstructs() As PLLIB.CCopyInstructions Implements PLLIB.ICopy.CopyInstructs
         Get
             Dim objParent As CXLentContainer = XCast.CastXContainer(Parent)
             If objParent.CanViewChildren Then
@@ -237,19 +237,19 @@ Friend Class CXLentExpr
             End If
         End Get
     End Property
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.IBrowsable.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             ' A key with no icon returns Nothing instead of raising.
             On Error Resume Next
             ToolbarPic = UpgradeHelpers.System_Drawing_Icon.IconToPicture(Key)
         End Get
     End Property
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.IBrowsable.UsesToolBar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
             UsesToolbar = True
         End Get
     End Property
-    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IBrowsable.LargeIcon
+    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IDisplay.LargeIcon
 
         Get
             Dim ico As stdole.StdPicture
@@ -258,7 +258,7 @@ Friend Class CXLentExpr
             LargeIcon = ico
         End Get
     End Property
-    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IBrowsable.Preview
+    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IDisplay.Preview
 
         Get
             Dim ico As stdole.StdPicture
@@ -269,7 +269,7 @@ Friend Class CXLentExpr
             Preview = ico
         End Get
     End Property
-    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IBrowsable.SmallIcon
+    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IDisplay.SmallIcon
 
         Get
             '== called by explorer because it only uses TypeKey property
@@ -590,6 +590,27 @@ Friend Class CXLentExpr
         eSQLLookupPairMultiselect = 8
     End Enum
 
+    Public Enum eExprLookupDisplayType
+        eSimple = eLookupTypes.eDirectContainer
+    End Enum
+
+    ''' <summary>The measure functions a new cube measure is made with.</summary>
+    Public Enum eAggregationTypes
+        eSumMeasure = CXLentRptEntity.eAggregators.eSum
+        eMinMeasure = CXLentRptEntity.eAggregators.eMin
+        eMaxMeasure = CXLentRptEntity.eAggregators.eMax
+        eCountMeasure = CXLentRptEntity.eAggregators.eCount
+    End Enum
+
+    ''' <summary>
+    ''' is_raw_field values of the default column and parameter expressions the report-entity
+    ''' trigger adds, after the expression types (modIxsaNixExpr.eExpressionTypes).
+    ''' </summary>
+    Public Enum eIsRawField
+        eDefaultCols = 4
+        eDefaultPars = 5
+    End Enum
+
 
     Public ReadOnly Property LookupType() As CXLentExpr.eLookupTypes
 
@@ -715,19 +736,19 @@ Friend Class CXLentExpr
         End Get
     End Property
 #Region "Recordset navigation associates"
-    Public Sub MoveFirst()
+    Public Sub MoveFirst() Implements PLLIB.IBrowsable.MoveFirst
         rstData.MoveFirst()
     End Sub
 
-    Public Sub MoveLast()
+    Public Sub MoveLast() Implements PLLIB.IBrowsable.MoveLast
         rstData.MoveLast()
     End Sub
 
-    Public Sub MoveNext()
+    Public Sub MoveNext() Implements PLLIB.IBrowsable.MoveNext
         rstData.MoveNext()
     End Sub
 
-    Public Sub MovePrevious()
+    Public Sub MovePrevious() Implements PLLIB.IBrowsable.MovePrevious
     End Sub
 #End Region
 #Region "Data Access Associates"
@@ -735,7 +756,7 @@ Friend Class CXLentExpr
     '== data access, because we need to abstract these operations to
     '== deal with casting the data object when required.  This allows
     '== us to append CUSTOM fields to the DATA object.
-    Public Sub Refresh()
+    Public Sub Refresh() Implements PLLIB.IBrowsable.Refresh
         Dim strSQL As String
         ' The tree level is one more than the parent's level, or 0 with no parent.
         If Not moParent Is Nothing Then
@@ -824,7 +845,7 @@ Friend Class CXLentExpr
 
 #End Region
 #Region "Data Manipulation Associates"
-    Public Function SSeek(ByVal ID As Integer) As Boolean
+    Public Function SSeek(ByVal ID As Integer) As Boolean Implements PLLIB.IBrowsable.SSeek
         '== This is a strict seek, which means functions that use
         '== it, must either deal with the child depth level, or the need for
         '== a record stamped by instance (as we might have child records with
@@ -861,7 +882,7 @@ Friend Class CXLentExpr
                 Err.Raise(vbObjectError, "PLexpression.ExecMethod", "Unsupported Custom Method " & Name & ".")
         End Select
     End Sub
-    Public Sub Delete()
+    Public Sub Delete() Implements PLLIB.IDeletable.Delete
         ' An expression counted in report_entity cannot be deleted. The usage check runs before
         ' the locked-container check.
         If IsExpressionUsed() Then
@@ -884,7 +905,7 @@ Friend Class CXLentExpr
     ''' adjusted, and only then is the record written. Every adjustment compares the type still
     ''' stored in RawData with the new value from the edit form.
     ''' </summary>
-    Public Sub Update(ByVal Fields As Microsoft.VisualBasic.Collection)
+    Public Sub Update(ByVal Fields As Microsoft.VisualBasic.Collection) Implements PLLIB.IEditable.Update
         AssertDisallowBlankFields(Fields, "name")
         If FeatureSupported(eFeature.CasualLookups) Then
             Dim currLookupType As CXLentExpr.eLookupTypes

@@ -161,7 +161,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
     ''' <summary>
     ''' No derived fields are defined for folders, so this always returns Nothing.
     ''' </summary>
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         'DerivedField :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           Object
@@ -559,7 +559,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
     ''' A key with no matching icon makes the conversion fail. Because errors are ignored, the
     ''' property then returns Nothing instead of raising.
     ''' </summary>
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ISignalUI.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         'ToolbarPic :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           StdPicture
@@ -584,7 +584,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
     ''' <summary>
     ''' Always True, so the hosting GUI routes menu and toolbar events for folders to this object.
     ''' </summary>
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ISignalUI.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         'msubUsesToolbar :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           none
@@ -638,6 +638,8 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
         eETLPackage = 10
         eFusionXML = 11
         eFusionHTML = 12
+        ' the consolidation over several company databases
+        eEnterpriseReport = eConsolidationReport
 
     End Enum
 
@@ -702,7 +704,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
         End Get
     End Property
 
-    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IDescribable.LargeIcon
+    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IDisplay.LargeIcon
         'LargeIcon :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           StdPicture
@@ -721,7 +723,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
         End Get
     End Property
 
-    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IDescribable.Preview
+    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IDisplay.Preview
         'Preview :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           StdPicture
@@ -743,7 +745,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
     ''' <summary>
     ''' Uses TypeKEY, so the icon follows the launch mode.
     ''' </summary>
-    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IDescribable.SmallIcon
+    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IDisplay.SmallIcon
         'SmallIcon :
         '   [type]          Property (Public/ReadOnly)
         '   [rep]           Icon

@@ -54,6 +54,8 @@ Friend Class CXLentOperator
         eNotInSubQuery
         eInParallelQuery
         eNotInParallelQuery
+        eBetweenSubQuery
+        eNotBetweenSubQuery
 
     End Enum
 

@@ -25,7 +25,7 @@ Partial Class CXLentReport
     Public Sub CustomMandatoryAssertions() Implements _IExposeMandatoryFields.CustomMandatoryAssertions
     End Sub
 
-    Public Function ActionMove(ByVal OriginalPlaceID As Integer, ByVal NewPlaceID As Integer) As Object
+    Public Function ActionMove(ByVal OriginalPlaceID As Integer, ByVal NewPlaceID As Integer) As Object Implements PLLIB.IMoveable.ActionMove
         On Error GoTo HandleErrs
         Dim bTransStarted As Boolean
         ' A target of -1 returns Nothing and changes nothing, while moving to the same folder

@@ -90,7 +90,7 @@ Partial Friend Class CXLentReport
 #End Region
 
 #Region "ICustomMethod"
-    Public Sub AddContextSensitiveItems(ByRef arrCustMethods As Object, Optional ByVal GetDescriptions As Boolean = False) Implements PLLIB.ICustomMethods.AddContextSensitiveItems
+    Public Sub AddContextSensitiveItems(ByRef arrCustMethods As Object, Optional ByVal GetDescriptions As Boolean = False)
 
         Dim bAllowExport As Boolean
         Dim bAllowExportClosedShopService As Boolean

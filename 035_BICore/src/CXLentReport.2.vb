@@ -31,7 +31,7 @@ Partial Friend Class CXLentReport
     ''' same column with different captions or edit methods. Fields enumerate in the order the Add
     ''' calls run.
     ''' </summary>
-    ReadOnly Property EditFields As Collection Implements IBrowsable.EditFields
+    ReadOnly Property EditFields As Collection Implements PLLIB.IEditable.EditFields
 #Enable Warning IDE1006 ' Naming Styles
         Get
             Dim bIsStandardReport As Boolean

@@ -104,7 +104,7 @@ Partial Class CXLentReport
         End Get
     End Property
 
-    Public ReadOnly Property MyGroup() As PLLIB.IBrowsable Implements PLLIB.ICustomMethods.MyGroup
+    Public ReadOnly Property MyGroup() As PLLIB.IBrowsable
         Get
             If gblnTracing Then TraceLogMsg("In MyGroup", "CALL ROUTINE")
             Dim strSQL As String

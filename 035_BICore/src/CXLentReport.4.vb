@@ -481,7 +481,7 @@ Partial Class CXLentReport
 		End Get
 	End Property
 
-	Public Property FunctionalGUID As String Implements IEditable.FunctionalGUID
+	Public Property FunctionalGUID As String
 		Get
             ' When feature 30 is not supported, the getter returns Nothing.
             If FeatureSupported(30) Then
@@ -663,27 +663,27 @@ Partial Class CXLentReport
 
 #Region "IBrowsable Methods"
 
-	Public Sub MoveFirst() Implements IMoveable.MoveFirst
+	Public Sub MoveFirst() Implements PLLIB.IBrowsable.MoveFirst
 		'Move to the first position in the browsing
 		'recordset.
         rstData.MoveFirst()
 
 	End Sub
 
-	Public Sub MoveLast() Implements IMoveable.MoveLast
+	Public Sub MoveLast() Implements PLLIB.IBrowsable.MoveLast
 		'Move to the last position in the
 		'recordset.
         rstData.MoveLast()
 
 	End Sub
 
-	Public Sub MoveNext() Implements IMoveable.MoveNext
+	Public Sub MoveNext() Implements PLLIB.IBrowsable.MoveNext
 		'Move the recordset Next
         rstData.MoveNext()
 
 	End Sub
 
-	Public Sub MovePrevious() Implements IMoveable.MovePrevious
+	Public Sub MovePrevious() Implements PLLIB.IBrowsable.MovePrevious
 	End Sub
 
 #End Region 'IBrowsable Methods

@@ -32,7 +32,7 @@ Partial Friend Class CXLentReport
     Implements _IExposeMandatoryFields
 
 
-    Public Overloads Sub Update(ByVal Fields As Collection)
+    Public Overloads Sub Update(ByVal Fields As Collection) Implements PLLIB.IEditable.Update
         Const ThisSub As String = "Report.Update()"
         If gblnTracing Then TraceLogMsg("In Report.Update", cstrCALLROUTINE)
         AssertPermissionCheck(New Object() {CType(10101, eSecuredActions), CType(10103, eSecuredActions)}, -1)

@@ -309,7 +309,7 @@ Partial Friend Class CXLentReport
     End Function
 
 
-    Public Function Design(Optional ByVal NoPrompts As Boolean = False) As Object Implements PLLIB.IEditable.Design
+    Public Function Design(Optional ByVal NoPrompts As Boolean = False) As Object
         'DESCRIPTION:
         '   This function is called by the Windows Application.
         '   It determines which template should be opened, then opens it in Excel.

@@ -126,7 +126,7 @@ Partial Friend Class CXLentReport
         End Get
     End Property
 
-    ReadOnly Property DerivedField(Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    ReadOnly Property DerivedField(Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
             ' Names match without regard to case. An unknown name returns Nothing.
             Select Case UCase(Name)
@@ -398,7 +398,7 @@ Partial Friend Class CXLentReport
         End Get
     End Property
 
-    ReadOnly Property ToolbarPic(Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.ToolbarPic
+    ReadOnly Property ToolbarPic(Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             ' A key that cannot be turned into a picture yields Nothing instead of an error.
             On Error Resume Next

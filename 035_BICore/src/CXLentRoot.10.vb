@@ -25,7 +25,7 @@ Imports Newtonsoft.Json.Linq
 ' Class: CXLentRoot
 '//////////////////
 Partial Public Class CXLentRoot
-	Implements IBrowsable, IAddChildren, IEditable, IDisplay, ICustomMethods, IPasteInto, IMessageBoard, IPermissionCheck, ISnapChooseIcon, ISignalUI
+	Implements IBrowsable, IAddChildren, IEditable, IDisplay, ICustomMethods, IPasteInto, IMessageBoard, IPermissionCheck, ISnapChooseIcon, ISignalUI, IDescribable
 
 	Public Delegate Sub ProcessItemsEventEventHandler()
 

@@ -28,7 +28,7 @@ Partial Public Class CXLentRoot
 
 #Region "Menu Functions"
 
-    Public Property MethodDescList As Object Implements PLLIB.IBrowsable.MethodDescList
+    Public Property MethodDescList As Object Implements PLLIB.ICustomMethods.MethodDescList
         Get
             ' This starts as Nothing and is built up one AddToArray call at a time, so menu order
             ' is call order. If no condition adds anything, the property returns Nothing rather

@@ -3,7 +3,7 @@ Imports PLLIB
 Partial Public Class CXLentRoot
     Implements PLLIB.IBrowsable, PLLIB.IAddChildren, PLLIB.IEditable, PLLIB.IDisplay, PLLIB.ICustomMethods, PLLIB.IPasteInto, PLLIB.IMessageBoard, PLLIB.IPermissionCheck, PLLIB.ISnapChooseIcon, PLLIB.ISignalUI
 
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.IBrowsable.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             ' If the icon lookup fails, the error is swallowed and the property returns
             ' Nothing.
@@ -14,24 +14,24 @@ Partial Public Class CXLentRoot
         End Get
     End Property
 
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.IBrowsable.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
             ' Always True, so the host asks ToolbarPic for its images.
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IBrowsable.LargeIcon
+    Public ReadOnly Property LargeIcon() As stdole.StdPicture Implements PLLIB.IDisplay.LargeIcon
         Get
         End Get
     End Property
 
-    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IBrowsable.Preview
+    Public ReadOnly Property Preview() As stdole.StdPicture Implements PLLIB.IDisplay.Preview
         Get
         End Get
     End Property
 
-    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IBrowsable.SmallIcon
+    Public ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IDisplay.SmallIcon
         Get
             Return TryGetIcon(TypeKEY)
         End Get
@@ -281,7 +281,7 @@ Partial Public Class CXLentRoot
         End Get
     End Property
 
-    Public Property UI() As Object Implements PLLIB.ICustomMethods.UI
+    Public Property UI() As Object Implements PLLIB.ISignalUI.UI
         Get
             UI = moUI
         End Get

@@ -179,7 +179,7 @@ ErrorHandler:
   End Sub
 
 
-  Public Sub OpenLogFile() Implements PLLIB.ICustomMethods.OpenLogFile
+  Public Sub OpenLogFile()
     AssertPermissionCheck(New Object() {PLLIB.eSecuredActions.eAdminToolsAccess, PLLIB.eSecuredActions.eImportRolesAccess})
 
     Dim strMsgDesc As String
@@ -193,7 +193,7 @@ ErrorHandler:
 
   End Sub
 
-  Public Sub KillLogFile() Implements PLLIB.ICustomMethods.KillLogFile
+  Public Sub KillLogFile()
     'Log File per Validation session
     Dim strMsgDesc As String
 
@@ -212,7 +212,7 @@ ErrorHandler:
 
   End Sub
 
-  Public Sub ConfigRenderer() Implements PLLIB.ICustomMethods.ConfigRenderer
+  Public Sub ConfigRenderer()
     Dim lclRenderCfg As CXLentRenderConfig
     Dim lobjTempResults
 
@@ -260,7 +260,7 @@ ErrorHandler:
   End Sub
 
 
-  Public Sub RefreshCredentials() Implements PLLIB.ICustomMethods.RefreshCredentials
+  Public Sub RefreshCredentials()
     If eLaunchMode = eRunMode.eAdmin Then
       SecurityChecks(eRunMode.eAdmin)
     ElseIf eLaunchMode = eRunMode.eClient Then

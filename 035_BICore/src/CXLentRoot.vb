@@ -125,7 +125,7 @@ Partial Public Class CXLentRoot
         End Get
     End Property
 
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.Item
         Get
 
             Select Case Name
@@ -210,20 +210,20 @@ Partial Public Class CXLentRoot
         End Get
     End Property
 
-    Public ReadOnly Property Description() As Object Implements IDisplay.Description
+    Public ReadOnly Property Description() As Object Implements PLLIB.IDescribable.Description
         Get
             Description = modIxsaNixAdmin.GLOB.AXLentAdmin.Labels("D_ROOT")
         End Get
     End Property
 
 
-    Public ReadOnly Property Explain() As Object Implements ICustomMethods.Explain
+    Public ReadOnly Property Explain() As Object Implements PLLIB.IDescribable.Explain
         Get
 
         End Get
     End Property
 
-    Public ReadOnly Property Help() As Object Implements ICustomMethods.Help
+    Public ReadOnly Property Help() As Object Implements PLLIB.IDescribable.Help
         Get
 
         End Get

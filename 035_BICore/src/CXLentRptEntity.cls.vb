@@ -40,7 +40,7 @@ Friend Class CXLentRptEntity
         End Get
     End Property
 
-    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.DerivedField
+    Public ReadOnly Property DerivedField(ByVal Name As String) As Object Implements PLLIB.IBrowsable.Item
         Get
             ' The lookup ignores case. An unknown name returns Nothing.
             Select Case UCase(Name)
@@ -265,13 +265,13 @@ ErrorHandler:
         End Get
     End Property
 
-    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.IDisplay.ToolbarPic
+    Public ReadOnly Property ToolbarPic(ByVal Key As String) As stdole.StdPicture Implements PLLIB.ICustomMethods.Item
         Get
             Return Nothing
         End Get
     End Property
 
-    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.IDisplay.UsesToolbar
+    Public ReadOnly Property UsesToolbar() As Boolean Implements PLLIB.ICustomMethods.UsesToolbar
         Get
             Return False
         End Get

@@ -19,6 +19,23 @@ Friend Class CXLentRptEntityGrp
     Implements IDisplay
     Implements _IDeleteableOverride
 
+    ''' <summary>The group IDs (modMetaData.enumRptEntityGroups) under the names the UI uses.</summary>
+    Public Enum enumType
+        DISPLAY = modMetaData.enumRptEntityGroups.eDisplay
+        FILTER = modMetaData.enumRptEntityGroups.eFilter
+        PARAMETER = modMetaData.enumRptEntityGroups.eParameter
+        SORT = modMetaData.enumRptEntityGroups.eSort
+        AGG_FILTER = modMetaData.enumRptEntityGroups.eAggFilter
+        AGG_PARAMETER = modMetaData.enumRptEntityGroups.eAggParameter
+        UNION_LINK = modMetaData.enumRptEntityGroups.eUnionChildReport
+        COL_DIMENSION = modMetaData.enumRptEntityGroups.eCubeColDimension
+        ROW_DIMENSION = modMetaData.enumRptEntityGroups.eCubeRowDimension
+        MEASURE = modMetaData.enumRptEntityGroups.eCubeMeasure
+        CUBE_DEF_DIMENSION = modMetaData.enumRptEntityGroups.eCubeDefDimension
+        CUBE_DEF_MEASURE = modMetaData.enumRptEntityGroups.eCubeDefMeasure
+        PAGE_DIMENSION = modMetaData.enumRptEntityGroups.eCubePageDimension
+    End Enum
+
     Private rstData As ADODB.Recordset
 	Private moParent As IBrowsable
 	Private moChildren As IBrowsable
@@ -789,7 +806,7 @@ getContainer:
         End Get
     End Property
 
-    ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.DerivedField
+    ReadOnly Property DerivedField(ByVal Name As String) As Object Implements IBrowsable.Item
         Get
 
         End Get
@@ -855,7 +872,7 @@ getContainer:
             TypeName = GLL("OBJ_REP_ENT_TYPE_GROUP", ID)
         End Get
     End Property
-    Public ReadOnly Property AllowDelete() As Boolean Implements IDeletable.AllowDelete, _IDeleteableOverride.AllowDelete
+    Public ReadOnly Property AllowDelete() As Boolean Implements _IDeleteableOverride.AllowDelete
         Get
             ' The source-container group cannot be deleted; every other group can.
             If ID = modMetaData.enumRptEntityGroups.eSourceContainer Then 'eSourceConnection
@@ -866,19 +883,19 @@ getContainer:
         End Get
     End Property
 
-    ReadOnly Property LargeIcon() As StdPicture Implements IBrowsable.LargeIcon
+    ReadOnly Property LargeIcon() As StdPicture Implements PLLIB.IDisplay.LargeIcon
         Get
             LargeIcon = Nothing
         End Get
     End Property
 
-    ReadOnly Property Preview() As StdPicture Implements IBrowsable.Preview
+    ReadOnly Property Preview() As StdPicture Implements PLLIB.IDisplay.Preview
         Get
             Preview = Nothing
         End Get
     End Property
 
-    ReadOnly Property SmallIcon() As System.Drawing.Icon Implements IBrowsable.SmallIcon
+    ReadOnly Property SmallIcon() As System.Drawing.Icon Implements PLLIB.IDisplay.SmallIcon
         Get
             Return TryGetIcon(TypeKEY)
         End Get

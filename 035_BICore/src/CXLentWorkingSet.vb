@@ -90,7 +90,7 @@ Partial Friend Class CXLentWorkingSet
         End Set
     End Property
 
-    Private ReadOnly Property IBrowsable_RawData() As ADODB.Recordset
+    Private ReadOnly Property IBrowsable_RawData() As ADOR.Recordset Implements PLLIB.IBrowsable.RawData
         Get
             IBrowsable_RawData = rstData
         End Get

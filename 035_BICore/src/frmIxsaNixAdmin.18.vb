@@ -390,8 +390,8 @@ Partial Friend Class frmIxsaNixAdmin
                             ' on later selections. The Using block disposes the converted image
                             ' once it has been added.
                             If Not Me.imgToolbar.Images.ContainsKey(strMethodCalls(lngCnt)) Then
-                                If Not ocm.ToolbarPic(strMethodCalls(lngCnt)) Is Nothing Then
-                                    Using Img As System.Drawing.Image = Microsoft.VisualBasic.Compatibility.VB6.Support.IPictureDispToImage(ocm.ToolbarPic(strMethodCalls(lngCnt)))
+                                If Not ocm.Item(strMethodCalls(lngCnt)) Is Nothing Then
+                                    Using Img As System.Drawing.Image = Microsoft.VisualBasic.Compatibility.VB6.Support.IPictureDispToImage(ocm.Item(strMethodCalls(lngCnt)))
                                         Me.imgToolbar.Images.Add(strMethodCalls(lngCnt), Img)
                                     End Using
                                 End If

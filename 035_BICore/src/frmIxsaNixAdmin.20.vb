@@ -171,6 +171,17 @@ Partial Friend Class frmIxsaNixAdmin
     End Sub
 
 
+    ''' <summary>
+    ''' The licence or trial warning the start sets; it stands in the status bar's first panel
+    ''' with the warning image.
+    ''' </summary>
+    Public WriteOnly Property Warning() As String
+        Set(ByVal value As String)
+            _stsMain_Progress.Text = value
+            _stsMain_Progress.Image = imgToolbar.Images("Warn1")
+        End Set
+    End Property
+
     Public Sub Progress(ByVal value As Integer, ByVal Max As Integer, ByVal Min As Integer, ByVal Title As String, Optional ByVal YieldEvents As Boolean = True)
 
         On Error GoTo UrgentErrors

@@ -519,8 +519,6 @@ ErrLabel:
         Dim Index As Integer
         Dim lngI As Integer
 
-        Dim oPLWarns As PLLIB.CLWarns
-
         Index = HitItem.Index
 
         If c Is Nothing Then

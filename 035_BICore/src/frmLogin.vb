@@ -10,6 +10,11 @@ Friend Class frmLogin
         eUserPswd = 1
         ePasswordOnly = 2
         eUserLocked = 3
+        ' the workstation login modes stored for the Ixmerix web service
+        elmPromptSelect = PLLIB.eIxmerixWSLoginModes.ePrompt
+        elmStandardGaldevio = PLLIB.eIxmerixWSLoginModes.eStandard
+        elmIntegratedGaldevio = PLLIB.eIxmerixWSLoginModes.eIntegrated
+        elmWorkstationGaldevio = PLLIB.eIxmerixWSLoginModes.eWorkstaion
     End Enum
 
     ''' <summary>

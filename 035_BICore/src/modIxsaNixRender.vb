@@ -13,6 +13,7 @@ Module modIxsaNixRender
         eCopyArray = 2                  'much faster
         eQueryDef = 3                   'avoid - occassional problems!!
         eCopyCellByCell = 4             'avoid - too slow!!
+        eXDTEFromColA1 = eCopyArray
     End Enum
 
     Public Function GetAbortIfNoData() As Boolean

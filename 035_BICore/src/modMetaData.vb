@@ -944,6 +944,7 @@ HandleError:
         ePastelLowEnd
         ePastelHighEnd
         eTrial
+        eTrialPeriod = eTrial
 
     End Enum
 
@@ -1497,10 +1498,10 @@ HandleError:
         ' UPDATE_EXIST_ONLY
 
         Dim arr
-        arr = New Object() {PLLIB.CXLEntAdmin.CXLEntReport.eDataPumpAction.eAppendIfNotExist,
-                     PLLIB.CXLEntAdmin.CXLEntReport.eDataPumpAction.eAppend,
-                     PLLIB.CXLEntAdmin.CXLEntReport.eDataPumpAction.eAppendOrUpdate,
-                     PLLIB.CXLEntAdmin.CXLEntReport.eDataPumpAction.eUpdate}
+        arr = New Object() {CXLentReport.eDataPumpAction.eAppendIfNotExist,
+                     CXLentReport.eDataPumpAction.eAppend,
+                     CXLentReport.eDataPumpAction.eAppendOrUpdate,
+                     CXLentReport.eDataPumpAction.eUpdate}
         DataPumpLoadActionIDs = arr
 
 

@@ -30,6 +30,31 @@ Module modPLGUI
         ePickDateTime = 9
         ePickPath = 10
         eInputSinglePassword = 11
+        ' further names callers use for the modes above
+        eSelect = eSingle
+        eSimpleSelect = eSingle
+        eFullNodeSelect = eSingle
+        eLookupKey = eSingle
+        eUserLookup = eSingle
+        eMultiSelect = eMultiple
+        esMultiSelect = eMultiple
+        eSelectMultiple = eMultiple
+        eSelect_Multiple = eMultiple
+        eSelectMultipleEntries = eMultiple
+        eSelectMultipleButNotAll = eMultiple
+        eSelectAllNone = eMultiple
+        eFullNodeMultiSelect = eMultiple
+        eInputMultiple = eMultiple
+        eGrid = eMultiple
+        eSingleSelect = eInputSingle
+        eSelectSpecial = eInputSingle
+        eLookupKeyFromNewInput = eInputSingle
+        esExisting = eComboInput
+        eLookupCombo = eComboInput
+        eFolderSelect = ePickPath
+        eSaveAs = ePickPath
+        eSingleRecord = ePickPath
+        eSelectComboList = eInputSinglePassword
     End Enum
 
     Public Structure PickerSizing
@@ -210,9 +235,9 @@ Module modPLGUI
                                 End If
                             Else
                                 If X.SubItems.Count > i + 1 Then
-                                    X.SubItems(i + 1).Text = MapNull(Data.DerivedField(Mid(FieldsAsSubItems(i), 2)), MapNullChar)
+                                    X.SubItems(i + 1).Text = MapNull(Data.Item(Mid(FieldsAsSubItems(i), 2)), MapNullChar)
                                 Else
-                                    X.SubItems.Insert(i + 1, New ListViewItem.ListViewSubItem(Nothing, CStr(MapNull(Data.DerivedField(Mid(FieldsAsSubItems(i), 2)), MapNullChar))))
+                                    X.SubItems.Insert(i + 1, New ListViewItem.ListViewSubItem(Nothing, CStr(MapNull(Data.Item(Mid(FieldsAsSubItems(i), 2)), MapNullChar))))
                                 End If
                             End If
                         Next i

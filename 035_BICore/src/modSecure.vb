@@ -46,6 +46,8 @@ Module modSecure
       eWebLicense = 2
       eDisabledLicense = 3
       eRMNGLicense = 4
+      ' no licence at all: no workstation level equals it, so the mode check always runs
+      eNone = -1
    End Enum
 
 
