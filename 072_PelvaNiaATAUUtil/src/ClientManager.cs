@@ -101,6 +101,48 @@ namespace PelvaNia.AT_AU.Util
             }
         }
 
+        /// <summary>
+        /// Downloads the update a grid row names into the download folder, reporting progress 0 to
+        /// 100, then verifies the signed archive and unpacks it. With install, the product is closed,
+        /// its pre-install actions run, the unpacked installer runs to its end, then its post-install
+        /// actions. Returns an empty string on success, otherwise what went wrong.
+        /// </summary>
+        public string DownloadUpdate(BindingProduct bp, bool install, Action<int> progress)
+        {
+            PluginManager pm = Pluginmanager ?? new PluginManager("");
+            ManagedProductInfo mpi = pm.GetManagedProduct(bp.ProductId);
+            if (mpi == null)
+                return "Could not find plug-in to support requested product.";
+            using (AutoUpdateClient client = CreateClient())
+            {
+                ISoftwareUpdate update = Array.Find(client.CheckForUpdatesEx(ToAppInstall(mpi)) ?? new ISoftwareUpdate[0],
+                    u => u.VersionId == bp.NewVersion && u.FileName == bp.FileName);
+                if (update == null)
+                    return "The update is no longer offered.";
+                bool downloaded = false;
+                string message = string.Empty;
+                client.ProgressUpdated += (int id, ISoftwareUpdate u, int percent, int bytes, ref bool cancel) => progress?.Invoke(percent);
+                client.DownloadCompleted += (int id, ISoftwareUpdate u, bool success, string text) => { downloaded = success; message = text; };
+                client.DownloadUpdate(update);
+                if (!downloaded)
+                    return string.IsNullOrEmpty(message) ? "Download failed." : message;
+                message = client.VerifyAndUnpack(update, update.FileName);
+                if (!string.IsNullOrEmpty(message) || !install)
+                    return message;
+                string installer = Path.Combine(client.DownloadDir.TrimEnd('\\'), Path.GetFileNameWithoutExtension(update.FileName) + ".exe");
+                if (!File.Exists(installer))
+                    return "No installer was found in " + update.FileName + ".";
+                string description;
+                pm.CloseProduct(bp.ProductId, out description);
+                CleanUpRunningProcesses(bp.ProductId, mpi.Executables);
+                if (!pm.PreInstallActions(bp.ProductId, out description))
+                    return description;
+                using (Process setup = Process.Start(installer, new SoftwareUpdate(update).LaunchParms ?? string.Empty))
+                    setup.WaitForExit();
+                return pm.PostInstallActions(bp.ProductId, out description) ? string.Empty : description;
+            }
+        }
+
         /// <summary>Ends every other running console.</summary>
         public static void ShutDownConsole()
         {

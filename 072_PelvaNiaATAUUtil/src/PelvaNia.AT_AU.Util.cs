@@ -142,7 +142,7 @@ namespace PelvaNia.AT_AU.Util
         public string UpdateTypeId { get; set; }
         public DateTime ExpiryDate { get; set; }
 
-        public enum MnSState { NotApplicable, Active, NearingExpiry, Expired, Overridden }
+        public enum MnSState { NotApplicable, Active, NearingExpiry, Expired, Overridden, Missing, Abort }
 
         #endregion
 

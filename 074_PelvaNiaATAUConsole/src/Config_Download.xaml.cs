@@ -65,6 +65,13 @@ namespace PelvaNia.AT_AU.Console
         }
 
 
+        /// <summary>Shows each inventoried product with its download action.</summary>
+        private void LoadAvailProducts()
+        {
+            gridProduct.ItemsSource = productactions.BindListProductAction;
+            RefreshMyData();
+        }
+
         public void RefreshMyData()
         {
             gridProduct.RefreshData();

@@ -195,7 +195,7 @@ namespace PelvaNia.AT_AU.Console
                 {
                     string txt = value.Trim();
                     txt = txt.Substring(0, 100);
-                    MyMessageBox("(MsgOverrideCodeLength", image: MessageBoxImage.Warning);
+                    MyMessageBox("MsgOverrideCodeLength", image: MessageBoxImage.Warning);
                     ((TextBox)sender).Text = txt;
 
                 }

@@ -14,6 +14,7 @@ namespace PelvaNia.AT_AU.Console
     using System.Text;
     using System.Windows.Media;
     using Util.Resources;
+    using Localization = Util.Resources.Localization;
 
     #endregion
 
