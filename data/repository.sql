@@ -1002,3 +1002,53 @@ ALTER TABLE company ADD COLUMN hash VARCHAR(255);
 ALTER TABLE company ADD COLUMN pr1_licenses INTEGER;
 ALTER TABLE company ADD COLUMN oth1_licenses INTEGER;
 ALTER TABLE licence ADD COLUMN last_accessed DATETIME;
+
+-- Rights the security manager keeps per role: acl rows name a secured object and action, ace rows
+-- give them to a role.
+ALTER TABLE acl ADD COLUMN name VARCHAR(255);
+ALTER TABLE acl ADD COLUMN function_id INTEGER;
+ALTER TABLE acl ADD COLUMN restrictive INTEGER;
+ALTER TABLE ace ADD COLUMN name VARCHAR(255);
+ALTER TABLE ace ADD COLUMN role_id INTEGER;
+
+-- Reports a tenant may reach (tenant_access rows of object type 6, a report).
+CREATE VIEW vw_tenant_report_acc AS SELECT tenant_id, object_id FROM tenant_access WHERE object_type_id = 6;
+
+-- Report settings and folder-membership stamps the report lists (018 DetailedReportList) read.
+ALTER TABLE report ADD COLUMN auto_format_sheet_1 INTEGER;
+ALTER TABLE report ADD COLUMN hide_sheet_1 INTEGER;
+ALTER TABLE report ADD COLUMN protect_book INTEGER;
+ALTER TABLE report ADD COLUMN retain_run_instances INTEGER;
+ALTER TABLE report ADD COLUMN instance_audit INTEGER;
+ALTER TABLE report ADD COLUMN add_dt_stamp DATETIME;
+ALTER TABLE report ADD COLUMN mod_dt_stamp DATETIME;
+ALTER TABLE report ADD COLUMN output_to INTEGER;
+ALTER TABLE report ADD COLUMN close_on_completion INTEGER;
+ALTER TABLE report ADD COLUMN book_pswd VARCHAR(255);
+ALTER TABLE report ADD COLUMN sys_module VARCHAR(255);
+ALTER TABLE report ADD COLUMN system_code VARCHAR(255);
+ALTER TABLE report ADD COLUMN udf_int_2 INTEGER;
+ALTER TABLE report ADD COLUMN udf_chr_3 VARCHAR(255);
+ALTER TABLE report ADD COLUMN extra_1 VARCHAR(255);
+ALTER TABLE report ADD COLUMN extra_3 VARCHAR(255);
+ALTER TABLE report ADD COLUMN extra_4 VARCHAR(255);
+ALTER TABLE report ADD COLUMN extra_5 VARCHAR(255);
+ALTER TABLE report ADD COLUMN extra_int_2 INTEGER;
+ALTER TABLE report ADD COLUMN extra_int_3 INTEGER;
+ALTER TABLE report ADD COLUMN extra_int_4 INTEGER;
+ALTER TABLE report ADD COLUMN extra_int_5 INTEGER;
+ALTER TABLE group_detail ADD COLUMN add_dt_stamp DATETIME;
+ALTER TABLE group_detail ADD COLUMN mod_dt_stamp DATETIME;
+
+-- Request-queue columns the request lists and status changes (018 ReportRequest) read and write.
+ALTER TABLE request ADD COLUMN completiontime DATETIME;
+ALTER TABLE request ADD COLUMN errdescription TEXT;
+ALTER TABLE request ADD COLUMN errnumber INTEGER;
+ALTER TABLE request ADD COLUMN instanceid INTEGER;
+ALTER TABLE request ADD COLUMN outputfile VARCHAR(255);
+ALTER TABLE request ADD COLUMN processserver VARCHAR(255);
+ALTER TABLE request ADD COLUMN processid INTEGER;
+ALTER TABLE request ADD COLUMN excelprocessid INTEGER;
+ALTER TABLE request ADD COLUMN requestterminate INTEGER;
+ALTER TABLE request ADD COLUMN shell_extra VARCHAR(255);
+ALTER TABLE request ADD COLUMN repos_code VARCHAR(255);

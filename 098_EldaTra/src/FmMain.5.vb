@@ -489,7 +489,7 @@ Partial Public Class FmMain
 
     End Sub
     Private Sub AppErrorHandler(ByVal Message As String)
-        MessageBox.Show(Message, My.Resources.GENERAL_ERROR_HEADER, vbOKOnly, vbCritical)
+        MessageBox.Show(Message, My.Resources.GENERAL_ERROR_HEADER, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
     End Sub
     ''' <summary>
