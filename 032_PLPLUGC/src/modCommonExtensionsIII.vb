@@ -82,7 +82,7 @@ Partial Module modCommonExtensionsIII
     ''' A browsable list over a 2D array laid out as GetRows gives it (column, row). FieldNames
     ''' name the first columns; the first is the ID and the second the Name.
     ''' </summary>
-    Public Function ArrayToIBrowsable(ByVal Data As Object, ByVal FieldNames As Object) As PLLIB.IBrowsable
+    Public Function ArrayToIBrowsable(ByVal Data As Object, ByVal ParamArray FieldNames() As Object) As PLLIB.IBrowsable
         Dim rs As New ADODB.Recordset
         Dim c As Integer, r As Integer
         For c = LBound(FieldNames) To UBound(FieldNames)
@@ -113,13 +113,14 @@ Partial Module modCommonExtensionsIII
                 arr(c - LBound(Columns), r - LBound(first)) = Columns(c)(r)
             Next
         Next
-        Return ArrayToIBrowsable(arr, FieldNames)
+        Return ArrayToIBrowsable(arr, CType(FieldNames, Object()))
     End Function
 
     Public Function DoesFileExist(ByVal strName As String, Optional ByVal blnThrowException As Boolean = False) As Boolean
         Return Len(strName) > 0 AndAlso File.Exists(strName)
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function WrapPath(ByVal Path As String) As String
         If Len(Path) = 0 Then Return ""
         Return Path & IIf(Right(Path, 1) = "\", "", "\")

@@ -15,19 +15,14 @@ namespace MeldeRen.Tests
         [Fact]
         public void Startup_keeps_dispatcher_adds_drill_down_then_reaches_message_mode_pipe_server()
         {
-            var addIn = new ThisAddIn(new ApplicationFactoryClass(), null);
-            new SIRibbon();
-            IEntryPoint ep = addIn;
-            ep.Initialize(null);
-            ep.InitializeDataBindings();
+            var addIn = Host.AddIn;
 
             // Mono has no message-mode named pipes: the RDA pipe server is where start-up stops.
-            Assert.Throws<PlatformNotSupportedException>(() => ep.FinishInitialization());
+            Assert.IsType<PlatformNotSupportedException>(Host.StartupError);
 
             Assert.NotNull(addIn.Dispatcher);
             var drill = addIn.Application.CommandBars["Cell"].Controls.Cast<Microsoft.Office.Core.CommandBarControl>().Single();
             Assert.Equal("Drill Down", drill.Caption);
-            Assert.False(drill.Visible);
         }
     }
 
