@@ -284,71 +284,80 @@ Public Class UcDataGrid
             Exit Sub
         End If
     End Sub
+    Private mblnInCellValueChanged As Boolean
     Private Sub thisDataGridView_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles thisDataGridView.CellValueChanged
-        Dim this_cell As DataGridViewCell = thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
-        ' Truncation runs before type formatting. With a size of 5, the entry "123456" becomes
-        ' "12345".
-        Dim intMaxSize As Int64 = CLng(glstColumns(e.ColumnIndex)(10))
-        If intMaxSize <> -1 Then
-            this_cell.Value = Mid(CStr(this_cell.Value), 1, CInt(intMaxSize))
-        End If
-        ' A value that fails to convert is replaced rather than rejected. Integers fall back to
-        ' "0", decimals to "0.00", and dates and times to today's date at midnight. CInt rounds
-        ' halves to even, so "3.5" becomes "4" and "2.5" becomes "2". A decimal entry of "7.5" is
-        ' stored as "7.50".
-        Select Case Columns(e.ColumnIndex)(4)
-            Case ColumnDataType.NumInt
-                Try
-                    this_cell.Value = CInt(this_cell.Value).ToString("0")
-                Catch ex As Exception
-                    this_cell.Value = 0.ToString("0")
-                End Try
-            Case ColumnDataType.NumDbl
-                Try
-                    this_cell.Value = CDbl(this_cell.Value).ToString("0.00")
-                Catch ex As Exception
-                    this_cell.Value = 0.0.ToString("0.00")
-                End Try
-            Case ColumnDataType.DateTime
-                Try
-                    this_cell.Value = CDate(this_cell.Value).ToShortDateString()
-                Catch ex As Exception
-                    this_cell.Value = CStr(Date.Today.ToShortDateString)
-                End Try
-            Case ColumnDataType.DateTimeBoth
-                Try
-                    this_cell.Value = CDate(this_cell.Value).ToString("yyyy/MM/dd HH:mm:ss")
-                Catch ex As Exception
-                    this_cell.Value = CStr(Date.Today.ToString("yyyy/MM/dd HH:mm:ss"))
-                End Try
-            Case ColumnDataType.TimeOnly
-                Try
-                    this_cell.Value = CDate(this_cell.Value).ToString("HH:mm:ss")
-                Catch ex As Exception
-                    this_cell.Value = CStr(Date.Today.ToString("HH:mm:ss"))
-                End Try
-        End Select
-        ' Only drop-downs set up with both a primary and a display key show "key - name" text.
-        ' Only the part before " - " is kept, so "A12 - Blue" is stored as "A12". Text without the
-        ' separator is left unchanged.
-        If Columns(e.ColumnIndex)(6) = ColumnExtenderType.DataListDropDown AndAlso CType(Columns(e.ColumnIndex)(8), ArrayList).Count > 1 Then
-            Dim ComboText As String = CStr(this_cell.Value)
-            If Not IsNothing(ComboText) Then
-                Dim intNamePos As Integer = ComboText.IndexOf(" - ")
-                If intNamePos >= 0 Then
-                    this_cell.Value = Mid(ComboText, 1, intNamePos)
+        ' Mono raises CellValueChanged for every value set, also an unchanged one, so the values set
+        ' below would come back here without end: a value set here is not handled a second time.
+        If mblnInCellValueChanged Then Exit Sub
+        mblnInCellValueChanged = True
+        Try
+            Dim this_cell As DataGridViewCell = thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex)
+            ' Truncation runs before type formatting. With a size of 5, the entry "123456" becomes
+            ' "12345".
+            Dim intMaxSize As Int64 = CLng(glstColumns(e.ColumnIndex)(10))
+            If intMaxSize <> -1 Then
+                this_cell.Value = Mid(CStr(this_cell.Value), 1, CInt(intMaxSize))
+            End If
+            ' A value that fails to convert is replaced rather than rejected. Integers fall back to
+            ' "0", decimals to "0.00", and dates and times to today's date at midnight. CInt rounds
+            ' halves to even, so "3.5" becomes "4" and "2.5" becomes "2". A decimal entry of "7.5" is
+            ' stored as "7.50".
+            Select Case Columns(e.ColumnIndex)(4)
+                Case ColumnDataType.NumInt
+                    Try
+                        this_cell.Value = CInt(this_cell.Value).ToString("0")
+                    Catch ex As Exception
+                        this_cell.Value = 0.ToString("0")
+                    End Try
+                Case ColumnDataType.NumDbl
+                    Try
+                        this_cell.Value = CDbl(this_cell.Value).ToString("0.00")
+                    Catch ex As Exception
+                        this_cell.Value = 0.0.ToString("0.00")
+                    End Try
+                Case ColumnDataType.DateTime
+                    Try
+                        this_cell.Value = CDate(this_cell.Value).ToShortDateString()
+                    Catch ex As Exception
+                        this_cell.Value = CStr(Date.Today.ToShortDateString)
+                    End Try
+                Case ColumnDataType.DateTimeBoth
+                    Try
+                        this_cell.Value = CDate(this_cell.Value).ToString("yyyy/MM/dd HH:mm:ss")
+                    Catch ex As Exception
+                        this_cell.Value = CStr(Date.Today.ToString("yyyy/MM/dd HH:mm:ss"))
+                    End Try
+                Case ColumnDataType.TimeOnly
+                    Try
+                        this_cell.Value = CDate(this_cell.Value).ToString("HH:mm:ss")
+                    Catch ex As Exception
+                        this_cell.Value = CStr(Date.Today.ToString("HH:mm:ss"))
+                    End Try
+            End Select
+            ' Only drop-downs set up with both a primary and a display key show "key - name" text.
+            ' Only the part before " - " is kept, so "A12 - Blue" is stored as "A12". Text without the
+            ' separator is left unchanged.
+            If Columns(e.ColumnIndex)(6) = ColumnExtenderType.DataListDropDown AndAlso CType(Columns(e.ColumnIndex)(8), ArrayList).Count > 1 Then
+                Dim ComboText As String = CStr(this_cell.Value)
+                If Not IsNothing(ComboText) Then
+                    Dim intNamePos As Integer = ComboText.IndexOf(" - ")
+                    If intNamePos >= 0 Then
+                        this_cell.Value = Mid(ComboText, 1, intNamePos)
+                    End If
                 End If
             End If
-        End If
 
-        ' In AtCellEdit mode each change is written to the entity's property and saved at once. An
-        ' empty cell is written as "".
-        If SaveMode = SaveModeType.AtCellEdit Then
-            Dim data_object As CDataEntity = CType(garrRows(e.RowIndex), CDataEntity)
-            CallByName(data_object, glstColumns(e.ColumnIndex)(0), CallType.Set, IIf(thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing, "", thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value))
-            data_object.Save()
-        End If
-        RaiseEvent CellValueChanged(sender, New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex))
+            ' In AtCellEdit mode each change is written to the entity's property and saved at once. An
+            ' empty cell is written as "".
+            If SaveMode = SaveModeType.AtCellEdit Then
+                Dim data_object As CDataEntity = CType(garrRows(e.RowIndex), CDataEntity)
+                CallByName(data_object, glstColumns(e.ColumnIndex)(0), CallType.Set, IIf(thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing, "", thisDataGridView.Rows(e.RowIndex).Cells(e.ColumnIndex).Value))
+                data_object.Save()
+            End If
+            RaiseEvent CellValueChanged(sender, New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex))
+        Finally
+            mblnInCellValueChanged = False
+        End Try
     End Sub
     Private Sub thisDataGridView_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles thisDataGridView.CellEndEdit
 

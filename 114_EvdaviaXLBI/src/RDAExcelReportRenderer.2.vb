@@ -36,6 +36,12 @@ Partial Public Class RDAExcelReportRenderer
                                                          "A cell is currently being edited in Excel, please finish editing this cell before trying again."))
         End If
 
+        ' All three settings are captured before the Try, so the Finally block puts back what they
+        ' were also when a check below fails. DisplayAlerts is not changed here but is still restored.
+        blnOldScreenUpdating = workbook.Application.ScreenUpdating
+        blnOldInteractive = workbook.Application.Interactive
+        blnOldDisplayAlerts = workbook.Application.DisplayAlerts
+
         Try
             ' The thread is switched to en-US for the whole render, so any number or date the
             ' steps format as text uses en-US rules whatever the user's locale. The Finally block
@@ -58,12 +64,6 @@ Partial Public Class RDAExcelReportRenderer
 
             'grab the workbook and put it through first
             mobjWB = workbook
-
-            ' All three settings are captured before any is changed, so the Finally block can put
-            ' them back. DisplayAlerts is not changed here but is still restored.
-            blnOldScreenUpdating = workbook.Application.ScreenUpdating
-            blnOldInteractive = workbook.Application.Interactive
-            blnOldDisplayAlerts = workbook.Application.DisplayAlerts
 
             ' Interactive is switched off so the user cannot work in Excel while the steps write
             ' to the sheet. ScreenUpdating stays on while this runs.

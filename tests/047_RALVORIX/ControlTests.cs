@@ -48,28 +48,44 @@ namespace RALVORIX.Tests
             Assert.ThrowsAny<ArgumentException>(() => new CTreeObjIdentifier("Folder.3").ClassID);
         }
 
-        // ucExplorer's own tree runs these module calls; the control itself needs its image list
-        // resource, which this runtime cannot read.
         [Fact]
         public void ExplorerTreeListsChildrenAndRunsCustomMethod()
         {
-            var tree = new TreeView();
-            modNETEntityInterface.ShowAIEntityTreeNode(ref tree, new CTreeObjIdentifier("ALTest.Folder.2"), false, ref Unused, "");
-            var root = tree.Nodes[0];
-            Assert.Equal("Folder 2", root.Text);
-            Assert.Equal("ALTest.Folder.2", root.Tag);
+            // The worker reports back through this thread's message loop, as in the program.
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+            using (var form = new Form())
+            {
+                var explorer = new ucExplorer();
+                var jobs = new Panel { Visible = false };
+                form.Controls.Add(explorer);
+                form.Controls.Add(jobs);
+                form.Show();
+                explorer.AddRootNode("ALTest.Folder.2");
+                var tree = explorer.tvwExplore;
+                Assert.Equal("Folder 2", tree.Nodes[0].Text);
 
-            modNETEntityInterface.ShowAIEntityTreeNode(ref tree, new CTreeObjIdentifier((string)root.Tag), true, ref root, "");
-            Assert.Equal(new[] { "Item 1", "Item 2" }, root.Nodes.Cast<TreeNode>().Select(n => n.Text));
+                tree.SelectedNode = tree.Nodes[0];
+                explorer.tvwExploreRefresh();
+                Assert.Equal(new[] { "Item 1", "Item 2" }, tree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
 
-            var child = root.Nodes[1];
-            var methods = (ALLIB.IACustomMethods)modNETEntityInterface.GetAEntityObjectFromNode(ref child, "");
-            Assert.Equal(new[] { "Archive the item" }, new[] { (string)methods.MethodDescList.GetValue(1) });
-            methods.ExecMethod((string)methods.MethodCallList.GetValue(1));
-            Assert.Contains("Archive:2", ALTest.Item.Calls);
+                tree.SelectedNode = tree.Nodes[0].Nodes[1];
+                var menu = explorer.mnuCustomMethods.Items.Cast<ToolStripItem>().ToList();
+                Assert.Equal(new[] { "Refresh the item", "Archive the item" }, menu.Select(i => i.Text));
+                menu[0].PerformClick();
+                Assert.Contains("Refresh:2", ALTest.Item.Calls);
+
+                // In the background the method runs on a worker, and the job tree shows its outcome.
+                explorer.ExecMethodsAsynchronously = true;
+                explorer.ThreadManageControlContainer = jobs;
+                menu[1].PerformClick();
+                var job = jobs.Controls.OfType<ucThreadManage>().Single().Tree.Nodes.Cast<TreeNode>().Last();
+                for (int i = 0; i < 200 && job.Nodes.Count == 0; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(10); }
+                Assert.Equal("Archive", job.Text);
+                Assert.Equal("Completed", job.Nodes[0].Text);
+                Assert.True(jobs.Visible);
+                Assert.Contains("Archive:2", ALTest.Item.Calls);
+            }
         }
-
-        static TreeNode Unused;
 
         [Fact]
         public void UnknownEntityClassIsNotCreated()
