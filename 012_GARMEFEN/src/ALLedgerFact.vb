@@ -46,7 +46,7 @@ Public Class ALLedgerFact
     '@object returns a new instance of the CDataEntity derived class
     '   Factory method creates instance of this class
     Public Overrides Function GetNewInstance() As Object
-        GetNewInstance = New ALCostCode(ConnectionString)
+        GetNewInstance = New ALLedgerFact(ConnectionString)
     End Function
 
     '@object used to set object level exposers for child object (Collections)

@@ -32,7 +32,7 @@ Public Class CComm
 
 		Dim SMTP As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(pServer, pPort)
 		' Authenticates as the account the process runs under.
-		SMTP.UseDefaultCredentials = True
+		SMTP.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials
 		SMTP.Send(objMail)
 	End Sub
 

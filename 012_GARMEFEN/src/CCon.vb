@@ -316,7 +316,7 @@ Friend Class CCon
 
             ' use_date_time_format is read only when the feature is supported; otherwise the
             ' result is always False.
-            If FeatureSupported(AccessFeatureConstants.ZReportsDateTimeFormating) Then
+            If FeatureSupported(F_CON_USE_DATE_TIME_FORMAT) Then
                 lsDateFormatResult = MapNull(Me.raw_data.Item("use_date_time_format"), False)
             Else
                 lsDateFormatResult = False

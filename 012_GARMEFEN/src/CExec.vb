@@ -106,7 +106,7 @@ Friend Class CExec
 
 		i = InStr(modSQL, "@")
 		Do While i > 0
-			j = InStr(i + 1, modSQL, "@")
+			j = InStr(CInt(i + 1), modSQL, "@")
 			If j > 0 Then
 				testString = Mid(modSQL, i, j - i + 1)
 				If InStr(testString, " ") <> 0 Then

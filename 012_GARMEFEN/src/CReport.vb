@@ -1642,7 +1642,7 @@ Friend Class CReport
             Case LookupTypesEnum.eDerivedBaseTable
                 Dim ARRtext As String
                 'Execute the lookup query.
-                ARRtext = oExpr.Item(blnDistinctLookup)
+                ARRtext = oExpr.LookupSQLBaseTable(blnDistinctLookup)
                 'Get different response based on execution mode. In fact, if the
                 'invoke method is called from an ASP code, this must retun the invocation code to
                 'be assigned to a temporary variable by the ASP caller, since RunTimeInvoke 

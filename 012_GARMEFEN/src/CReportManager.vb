@@ -341,7 +341,7 @@ Public Class CReportManager
     ''' </summary>
     Public Sub RptEntity_GetByReport(ByVal iReportID As Integer)
         Try
-            Dim objGrp As New FENVELIN.CRptEntityGrp()
+            Dim objGrp As New CRptEntityGrp()
 
             objGrp.ThisID = 4  'Report Entities = Type 4
             objGrp.CastBrowsable.Refresh()

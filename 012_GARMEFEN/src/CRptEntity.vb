@@ -153,8 +153,8 @@ Friend Class CRptEntity
 	Public ReadOnly Property Comparator As String
 		Get
 			
-			Dim objSystemVariable As CSystemVariable
-			objSystemVariable = New CSystemVariable
+			Dim objSystemVariable As Object
+			objSystemVariable = CreateObject(CLSID_SYSVAR_TOOL)
 			
 			' A comparator containing "@" is resolved through CSystemVariable.Value. Any other
 			' comparator is returned as stored, and a null one comes back as "".

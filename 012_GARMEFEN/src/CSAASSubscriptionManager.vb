@@ -317,13 +317,13 @@ Public Class CSAASSubscriptionManager
             Dim dr As DataRow
             Dim skipProduct As Boolean = False
             If product.Active Then
-                pp = product.GetPrice(customer.CustomerCountry.ID, CSAASSubscriptionUnit.SubscriptionUnitEnum.eUses, _
+                pp = product.CurrentPrice(customer.CustomerCountry.ID, CSAASSubscriptionUnit.SubscriptionUnitEnum.eUses, _
                                       CSAASSubscriptionType.SubscriptionTypeEnum.eOnceOff)
 
-                ppM = product.GetPrice(customer.CustomerCountryId, CSAASSubscriptionUnit.SubscriptionUnitEnum.eMonth, _
+                ppM = product.CurrentPrice(customer.CustomerCountryId, CSAASSubscriptionUnit.SubscriptionUnitEnum.eMonth, _
                                        CSAASSubscriptionType.SubscriptionTypeEnum.eOnceOff)
 
-                ppMR = product.GetPrice(customer.CustomerCountryId, CSAASSubscriptionUnit.SubscriptionUnitEnum.eMonth, _
+                ppMR = product.CurrentPrice(customer.CustomerCountryId, CSAASSubscriptionUnit.SubscriptionUnitEnum.eMonth, _
                                         CSAASSubscriptionType.SubscriptionTypeEnum.eRecurring)
 
                 dr = dt.NewRow

@@ -225,4 +225,21 @@ Public Module modMetaData
         GetContainerSysVarList = arrReturn
     End Function
 
+    ''' <summary>
+    ''' The format mask of a SQL style: 7 dates (yyyy-MM-dd), 14 times (HH:mm:ss), 19 dates with
+    ''' times; any other style gives "".
+    ''' </summary>
+    Public Function SwitchStyle(ByVal Style As Integer) As String
+        Select Case Style
+            Case 7
+                Return "yyyy-MM-dd"
+            Case 14
+                Return "HH:mm:ss"
+            Case 19
+                Return "yyyy-MM-dd HH:mm:ss"
+            Case Else
+                Return ""
+        End Select
+    End Function
+
 End Module

@@ -29,4 +29,14 @@ Public Module modMetaDataEnum
         ''' </summary>
         eUnionChildReport = 9
     End Enum
+
+    ''' <summary>
+    ''' eLookupLiteral (0) is a lookup_type without a lookup: the value is typed in. As an
+    ''' expression.is_raw_field value, eLookupSysVar (3) marks a system variable passed through to
+    ''' the container.
+    ''' </summary>
+    Public Enum eLookupType
+        eLookupLiteral = 0
+        eLookupSysVar = 3
+    End Enum
 End Module

@@ -211,6 +211,10 @@ Public MustInherit Class CDataEntity
 
 #Region " Field Property Mapping Functions "
 
+  Protected Sub AddFieldPropertyMap(ByVal fieldName As String, ByVal propertyName As String)
+    AddFieldPropertyMap(fieldName, propertyName, CData.SQLFormatEnum.eString)
+  End Sub
+
   Protected Sub AddFieldPropertyMap(ByVal fieldName As String, ByVal propertyName As String, ByVal fieldType As CData.SQLFormatEnum)
     mlstFldPropMappings.Add(New CFieldPropertyMap(fieldName, propertyName, CType(fieldType, FieldTypeEnum), -1, False))
   End Sub
@@ -746,6 +750,7 @@ Public MustInherit Class CDataEntity
 
       mobjRecordSet.Update()
       Me.ID = mobjRecordSet(mstrIDProperty).Value
+      Me.EditState = RecordState.eUpdateable
 
       mobjRecordSet.Close()
       mobjRecordSet = Nothing
@@ -830,6 +835,7 @@ Public MustInherit Class CDataEntity
 					mstrFieldValue = CData.SQLFormatVal(objNewValue, CData.SQLFormatEnum.eString, False)
 					mstrDataType = "S"
 				End If
+				If objNewValue Is Nothing Then mstrFieldValue = "null"
 				If mstrDataType = "N" Then mstrValueField = "val_num"
 				If mstrDataType = "F" Then mstrValueField = "val_float"
 				If mstrDataType = "S" Then mstrValueField = "val_str"

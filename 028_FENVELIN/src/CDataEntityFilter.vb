@@ -28,7 +28,7 @@ End Class
 Public Class CDEExprOperator
 	Private mlngOperator As Types
 
-	Public Sub New(ByVal op As Types)
+	Public Sub New(Optional ByVal op As Types = Types.otEqualTo)
 		mlngOperator = op
 	End Sub
 
@@ -166,7 +166,7 @@ Public Class CDEExprList
 	Public Sub New()
 	End Sub
 
-	Public Sub AddExpression(ByVal joiner As CDEExprJoiner, ByVal LHS As CDataEntityProperty, ByVal op As CDEExprOperator, ByVal RHS As Object)
+	Public Sub AddExpression(Optional ByVal joiner As CDEExprJoiner = Nothing, Optional ByVal LHS As CDataEntityProperty = Nothing, Optional ByVal op As CDEExprOperator = Nothing, Optional ByVal RHS As Object = Nothing)
 		Dim objExpr As CDEExpr
 
 		If marrExpressions Is Nothing Then
@@ -219,7 +219,7 @@ Public Class CDataEntityFilter
 	''' The first expression may pass Nothing as joiner because the first item's joiner is never
 	''' read. Every later call needs a joiner or it throws.
 	''' </summary>
-	Public Sub AddExpression(ByVal joiner As CDEExprJoiner, ByVal LHS As CDataEntityProperty, ByVal op As CDEExprOperator, ByVal RHS As Object)
+	Public Sub AddExpression(Optional ByVal joiner As CDEExprJoiner = Nothing, Optional ByVal LHS As CDataEntityProperty = Nothing, Optional ByVal op As CDEExprOperator = Nothing, Optional ByVal RHS As Object = Nothing)
 		If mobjExprList Is Nothing Then
 			mobjExprList = New CDEExprList
 		ElseIf joiner Is Nothing Then

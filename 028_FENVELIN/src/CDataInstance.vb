@@ -155,4 +155,11 @@ Partial Public Class CData
 		Return Array.ConvertAll(GetSchema_TableColumns(tableName), Function(col) col.ColumnName)
 	End Function
 
+	Public Function DoesFieldExist(ByVal tableName As String, ByVal fieldName As String) As Boolean
+		For Each name As String In GetSchema_TableFields(tableName)
+			If String.Compare(name, fieldName, True) = 0 Then Return True
+		Next
+		Return False
+	End Function
+
 End Class

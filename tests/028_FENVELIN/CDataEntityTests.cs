@@ -45,6 +45,21 @@ namespace FENVELIN.Tests
         }
 
         [Fact]
+        public void SavingAnInsertedEntityAgainUpdatesItsRowAndAuditsNothingAsNull()
+        {
+            using (var repo = new Repository())
+            {
+                var role = new AuditedRole(repo.ConnectionString) { AccessMode = 1 };
+                role.Save();
+                role.AccessMode = 2;
+                role.Save();
+                Assert.Equal(1L, Convert.ToInt64(repo.Scalar("select count(*) from role")));
+                Assert.Equal(2L, Convert.ToInt64(repo.Scalar("select access_mode from role where id = " + role.ID)));
+                Assert.Equal(1L, Convert.ToInt64(repo.Scalar("select count(*) from dataentityaudit where fld = 'name' and val_str is null")));
+            }
+        }
+
+        [Fact]
         public void SearchArrayMatchesTextByLikeAndSkipsUnsetNumbers()
         {
             using (var repo = new Repository())
