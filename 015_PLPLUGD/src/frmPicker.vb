@@ -102,7 +102,7 @@ Friend Class frmPicker
         Dim strSelectPath As String
 
         Dim strNewPath As String
-        strSelectPath = modPLPLUGD.GLOB.AXLentAdmin.GetLabel("SELECT_REPOS_FOLDER", Nothing)
+        strSelectPath = GLOB.AXLentAdmin.GetLabel("SELECT_REPOS_FOLDER", Nothing)
         ' An empty result leaves the current path unchanged.
         strNewPath = GetUserSelectPath(strSelectPath, 0, 1, True)
         If strNewPath <> "" Then Me.txtLockedInput.Text = strNewPath
@@ -113,14 +113,14 @@ Friend Class frmPicker
         If Me.Mode = enumSelectMode.eSelectExtra Then
             With DirectCast(Me.List, System.Windows.Forms.ListView)
                 If .SelectedItems.Count = 0 Then
-                    MsgBox(modPLPLUGD.GLOB.AXLentAdmin.GetLabel("ASK_FOR_SELECTION", Nothing), MsgBoxStyle.Information, modPLPLUGD.GLOB.AXLentAdmin.GetLabel("NO_ITEM_SELECTED", Nothing))
+                    MsgBox(GLOB.AXLentAdmin.GetLabel("ASK_FOR_SELECTION", Nothing), MsgBoxStyle.Information, GLOB.AXLentAdmin.GetLabel("NO_ITEM_SELECTED", Nothing))
                     Exit Sub
                 End If
             End With
         ElseIf Me.Mode = enumSelectMode.eSingle Then
             With DirectCast(Me.List, System.Windows.Forms.ListBox)
                 If .SelectedItem Is Nothing Then
-                    MsgBox(modPLPLUGD.GLOB.AXLentAdmin.GetLabel("ASK_FOR_SELECTION", Nothing), MsgBoxStyle.Information, modPLPLUGD.GLOB.AXLentAdmin.GetLabel("NO_ITEM_SELECTED", Nothing))
+                    MsgBox(GLOB.AXLentAdmin.GetLabel("ASK_FOR_SELECTION", Nothing), MsgBoxStyle.Information, GLOB.AXLentAdmin.GetLabel("NO_ITEM_SELECTED", Nothing))
                     Exit Sub
                 End If
             End With

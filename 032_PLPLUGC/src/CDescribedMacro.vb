@@ -56,7 +56,7 @@ Public Class CDescribedMacro
     ''' <summary>
     ''' The two arrays grow in step, so the same index pairs a module with its display name.
     ''' </summary>
-    Public Sub AddPlugInModule(ByVal DLLName As String, ByVal AddInName As String, ByVal AuthorisedKey As String)
+    Public Sub AddPlugInModule(ByVal DLLName As String, ByVal AddInName As String, Optional ByVal AuthorisedKey As String = "")
         'Used when adding a new module to a PEW - in memory only, might not be persisted!!
         Me.marrAddInsDLLList = AddToArray(Me.marrAddInsDLLList, DLLName)
         Me.marrAddInsNames = AddToArray(Me.marrAddInsNames, AddInName)

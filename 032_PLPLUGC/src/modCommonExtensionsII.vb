@@ -1,6 +1,7 @@
 Imports ADODB
 
 Friend Module modCommonExtensionsII
+    <System.Runtime.CompilerServices.Extension()>
     Public Function IsInCollection(ByRef Data As Microsoft.VisualBasic.Collection, Value As Object) As Boolean
         If Data Is Nothing Then Return False
 
@@ -18,6 +19,7 @@ Friend Module modCommonExtensionsII
         Err.Clear()
 
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function IsInFieldsCollection(ByRef Data As Object, Value As Object) As Boolean
         On Error Resume Next
 

@@ -1093,8 +1093,8 @@ ErrTrap1:
             objIniControl.ININame = sstrLoaderIni
 
             ' Missing keys are mapped to an empty string so the checks below catch them.
-            mstrDLL = MapBlank(objIniControl.KeyValue("Loader", "Main"), "")
-            mstrDLLClassName = MapBlank(objIniControl.KeyValue("LoaderClass", "Main"), "")
+            mstrDLL = MapBlank(objIniControl.Item("Loader", "Main"), "")
+            mstrDLLClassName = MapBlank(objIniControl.Item("LoaderClass", "Main"), "")
 
             objIniControl = Nothing
 

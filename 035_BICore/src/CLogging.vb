@@ -105,7 +105,7 @@ Friend Class CLogging
 	''' In request mode, the error marks the request eCompleteFail and nothing goes to the file. The
 	''' ByRef arguments are only read.
 	''' </summary>
-	Sub LogError(ByRef lngNumber As Integer, ByRef strSource As String, ByRef strDescription As String, Optional ByVal style As eLogErrorStyles = eLogErrorStyles.eSimple)
+	Sub LogError(ByRef lngNumber As Integer, Optional ByRef strSource As String = "", Optional ByRef strDescription As String = "", Optional ByVal style As eLogErrorStyles = eLogErrorStyles.eSimple)
 
         '''''''''''''''''''''''''''''''''''''''''''''''
         'ADD LOGGING TO A REQUEST IF WE ARE RUNNING ON

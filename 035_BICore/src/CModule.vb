@@ -52,6 +52,15 @@ Friend Class CModule
 
     End Function
 
+    ''' <summary>
+    ''' GetLabel with the substitutions given one by one.
+    ''' </summary>
+    Public Function GetLabel(ByVal Key As String, ByVal Substitution1 As Object, ByVal Substitution2 As Object, ByVal ParamArray MoreSubstitutions() As Object) As String
+        Dim vntSubs As New List(Of Object) From {Substitution1, Substitution2}
+        vntSubs.AddRange(MoreSubstitutions)
+        Return GetLabel(Key, vntSubs.ToArray())
+    End Function
+
     Public Function GetMessage(ByVal Key As String, Optional ByVal Substitutions As Object = Nothing) As String
         Dim m As Object
         ' Unlike GetLabel, a missing key raises here.

@@ -16,7 +16,7 @@ Friend Class CProfilerPrivate
     ''' Starts a new profile file, named by the time of the call.
     ''' </summary>
     Public Sub SetProfilePath()
-        mstrProfilePath = WrapPath(GetUserDataFolder()) & "Profile_" & Format(Now, "yyyyMMdd_HHmmss") & ".txt"
+        mstrProfilePath = WrapPath(GetUserDataFolder()) & "Profile_" & Strings.Format(Now, "yyyyMMdd_HHmmss") & ".txt"
     End Sub
 
     Public Function GetProfilePath() As String
@@ -24,6 +24,6 @@ Friend Class CProfilerPrivate
     End Function
 
     Public Sub LogEvent(ByVal EventText As String, ByVal EventTime As Date)
-        System.IO.File.AppendAllText(mstrProfilePath, Format(EventTime, "yyyy/MM/dd HH:mm:ss") & vbTab & EventText & vbCrLf)
+        System.IO.File.AppendAllText(mstrProfilePath, Strings.Format(EventTime, "yyyy/MM/dd HH:mm:ss") & vbTab & EventText & vbCrLf)
     End Sub
 End Class

@@ -177,6 +177,28 @@ L1:
         End Get
     End Property
 
+    ''' <summary>
+    ''' The Excel instance, as XLInst gives it; the factory's default member.
+    ''' </summary>
+    Default Public ReadOnly Property XLApp(ByVal EnsureVisible As Boolean, Optional ByVal LaunchIfNone As Boolean = True, _
+                                    Optional ByVal ReleaseExcel As Boolean = False, Optional ByVal ErrIfExcelBusy As Boolean = False) As Object
+        Get
+            Return XLInst(EnsureVisible, LaunchIfNone, ReleaseExcel, ErrIfExcelBusy)
+        End Get
+    End Property
+
+    Public ReadOnly Property Application() As Object
+        Get
+            Return XLInst
+        End Get
+    End Property
+
+    Public ReadOnly Property Workbooks() As Object
+        Get
+            Return XLInst.Workbooks
+        End Get
+    End Property
+
     Private Sub SetExcelMinimized()
         moXLApp.WindowState = Microsoft.Office.Interop.Excel.XlWindowState.xlMinimized
     End Sub

@@ -71,7 +71,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
         '------------------------------------------------------------------------------------------
         'Main Code
         '------------------------------------------------------------------------------------------
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         ' In OLAP mode CreateCubeDef adds the item and syncs the GUI itself, and UserAdd is left
         ' as Nothing.
@@ -790,7 +790,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
             ' Without folder-maintenance permission the collection is returned empty. The failed
             ' check is swallowed by PermissionCheck and does not raise here.
             EditFields = New Collection
-            If PermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptMaintainFolder)) Then
+            If PermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptMaintainFolder}) Then
                 EditFields.Add(FieldFactory("ID", _
                                             "Folder ID", _
                                             3, _
@@ -1193,7 +1193,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
 
         ' The ID is read before the permission check and the delete, so later steps use the folder
         ' that was current on entry.
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptDeleteGroup))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptDeleteGroup})
 
         DeleteIBrowsableIfNoChildren(CType(Me, IBrowsable))
 
@@ -1217,7 +1217,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
         '------------------------------------------------------------------------------------------
         'Main Code
         '------------------------------------------------------------------------------------------
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptMaintainFolder))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptMaintainFolder})
 
         ' A blank name is rejected before anything is written.
         AssertDisallowBlankFields(Fields, "name")
@@ -1372,8 +1372,8 @@ errorout:
 
                 'apply user level
                 If Not (IsIn(Action, eSecuredActions.eViewReportContent) Or IsIn(Action, eSecuredActions.ePrintReport)) Then
-                    If Not IsIn(Array("F"), GSesh.Item("@REPORT_MAINT_LEVEL@")) Then
-                        GLOB.AXLentAdmin.Errors.Item("USER_MAINT_LEVEL_TO_LOW_FOR_ACTION").RaiseMe(Array(GetMaintLevelDesc(GSesh.Item("@REPORT_MAINT_LEVEL@")), GetMaintLevelDesc("F")))
+                    If Not IsIn(New Object() {"F"}, GSesh.Item("@REPORT_MAINT_LEVEL@")) Then
+                        GLOB.AXLentAdmin.Errors.Item("USER_MAINT_LEVEL_TO_LOW_FOR_ACTION").RaiseMe(New Object() {GetMaintLevelDesc(GSesh.Item("@REPORT_MAINT_LEVEL@")), GetMaintLevelDesc("F")})
                     End If
                 End If
 
@@ -1395,7 +1395,7 @@ errorout:
         Dim vntNewChild As Object
 
         ' The permission is checked before any dialog opens.
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eConsolidationReport)
         ' AddReport returns the new report ID on success. The GUI is synced only for a numeric
@@ -1413,7 +1413,7 @@ errorout:
 
         Dim vntNewChild As Object
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
 
         vntNewChild = AddReport(enumReportTypes.eSubQueryReport)
@@ -1432,7 +1432,7 @@ errorout:
 
         Dim vntNewChild As Object
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eUnionReport)
 
@@ -1451,7 +1451,7 @@ errorout:
 
         Dim vntNewChild As Object
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eETLPackage)
 
@@ -1531,7 +1531,7 @@ errorout:
 
                 ' Wrapped in an array so the name extraction below handles both dialogs the same
                 ' way.
-                vntSel = Array(vntSel)
+                vntSel = New Object() {vntSel}
             Else
 
                 vntSel = modPLGUI.UserSelectMultiple _
@@ -1567,7 +1567,7 @@ errorout:
                     'Parameterize the length.
                     Call GLOB.AXLentAdmin.Errors. _
                     Item("MAX_ALLOWED_CUBE_DEF_NAME_EXCEEDED"). _
-                    RaiseMe(Array(FILE_LIMIT_LENGTH_WN))
+                    RaiseMe(New Object() {FILE_LIMIT_LENGTH_WN})
                 End If
 
                 ' Once a cube folder has been stored in the session, later cube definitions skip
@@ -1894,7 +1894,7 @@ oops:
 
         Dim vntNewChild As Object
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eCubeReport)
 
@@ -1915,7 +1915,7 @@ oops:
         'Main Code
         '------------------------------------------------------------------------------------------
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eExcelLinkReport)
 
@@ -1934,7 +1934,7 @@ oops:
         Dim lngOpt As enumReportTypes
         Dim vntAddedReport As Object
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         aryOptions = modIxsaNixReport.SupportedReportTypeIDs(CXLentGroup.enumGroupEntities.eETLDef)
         sDescs = modIxsaNixReport.SupportedReportTypeDescs(CXLentGroup.enumGroupEntities.eETLDef)
@@ -1982,7 +1982,7 @@ oops:
         'Main Code
         '------------------------------------------------------------------------------------------
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eETLScript)
 
@@ -2005,7 +2005,7 @@ oops:
         'Main Code
         '------------------------------------------------------------------------------------------
 
-        AssertPermissionCheck(Array(eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport))
+        AssertPermissionCheck(New Object() {eSecuredActions.eXRptMaintainReportGroup, eSecuredActions.eXRptCreateReport})
 
         vntNewChild = AddReport(enumReportTypes.eETLDBCloner)
 

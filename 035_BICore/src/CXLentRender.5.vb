@@ -61,7 +61,7 @@ Partial Friend Class CXLentRender
 	''' Sheet indexes are 1-based. Out of range raises SHEET_DOES_NOT_EXIST, or returns Nothing when
 	''' IgnoreErrors is set.
 	''' </summary>
-	Private ReadOnly Property GetSheetIfExists(ByVal Index As Integer, Optional ByVal IgnoreErrors As Boolean = False) As Object
+	Default Friend ReadOnly Property GetSheetIfExists(ByVal Index As Integer, Optional ByVal IgnoreErrors As Boolean = False) As Object
 		Get
 			If (Index > moBook.Sheets.count) Or Index < 1 Then
 				If Not IgnoreErrors Then

@@ -155,7 +155,7 @@ Partial Class CXLentReport
     End Property
 
 
-    Public ReadOnly Property MandatoryFields() As Object
+    Public ReadOnly Property MandatoryFields() As Object Implements _IExposeMandatoryFields.MandatoryFields
         Get
             If Me.IsDataPump Then
                 ' Key fields are only demanded for update, delete, append-or-update and
@@ -179,7 +179,7 @@ Partial Class CXLentReport
         End Get
     End Property
 
-    Public ReadOnly Property UsesCustomMandatoryAssertions() As Boolean
+    Public ReadOnly Property UsesCustomMandatoryAssertions() As Boolean Implements _IExposeMandatoryFields.UsesCustomMandatoryAssertions
         Get
             Return IsBIEngine()
         End Get

@@ -3,11 +3,11 @@
 ''' </summary>
 Friend Class IExposeMandatoryFields
     Implements _IExposeMandatoryFields
-    ReadOnly Property MandatoryFields() As Object
+    ReadOnly Property MandatoryFields() As Object Implements _IExposeMandatoryFields.MandatoryFields
         Get
         End Get
     End Property
-    ReadOnly Property UsesCustomMandatoryAssertions() As Boolean
+    ReadOnly Property UsesCustomMandatoryAssertions() As Boolean Implements _IExposeMandatoryFields.UsesCustomMandatoryAssertions
         Get
         End Get
     End Property

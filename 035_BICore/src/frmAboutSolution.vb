@@ -123,12 +123,12 @@ AppEventHandler:
             Else
                 Me.Text = CStr(GSesh.Item("BrandingSolutionName"))
                 Me.lblSolution.Text = CStr(GSesh.Item("BrandingSolutionName"))
-                Me.lblCompany.Text = AXLentAdmin.GetLabel("LICENSED_TO", New Object() {GSesh.Item("CompanyName")})
+                Me.lblCompany.Text = GLOB.AXLentAdmin.GetLabel("LICENSED_TO", New Object() {GSesh.Item("CompanyName")})
             End If
 
 
             ' Build is not passed; only Major, Minor and Revision appear.
-            Me.lblVersion.Text = AXLentAdmin.GetLabel("APP_VERSION_INFO_AND_MB", New Object() {My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Revision, modCommonExtensions.MapBlank(GetMetabaseVersion(), AXLentAdmin.GetLabel("UNKNOWN_HEAD", Nothing))})
+            Me.lblVersion.Text = GLOB.AXLentAdmin.GetLabel("APP_VERSION_INFO_AND_MB", New Object() {My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Revision, modCommonExtensions.MapBlank(GetMetabaseVersion(), GLOB.AXLentAdmin.GetLabel("UNKNOWN_HEAD", Nothing))})
             'add BOTS version info if available
             lblVersion.Text = lblVersion.Text & GetReportSetVerLabel()
 
@@ -265,7 +265,7 @@ AppEventHandler:
         If Err.Number = 0 Then
             On Error GoTo 0
             If reportSetVer > "" And reportSetVer <> "0" Then
-                retVal = vbNewLine & AXLentAdmin.GetLabel("REPORT_SET_VERSION", New Object() {reportSetVer})
+                retVal = vbNewLine & GLOB.AXLentAdmin.GetLabel("REPORT_SET_VERSION", New Object() {reportSetVer})
             Else
                 retVal = ""
             End If

@@ -231,7 +231,7 @@ Partial Friend Class frmIxsaNixAdmin
         End If
     End Sub
 
-    Private Sub HideAllMenus(ByVal Unhide As Boolean, ByVal Enabled As Boolean, Optional ByVal IgnoreThese As Object = Nothing)
+    Private Sub HideAllMenus(ByVal Unhide As Boolean, ByVal Enabled As Boolean, ByVal ParamArray IgnoreThese() As Object)
 
         On Error Resume Next
 

@@ -103,7 +103,7 @@ LocalError:
 		' gives 3.
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		If KeyCode = Keys.F1 Then
-			OpenHelpTopic("", Nothing, mstrLastSelObjectType, mobjLastSelObject)
+			modIxsaNixAdmin.OpenHelpTopic("", Nothing, mstrLastSelObjectType, mobjLastSelObject)
 		End If
 		
 	End Sub

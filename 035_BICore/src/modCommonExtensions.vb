@@ -25,6 +25,13 @@ Module modCommonExtensions
         Next jj
 
     End Function
+    ''' <summary>
+    ''' Value.IsIn(a, b, ...): whether the value is one of those listed.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function IsIn(ByVal Value As Integer, ByVal ParamArray List() As Object) As Boolean
+        Return IsIn(List, Value)
+    End Function
     Public Function IsInIgnoreStringCase(ByRef DataArray As Object, Value As Object) As Boolean
 
         'check if a value is in a given array - full match not just item
@@ -151,7 +158,7 @@ Module modCommonExtensions
         Array1DTo2D = arrOut
 
     End Function
-    Public Function PushError(ByRef lngNumber As Integer, ByRef strSource As String, ByRef strDescription As String, ByRef strHelpFile As String, ByRef strHelpContext As String) As Boolean
+    Public Function PushError(ByRef lngNumber As Integer, ByRef strSource As String, ByRef strDescription As String, Optional ByRef strHelpFile As String = "", Optional ByRef strHelpContext As String = "") As Boolean
 
         'adds error info to a stack so that multiple errors can be thrown in a batch
         Dim eOut As CError
@@ -340,7 +347,7 @@ Module modCommonExtensions
         Next i
 
     End Function
-    Public Function FindFirstIn2dArray(ByVal Data As Object, Value As Object, SearchDim As Integer) As Object
+    Public Function FindFirstIn2dArray(ByVal Data As Object, Value As Object, Optional SearchDim As Integer = 0) As Object
 
         'return the first location of the value in the 2 dimensional array, otherwise return -1
         Dim i As Integer

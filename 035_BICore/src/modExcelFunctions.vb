@@ -142,7 +142,7 @@ ErrHandler:
     ''' Unlike GetExcelFormatExtension, the OpenXML ID must match the Templates flag. For example,
     ''' 51 with Templates True falls through and returns plain "xlt".
     ''' </summary>
-    Public Function GetExcelFileExtensionFromFormat(ByVal FileFormat As Integer, ByVal Templates As Boolean) As String
+    Public Function GetExcelFileExtensionFromFormat(ByVal FileFormat As Integer, Optional ByVal Templates As Boolean = False) As String
         If Templates Then
             GetExcelFileExtensionFromFormat = "xlt"
         Else

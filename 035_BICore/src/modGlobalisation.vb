@@ -14,6 +14,10 @@ Friend Module modGlobalisation
         Return GLOB.AXLentAdmin.GetLabel(Key, Substitutions)
     End Function
 
+    Public Function GLL(ByVal Key As String, ByVal Substitution1 As Object, ByVal Substitution2 As Object, ByVal ParamArray MoreSubstitutions() As Object) As String
+        Return GLOB.AXLentAdmin.GetLabel(Key, Substitution1, Substitution2, MoreSubstitutions)
+    End Function
+
     ''' <summary>
     ''' The resource ObjectTypeID:ID of the current language, or MissingDefault when the language
     ''' has none; %1, %2, ... are then filled from Substitutions (one value or an array).

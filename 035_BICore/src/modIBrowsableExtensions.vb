@@ -349,6 +349,7 @@ Err:
 
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Function IsInEditsCollection(ByRef Cln As Collection, ByVal Name As String) As Boolean
         Return Cln.Contains(Name)
     End Function
@@ -467,7 +468,7 @@ Err:
     End Sub
 
     ' Protect from error when this is not registers (ie not installed).
-    Public Function TryGetObject(ByVal CLASSID As String, ByVal RaiseErrorIfCant As Boolean, Optional ByVal GLOB_ERROR_TO_THROW_CODE As String = "CANT_GET_OBJECT") As Object
+    Public Function TryGetObject(ByVal CLASSID As String, Optional ByVal RaiseErrorIfCant As Boolean = True, Optional ByVal GLOB_ERROR_TO_THROW_CODE As String = "CANT_GET_OBJECT") As Object
         On Error Resume Next
         ' When creation fails and RaiseErrorIfCant is False, this returns Nothing.
         TryGetObject = CreateObject(CLASSID)

@@ -64,6 +64,10 @@ Friend Module modIxsaNixAdmin
     Public GData As CData
     Public GAPP As CControl
     Public goIxsaNixFactory As CXLentFactory
+    ''' <summary>
+    ''' The picker's captions (frmPicker): empty until a language's collection is set.
+    ''' </summary>
+    Public GRES As New CResxPLPLUGD With {.ResourcesCollection = New Collection()}
 
     Public eLaunchMode As eRunMode
     Public goShellInfo As CShellUIInfo
@@ -178,7 +182,7 @@ Friend Module modIxsaNixAdmin
     ''' <summary>
     ''' Ends the process with the exit code, after the integration is told.
     ''' </summary>
-    Public Sub ExitApp(ByVal ExitCode As Integer)
+    Public Sub ExitApp(Optional ByVal ExitCode As Integer = 0)
         On Error Resume Next
         If GIntegrator IsNot Nothing Then GIntegrator.AppEvents.RaiseAfterShutDown(eLaunchMode)
         On Error GoTo 0
@@ -241,20 +245,22 @@ Friend Module modIxsaNixAdmin
 
     ''' <summary>
     ''' Checks that the client libraries the core loads are present beside it; Interactive shows
-    ''' what is missing, otherwise it is logged.
+    ''' what is missing, otherwise it is logged. Returns each library with whether it was found.
     ''' </summary>
-    Public Sub CheckClientLibs(Optional ByVal Interactive As Boolean = True)
+    Public Function CheckClientLibs(Optional ByVal Interactive As Boolean = True) As String
         Dim strMissing As String = ""
         For Each strLib As String In New String() {"PLLIB.dll", "ObvoLor.dll", "PLSERIAL.dll", "GALVALIO.dll", "PLPLUGD.dll", "PLPLUGC.dll"}
-            If Not DoesFileExist(WrapPath(My.Application.Info.DirectoryPath) & strLib, False) Then strMissing = strMissing & strLib & vbCrLf
+            Dim blnFound As Boolean = DoesFileExist(WrapPath(My.Application.Info.DirectoryPath) & strLib, False)
+            If Not blnFound Then strMissing = strMissing & strLib & vbCrLf
+            CheckClientLibs = CheckClientLibs & strLib & vbTab & IIf(blnFound, "OK", "MISSING") & vbCrLf
         Next
-        If strMissing = "" Then Exit Sub
+        If strMissing = "" Then Exit Function
         If Interactive And Not gblnUnattendedExec Then
             MsgBox(GLL("MISSING_OR_OUTDATE_LIBS", strMissing), MsgBoxStyle.Exclamation, gstrSystemName)
         Else
             GLOB.Logger.LogError(0, "CheckClientLibs", strMissing, CLogging.eLogErrorStyles.eSimple)
         End If
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Raises MANDATORY_FIELD_NOT_SPECIFIED for the first field named by the object's MandatoryFields that its

@@ -11,7 +11,7 @@ Module modPVDB
 
     Public Const CONNECTION_PROBLEM = &HBB9F6642
 
-    Public Function UserSelectPVDB(ByVal Server As String) As String
+    Public Function UserSelectPVDB(Optional ByVal Server As String = "") As String
 
         Dim oPVDB As PLPLUGD.CPVDB
         Dim sName As String

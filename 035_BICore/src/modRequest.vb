@@ -1,5 +1,5 @@
 Imports ADODB
-Imports VB6 = Microsoft.VisualBasic.Compatibility
+Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Module modRequest
     ''' <summary>
     ''' These values are stored in the request Status column. RunReportRequest only accepts a

@@ -50,7 +50,7 @@ Friend Module modScrambler
     End Function
 
     '--------------------------------------------------------------------------------
-    Public Function Unscramble(ByVal Word As String, ByVal ScrambleKey As String) As String
+    Public Function Unscramble(ByVal Word As String, Optional ByVal ScrambleKey As String = PSWD_ENCRYPT_KEY) As String
         '--------------------------------------------------------------------------------
         Dim i As Integer
         Dim UnScrambledString As String

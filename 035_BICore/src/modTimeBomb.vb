@@ -713,7 +713,7 @@ TroubleShooter:
         ' Last character plus first two characters of the identifier, then day and month without
         ' zero padding. "WS01" on 5 March gives "1WS53". The result changes daily, and day 1 of
         ' month 11 and day 11 of month 1 both produce "111".
-        TimebombDestroyPin = Scramble(Right(GetWorkstationIdentifier, 1) & Left(GetWorkstationIdentifier, 2) & Day(Now) & Month(Now), "!@~", False)
+        TimebombDestroyPin = Scramble(Right(GetWorkstationIdentifier, 1) & Left(GetWorkstationIdentifier, 2) & Microsoft.VisualBasic.DateAndTime.Day(Now) & Month(Now), "!@~", False)
     End Function
 
     ''' <summary>

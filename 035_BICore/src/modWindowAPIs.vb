@@ -114,4 +114,56 @@ Friend Module modWindowAPIs
         End Using
     End Function
 
+    ' The version resource of a file (LibVersion): the fixed part, with each version number in
+    ' its low and high words as the file stores them.
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)>
+    Public Structure VS_FIXEDFILEINFO
+        Public dwSignature As Integer
+        Public dwStrucVersionl As Short
+        Public dwStrucVersionh As Short
+        Public dwFileVersionMSl As Short
+        Public dwFileVersionMSh As Short
+        Public dwFileVersionLSl As Short
+        Public dwFileVersionLSh As Short
+        Public dwProductVersionMSl As Short
+        Public dwProductVersionMSh As Short
+        Public dwProductVersionLSl As Short
+        Public dwProductVersionLSh As Short
+        Public dwFileFlagsMask As Integer
+        Public dwFileFlags As Integer
+        Public dwFileOS As Integer
+        Public dwFileType As Integer
+        Public dwFileSubtype As Integer
+        Public dwFileDateMS As Integer
+        Public dwFileDateLS As Integer
+    End Structure
+
+    Public Const VS_FF_DEBUG As Integer = &H1
+    Public Const VS_FF_PRERELEASE As Integer = &H2
+    Public Const VS_FF_PATCHED As Integer = &H4
+    Public Const VS_FF_PRIVATEBUILD As Integer = &H8
+    Public Const VS_FF_INFOINFERRED As Integer = &H10
+    Public Const VS_FF_SPECIALBUILD As Integer = &H20
+
+    Public Const VFT_APP As Integer = &H1
+    Public Const VFT_DLL As Integer = &H2
+    Public Const VFT_DRV As Integer = &H3
+    Public Const VFT_VXD As Integer = &H5
+    Public Const VFT_STATIC_LIB As Integer = &H7
+    Public Const VFT2_UNKNOWN As Integer = &H0
+    Public Const VFT2_DRV_PRINTER As Integer = &H1
+    Public Const VFT2_DRV_KEYBOARD As Integer = &H2
+    Public Const VFT2_DRV_LANGUAGE As Integer = &H3
+    Public Const VFT2_DRV_DISPLAY As Integer = &H4
+    Public Const VFT2_DRV_MOUSE As Integer = &H5
+    Public Const VFT2_DRV_NETWORK As Integer = &H6
+    Public Const VFT2_DRV_SYSTEM As Integer = &H7
+    Public Const VFT2_DRV_INSTALLABLE As Integer = &H8
+    Public Const VFT2_DRV_SOUND As Integer = &H9
+    Public Const VFT2_DRV_COMM As Integer = &HA
+
+    Public Declare Auto Function GetFileVersionInfoSize Lib "version.dll" (ByVal lptstrFilename As String, ByRef lpdwHandle As IntPtr) As Integer
+    Public Declare Auto Function GetFileVersionInfo Lib "version.dll" (ByVal lptstrFilename As String, ByVal dwHandle As IntPtr, ByVal dwLen As Integer, ByVal lpData As IntPtr) As Boolean
+    Public Declare Auto Function VerQueryValue Lib "version.dll" (ByVal pBlock As IntPtr, ByVal lpSubBlock As System.Text.StringBuilder, ByRef lplpBuffer As IntPtr, ByRef puLen As Integer) As Boolean
+
 End Module

@@ -21,7 +21,7 @@ Public Module System_Drawing_Icon
             Dim Key2 As String
             ' Resource names are "ico" plus the key in upper case, so "open" looks up "icoOPEN".
             Key2 = "ico" + key.ToUpper
-            objToDispose = My.Resources.ResourceManager.GetObject(Key2)
+            objToDispose = Global.BICore.My.Resources.ResourceManager.GetObject(Key2)
             If objToDispose IsNot Nothing AndAlso objToDispose.[GetType]() Is GetType(Icon) Then
                 Res = CType(IconConverter.GetIPictureDispFromImage(DirectCast(objToDispose, Icon)), stdole.StdPicture)
                 Return Res
