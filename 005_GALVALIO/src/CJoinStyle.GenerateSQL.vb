@@ -4,7 +4,7 @@ Option Explicit On
 ''' <summary>
 ''' The SQL each join style makes from a persisted join model (rows of
 ''' "<:>:left table:<:>:left field:<:>:right table:<:>:right field:<:>:left:<:>:top:<:>:join type").
-''' Styles 1, 3 and Escape chain the tables with join keywords; style 2 lists them and puts the
+''' Styles 1 and Escape chain the tables with join keywords; styles 2 and 3 list them and put the
 ''' relations, in the standard's own outer-join operators, after WHERE.
 ''' </summary>
 Friend Module modJoinSQL
@@ -32,6 +32,17 @@ Friend Module modJoinSQL
         Next
         ChainedJoinSQL = strSQL
     End Function
+
+    ''' <summary>
+    ''' "A, B WHERE A.x *= B.y AND ...": the tables listed, the relations after WHERE.
+    ''' </summary>
+    Public Function ListedJoinSQL(ByVal JoinInfo As String, ByVal SQLStandardID As Integer) As String
+        Dim vTable As Object, strTables As String = ""
+        For Each vTable In GetJoinTables(JoinInfo)
+            strTables = strTables & IIf(strTables = "", "", ", ") & modShema.SQLWrap(vTable, SQLStandardID)
+        Next
+        ListedJoinSQL = strTables & " WHERE " & Join(GetRelations(JoinInfo, SQLStandardID), " AND ")
+    End Function
 End Module
 
 Partial Friend Class CJoinStyle1
@@ -42,9 +53,12 @@ Partial Friend Class CJoinStyle1
 End Class
 
 Partial Friend Class CJoinStyle3
+    ''' <summary>
+    ''' "A, B WHERE A.x = B.y (+)": the outer joins marked on the relations.
+    ''' </summary>
     Private Function GenerateSQL(ByVal arrJoinInfo As Object) As String Implements _IJoinSyntax.GenerateSQL
         AssertReady()
-        GenerateSQL = ChainedJoinSQL(arrJoinInfo, mlngSQLStandardID, Function(eJT) GetJoinKeyWord(eJT))
+        GenerateSQL = ListedJoinSQL(arrJoinInfo, mlngSQLStandardID)
     End Function
 End Class
 
@@ -63,11 +77,7 @@ Partial Friend Class CJoinStyle2
     ''' "A, B WHERE A.x *= B.y AND ...": the tables listed, the relations after WHERE.
     ''' </summary>
     Private Function GenerateSQL(ByVal arrJoinInfo As Object) As String Implements _IJoinSyntax.GenerateSQL
-        Dim vTable As Object, strTables As String = ""
         AssertReady()
-        For Each vTable In GetJoinTables(arrJoinInfo)
-            strTables = strTables & IIf(strTables = "", "", ", ") & modShema.SQLWrap(vTable, mlngSQLStandardID)
-        Next
-        GenerateSQL = strTables & " WHERE " & Join(GetRelations(arrJoinInfo, mlngSQLStandardID), " AND ")
+        GenerateSQL = ListedJoinSQL(arrJoinInfo, mlngSQLStandardID)
     End Function
 End Class

@@ -32,6 +32,18 @@ Friend Class CResxGALVALIO
         Err.Clear()
     End Function
 
+    Public ReadOnly Property NO_ROLE_MEMBERSHIP() As String
+        Get
+            Return GetValue("MESSAGE:NO_ROLE_MEMBERSHIP", "The Login you have specified has not been assigned to a Role. Please contact your %1 Administrator.")
+        End Get
+    End Property
+
+    Public ReadOnly Property NO_ROLE_MEMBERSHIP_SIMPLY_ACCOUNTING() As String
+        Get
+            Return GetValue("MESSAGE:NO_ROLE_MEMBERSHIP_SIMPLY_ACCOUNTING", "You do not have the rights to access %1.  Please contact your system administrator to set up your rights and permissions." & vbCrLf & vbCrLf & "Please note user rights and permissions for %1 need to be set up in %1, and not in Simply Accounting.")
+        End Get
+    End Property
+
     Public Function GetValue(ByVal Code As String, ByVal EngString As String, Optional ByVal StringArgs As Object = Nothing) As String
         Dim lngCounter As Integer
         Dim mstrTemp As String

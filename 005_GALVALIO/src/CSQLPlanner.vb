@@ -87,5 +87,12 @@ ErrorHandler:
 
     End Function
 
+    ''' <summary>
+    ''' Runs the SQL on the connection through the planner and returns its recordset.
+    ''' </summary>
+    Public Function Exec() As ADODB.Recordset
+        Exec = GetSQLPlannerObject().Execute(mstrConn, mstrSQL, mblnODBCJoinStyle, mlngLeftJoinsSupported, mblnKeepWorkerDBAlive, mlngCachCBTypeID)
+    End Function
+
 
 End Class

@@ -230,7 +230,7 @@ EventExceptionHandler:
 
         Dim oTables As CXLentSchema = GetShemaBrowser()
         status("User Selection")
-        varTables = modPLGUI.UserSelectMultiple(oTables, False, modPLGUI.enumSelectMode.eAll, GRES.GetValue("FORM_HEADER_TEXT_FRMPICKER", "Choose Tables"), New Object() {"TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_TYPE"}, Nothing, Me, 0, "", New Object() {6000, 5000, 2000, 1200, 1200, 1200}, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
+        varTables = modPLGUI.UserSelectMultiple(oTables, False, modPLGUI.enumSelectMode.eSelectMultipleExtra, GRES.GetValue("FORM_HEADER_TEXT_FRMPICKER", "Choose Tables"), New Object() {"TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_TYPE"}, Nothing, Me, 0, "", New Object() {6000, 5000, 2000, 1200, 1200, 1200}, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
 
         ' A result that is not an array adds nothing.
         If IsArray(varTables) Then

@@ -10,6 +10,8 @@ Friend Module modPLJoin
 
     'flags if the user wants inverted commas
     Public gblnUSeInvertedCommas As Boolean
+    Public gblnPastelLowVer As Boolean
+    Public gblnPastelHighVer As Boolean
 
     ''' <summary>
     ''' Each saved row is split on this whole multi-character string, so field text must never
@@ -42,6 +44,13 @@ Friend Module modPLJoin
         eStoredProc
         eSQLQuery
     End Enum
+
+    ''' <summary>
+    ''' Runs Main once, before any member of this module is first used, as the DLL's start did.
+    ''' </summary>
+    Sub New()
+        Main()
+    End Sub
 
     Public Sub Main()
 
@@ -237,7 +246,7 @@ Friend Module modPLJoin
         On Error Resume Next
         RunningInIDE = False
         Err.Clear()
-        Debug.Print(1 / 0)
+        System.Diagnostics.Debug.Print(1 / 0)
         If Err.Number <> 0 Then RunningInIDE = True
     End Function
 End Module

@@ -225,7 +225,7 @@ Module modShema
             SelectMultipleArrayState(1, LoopIndex) = LoopIndex
             SelectMultipleArrayState(2, LoopIndex) = StripOutAlias(CStr(FROM_Renamed(LoopIndex)))
          Next
-         SelectMultipleResult = UserSelectMultiple(ArrayToIBrowsable(SelectMultipleArrayState, {"id", "Name"}), True, enumSelectMode.eGraphical, "Choose Table(s) to add Expressions from", Nothing, Nothing, Nothing, 0, "", {4000, 4000}, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
+         SelectMultipleResult = UserSelectMultiple(ArrayToIBrowsable(SelectMultipleArrayState, {"id", "Name"}), True, enumSelectMode.eMultiple, "Choose Table(s) to add Expressions from", Nothing, Nothing, Nothing, 0, "", {4000, 4000}, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
          System.Windows.Forms.Application.DoEvents()
          Err.Raise(vbObjectError, , "User cancelled operation")
       Else

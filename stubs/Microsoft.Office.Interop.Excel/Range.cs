@@ -65,7 +65,23 @@ namespace Microsoft.Office.Interop.Excel
         public object IndentLevel { get; set; }
         public object ColumnWidth { get; set; } = 8.43;
         public object RowHeight { get; set; } = 15.0;
-        public object Hidden { get; set; } = false;
+        private object _hidden = false;
+        /// <summary>For rows (EntireRow, Rows) kept on the sheet, row by row; otherwise kept on this range.</summary>
+        public object Hidden
+        {
+            get
+            {
+                if (Kind != RangeKind.Rows) return _hidden;
+                foreach (var b in Blocks) for (int r = b.R1; r <= b.R2; r++) if (!Sheet.HiddenRows.Contains(r)) return false;
+                return true;
+            }
+            set
+            {
+                if (Kind != RangeKind.Rows) { _hidden = value; return; }
+                bool hide = Convert.ToBoolean(value);
+                foreach (var b in Blocks) for (int r = b.R1; r <= b.R2; r++) if (hide) Sheet.HiddenRows.Add(r); else Sheet.HiddenRows.Remove(r);
+            }
+        }
         public object Locked { get; set; } = true;
         public FormatConditions FormatConditions { get; } = new FormatConditions();
         public Comment Comment { get; private set; }

@@ -19,6 +19,7 @@ namespace Microsoft.Office.Interop.Excel
     {
         internal readonly Dictionary<(int Row, int Col), Cell> CellMap = new Dictionary<(int, int), Cell>();
         internal readonly List<PivotTable> PivotTableList = new List<PivotTable>();
+        internal readonly HashSet<int> HiddenRows = new HashSet<int>();
         internal Range ActiveCellRange;
         internal Range SelectionRange;
         private Workbook _parent;
