@@ -169,6 +169,7 @@ CREATE TABLE container (
   exec_pre_use_script TEXT,
   query_governor_limit INTEGER,
   prot_creator VARCHAR(255),
+  prot_usage VARCHAR(255),
   prot_stamp VARCHAR(255),
   extra_1 VARCHAR(255),
   extra_int_1 INTEGER

@@ -100,7 +100,9 @@ namespace Evdavia.NET
         {
             // CodeBase is a URI, so the "file:\" prefix left after GetDirectoryName turns it into
             // a path is stripped here.
-            return System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "");
+            string path = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase).Replace("file:\\", "");
+            // Where / separates folders the URI leaves file: before the path.
+            return path.StartsWith("file:/") ? path.Substring(5) : path;
         }
         public static string ExpandFilePath()
         {

@@ -731,7 +731,7 @@ namespace Evdavia.NET
                 // exactly; folderCode and reportGroup are always empty, and the new-version flag
                 // is always true.
                 pLRepOutType.InvokeMember("ImportReport", System.Reflection.BindingFlags.InvokeMethod, null, objPLRepOut, new object[] { 
-					connectionID,
+					(int)connectionID,
 					repTemplates,
 					folderCode,
 					reportGroup,

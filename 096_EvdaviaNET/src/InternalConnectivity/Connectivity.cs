@@ -43,7 +43,7 @@ namespace Evdavia.NET.InternalConnectivity
         internal static long GetLongScalarValue(string SQL, IEvdaviaObject caller)
         {
             object o = null;
-            o = new CData(Connectivity.ConnectionString(Connectivity.SVDConnectionString(caller))).ExecuteScalar(SQL);
+            o = new CData(Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).ExecuteScalar(SQL);
             if (o != null)
             {
                 return Convert.ToInt64(o);

@@ -100,7 +100,7 @@ namespace Evdavia.NET.InternalObjects
 
                 s = (string)(ReportData[37] is System.DBNull ? "" : ReportData[37]);
                 t = (string)(ReportData[57] is System.DBNull ? "" : ReportData[57]);
-                revision = Convert.ToInt32(ReportData[56] is System.DBNull ? 0 : ReportData[56]=="" ? 0:ReportData[56]);
+                revision = Convert.ToInt32(ReportData[56] is System.DBNull ? 0 : ReportData[56].ToString()=="" ? 0:ReportData[56]);
 
                 type = (int)(ReportData[12] is System.DBNull ? 0 : ReportData[12]);
                 reportLocked = (type != 0);
