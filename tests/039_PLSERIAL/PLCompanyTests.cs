@@ -1,3 +1,4 @@
+using FENVELIN.Tests;
 using System;
 using System.Collections.Generic;
 using System.IO;
