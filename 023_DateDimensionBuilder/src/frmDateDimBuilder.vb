@@ -82,10 +82,12 @@ Public Class frmDateDimBuilder
         End Try
     End Sub
 
-    Private Sub tabHolidays_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabHolidays.Enter
+    Private Sub tabHolidays_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
 
-        ' The holiday grid is rebuilt on every tab entry so it reloads from the table; the old
-        ' control is disposed first so panels do not stack grids.
+        ' The holiday grid is rebuilt each time the tab is selected so it reloads from the table;
+        ' the old control is disposed first so panels do not stack grids. (Focus entering the
+        ' page, as when the grid starts editing a row, must not rebuild it.)
+        If TabControl1.SelectedTab IsNot tabHolidays Then Exit Sub
         If UcGrid1 IsNot Nothing Then
             UcGrid1.Dispose()
             UcGrid1 = Nothing
@@ -119,7 +121,9 @@ Public Class frmDateDimBuilder
         End Try
     End Sub
 
-    Private Sub tabViewData_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabViewData.Enter
+    Private Sub tabViewData_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
+
+        If TabControl1.SelectedTab IsNot tabViewData Then Exit Sub
 
         If ucDateDimView IsNot Nothing Then
             ucDateDimView.Dispose()

@@ -184,6 +184,13 @@ Partial Friend Class CGlobals
         End Get
     End Property
 
+    ''' <summary>
+    ''' Drops the kept admin module, so its strings are built again in the current language.
+    ''' </summary>
+    Public Sub ClearCachedResources()
+        sobjModule = Nothing
+    End Sub
+
     Private ReadOnly Property Get_EXPRESS_PRODUCT_NAME() As String
         Get
             Return "Evdavia Express"

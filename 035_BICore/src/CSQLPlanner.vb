@@ -196,6 +196,29 @@ proc_err:
     End Function
 
     ''' <summary>
+    ''' Runs the SQL on the connection through the bridge's planner: the REST executer in REST service
+    ''' mode, the standard one otherwise. Returns the bridge's recordset.
+    ''' </summary>
+    Public Function Exec() As Object
+        Dim objSQLPlanner As Object = GetSQLPlannerObject()
+        If mblnRESTServiceMode Then
+            Exec = objSQLPlanner.ExecuteREST(mstrConn, mstrSQL, mblnODBCJoinStyle, mlngLeftJoinsSupported, mblnKeepWorkerDBAlive, mlngCachCBTypeID)
+        Else
+            Exec = objSQLPlanner.Execute(mstrConn, mstrSQL, mblnODBCJoinStyle, mlngLeftJoinsSupported, mblnKeepWorkerDBAlive, mlngCachCBTypeID)
+        End If
+        objSQLPlanner = Nothing
+    End Function
+
+    ''' <summary>
+    ''' The field names of one table of the REST API definition, from the bridge's planner.
+    ''' </summary>
+    Public Function GetAPIFieldNames(ByVal TableName As String) As Object
+        Dim objSQLPlanner As Object = GetSQLPlannerObject()
+        GetAPIFieldNames = objSQLPlanner.GetAPIFieldNames(mstrRESTAPIFilePath, TableName)
+        objSQLPlanner = Nothing
+    End Function
+
+    ''' <summary>
     ''' Reads the REST access token from a fixed text file. If the file is missing, it raises
     ''' vbObjectError with a message naming the file, so callers must handle that error.
     ''' </summary>

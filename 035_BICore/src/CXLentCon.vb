@@ -2437,4 +2437,37 @@ SKIP:
         Return Not (Me.RequestedIsolationLevel = CONNECTION_USE_DRIVER_DEFAULT_ISOLATION_LEVEL)
     End Function
 
+    ''' <summary>
+    ''' Makes the VIP company's DSN when it is missing, or each time when the CreateVIPDSNEveryTime
+    ''' setting (or Recreate) asks for it. Raises COULD_NOT_CREATE_VIP_DSN when it cannot be made.
+    ''' </summary>
+    Private Sub CreateOrConnectVIPDSN(ByVal Recreate As Boolean, ByVal SystemDSN As Boolean)
+        Dim strDSN As String = Me.Name
+        If Recreate Or CInt(MapBlank(GSesh("CreateVIPDSNEveryTime"), 1)) = 1 Or Not DoesDSNExist(strDSN) Then
+            If Not CreateDSN(strDSN, "VIPGT ODBC DRIVER", New Object() {"DATABASE=" & Me.Catalog, "SERVER=" & Me.Server}) Then
+                GLOB.AXLentAdmin.Errors("COULD_NOT_CREATE_VIP_DSN").RaiseMe(New Object() {strDSN})
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The database the accounting service manager serves for a company: a company folder or
+    ''' company file (name.SAI, data in name.SAJ) is served under its company name.
+    ''' </summary>
+    Private Function GetSimplyDBFromServiceManager(ByVal Location As String) As String
+        Dim strName As String = Trim(Location)
+        If Right(strName, 1) = "\" Or Right(strName, 1) = "/" Then strName = Left(strName, Len(strName) - 1)
+        strName = System.IO.Path.GetFileName(strName)
+        If UCase(Right(strName, 4)) = ".SAJ" Or UCase(Right(strName, 4)) = ".SAI" Then strName = Left(strName, Len(strName) - 4)
+        Return strName
+    End Function
+
+    ''' <summary>
+    ''' Opens the company through the service manager: its database becomes the session's
+    ''' auto-connect catalog.
+    ''' </summary>
+    Private Sub ConnectTo2Simply(ByVal Location As String, ByVal Company As String, ByVal Password As String)
+        GSesh("@AUTO_CONN_CATALOG@") = GetSimplyDBFromServiceManager(IIf(Location > "", Location, Company))
+    End Sub
+
 End Class

@@ -35,7 +35,7 @@ Partial Friend Class CXLentReport
 
         For i As Integer = LBound(arrIds) To UBound(arrIds)
 
-            PLLIBICast_definst.CastXBrowsable(RPT).SSeek(arrIds(i))
+            PLLIBICast_definst.CastXBrowsable(RPT).SSeek(arrIds(i, 0))
             ' The creator flag is stored in column 1 of the same row, next to the child id.
             arrIds(i, 1) = XCast.CastXContainer(RPT.MyContainer).IsContainerCreator
             UnionChildrenContainerOwned = UnionChildrenContainerOwned And arrIds(i, 1)
@@ -479,4 +479,34 @@ Partial Friend Class CXLentReport
     Private Function GetColumnName(ReportColumnName As String) As String
     End Function
 #End Region
+    ''' <summary>
+    ''' The ids of this union report's sub reports in column 0, one row each; column 1 is left for
+    ''' the caller. No sub reports give no rows.
+    ''' </summary>
+    Private Function UnionChildrenReportsIds() As Object(,)
+        Dim vIds As Object = GetUnionQueryChildren(Me)
+        If Not IsArray(vIds) Then Return New Object(-1, 1) {}
+        Dim arrIds(UBound(vIds), 1) As Object
+        For i As Integer = 0 To UBound(vIds)
+            arrIds(i, 0) = vIds(i)
+        Next
+        Return arrIds
+    End Function
+
+    ''' <summary>
+    ''' Makes the report's Excel template: the query is run for no rows, its headings are rendered
+    ''' into a book that is saved as the report's template file. TemplateFile returns the file.
+    ''' </summary>
+    Public Function MakeTemplate(ByRef TemplateFile As Object) As Boolean
+        Dim oExec As New CXLentExec
+        Dim oRender As New CXLentRender
+        Dim rs As ADODB.Recordset
+        TemplateFile = Me.TemplateFile
+        If TemplateFile = "" Then TemplateFile = WrapPath(TemplateFolder) & ReportCode & ".xlt"
+        rs = oExec.Exec(XCast.CastXCon(MyConnection).ConnectionString, GetSQL(0), False, -1, 0, Me)
+        oRender.OutputFile = TemplateFile
+        MakeTemplate = oRender.RenderToXL(rs, 0, True)
+        rs.Close()
+    End Function
+
 End Class

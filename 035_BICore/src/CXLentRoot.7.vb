@@ -274,4 +274,28 @@ Partial Public Class CXLentRoot
         Dim lngUowID As Integer = -1
         LaunchWarehouseToolBox(lngUowID)
     End Sub
+    ''' <summary>
+    ''' Writes the repository's data container definitions to a transform file in the folder the
+    ''' user picks; Encrypt scrambles the file's text keyed on the user, as request files are.
+    ''' </summary>
+    Private Sub GenerateContainerTransform(ByVal Encrypt As Boolean)
+        Dim dlg As New FolderBrowserDialog With {.Description = GLL("TRANSFORM_FILES", Nothing)}
+        If dlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim strFolder As String = dlg.SelectedPath
+        Dim rs As ADODB.Recordset = GData.GetDataRecordset("SELECT * FROM [container] ORDER BY id")
+        Dim strFile As String = WrapPath(strFolder) & "containers.xml"
+        If DoesFileExist(strFile, False) Then Kill(strFile)
+        rs.Save(strFile, ADODB.PersistFormatEnum.adPersistXML)
+        rs.Close()
+        If Encrypt Then
+            SaveStringAsFile(Scramble(CStr(GetFileAsString(strFile)), CStr(GSesh("@LOGON_USER@"))), Replace(strFile, ".xml", ".lz"))
+            Kill(strFile)
+        End If
+    End Sub
+
+    ''' <summary>Runs a query of the user's against the repository itself.</summary>
+    Private Sub MetabaseQuery()
+        DebugSQL("SELECT * FROM [master]", GData.Connection().ConnectionString)
+    End Sub
+
 End Class

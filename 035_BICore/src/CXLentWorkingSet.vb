@@ -61,9 +61,9 @@ Partial Friend Class CXLentWorkingSet
         End Get
     End Property
 
-    Private Property IBrowsable_Level() As Integer Implements PLLIB.IBrowsable.Level
+    Public Property Level() As Integer Implements PLLIB.IBrowsable.Level
         Get
-            IBrowsable_Level = mlngExplorerLevel
+            Level = mlngExplorerLevel
         End Get
         Set(ByVal Value As Integer)
             mlngExplorerLevel = Value

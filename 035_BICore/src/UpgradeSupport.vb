@@ -11,7 +11,13 @@ Friend Module UpgradeSupport
 	' functions and other elements that behave differently in .NET.
 	'===================================================================
 
-	Friend PLDONGLECDongle_definst As PLDONGLE.CDongle = New PLDONGLE.CDongleClass()
+	' Made on each use, as the type library's global object was made when first used: a workstation
+	' without the dongle fails here, not when the module is first touched.
+	Friend ReadOnly Property PLDONGLECDongle_definst As PLDONGLE.CDongle
+		Get
+			Return New PLDONGLE.CDongleClass()
+		End Get
+	End Property
 	' Create a runtime wrapper object for class:
 	' PLDONGLE.CDongle --> PLDONGLECDongle_Template
 

@@ -77,7 +77,7 @@ Friend Class frmAboutIntegration
 		tabDetails.Pages(2).Text = GLOB.AXLentAdmin.GetLabel("TAB_DETAILS_INTEGRATION_FEATURES_LABEL", "Features")
         tabDetails.Pages(3).Text = GLOB.AXLentAdmin.GetLabel("TAB_DETAILS_LICENSING_LABEL", "Licensing")
         '
-        tmpImg = GIntegrator.Logo(eLaunchMode)
+        tmpImg = GIntegrator.GetModuleIcon(eLaunchMode)
         If Not (tmpImg Is Nothing) Then IPictureDispToFormIcon(tmpImg, Me)
     End Sub
 

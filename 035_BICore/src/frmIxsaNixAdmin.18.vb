@@ -354,7 +354,7 @@ Partial Friend Class frmIxsaNixAdmin
                     For lngCnt = LBound(varMethods) To UBound(varMethods)
                         ' The caption is looked up under the object type code plus "_FUNC". When
                         ' no resource exists, the original description is kept.
-                        varMethods(lngCnt) = GResourceManager(oBrowse.GetObjectTypeCode() & "_FUNC", varMethods(lngCnt), varMethods(lngCnt))
+                        varMethods(lngCnt) = GResourceManager(GetObjectTypeCode(oBrowse) & "_FUNC", varMethods(lngCnt), varMethods(lngCnt))
 
                         Me.mnuCustomX.Load(Me.mnuCustomX.UBound + 1)
                         Me.mnuToolsX.Load(Me.mnuToolsX.UBound + 1)

@@ -28,7 +28,7 @@ Partial Friend Class frmIxsaNixAdmin
 
             txtEditBig.PasswordChar = txtField(Index).PasswordChar
             txtEditBig.Left = txtField(Index).Left
-            txtEditBig.Top = txtField(Index).Top - Me(scrProps.Value)
+            txtEditBig.Top = txtField(Index).Top - scrProps.Value
             txtEditBig.Width = txtField(Index).Width
             If IsIn(New Object() {PLLIB.enumEditMethod.eMultiLine, PLLIB.enumEditMethod.eMemo}, lngEditMethod) Then
 

@@ -685,4 +685,10 @@ TextChanged_Error:
         End While
 
     End Function
+    ''' <summary>The index of the explorer's selected entry, -1 when none is selected.</summary>
+    Private Function GetExplorerSelectedItemIndex() As Integer
+        If lstExplore.SelectedItems.Count = 0 Then Return -1
+        Return lstExplore.SelectedItems(0).Index
+    End Function
+
 End Class

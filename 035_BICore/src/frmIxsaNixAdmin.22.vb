@@ -572,6 +572,68 @@ PROC_ERR:
 
     End Function
 
+    ''' <summary>
+    ''' The Help group both modes build: translated for languages other than English.
+    ''' </summary>
+    Private Sub TranslateAllCommonCommandBarControls()
+        Select Case UCase(GSesh("@LANGCODE@"))
+            Case "EN"
+            Case Else
+                TranslateCommandBarItem(137, "ID_GROUP_HELP")
+                TranslateCommandBarItem(3035, "ID_HELP_VIEWHELP")
+                TranslateCommandBarItem(3036, "ID_HELP_WEBSITE")
+                TranslateCommandBarItem(3037, "ID_HELP_ONLINEACADEMY")
+                TranslateCommandBarItem(3038, "ID_HELP_KNOWLEDGEBASE")
+                TranslateCommandBarItem(3039, "ID_HELP_ABOUT")
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' The connector mode's controls, as TranslateAllRMNGCommandBarControls does for report mode.
+    ''' </summary>
+    Private Sub TranslateAllADMINCommandBarControls()
+
+        TranslateAllCommonCommandBarControls()
+
+        Select Case UCase(GSesh("@LANGCODE@"))
+
+            Case "EN"
+
+            Case Else
+
+                TranslateCommandBarItem(130, "ID_GROUP_HOMEACTIONS")
+                TranslateCommandBarItem(4012, "ID_HOME_COPY")
+                TranslateCommandBarItem(4013, "ID_HOME_MOVETO")
+                TranslateCommandBarItem(4014, "ID_HOME_PASTE")
+                TranslateCommandBarItem(4015, "ID_HOME_CHECKTEST")
+                TranslateCommandBarItem(4016, "ID_HOME_SAMPLEDATA")
+                TranslateCommandBarItem(4017, "ID_HOME_RENAME")
+                TranslateCommandBarItem(4018, "ID_HOME_DELETE")
+                TranslateCommandBarItem(4019, "ID_HOME_REFRESH")
+                TranslateCommandBarItem(4020, "ID_HOME_TESTLOOKUP")
+                TranslateCommandBarItem(4021, "ID_HOME_ADDEXPRESSIONS")
+                TranslateCommandBarItem(4022, "ID_HOME_DEPENDENCIES")
+                TranslateCommandBarItem(4023, "ID_HOME_FINDREPLACE")
+                TranslateCommandBarItem(4024, "ID_HOME_CHECKTESTALLEXPRESSIONS")
+                TranslateCommandBarItem(4025, "ID_HOME_ADDCONNECTION")
+                TranslateCommandBarItem(4026, "ID_HOME_ADDDATACONTAINER")
+                TranslateCommandBarItem(4027, "ID_HOME_DRIVERPROPERTIES")
+                TranslateCommandBarItem(4033, "ID_TOOLS_IMPORTREPORT")
+                TranslateCommandBarItem(4034, "ID_TOOLS_DIRECTQUERY")
+                TranslateCommandBarItem(4035, "ID_TOOLS_CONFIGUREENGINE")
+                TranslateCommandBarItem(4036, "ID_TOOLS_SYSTEMVARIABLES")
+                TranslateCommandBarItem(4037, "ID_TOOLS_TENANTCACHE")
+                TranslateCommandBarItem(4040, "ID_TOOLS_VIEWTENANTCACHE")
+                TranslateCommandBarItem(4041, "ID_TOOLS_CLEARTENANTCACHE")
+                TranslateCommandBarItem(4038, "ID_TOOLS_LOGFILE")
+                TranslateCommandBarItem(4042, "ID_TOOLS_LOGFILEOPEN")
+                TranslateCommandBarItem(4043, "ID_TOOLS_LOGFILEDELETE")
+                TranslateCommandBarItem(4039, "ID_TOOLS_UPDATEMETABASE")
+
+        End Select
+
+    End Sub
+
     Private Sub TranslateAllRMNGCommandBarControls()
 
         ' Common controls are passed on for every language; the controls below are translated only

@@ -47,7 +47,10 @@ Partial Friend Class frmIxsaNixAdmin
     ''' <summary>
     ''' The object the window browses.
     ''' </summary>
-    Public WriteOnly Property RootNode() As PLLIB.IBrowsable
+    Public Property RootNode() As PLLIB.IBrowsable
+        Get
+            Return moIxsaNixRootNode
+        End Get
         Set(ByVal Value As PLLIB.IBrowsable)
             moIxsaNixRootNode = Value
             mvntRootNode = Value

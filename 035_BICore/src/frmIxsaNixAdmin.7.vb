@@ -81,7 +81,7 @@ Partial Friend Class frmIxsaNixAdmin
 LocalError: 
 		' ResumeExec retries the failing statement. Any other answer falls through and clears the
 		' status bar.
-		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = ErrorContinuation.ResumeExec Then Resume
+		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = MsgBoxResult.Retry Then Resume
 		
 		
 		status("", False, False, False) 'Clear Status Bar

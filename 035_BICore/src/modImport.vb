@@ -216,7 +216,7 @@ Module modImport
 
                                 ' The report list is enumerated once for each file, and the first
                                 ' name match marks the file as already imported.
-                                For Each REP In oPLLIB(-1, False)
+                                For Each REP In oPLLIB.Reports(-1, False)
                                     If RepCode = REP.Name Then
                                         ImportReportFileExistsInd = False
                                         Exit For

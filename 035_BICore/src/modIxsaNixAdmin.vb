@@ -63,6 +63,8 @@ Friend Module modIxsaNixAdmin
     Public GLOB As CGlobals
     Public GData As CData
     Public GAPP As CControl
+    ' The lookup lists handed to the libraries the core hosts, with the session and the data.
+    Public GLists As New Collection
     Public goIxsaNixFactory As CXLentFactory
     ''' <summary>
     ''' The picker's captions (frmPicker): empty until a language's collection is set.
@@ -184,7 +186,7 @@ Friend Module modIxsaNixAdmin
     ''' </summary>
     Public Sub ExitApp(Optional ByVal ExitCode As Integer = 0)
         On Error Resume Next
-        If GIntegrator IsNot Nothing Then GIntegrator.AppEvents.RaiseAfterShutDown(eLaunchMode)
+        If GIntegrator IsNot Nothing Then GIntegrator.EventHandling.RaiseAfterShutDown(eLaunchMode)
         On Error GoTo 0
         Environment.Exit(ExitCode)
     End Sub

@@ -175,6 +175,7 @@ BadDLL:
   Dim EndLoc As Integer      'End of current Switch/Parm set
   Dim iTemp As Integer       'Index holder for scan loops
   Dim s As String            'Temp string
+  Dim Parts As Object         'The result, built up switch by switch
   
 'Find First switch
     iContinue = InStr(Data, SwitchDelimeter)
@@ -191,22 +192,22 @@ BadDLL:
             EndLoc = EndLoc - 1
         End If
         'If array does not Exist
-        If IsArray(ParseCommandLine) Then
+        If IsArray(Parts) Then
             'Expand Array by One (Preserve)
-            ReDim Preserve ParseCommandLine(2, UBound(ParseCommandLine, 2) + 1)
+            ReDim Preserve Parts(2, UBound(Parts, 2) + 1)
         Else
             'Create Array
-            ReDim ParseCommandLine(2, 1)
+            ReDim Parts(2, 1)
         End If
         'Here we have an array indexed by 0 and 1 ready to go
-        ParseCommandLine(1, UBound(ParseCommandLine, 2)) = Mid(Data, iContinue + 1, 1)
+        Parts(1, UBound(Parts, 2)) = Mid(Data, iContinue + 1, 1)
 
         'Set the switch type, the 3rd dim is ALWAYS Paramters in Parenths, Quoted String or FileName
         '[P]   A quoted string or filename
         '[Q]   The same but is "QU" (quoted parameter) overriden regardless of spaces etc.
         '[R]   The same but is "RA" (Raw parameter) Quotes are stripped out if reccurrect (Must be started with a quote wrap to also be part of chars)
 
-        Select Case UCase(ParseCommandLine(1, UBound(ParseCommandLine, 2)))
+        Select Case UCase(Parts(1, UBound(Parts, 2)))
         Case "P"  'A Quoted string with no spaces will not be picked up if the
               'EndLoc is made the final index of the string
             Do While InStr(EndLoc, Data, "[_]") <> 0
@@ -223,26 +224,27 @@ BadDLL:
 
     'Load the value [ust be called Paramter in 2, last dim
     'First Shift Left all non spaces
-    ParseCommandLine(2, UBound(ParseCommandLine, 2)) = Trim(Mid(Data, iContinue + 2, EndLoc - iContinue - 1))
+    Parts(2, UBound(Parts, 2)) = Trim(Mid(Data, iContinue + 2, EndLoc - iContinue - 1))
 
     'Now find next switch
     iContinue = InStr(EndLoc, Data, SwitchDelimeter)
 
     ' Only an uppercase R gets this stripping. For example, "-RQUabc" gives "abc" and "-RQabc"
     ' also gives "abc".
-    If ParseCommandLine(1, UBound(ParseCommandLine, 2)) = "R" Then
+    If Parts(1, UBound(Parts, 2)) = "R" Then
         'Look for a quoted string
-        If Left(ParseCommandLine(2, UBound(ParseCommandLine, 2)), 2) = "QU" Then
+        If Left(Parts(2, UBound(Parts, 2)), 2) = "QU" Then
             'Raw, quoted, strip the inner most layer as the command line maker started with a quote wrap
-            ParseCommandLine(2, UBound(ParseCommandLine, 2)) = Mid(ParseCommandLine(2, UBound(ParseCommandLine, 2)), 3)
-        ElseIf Left(ParseCommandLine(2, UBound(ParseCommandLine, 2)), 1) = "Q" Then
+            Parts(2, UBound(Parts, 2)) = Mid(Parts(2, UBound(Parts, 2)), 3)
+        ElseIf Left(Parts(2, UBound(Parts, 2)), 1) = "Q" Then
             'Raw, non Quoted (should be cast by EWB0030) strip the inner most layer as the command line maker started with a quote wrap
-            ParseCommandLine(2, UBound(ParseCommandLine, 2)) = Mid(ParseCommandLine(2, UBound(ParseCommandLine, 2)), 2)
+            Parts(2, UBound(Parts, 2)) = Mid(Parts(2, UBound(Parts, 2)), 2)
         End If
     End If
 
     Loop
 
+    ParseCommandLine = Parts
 End Function
 
 
@@ -273,7 +275,7 @@ End Function
     End Sub
     Public Sub SetAppIconBICore(ByRef frmX As Form)
         Dim objPic As Image
-        objPic = GIntegrator(eLaunchMode)
+        objPic = GIntegrator.GetModuleIcon(eLaunchMode)
         ' If no image exists for this launch mode, the form keeps its current icon.
         If Not objPic Is Nothing Then
             frmX.Icon = UpgradeHelpers.System_Drawing_Image.ToIcon(objPic)

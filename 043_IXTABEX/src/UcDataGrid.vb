@@ -8,8 +8,8 @@ Public Class UcDataGrid
     Public Enum SaveModeType
         AtCellEdit
         AtSaveMethodCall
-        ' The name 023 uses: edits are kept until SaveGrid.
-        StandardClone = AtSaveMethodCall
+        ' The name 023 uses: its grids have no Save button, so edits are stored as they are made.
+        StandardClone = AtCellEdit
     End Enum
     ''' <summary>
     ''' The data type decides how a cell value is converted and shown. Text is left as typed.

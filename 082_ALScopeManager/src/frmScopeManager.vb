@@ -117,7 +117,7 @@ Public Class frmScopeManager
 
         strPath = AppDomain.CurrentDomain.BaseDirectory
         strPath = strPath.Substring(0, Len(strPath) - 1)
-        strPath = strPath.Substring(0, strPath.LastIndexOf("\"))
+        strPath = strPath.Substring(0, strPath.LastIndexOfAny({"\"c, IO.Path.DirectorySeparatorChar}))
         GetCoreBAseFolder = strPath
     End Function
 

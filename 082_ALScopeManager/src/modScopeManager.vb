@@ -18,8 +18,16 @@ Module modScopeManager
     Public gStrUICulture As String
 
 
+    <STAThread()>
     Public Sub Main()
-
+        Application.EnableVisualStyles()
+        Try
+            ParseCommandLine()
+        Catch ex As Exception
+            HandleError(ex)
+            Exit Sub
+        End Try
+        Application.Run(New frmScopeManager())
     End Sub
 
     Public Sub HandleError(ByVal ex As System.Exception)
@@ -44,7 +52,7 @@ Module modScopeManager
             Exit Sub
         End If
 
-        For Each command In My.Application.CommandLineArgs
+        For Each command As String In My.Application.CommandLineArgs
 
             ' Matching is by substring and Replace strips every copy of the prefix, so
             ' "-TENANTCODE=ABC" yields "ABC".

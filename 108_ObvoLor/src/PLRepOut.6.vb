@@ -43,7 +43,7 @@ Partial Public Class PLRepOut
                             rstNewRptEntities2.Fields(objFld.Name).Value = -1 * objFld.Value
                         ElseIf rstNewRptEntities.Fields("report_entity_type_id").Value = enumRptEntityGroups.eCubeDefDimension Then
                             'do nothing!!
-                        ElseIf IsIn(New Object() {enumRptEntityGroups.eCubeColDimension, enumRptEntityGroups.eCubeRowDimension, enumRptEntityGroups.eCubeMeasure, enumRptEntityGroups.eCubePageDimension}, rstNewRptEntities.Fields("report_entity_type_id")) Then
+                        ElseIf IsIn(New Object() {enumRptEntityGroups.eCubeColDimension, enumRptEntityGroups.eCubeRowDimension, enumRptEntityGroups.eCubeMeasure, enumRptEntityGroups.eCubePageDimension}, rstNewRptEntities.Fields("report_entity_type_id").Value) Then
                             'cube dimensions and measures keep their own entity id
                             rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
                         Else

@@ -122,23 +122,23 @@ Partial Public Class PLRepOut
 
             ' A current version at or below "5.0.0" gets that version as its only option.
             If lstrVersion > "5.0.0" Then
-                lstrReturn = AddToArray(lstrReturn, lstrVersion)
+                lstrReturn = AddToStringArray(lstrReturn, lstrVersion)
 
-                If lstrVersion > "6.8.1" Then lstrReturn = AddToArray(lstrReturn, "6.8.1")
+                If lstrVersion > "6.8.1" Then lstrReturn = AddToStringArray(lstrReturn, "6.8.1")
 
                 ' Health and Safety and Condition Monitoring are offered only the current version
                 ' and "6.8.1".
                 If Not IsIn(New Object() {eSolutions.HealthAndSafety, eSolutions.ConditionMonitoring}, mlngSolutionID) Then
-                    If lstrVersion > "6.8.0" Then lstrReturn = AddToArray(lstrReturn, "6.8.0")
-                    If lstrVersion > "6.5.7" Then lstrReturn = AddToArray(lstrReturn, "6.5.7")
-                    If lstrVersion > "6.4.0" Then lstrReturn = AddToArray(lstrReturn, "6.4.0")
-                    If lstrVersion > "6.0.2" Then lstrReturn = AddToArray(lstrReturn, "6.0.2")
-                    If lstrVersion > "6.0.0" Then lstrReturn = AddToArray(lstrReturn, "6.0.0")
+                    If lstrVersion > "6.8.0" Then lstrReturn = AddToStringArray(lstrReturn, "6.8.0")
+                    If lstrVersion > "6.5.7" Then lstrReturn = AddToStringArray(lstrReturn, "6.5.7")
+                    If lstrVersion > "6.4.0" Then lstrReturn = AddToStringArray(lstrReturn, "6.4.0")
+                    If lstrVersion > "6.0.2" Then lstrReturn = AddToStringArray(lstrReturn, "6.0.2")
+                    If lstrVersion > "6.0.0" Then lstrReturn = AddToStringArray(lstrReturn, "6.0.0")
 
                     ' Proceeds Management and Loan Management get every 6.x target but not
                     ' "5.0.0".
                     If Not (mlngSolutionID = eSolutions.ProceedsManagement) And Not (mlngSolutionID = eSolutions.LoanManagement) Then
-                        lstrReturn = AddToArray(lstrReturn, "5.0.0")
+                        lstrReturn = AddToStringArray(lstrReturn, "5.0.0")
                     Else
                         'We don't show ether options to PML or PLM as they will
                         'only ever deal with the current version.
@@ -146,7 +146,7 @@ Partial Public Class PLRepOut
                 End If
             Else
                 'There is only one option ...5.0.0
-                lstrReturn = AddToArray(lstrReturn, lstrVersion)
+                lstrReturn = AddToStringArray(lstrReturn, lstrVersion)
             End If
         Else
             'version options have been provided, use these.

@@ -100,6 +100,16 @@ Partial Public Class PLRepOut
         End Set
     End Property
 
+    ''' <summary>
+    ''' A host hands over its session, repository data, lists and globals: the exporter then reads
+    ''' and writes the host's repository. The host keeps its own session, lists and messages.
+    ''' </summary>
+    Public Shared Sub SetGlobals(ByVal Session As Object, ByVal Data As Object, ByVal Lists As Object, ByVal Globals As Object)
+        If Data Is Nothing Then Exit Sub
+        modInOut.GData = New CData
+        modInOut.GData.ConnectionString = Data.Connection().ConnectionString
+    End Sub
+
     Public ReadOnly Property DLLVersion() As String
         Get
             Return CStr(My.Application.Info.Version.Major) & "." & CStr(My.Application.Info.Version.Minor) & "." & CStr(My.Application.Info.Version.Revision)

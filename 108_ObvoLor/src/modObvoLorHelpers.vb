@@ -32,15 +32,6 @@ Friend Module modObvoLorHelpers
         FileCopy(Source, Destination)
     End Sub
 
-    ''' <summary>
-    ''' Runs a command line, waits for it and returns its exit code.
-    ''' </summary>
-    Public Function ShellAndWait(ByVal CommandLine As String, ByVal WindowStyle As AppWinStyle) As Integer
-        Dim oProc As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessById(Shell(CommandLine, WindowStyle))
-        oProc.WaitForExit()
-        ShellAndWait = oProc.ExitCode
-    End Function
-
     Public Function IsThisWinVista() As Boolean
         IsThisWinVista = Environment.OSVersion.Platform = PlatformID.Win32NT And Environment.OSVersion.Version.Major >= 6
     End Function
@@ -51,13 +42,6 @@ Friend Module modObvoLorHelpers
 
     Public Sub HookDetach()
     End Sub
-
-    ''' <summary>
-    ''' Text after the last dot of a file name, "" when it has none.
-    ''' </summary>
-    Public Function GetFileExtension(ByVal FileName As String) As String
-        If InStrRev(FileName, ".") > 0 Then GetFileExtension = Mid(FileName, InStrRev(FileName, ".") + 1) Else GetFileExtension = ""
-    End Function
 
     Public Function RunningInIDE() As Boolean
         RunningInIDE = False
@@ -91,20 +75,6 @@ Friend Module modObvoLorHelpers
         End If
         frm.Dispose()
     End Function
-    ''' <summary>
-    ''' The file-name part of a path: "C:\a\b.txt" gives "b.txt".
-    ''' </summary>
-    Public Function StripFileFromPath(ByVal FullPath As String) As String
-        StripFileFromPath = Mid(FullPath, InStrRev(FullPath, "\") + 1)
-    End Function
-
-    ''' <summary>
-    ''' The folder part of a path with its trailing "\": "C:\a\b.txt" gives "C:\a\"; "" without one.
-    ''' </summary>
-    Public Function StripPathFromFile(ByVal FullPath As String) As String
-        StripPathFromFile = Left(FullPath, InStrRev(FullPath, "\"))
-    End Function
-
     Public Sub CentreFormOnScreen(ByRef frmX As Form)
         frmX.StartPosition = FormStartPosition.CenterScreen
     End Sub

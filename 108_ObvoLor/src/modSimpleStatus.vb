@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module modSimpleStatus
+Public Module modSimpleStatus
 
     Private frmSimpleStatus As frmSimpleStatus
 

@@ -205,8 +205,12 @@ namespace ADOX
         public string Name { get; set; } = "";
         public bool PrimaryKey { get; set; }
         public bool Unique { get; set; }
+        public bool Clustered { get; set; }
+        public AllowNullsEnum IndexNulls { get; set; }
         public Columns Columns { get; internal set; }
     }
+
+    public enum AllowNullsEnum { adIndexNullsAllow = 0, adIndexNullsDisallow = 1, adIndexNullsIgnore = 2, adIndexNullsIgnoreAny = 4 }
 
     public class Indexes : IEnumerable
     {

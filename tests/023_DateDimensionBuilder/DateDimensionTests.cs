@@ -63,3 +63,38 @@ namespace DateDimensionBuilder.Tests
         }
     }
 }
+
+namespace DateDimensionBuilder.Tests
+{
+    public class HolidayTabTests
+    {
+        [Fact]
+        public void AddingAndDeletingAHolidayOnTheSelectedTab_KeepsTheGridAndStoresBoth()
+        {
+            using (var repo = new Repository())
+            {
+                repo.Scalar("INSERT INTO public_holiday (name, day, month, years) VALUES ('Christmas Day', 25, 12, '0'), ('Boxing Day', 26, 12, '0')");
+                using (var form = new frmDateDimBuilder("alch_date_dim", true) { ConnectionString = repo.ConnectionString })
+                {
+                    form.Show();
+                    form.TabControl1.SelectedTab = form.tabHolidays;
+                    System.Windows.Forms.Application.DoEvents();
+                    var grid = (IXTABEX.UcDataGrid)form.pnlHolidays.Controls[0];
+                    Assert.Equal(2, grid.RowCount);
+                    Assert.Equal("Christmas Day", grid.GetCellValue(0, 0));
+
+                    // A new row puts the grid into edit: focus entering the page must not rebuild it.
+                    form.btnAdd.PerformClick();
+                    Assert.Same(grid, form.pnlHolidays.Controls[0]);
+                    Assert.False(grid.IsDisposed);
+                    Assert.Equal(3, grid.RowCount);
+                    Assert.Equal(new[] { "1", "1" }, new[] { grid.GetCellValue(2, 1), grid.GetCellValue(2, 2) });
+
+                    grid.DeleteRecord(0);
+                    Assert.Equal(2L, Convert.ToInt64(repo.Scalar("SELECT COUNT(*) FROM public_holiday")));
+                    Assert.Equal(0L, Convert.ToInt64(repo.Scalar("SELECT COUNT(*) FROM public_holiday WHERE name = 'Christmas Day'")));
+                }
+            }
+        }
+    }
+}

@@ -57,7 +57,7 @@ namespace IXTABEX.Tests
                     form.Controls.Add(grid);
                     form.Show();
                     grid.Datasource = new Holiday(conn);
-                    grid.SaveMode = UcDataGrid.SaveModeType.StandardClone;
+                    grid.SaveMode = UcDataGrid.SaveModeType.AtSaveMethodCall;
                     grid.AddColumn("Name", "", 180, "", UcDataGrid.ColumnDataType.ValTypeString, false);
                     grid.AddColumn("Month", "Month", 100, "1", UcDataGrid.ColumnDataType.ValTypeInteger, false);
                     grid.RenderGrid();

@@ -307,10 +307,10 @@ Partial Friend Class frmIxsaNixAdmin
             If du IsNot Nothing Then
                 ' The previously ghosted item is restored only if it is still in this list.
                 If lstDisplay(Index).Items.Contains(du) Then
-                    du.SetGhosted(False)
+                    UpgradeHelpers.System_Windows_Forms_ListView.SetGhosted(du, False)
                 End If
             End If
-            Item.SetGhosted(True)
+            UpgradeHelpers.System_Windows_Forms_ListView.SetGhosted(Item, True)
             du = Item
 
             status(GLL("STAT_BUILD_MENU", Nothing), False, False, True)
