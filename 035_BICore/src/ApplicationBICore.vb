@@ -6,6 +6,7 @@ Imports System.Runtime.InteropServices
 ''' Builds report collections from the report and folder browse objects, filtered by folder
 ''' permissions.
 ''' </summary>
+<ProgId("BICore.Application")>
 Friend Class ApplicationBICore
 
 

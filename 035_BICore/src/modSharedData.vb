@@ -57,7 +57,14 @@ Module modSharedData
 
         ' The create flag is ORed into the folder ID, so the call asks for the local app data
         ' folder to be created if it is missing, e.g. 28 Or &H8000 = &H801C.
-        lngResult = SHGetFolderPath(0, CSIDL_LOCAL_APPDATA Or CSIDL_FLAG_CREATE, 0, SHGFP_TYPE_CURRENT, strBuffer)
+        ' The shell's folder API is a Windows DLL; where it can't be loaded the framework's
+        ' local application data folder (created if missing) answers the same question.
+        Try
+            lngResult = SHGetFolderPath(0, CSIDL_LOCAL_APPDATA Or CSIDL_FLAG_CREATE, 0, SHGFP_TYPE_CURRENT, strBuffer)
+        Catch ex As DllNotFoundException
+            strBuffer = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolderOption.Create) & Chr(0)
+            lngResult = S_OK
+        End Try
 
         ' Only S_OK assigns a result. S_FALSE shows a message and other codes do nothing, so both
         ' return Nothing, while E_INVALIDARG raises an error.

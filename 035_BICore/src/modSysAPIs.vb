@@ -98,7 +98,13 @@ Module modSysAPIs
 
 		' The API Call expects the BuffSize as a Numeric, so use Len(ComputerName) to get
 		' the length for the Buffer, and convert the String to a Numeric if it returns zero
-		ret = GetComputerName(ComputerName, BuffSize)
+		' Where the Windows DLL can't be loaded the framework gives the same name.
+		Try
+			ret = GetComputerName(ComputerName, BuffSize)
+		Catch ex As DllNotFoundException
+			ComputerName = Environment.MachineName & Chr(0)
+			ret = 1
+		End Try
 		' 16 characters hold a 15-character computer name plus terminator; the cut happens before
 		' ret is checked.
 		ComputerName = Left(ComputerName, InStr(ComputerName, Chr(0)) - 1)
