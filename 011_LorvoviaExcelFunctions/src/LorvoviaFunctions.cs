@@ -28,6 +28,15 @@ namespace Lorvovia.ExcelFunctions
         /// </summary>
         private static Dictionary<string, List<string>> getCompanyCodesCache;
 
+        // The Accounts sheet columns that hold the account attribute codes the GL functions filter on.
+        private const string ACCOUNTCATEGORY_WORKSHEET_COLUMN = "AccountCategory";
+        private const string ACCOUNTGROUP_WORKSHEET_COLUMN = "AccountGroup";
+        private const string ACCOUNTTYPE_WORKSHEET_COLUMN = "AccountType";
+        private const string ROLLUPCODE1_WORKSHEET_COLUMN = "RollupCode1";
+        private const string ROLLUPCODE2_WORKSHEET_COLUMN = "RollupCode2";
+        private const string ROLLUPCODE3_WORKSHEET_COLUMN = "RollupCode3";
+        private const string ROLLUPCODE4_WORKSHEET_COLUMN = "RollupCode4";
+
          
         #region General Functions
         /// <summary>

@@ -20,7 +20,6 @@ Public Class BudgetingSignInSettings
         lnkBack.Dock = DockStyle.Top
         For Each view As Control In New Control() {login, createPassword, changePassword}
             view.Dock = DockStyle.Fill
-            view.Hide()
             Controls.Add(view)
         Next
         Controls.Add(lnkBack)

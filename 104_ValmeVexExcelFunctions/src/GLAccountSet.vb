@@ -3,7 +3,7 @@ Imports System
 ''' <summary>
 ''' Named account set whose expression is evaluated in place of its SET(name) operand.
 ''' </summary>
-Friend Class GLAccountSet
+Public Class GLAccountSet
     Inherits GLLinkOperand
 
     ''' <summary>

@@ -19,7 +19,6 @@ Partial Public Class ThisAddIn
         SetDefaultLanguage()
         SetupReloadInfoTempFilePath()
         LoadReportingAssembliesAndTheirConfigurations()
-        MemoryMonitor.Initialise()
 
         AddHandler _app.WorkbookOpen, AddressOf WorkbookOpened
         AddHandler _app.WorkbookActivate, Sub(wb As Excel.Workbook) WorkbookActivated(wb)
@@ -32,7 +31,9 @@ Partial Public Class ThisAddIn
         AddHandler _scrollBarTimer.Tick, AddressOf scrollBarTimer_Tick
 
         AddShowTaskPaneMenu()
+        SetupTaskPaneForExcelMDIMode()
         IPCServer.EnsureServerStarted()
+        MemoryMonitor.Initialise()
 
         If _app.ActiveWorkbook IsNot Nothing Then WorkbookOpened(_app.ActiveWorkbook)
     End Sub

@@ -12,6 +12,7 @@ Class frmManageReportingTrees
     Inherits System.Windows.Forms.Form
 
     Private mobjController As ReportingTreeUIController
+    Private ucManageTrees As Evdavia.NET.WpfUi.Publishing.ucManageTrees
 
 
     Public Sub New(ByVal controller As ReportingTreeUIController)

@@ -12,6 +12,7 @@ Friend Class frmSetupDistReportingUnit
     Private _ReportingUnitGuid As Guid
     Private _treeFile As String
     Private _controller As ReportingTreeUIController
+    Friend ucSetupDistribution As Evdavia.NET.WpfUi.Publishing.ucSetupDistRptUnit
 
     Public Sub New(ByVal controller As ReportingTreeUIController)
         MyBase.New()
