@@ -121,28 +121,6 @@ Friend Module modObvoLorHelpers
     End Function
 
     ''' <summary>
-    ''' Asks for a file to open ("OPEN") or save ("SAVE"); returns its path, or "" when cancelled.
-    ''' </summary>
-    Public Function GetFileName(ByVal Mode As String, Optional ByVal Filter As String = "", Optional ByVal InitialDir As String = "", Optional ByVal DialogTitle As String = "", Optional ByVal DefaultExt As String = "", Optional ByVal DefaultFileName As String = "", Optional ByVal MapToUNC As Boolean = False) As Object
-        Dim dlg As FileDialog
-        If UCase(Mode) = "SAVE" Then dlg = New SaveFileDialog Else dlg = New OpenFileDialog
-        dlg.Filter = Filter
-        dlg.InitialDirectory = InitialDir
-        dlg.Title = DialogTitle
-        dlg.DefaultExt = DefaultExt
-        dlg.FileName = DefaultFileName
-        If dlg.ShowDialog() = DialogResult.OK Then GetFileName = dlg.FileName Else GetFileName = ""
-    End Function
-
-    ''' <summary>
-    ''' Asks for a folder; returns its path, or "" when cancelled.
-    ''' </summary>
-    Public Function GetUserSelectPath(ByVal Title As String, ByVal OwnerWindowHWND As Integer, Optional ByVal BIF_Flags As Integer = eBIF.BIF_RETURNONLYFSDIRS, Optional ByVal MapToUNC As Boolean = False) As String
-        Dim dlg As New FolderBrowserDialog With {.Description = Title}
-        If dlg.ShowDialog() = DialogResult.OK Then GetUserSelectPath = dlg.SelectedPath Else GetUserSelectPath = ""
-    End Function
-
-    ''' <summary>
     ''' Creates the class; when it can't and RaiseErrorIfCant is set, raises the given catalogue error.
     ''' </summary>
     Public Function TryGetObject(ByVal CLASSID As String, ByVal RaiseErrorIfCant As Boolean, Optional ByVal GLOB_ERROR_TO_THROW_CODE As String = "CANT_GET_OBJECT") As Object
