@@ -127,11 +127,11 @@ Partial Module modCommonExtensionsIII
     End Function
 
     ''' <summary>
-    ''' Writes Text to FileName, or adds it to the end when Append is True.
+    ''' Writes Text to FileName, or adds it to the end as a line when Append is True.
     ''' </summary>
     Public Sub SaveStringAsFile(ByVal Text As String, ByVal FileName As String, Optional ByVal Append As Boolean = False)
         If Append Then
-            File.AppendAllText(FileName, Text)
+            File.AppendAllText(FileName, Text & vbCrLf)
         Else
             File.WriteAllText(FileName, Text)
         End If

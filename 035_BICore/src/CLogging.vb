@@ -95,7 +95,7 @@ Friend Class CLogging
             End If
 
             If blResult Then
-                SaveStringAsFile(strMessage, mstrLogFile)
+                SaveStringAsFile(strMessage, mstrLogFile, True)
             End If
         End If
 

@@ -15,7 +15,7 @@ public class HelperTests
         log.SetLogFile(file, true);
         log.LogMessage("first;");
         log.LogMessage("second");
-        Assert.Equal("first;second", File.ReadAllText(file));
+        Assert.Equal("first;\r\nsecond\r\n", File.ReadAllText(file));
         File.Delete(file);
     }
 

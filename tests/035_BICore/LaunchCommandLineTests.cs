@@ -1,3 +1,6 @@
+using System;
+using System.Diagnostics;
+using System.IO;
 using BICore;
 using Xunit;
 
@@ -21,5 +24,25 @@ public class LaunchCommandLineTests
     public void ModeWordAloneGivesNoSwitches()
     {
         Assert.Null(modMain.ParseCommandLine("ADMIN"));
+    }
+
+    // The start as the launcher's scheduler calls it: -RU runs a report unattended, so errors go to
+    // the unattended log, not to a dialog. The partner's bridge gives no integration key, and the
+    // start stops there, at loading the integration.
+    [Fact]
+    public void UnattendedRunWithoutIntegrationKeyLogsTheRefusal()
+    {
+        string root = AppDomain.CurrentDomain.BaseDirectory;
+        while (!File.Exists(Path.Combine(root, "Enterprise.sln"))) root = Path.GetDirectoryName(root.TrimEnd('/'));
+        string log = Path.Combine(modSharedData.GetUserDataFolder(), "BICoreUnattended.Log");
+        int start = File.Exists(log) ? File.ReadAllText(log).Length : 0;
+        var run = new ProcessStartInfo("mono", "BICore.exe -RU1") { WorkingDirectory = Path.Combine(root, "out"), UseShellExecute = false };
+        run.EnvironmentVariables["MONO_IOMAP"] = "all";
+        using (var p = Process.Start(run))
+        {
+            Assert.True(p.WaitForExit(60000));
+            Assert.Equal(1, p.ExitCode);
+        }
+        Assert.Contains("No integration key was returned", File.ReadAllText(log).Substring(start));
     }
 }
