@@ -93,6 +93,10 @@ ErrHandler:
 		End If
 	End Sub
 	
+	Private Sub picLogo_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles picLogo.KeyPress
+		picLogo_KeyPress(CShort(Asc(eventArgs.KeyChar)))
+	End Sub
+
 	Private Sub picLogo_KeyPress(ByRef KeyAscii As Short)
 		Dim intKey As Short = KeyAscii
 		CheckForEasterEgg(intKey, Me)

@@ -246,6 +246,10 @@ AppEventHandler:
         If iErrResult = 4 Then Resume
     End Sub
 
+    Private Sub picLogo_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles picLogo.KeyPress
+        picLogo_KeyPress(CShort(Asc(eventArgs.KeyChar)))
+    End Sub
+
     Private Sub picLogo_KeyPress(ByRef KeyAscii As Short)
         Call CheckForEasterEgg(KeyAscii, Me)
     End Sub

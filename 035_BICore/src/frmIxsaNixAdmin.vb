@@ -25,6 +25,9 @@ Partial Friend Class frmIxsaNixAdmin
         MyBase.New()
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' The frames lay out their contents when resized, once all the controls exist.
+        AddHandler fraEdit.Resize, AddressOf fraEdit_Resize
+        AddHandler fraDisplay.Resize, Sub(sender, e) fraDisplay_Resize(fraDisplay.GetIndex(sender))
         ' mdiMain must be an MDI container, or setting MdiParent throws an ArgumentException. The
         ' parent is then shown so this child window has a visible frame to open inside.
         Me.MdiParent = My.Forms.mdiMain
