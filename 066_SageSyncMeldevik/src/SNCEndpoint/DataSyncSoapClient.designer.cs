@@ -1,6 +1,8 @@
 #pragma warning disable 1591
 
 namespace Sage.Sync.Meldevik.SNCEndpoint {
+    // The Task-based operations run the synchronous channel call on a worker: Mono's WCF client
+    // reads a Task<T> reply as a data contract and cannot map it to the message contracts.
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     internal class DataSyncSoapClient : System.ServiceModel.ClientBase<Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap>, Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap {
@@ -40,7 +42,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.AuthenticatePassportResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.AuthenticatePassportAsync(Sage.Sync.Meldevik.SNCEndpoint.AuthenticatePassportRequest request) {
-            return base.Channel.AuthenticatePassportAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.AuthenticatePassport(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.AuthenticatePassportResponse> AuthenticatePassportAsync(string strEmail, string strPassword) {
@@ -69,7 +71,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.GetCompanyInfoResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.GetCompanyInfoAsync(Sage.Sync.Meldevik.SNCEndpoint.GetCompanyInfoRequest request) {
-            return base.Channel.GetCompanyInfoAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.GetCompanyInfo(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.GetCompanyInfoResponse> GetCompanyInfoAsync(string strEmail, string strPassword, string strExternalCoId, string strDesktopProductId) {
@@ -101,7 +103,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.InitializeSyncResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.InitializeSyncAsync(Sage.Sync.Meldevik.SNCEndpoint.InitializeSyncRequest request) {
-            return base.Channel.InitializeSyncAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.InitializeSync(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.InitializeSyncResponse> InitializeSyncAsync(string strEmail, string strPassword, string strCoId, string strDesktopProductId, string strExternalCoId) {
@@ -134,7 +136,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.ProvideDataResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.ProvideDataAsync(Sage.Sync.Meldevik.SNCEndpoint.ProvideDataRequest request) {
-            return base.Channel.ProvideDataAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.ProvideData(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.ProvideDataResponse> ProvideDataAsync(string strEmail, string strPassword, string strSyncGuid, string strType, string strVersion) {
@@ -169,7 +171,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.ReceiveDataResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.ReceiveDataAsync(Sage.Sync.Meldevik.SNCEndpoint.ReceiveDataRequest request) {
-            return base.Channel.ReceiveDataAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.ReceiveData(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.ReceiveDataResponse> ReceiveDataAsync(string strEmail, string strPassword, string strSyncGuid, string strType, string strVersion, string strIn, string strIsConfirmation) {
@@ -203,7 +205,7 @@ namespace Sage.Sync.Meldevik.SNCEndpoint {
 
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
         System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.UpdateStatusResponse> Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoap.UpdateStatusAsync(Sage.Sync.Meldevik.SNCEndpoint.UpdateStatusRequest request) {
-            return base.Channel.UpdateStatusAsync(request);
+            return System.Threading.Tasks.Task.Run(() => base.Channel.UpdateStatus(request));
         }
 
         public System.Threading.Tasks.Task<Sage.Sync.Meldevik.SNCEndpoint.UpdateStatusResponse> UpdateStatusAsync(string strEmail, string strPassword, string strSyncGuid, string strStatus) {
