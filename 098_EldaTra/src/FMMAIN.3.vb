@@ -91,7 +91,7 @@ Partial Public Class FmMain
             If controlObject.InvokeRequired Then
 
                 Dim d As New SetCallback(AddressOf SetProperty)
-                Me.Invoke(d, New Object() {controlObject, propertyName, value, value2})
+                controlObject.Invoke(d, New Object() {controlObject, propertyName, value, value2})
 
             Else
 

@@ -15,7 +15,7 @@ Public Class FmLoadingPanel
     ''' </summary>
     Private Sub SetVisible(ByRef controlObject As Control, ByVal visible As Boolean)
         Try
-            If controlObject.InvokeRequired Then
+            If InvokeRequired Then
 
                 Dim d As SetCallback = AddressOf SetVisible
                 Invoke(d, New Object() {controlObject, visible})
@@ -32,7 +32,7 @@ Public Class FmLoadingPanel
 
     Private Sub SetText(ByRef controlObject As Control, ByVal text As String)
         Try
-            If controlObject.InvokeRequired Then
+            If InvokeRequired Then
                 Dim d As SetTextCallback = AddressOf SetText
                 Invoke(d, New Object() {controlObject, text})
             Else

@@ -479,15 +479,15 @@ Partial Public Class FmMain
             ' Report store, sorting by id, ascending.
             If My.Settings.ReportSortField = 0 Then
                 ' A settings value of 0 means sort by id. Any other value means sort by name.
-                rbSortId.Select()
+                rbSortId.Checked = True
             Else
-                rbSortName.Select()
+                rbSortName.Checked = True
             End If
             ' A settings value of 0 means ascending. Any other value means descending.
             If My.Settings.ReportSortDesc = 0 Then
-                rbSortAsc.Select()
+                rbSortAsc.Checked = True
             Else
-                rbSortDesc.Select()
+                rbSortDesc.Checked = True
             End If
 
             ' kind bring the change password label in focus
