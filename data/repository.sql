@@ -155,7 +155,11 @@ CREATE TABLE connection_info (
   extra_1_int INTEGER,
   extra_2_int INTEGER,
   extra_3_int INTEGER,
-  systemtype_id INTEGER
+  systemtype_id INTEGER,
+  date_format VARCHAR(50),
+  time_format VARCHAR(50),
+  datetime_format VARCHAR(50),
+  datetime_delimeter VARCHAR(10)
 );
 
 CREATE TABLE container (
@@ -252,6 +256,21 @@ CREATE TABLE report_entity (
   time_part INTEGER
 );
 
+CREATE TABLE instance (
+  id INTEGER PRIMARY KEY,
+  name VARCHAR(255),
+  path VARCHAR(255),
+  report_id INTEGER,
+  run_by_id INTEGER,
+  run_parameters TEXT,
+  run_server_name VARCHAR(255),
+  started_at DATETIME,
+  completed_at DATETIME,
+  exit_code INTEGER,
+  error_desc TEXT,
+  run_time_seconds INTEGER
+);
+
 CREATE TABLE tenant (
   id INTEGER PRIMARY KEY,
   code VARCHAR(255),
@@ -284,7 +303,7 @@ CREATE TABLE request (
   sysuser VARCHAR(255),
   sysapp VARCHAR(255),
   status INTEGER,
-  executionstatus INTEGER,
+  executionstatus TEXT,
   timelogged DATETIME,
   starttime DATETIME
 );
@@ -346,7 +365,29 @@ CREATE TABLE licence (
   id INTEGER PRIMARY KEY,
   name VARCHAR(255),
   lic_type INTEGER,
-  login_mode INTEGER
+  login_mode INTEGER,
+  name2 VARCHAR(255),
+  barred INTEGER
+);
+
+CREATE TABLE lseed (
+  id INTEGER PRIMARY KEY,
+  accesor_id INTEGER,
+  run_obj_id INTEGER,
+  parent_proc_id INTEGER,
+  ws_name VARCHAR(255),
+  ws_time DATETIME
+);
+
+CREATE TABLE user_level (
+  id INTEGER PRIMARY KEY,
+  name VARCHAR(255)
+);
+
+CREATE TABLE bi_virtual_dongle (
+  id INTEGER PRIMARY KEY,
+  company_guid_key VARCHAR(255),
+  expiry_seed VARCHAR(255)
 );
 
 CREATE TABLE company_dim (

@@ -6,8 +6,8 @@ Imports Microsoft.VisualBasic.Compatibility
 
 Public Class CDSN
 
-   Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As Integer, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
-   Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As Integer) As Short
+   Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
+   Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
    Private Declare Function GetSystemDirectoryA Lib "kernel32" (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
 
    Const SQL_SUCCESS As Integer = 0
@@ -34,7 +34,7 @@ Public Class CDSN
       Dim sDesc As New VB6.FixedLengthString(1024)
       Dim sOdbcDsn As String
       Dim sOdbcDesc As String
-      Dim hEnv As Integer
+      Dim hEnv As IntPtr
       Dim sLen As Short
       Dim sDes As Short
       Dim vReturn As Object
@@ -63,7 +63,7 @@ Public Class CDSN
 
          '**** Place all DSN in an Array ****
          If (sDSNType = UCase(sOdbcDesc) Or sDSNType = "ALL") Then
-            If sOdbcDsn > "" Then
+            If sStat = SQL_SUCCESS And sOdbcDsn > "" Then
                If Not IsArray(vReturn) Then
                   ' ReDim Preserve can only grow the last dimension, which is why each match is a
                   ' column and the first match starts at column 1.

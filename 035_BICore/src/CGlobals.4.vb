@@ -15,6 +15,7 @@ Partial Class CGlobals
         ' markers in a text stand for values supplied when it is shown.
         AppendLabel(oModule, "A report comprises a selection of data columns and rows which will be returned to an Excel Sheet.", "D_REPORT")
         AppendLabel(oModule, "A Group is simply a container for grouping reports together logically in a folder type system.", "D_GROUP")
+        AppendLabel(oModule, "The Enterprise is the top of the repository: its connection types, connections and data containers, and its report folders.", "D_ROOT")
         AppendLabel(oModule, "A Display is a column/field in a data container chosen to be a column for display in a report.", "D_RPTENTITY_DISPLAY")
         AppendLabel(oModule, "A Filter limits the rows of data in a report. Logic applied to a column in the data is used to decide which rows are present.", "D_RPTENTITY_FILTER")
         AppendLabel(oModule, "A Sort is used to specify the order in which data is placed into a report.", "D_RPTENTITY_SORT")

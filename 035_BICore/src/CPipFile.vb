@@ -69,7 +69,7 @@ Friend Class CPipFile
     If Len(mstrCmdLine) > 0 Then
       strPipedData = strPipedData & vbNewLine & mstrCmdLine
     End If
-    strPipedData = mstrScrambleKey & vbNewLine & Scramble(strPipedData, mstrScrambleKey, False)
+    strPipedData = mstrScrambleKey & vbNewLine & Scramble(strPipedData, mstrScrambleKey, False) & vbNewLine
 
     SaveStringAsFile(strPipedData, mstrPipFile, False)
 

@@ -495,7 +495,8 @@ Partial Friend Class CXLentReport
 
     ''' <summary>
     ''' Makes the report's Excel template: the query is run for no rows, its headings are rendered
-    ''' into a book that is saved as the report's template file. TemplateFile returns the file.
+    ''' into a book that is saved, in the template format of its extension, as the report's
+    ''' template file. TemplateFile returns the file.
     ''' </summary>
     Public Function MakeTemplate(ByRef TemplateFile As Object) As Boolean
         Dim oExec As New CXLentExec
@@ -504,9 +505,16 @@ Partial Friend Class CXLentReport
         TemplateFile = Me.TemplateFile
         If TemplateFile = "" Then TemplateFile = WrapPath(TemplateFolder) & ReportCode & ".xlt"
         rs = oExec.Exec(XCast.CastXCon(MyConnection).ConnectionString, GetSQL(0), False, -1, 0, Me)
-        oRender.OutputFile = TemplateFile
-        MakeTemplate = oRender.RenderToXL(rs, 0, True)
+        MakeTemplate = oRender.RenderToXL(rs, 0, False)
         rs.Close()
+        If MakeTemplate Then
+            With goIxsaNixFactory.Application.ActiveWorkbook
+                .SaveAs(TemplateFile, GetExcelFileFormatFromExtension(TemplateFile, True))
+                .Close(False)
+            End With
+        Else
+            Err.Raise(vbObjectError, , oRender.LastError)
+        End If
     End Function
 
 End Class

@@ -212,7 +212,7 @@ Partial Public Class CXLentRoot
 
     Public ReadOnly Property Description() As Object Implements PLLIB.IDescribable.Description
         Get
-            Description = modIxsaNixAdmin.GLOB.AXLentAdmin.Labels("D_ROOT")
+            Description = modIxsaNixAdmin.GLOB.AXLentAdmin.Labels("D_ROOT").Value
         End Get
     End Property
 

@@ -78,7 +78,7 @@ Friend Class frmInsertScriptWizard
 		
 	End Sub
 	
-	Private Sub lstCmnds_ItemClick(ByVal Item As System.Windows.Forms.ListViewItem)
+	Private Sub lstCmnds_ItemClick() Handles lstCmnds.SelectedIndexChanged
 
         Dim objPLangCmd As CEvdaviaScriptSommand
         Dim i As Integer

@@ -44,7 +44,7 @@ Partial Friend Class frmIxsaNixAdmin
 		If AttemptSave Then SaveIfRequired(True, False)
 		
 		'Attempt to seek to the object
-		With arrObAndID(0)
+		With CType(arrObAndID(0), PLLIB.IBrowsable)
 			.SSeek(arrObAndID(1))
 			'Has the item just disappeared?
 			If Not .EOF Then

@@ -52,7 +52,7 @@ StartProc:
             .Tag = New Object() {O, O.ID, False}
             oExpr = O
             AssignIcon(oLI, O, lstX.SmallImageList)
-            IndentItem(oLI, lstX, oExpr.Level)
+            IndentItem(oLI, lstX, O.Level)
             If TypeOf oExpr Is CXLentExpr Then
                 ' The row is ghosted when the use_display field is false.
                 UpgradeHelpers.System_Windows_Forms_ListView.SetGhosted(oLI, Not oExpr.RawData.Fields("use_display").Value)

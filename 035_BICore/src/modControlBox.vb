@@ -22,7 +22,12 @@ Friend Module modControlBox
     Private Declare Function DrawMenuBar Lib "user32" (ByVal hWnd As Integer) As Integer
 
     Public Sub HideControlBoxMenu(ByVal hWnd As Integer, ByVal Item As eControlBoxItems)
-        Dim hMenu As Integer = GetSystemMenu(hWnd, 0)
+        Dim hMenu As Integer
+        ' Where user32 has no system menu the control box is left as it is.
+        Try
+            hMenu = GetSystemMenu(hWnd, 0)
+        Catch ex As EntryPointNotFoundException
+        End Try
         If hMenu <> 0 Then
             RemoveMenu(hMenu, Item, MF_BYCOMMAND)
             DrawMenuBar(hWnd)

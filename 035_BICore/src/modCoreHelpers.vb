@@ -116,14 +116,22 @@ Module modCoreHelpers
     End Function
 
     ''' <summary>
-    ''' The tenant list (-J on the command line): "name=value" pairs separated by ";", each kept as
-    ''' a session variable @name@. Returns the list as given.
+    ''' The tenant list (-J on the command line) as GetTenantCmd writes it: "{name=value}" pairs,
+    ''' each kept as a session variable @name@. A name written with a _public or _private scope
+    ''' (GetIntegrationVariablesCmd) is an integration variable as well. Returns the list as given.
     ''' </summary>
     Public Function ParseIntegrationVariablesTenant(ByVal VariableList As String) As String
         Dim vPair As Object
-        For Each strEntry As String In Split(VariableList, ";")
+        Dim strName As String
+        If Left(VariableList, 1) <> "{" Or Right(VariableList, 1) <> "}" Then Return VariableList
+        For Each strEntry As String In Split(Mid(VariableList, 2, Len(VariableList) - 2), "}{")
             vPair = Split(strEntry, "=", 2)
-            If UBound(vPair) = 1 Then GSesh.Item("@" & UCase(Trim(vPair(0))) & "@") = vPair(1)
+            If UBound(vPair) = 1 Then
+                strName = "@" & Replace(Replace(Replace(vPair(0), "@", ""), "_public", ""), "_private", "") & "@"
+                GSesh.Item(strName) = vPair(1)
+                If InStr(vPair(0), "_p") = 1 Then GIntegrationSesh.Item(strName) = vPair(1)
+                If InStr(vPair(0), "_public") = 1 Then GIntegrationSesh.SetPublic(strName)
+            End If
         Next
         Return VariableList
     End Function
@@ -168,7 +176,7 @@ End Interface
 
 ''' <summary>Stops a rich text box flickering while its text is rewritten: it is painted through a buffer.</summary>
 Friend Class RichTextBoxDeFlickerer
-    Public Sub New(ByVal Box As RichTextBox)
+    Public Sub New(ByVal Box As TextBoxBase)
         GetType(Control).GetProperty("DoubleBuffered", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Box, True, Nothing)
     End Sub
 End Class

@@ -26,12 +26,19 @@ Module modGUI
     ''' </summary>
     Public Sub LockWindow(ByRef hwnd As Integer)
 
-        LockWindowUpdate(hwnd)
+        ' The lock only defers painting; where user32 lacks the call the window paints as it goes.
+        Try
+            LockWindowUpdate(hwnd)
+        Catch ex As EntryPointNotFoundException
+        End Try
 
     End Sub
     Public Sub UnlockWindow()
 
-        LockWindowUpdate(0)
+        Try
+            LockWindowUpdate(0)
+        Catch ex As EntryPointNotFoundException
+        End Try
 
     End Sub
     ''' <summary>

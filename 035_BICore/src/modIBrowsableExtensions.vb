@@ -396,6 +396,8 @@ Err:
     ' Throw an exception if not
     Public Sub AssertDisallowBlankFields(ByVal Fields As Collection, ByVal FieldNames As Object)
         Dim lngCnt As Integer
+        ' A single name is taken as a one-element list.
+        If Not IsArray(FieldNames) Then FieldNames = New Object() {FieldNames}
         For lngCnt = LBound(FieldNames) To UBound(FieldNames)
             ' Names absent from the collection are skipped. A value made only of spaces counts as
             ' blank.

@@ -26,8 +26,8 @@ Partial Module modMain
         On Error GoTo 0
         'Updated these because they will break!
         gblnExpressVer = IsIn(GSesh("LicenseLevel"), eLicenseLevel.eExpressUnRegistered, eLicenseLevel.eExpressRegistered)
-        gblnPastelLowVer = IsIn(GSesh("LicenseLevel"), eLicenseLevel.ePastelLowEnd)
-        gblnPastelHighVer = IsIn(GSesh("LicenseLevel"), eLicenseLevel.ePastelHighEnd)
+        gblnPastelLowVer = IsIn(New Object() {eLicenseLevel.ePastelLowEnd}, GSesh("LicenseLevel"))
+        gblnPastelHighVer = IsIn(New Object() {eLicenseLevel.ePastelHighEnd}, GSesh("LicenseLevel"))
         gblnSageBICVer = IIf(GSesh("SolutionID") = 3, True, False)
 
         If IsPastelV11BIProduct() Or IsPastelXpressV11BIProduct() Then

@@ -242,7 +242,7 @@ Module modRequest
             End If
 
             GSesh.Item("IsSecurityOn") = IsSecurityOn(False)
-            GSesh.Item("RequestID") = ID
+            GSesh.Item("RequestID") = CStr(ID)
             If GSesh.Item("IsSecurityOn") Then
                 If Not bRetried Then
                     ' Logon uses the user name and password stored on the request row.
@@ -461,7 +461,7 @@ Module modRequest
 
         End If
 
-        GSesh.Item("RequestID") = ID
+        GSesh.Item("RequestID") = CStr(ID)
         ParameterString = Trim(ParameterString)
         ' A leading "-P" is dropped after trimming, so "-Pabc" becomes "abc".
         If Left(ParameterString, 2) = "-P" Then ParameterString = Mid(ParameterString, 3)

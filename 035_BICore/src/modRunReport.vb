@@ -44,8 +44,20 @@ Module modRunReport
             rs = New ADODB.Recordset
             rs.Open(ExternalDataFile, "Provider=MSPersist")
         Else
+            ' The report's parameters come off the parameter stack (-P or the request's string), else
+            ' the prompt asks for them; a cancelled prompt ends the run.
+            Dim vParams As Object = RPT.GetParamValues(ShellInfo, ParamStackString(GetReportParameterCount(ReportID)))
+            If Not (IsNothing(vParams) Or IsArray(vParams)) Then Return False
+            Dim oCon As CXLentCon = RPT.MyConnection
             Dim oExec As New CXLentExec
-            rs = oExec.Exec(XCast.CastXCon(RPT.MyConnection).ConnectionString, RPT.GetSQL(IIf(LimitRows, RPT.Toprows(-1), -1)), False, -1, -1, RPT)
+            oExec.Interative = True
+            oExec.UIInfo = ShellInfo
+            oExec.JobName = RPT.Name
+            With CType(RPT.MyContainer, CXLentContainer)
+                If .UseSQLPlannerForExec Then oExec.SQLPlannerObject = .MySQLPlannerWorker
+            End With
+            rs = oExec.Exec(oCon.ConnectionString, RPT.GetSQL(IIf(LimitRows, RPT.Toprows(-1), -1), oCon.DateFormatMask, oCon.DateDelimiter, "SQL", IsArray(vParams), vParams, True), False, -1, -1, RPT)
+            If oExec.ErrorsOccurred Then GLOB.AXLentAdmin.Errors("SQL_EXEC_ERROR_0").RaiseMe(oExec.LastError)
         End If
 
         NoData = rs.EOF And rs.BOF
@@ -60,6 +72,10 @@ Module modRunReport
         End If
 
         Dim oRender As New CXLentRender
+        oRender.ReportID = ReportID
+        oRender.ReportName = RPT.Name
+        oRender.ReportCode = RPT.ReportCode
+        oRender.ParamsOnSecondSheet = RPT.ParameterSheetRequired
         oRender.OutputTemplate = RPT.TemplateFile
         oRender.OutputFile = OutputFile
         RunReportByID = oRender.RenderToXL(rs, -1, Not KeepBookOpen And OutputFile > "")

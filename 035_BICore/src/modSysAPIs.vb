@@ -75,7 +75,12 @@ Module modSysAPIs
 
 		lSize = 25
 
-		r = GetUserName(sBuffer.Value, lSize)
+		' Where the Windows DLL can't be loaded the framework gives the same name.
+		Try
+			r = GetUserName(sBuffer.Value, lSize)
+		Catch ex As DllNotFoundException
+			sBuffer.Value = Environment.UserName & Chr(0)
+		End Try
 
 		' Everything from the first null terminator on is dropped; a name that does not fit 25
 		' characters with its terminator makes the call fail.

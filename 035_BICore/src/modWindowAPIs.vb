@@ -50,7 +50,6 @@ Friend Module modWindowAPIs
     Public Declare Function GetWindowLongPtr Lib "user32" Alias "GetWindowLongA" (ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
     Public Declare Function SetWindowLongPtr Lib "user32" Alias "SetWindowLongA" (ByVal hWnd As IntPtr, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
     Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As UIntPtr, ByVal lParam As IntPtr) As IntPtr
-    Public Declare Function SetActiveWindow Lib "user32" (ByVal hWnd As Integer) As Integer
     Public Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hWnd As Integer, ByRef lpdwProcessId As Integer) As Integer
     Public Declare Function OpenProcess Lib "kernel32" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal dwProcessId As Integer) As Integer
     Public Declare Function GetExitCodeProcess Lib "kernel32" (ByVal hProcess As Integer, ByRef lpExitCode As Integer) As Integer
@@ -60,6 +59,13 @@ Friend Module modWindowAPIs
     Public Sub Sleep(ByVal dwMilliseconds As Integer)
         Threading.Thread.Sleep(dwMilliseconds)
     End Sub
+
+    ''' <summary>Activates the form that owns the window handle.</summary>
+    Public Function SetActiveWindow(ByVal hWnd As Integer) As Integer
+        Dim frm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
+        If frm IsNot Nothing Then frm.Activate()
+        Return hWnd
+    End Function
 
     Public Function GetCurrentProcessId() As Integer
         Return System.Diagnostics.Process.GetCurrentProcess().Id

@@ -88,6 +88,8 @@ namespace ADODB
         public int BeginTrans()
         {
             CheckOpen();
+            // The Jet provider nests transactions (BeginTrans returns the level); SQLite does it with savepoints.
+            if (Transaction != null && IsSqlite) { Savepoint("SAVEPOINT", mTransLevel + 1); return ++mTransLevel; }
             if (Transaction != null) throw Raise(new Error(-2147168237, "Only one transaction can be active on this session."));
             Transaction = Odbc.BeginTransaction(ToIsolation(IsolationLevel));
             return ++mTransLevel;
@@ -100,8 +102,19 @@ namespace ADODB
         {
             CheckOpen();
             if (Transaction == null) throw Raise(new Error(-2147168242, "No transaction is active."));
+            if (mTransLevel > 1)
+            {
+                if (!commit) Savepoint("ROLLBACK TO SAVEPOINT", mTransLevel);
+                Savepoint("RELEASE SAVEPOINT", mTransLevel--);
+                return;
+            }
             try { if (commit) Transaction.Commit(); else Transaction.Rollback(); }
             finally { Transaction = null; mTransLevel--; }
+        }
+
+        private void Savepoint(string verb, int level)
+        {
+            using (var cmd = NewCommand(verb + " ado_level_" + level)) cmd.ExecuteNonQuery();
         }
 
         public void Cancel() { }

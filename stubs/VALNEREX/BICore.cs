@@ -15,7 +15,11 @@ namespace VALNEREX
         // Kept as given; the stand-in has no product accounts to check it against.
         public string EntryPassword { get; set; }
 
-        public Product Product(int id) => new Product(id);
+        // One product object per id, as the server keeps it: what is added through one call is
+        // saved through the next.
+        private readonly Dictionary<int, Product> mProducts = new Dictionary<int, Product>();
+
+        public Product Product(int id) => mProducts.TryGetValue(id, out var p) ? p : mProducts[id] = new Product(id);
     }
 
     public class Product

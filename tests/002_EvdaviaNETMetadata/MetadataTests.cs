@@ -97,7 +97,7 @@ namespace Evdavia.NET.Metadata.Tests
         [InlineData(135, "YYYY-MM-DD hh:mm:ss", "#", "2024-03-01 13:05:09", "#2024-03-01 13:05:09#")]
         public void ValuesArePreparedByTheirDataType(int adType, string dateFormat, string delimiter, string value, string expected)
         {
-            Exec("update connection_type set date_format = '" + dateFormat + "', datetime_delimeter = '" + delimiter + "'");
+            Exec("update connection_info set date_format = '" + dateFormat + "', datetime_delimeter = '" + delimiter + "'");
             Assert.Equal(expected, new Metadata(repo.ConnectionString, "").GetReport(10).Connection.GetValueSQLStatementPrepared(value, adType));
         }
 

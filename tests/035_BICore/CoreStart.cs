@@ -17,6 +17,9 @@ static class CoreStart
         modMain.GIntegrationSesh = new CSession();
         modIxsaNixAdmin.GAPP = new CControl();
         modIxsaNixAdmin.GLOB.Logger = new CLogging();
+        // A new connection for each repository, the core's and the security library's.
+        modIxsaNixAdmin.GData = new BICore.CData();
+        typeof(PLPLUGD.cLogin).Assembly.GetType("PLPLUGD.modPLPLUGD").GetField("GData").SetValue(null, null);
         modMain.GSesh.set_Item("SQLConnectTimeoutGlobal", 30);
         modMain.GSesh.set_Item("Conn", repo.ConnectionString);
         modIxsaNixStart.CreateOrConnectBaseMetaData();
