@@ -1,4 +1,7 @@
+using System;
 using BICore;
+using Microsoft.VisualBasic;
+using Xunit;
 using FENVELIN.Tests;
 
 // The globals modMain.Main builds before it loads the integration, where a run without an
@@ -24,5 +27,13 @@ static class CoreStart
         modMain.GSesh.set_Item("Conn", repo.ConnectionString);
         modIxsaNixStart.CreateOrConnectBaseMetaData();
         return repo;
+    }
+
+    // The call fails with the core's error of that key, as Err holds it.
+    public static void Raises(string key, Action a)
+    {
+        Information.Err().Clear();
+        Assert.ThrowsAny<Exception>(a);
+        Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors[key]).Number, Information.Err().Number);
     }
 }

@@ -24,13 +24,6 @@ public class LicensingTests
         return repo;
     }
 
-    static void Raises(string key, Action a)
-    {
-        Information.Err().Clear();
-        Assert.ThrowsAny<Exception>(a);
-        Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors[key]).Number, Information.Err().Number);
-    }
-
     // The workstation check: with the serialisation licensing the integration reports, a company
     // without a licence record is refused; a classic edition without its hardware dongle likewise.
     [Theory]
@@ -44,7 +37,7 @@ public class LicensingTests
             modMain.GIntegrator.Licensing.UsesEvdaviaLicensing = true;
             repo.Scalar("INSERT INTO company (id, name, serial_number) VALUES (1, 'Acme', '1234')");
 
-            Raises(error, () => modMain.ElgnodChk());
+            CoreStart.Raises(error, () => modMain.ElgnodChk());
         }
     }
 
@@ -63,7 +56,7 @@ public class LicensingTests
                 modMain.SetVersionGlobals(true);
 
                 Assert.True(modIxsaNixAdmin.gblnExpressVer);
-                Raises("FUNCTION_UNAVAILABLE_TO_EXPRESS", () => modExpress.AssertEvdaviaExpressFeature(modExpress.eExpressDisabled.eDisAdminTool));
+                CoreStart.Raises("FUNCTION_UNAVAILABLE_TO_EXPRESS", () => modExpress.AssertEvdaviaExpressFeature(modExpress.eExpressDisabled.eDisAdminTool));
             }
             finally
             {
@@ -84,7 +77,7 @@ public class LicensingTests
             modMain.GIntegrator.FeatureSupport.TrialDaysForScheduling = 30;
             modMain.GIntegrator.Licensing.FreeLicenseMode = true;
 
-            Raises("TRIAL_FEATURE_EXPIRED", () => modTrialFeatures.AssertFeatureExpired(modTrialFeatures.eTrialableFeautures.eSchedulerCommand));
+            CoreStart.Raises("TRIAL_FEATURE_EXPIRED", () => modTrialFeatures.AssertFeatureExpired(modTrialFeatures.eTrialableFeautures.eSchedulerCommand));
         }
     }
 

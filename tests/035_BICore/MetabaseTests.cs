@@ -26,13 +26,6 @@ public class MetabaseTests
         return dir;
     }
 
-    static void Raises(string key, Action a)
-    {
-        Information.Err().Clear();
-        Assert.ThrowsAny<Exception>(a);
-        Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors[key]).Number, Information.Err().Number);
-    }
-
     // At start the update folder's MB<version>.PUP files newer than the repository's version are
     // applied; an older one is passed over.
     [Fact]
@@ -66,7 +59,7 @@ public class MetabaseTests
             File.WriteAllText(file, script);
             BICore.CData none = null;
 
-            Raises(error, () => modMain.UpdateMetabase(file, false, false, ref none));
+            CoreStart.Raises(error, () => modMain.UpdateMetabase(file, false, false, ref none));
 
             Assert.False(modMain.UpdateMetabaseNonInteractive(file));
             Assert.Equal(0L, Convert.ToInt64(repo.Scalar("SELECT COUNT(*) FROM sqlite_master WHERE name = 'half_done'")));
@@ -125,7 +118,7 @@ public class MetabaseTests
             if (existing.EndsWith(".SVD")) File.WriteAllText(Path.Combine(dir, existing), "");
             else Directory.CreateDirectory(Path.Combine(dir, existing));
 
-            Raises(error, () => modMain.CreateMetaDataSet(dir, Path.Combine(dir, "MetaData.cab"), "", "Test"));
+            CoreStart.Raises(error, () => modMain.CreateMetaDataSet(dir, Path.Combine(dir, "MetaData.cab"), "", "Test"));
 
             Directory.Delete(dir, true);
         }

@@ -81,13 +81,6 @@ public class ReportRunTests
         return all.Trim();
     }
 
-    static void Raises(string key, Action a)
-    {
-        Information.Err().Clear();
-        Assert.ThrowsAny<Exception>(a);
-        Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors[key]).Number, Information.Err().Number);
-    }
-
     [Fact]
     public void ReportRunsItsQueryOnTheSourceDatabase()
     {
@@ -159,7 +152,7 @@ public class ReportRunTests
     {
         using (Start(planner: -1))
         {
-            Raises("SQL_EXEC_ERROR_0", () => Run(7));
+            CoreStart.Raises("SQL_EXEC_ERROR_0", () => Run(7));
             Assert.Contains("ALUNISQL.dll", Information.Err().Description);
         }
     }
@@ -170,7 +163,7 @@ public class ReportRunTests
     {
         using (Start("no_such_table"))
         {
-            Raises("SQL_EXEC_ERROR_0", () => Run(7));
+            CoreStart.Raises("SQL_EXEC_ERROR_0", () => Run(7));
             Assert.Contains("no_such_table", Information.Err().Description);
         }
     }
@@ -202,7 +195,7 @@ public class ReportRunTests
         using (var repo = Start())
         {
             repo.Scalar("INSERT INTO request (id, name, reportid, parameterstring, status) VALUES (11, 'Done', 7, '', " + status + ")");
-            Raises(key, () => modRequest.RunReportRequest(id, Path.GetTempPath()));
+            CoreStart.Raises(key, () => modRequest.RunReportRequest(id, Path.GetTempPath()));
             Assert.Equal((long)status, Convert.ToInt64(repo.Scalar("SELECT status FROM request WHERE id = 11")));
         }
     }
