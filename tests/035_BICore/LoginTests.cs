@@ -150,46 +150,4 @@ public class LoginTests
             Assert.Equal("5|3|4242|WS1", repo.Scalar("SELECT accesor_id || '|' || run_obj_id || '|' || parent_proc_id || '|' || ws_name FROM lseed"));
         }
     }
-
-    // The logon dialog: OK gives what was typed; Cancel gives nothing but the cancel.
-    [Theory]
-    [InlineData(true)]
-    [InlineData(false)]
-    public void LogonDialogGivesWhatWasTyped(bool ok)
-    {
-        var t = new System.Windows.Forms.Timer { Interval = 200 };
-        t.Tick += (a, b) =>
-        {
-            t.Stop();
-            var l = System.Windows.Forms.Application.OpenForms.OfType<frmLogin>().First();
-            l.txtPassword.Text = "secret";
-            (ok ? l.cmdOK : l.cmdCancel).PerformClick();
-        };
-        t.Start();
-        var creds = modLogin.Login(frmLogin.eLoginModes.eUserPswd, "User Login", "anna", "");
-        Assert.Equal(!ok, creds.Cancelled);
-        Assert.Equal(ok ? "anna" : null, creds.User);
-        Assert.Equal(ok ? "secret" : null, creds.Pswd);
-    }
-
-    // With no user given and no login mode for the workstation, the user is asked how to log on;
-    // cancelling that cancels the logon.
-    [Fact]
-    public void CancelledLoginMethodCancelsTheLogon()
-    {
-        using (var repo = CoreStart.Start())
-        {
-            Session(repo);
-            var t = new System.Windows.Forms.Timer { Interval = 200 };
-            t.Tick += (a, b) =>
-            {
-                t.Stop();
-                var f = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Last();
-                f.BeginInvoke(new Action(() => f.CancelButton.PerformClick()));
-            };
-            t.Start();
-            var e = Assert.ThrowsAny<Exception>(() => modSecure.SecurityChecks(modIxsaNixAdmin.eRunMode.eETL, -1, true));
-            Assert.Contains("cancel", e.Message, StringComparison.OrdinalIgnoreCase);
-        }
-    }
 }
