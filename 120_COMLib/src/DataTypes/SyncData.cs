@@ -1,3 +1,4 @@
+using System;
 using System.Configuration;
 
 namespace COMLib.DataTypes
@@ -14,34 +15,39 @@ namespace COMLib.DataTypes
 			GeneratePaycheckCount = 0;
 			GeneratePrenoteCount = 0;
 
-			CompanyAddressLine1 = ConfigurationManager.AppSettings["CompanyAddressLine1"];
-			CompanyAddressLine2 = ConfigurationManager.AppSettings["CompanyAddressLine2"];
-			CompanyCity = ConfigurationManager.AppSettings["CompanyCity"];
-			CompanyState = ConfigurationManager.AppSettings["CompanyState"];
-			CompanyZip = ConfigurationManager.AppSettings["CompanyZip"];
-			CompanyEmail = ConfigurationManager.AppSettings["CompanyEmail"];
-			CompanyName = ConfigurationManager.AppSettings["CompanyName"];
-			CompanyPhoneNumber = ConfigurationManager.AppSettings["CompanyPhoneNumber"];
-			CompanyFEIN = ConfigurationManager.AppSettings["CompanyFEIN"];
-			CompanyDDAccountNumber = ConfigurationManager.AppSettings["CompanyDDAccountNumber"];
-			CompanyDDRoutingNumber = ConfigurationManager.AppSettings["CompanyDDRoutingNumber"];
-			EmployeeAddressLine1 = ConfigurationManager.AppSettings["EmployeeAddressLine1"];
-			EmployeeAddressLine2 = ConfigurationManager.AppSettings["EmployeeAddressLine2"];
-			EmployeeCity = ConfigurationManager.AppSettings["EmployeeCity"];
-			EmployeeState = ConfigurationManager.AppSettings["EmployeeState"];
-			EmployeeZip = ConfigurationManager.AppSettings["EmployeeZip"];
-			Department = ConfigurationManager.AppSettings["Department"];
-			IndividualAcctNumber = ConfigurationManager.AppSettings["IndividualAcctNumber"];
-			IndividualFirstName = ConfigurationManager.AppSettings["IndividualFirstName"];
-			IndividualID = ConfigurationManager.AppSettings["IndividualID"];
-			IndividualLastName = ConfigurationManager.AppSettings["IndividualLastName"];
-			IndividualMiddleName = ConfigurationManager.AppSettings["IndividualMiddleName"];
-			IndividualName = ConfigurationManager.AppSettings["IndividualName"];
-			RoutingNumber = ConfigurationManager.AppSettings["RoutingNumber"];
-			SocialSecurityNumber = ConfigurationManager.AppSettings["SocialSecurityNumber"];
+			// A COM host reads its own .config, not the COMLib.dll.config shipped beside this
+			// library: a setting the host lacks is read from the library's own.
+			KeyValueConfigurationCollection shipped = ConfigurationManager.OpenExeConfiguration(typeof(SyncData).Assembly.Location).AppSettings.Settings;
+			Func<string, string> appSetting = key => ConfigurationManager.AppSettings[key] ?? shipped[key]?.Value;
+
+			CompanyAddressLine1 = appSetting("CompanyAddressLine1");
+			CompanyAddressLine2 = appSetting("CompanyAddressLine2");
+			CompanyCity = appSetting("CompanyCity");
+			CompanyState = appSetting("CompanyState");
+			CompanyZip = appSetting("CompanyZip");
+			CompanyEmail = appSetting("CompanyEmail");
+			CompanyName = appSetting("CompanyName");
+			CompanyPhoneNumber = appSetting("CompanyPhoneNumber");
+			CompanyFEIN = appSetting("CompanyFEIN");
+			CompanyDDAccountNumber = appSetting("CompanyDDAccountNumber");
+			CompanyDDRoutingNumber = appSetting("CompanyDDRoutingNumber");
+			EmployeeAddressLine1 = appSetting("EmployeeAddressLine1");
+			EmployeeAddressLine2 = appSetting("EmployeeAddressLine2");
+			EmployeeCity = appSetting("EmployeeCity");
+			EmployeeState = appSetting("EmployeeState");
+			EmployeeZip = appSetting("EmployeeZip");
+			Department = appSetting("Department");
+			IndividualAcctNumber = appSetting("IndividualAcctNumber");
+			IndividualFirstName = appSetting("IndividualFirstName");
+			IndividualID = appSetting("IndividualID");
+			IndividualLastName = appSetting("IndividualLastName");
+			IndividualMiddleName = appSetting("IndividualMiddleName");
+			IndividualName = appSetting("IndividualName");
+			RoutingNumber = appSetting("RoutingNumber");
+			SocialSecurityNumber = appSetting("SocialSecurityNumber");
             // A missing or non-numeric OffsetPaycheckDate throws here, so Instance cannot be
             // created.
-            OffsetPaycheckDate = int.Parse(ConfigurationManager.AppSettings["OffsetPaycheckDate"]);
+            OffsetPaycheckDate = int.Parse(appSetting("OffsetPaycheckDate"));
         }
 
 		/// <summary>
