@@ -26,8 +26,9 @@ namespace Sage.PaymentCenter.OAuth
 
         private static bool CheckAeroEnabled()
         {
-            // Versions below 6 have no desktop composition. The native call returns 0 on success.
-            if (Environment.OSVersion.Version.Major < 6)
+            // Only Windows 6 and later has desktop composition. The native call returns 0 on
+            // success.
+            if (Environment.OSVersion.Platform != PlatformID.Win32NT || Environment.OSVersion.Version.Major < 6)
             {
                 return false;
             }
@@ -234,11 +235,15 @@ namespace Sage.PaymentCenter.OAuth
             {
                 components.Dispose();
             }
-            _browser.BeforeNavigate2 -= OnBeforeNavigate2;
-            _browser.DocumentComplete -= OnDocumentComplete;
-            _browser.NavigateError -= OnNavigateError;
-            _browser.Dispose();
-            _browser = null;
+            // A constructor refused (no client) leaves no browser for the finalizer to release.
+            if (_browser != null)
+            {
+                _browser.BeforeNavigate2 -= OnBeforeNavigate2;
+                _browser.DocumentComplete -= OnDocumentComplete;
+                _browser.NavigateError -= OnNavigateError;
+                _browser.Dispose();
+                _browser = null;
+            }
             base.Dispose(disposing);
         }
 

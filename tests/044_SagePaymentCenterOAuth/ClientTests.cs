@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Reflection;
@@ -8,6 +9,9 @@ using System.Security.Cryptography;
 using System.Text;
 using System.Threading;
 using System.Web;
+using System.Windows.Forms;
+using Sage.PaymentCenter.OAuth.ExtendedBrowser;
+using Sage.PaymentCenter.OAuth.Interfaces;
 using Xunit;
 
 namespace Sage.PaymentCenter.OAuth.Tests
@@ -17,7 +21,7 @@ namespace Sage.PaymentCenter.OAuth.Tests
         private const string Secret = "secret-1";
         private readonly HttpListener _listener = new HttpListener();
         private readonly List<string> _refreshTokensSeen = new List<string>();
-        private readonly string _oldBase = Constants.BaseUrl, _oldTokens = Constants.TokensUrl;
+        private readonly string _oldBase = Constants.BaseUrl, _oldTokens = Constants.TokensUrl, _oldAuthorize = Constants.AuthorizeUrl;
         private int _issued;
 
         public ClientTests()
@@ -28,14 +32,15 @@ namespace Sage.PaymentCenter.OAuth.Tests
             probe.Stop();
             Constants.BaseUrl = url;
             Constants.TokensUrl = url + Constants.TokensPath;
+            Constants.AuthorizeUrl = url + "/authorize";
             _listener.Prefixes.Add(url + "/");
             _listener.Start();
             new Thread(Serve) { IsBackground = true }.Start();
         }
 
         /// <summary>
-        /// The token service: accepts a request only when its HMAC-SHA512 signature over verb, URL,
-        /// nonce and body matches the shared secret, and the refresh token is one it issued.
+        /// The sign-in page redirects with code c-1. The token service: accepts a request only when its HMAC-SHA512 signature over verb, URL,
+        /// nonce and body matches the shared secret, and the code or refresh token is one it issued.
         /// </summary>
         private void Serve()
         {
@@ -43,6 +48,12 @@ namespace Sage.PaymentCenter.OAuth.Tests
             {
                 HttpListenerContext ctx;
                 try { ctx = _listener.GetContext(); } catch { return; }
+                if (ctx.Request.Url.AbsolutePath == "/authorize")
+                {
+                    ctx.Response.Redirect(ctx.Request.QueryString["redirect_uri"] + "?code=c-1&state=" + ctx.Request.QueryString["state"]);
+                    ctx.Response.Close();
+                    continue;
+                }
                 var body = new StreamReader(ctx.Request.InputStream).ReadToEnd();
                 var nonce = ctx.Request.Headers["Nonce"];
                 string expected;
@@ -50,8 +61,8 @@ namespace Sage.PaymentCenter.OAuth.Tests
                     expected = "HMAC " + Convert.ToBase64String(hmac.ComputeHash(Encoding.ASCII.GetBytes("POST" + Constants.TokensUrl + nonce + body)));
                 var form = HttpUtility.ParseQueryString(body);
                 _refreshTokensSeen.Add(form["refresh_token"]);
-                var ok = ctx.Request.Headers["Authorization"] == expected && form["grant_type"] == "refresh_token"
-                    && form["client_id"] == "client-1" && form["refresh_token"] == "rt-" + _issued;
+                var ok = ctx.Request.Headers["Authorization"] == expected && form["client_id"] == "client-1"
+                    && (form["grant_type"] == "refresh_token" ? form["refresh_token"] == "rt-" + _issued : form["code"] == "c-1");
                 _issued += ok ? 1 : 0;
                 ctx.Response.StatusCode = ok ? 200 : 401;
                 var bytes = Encoding.UTF8.GetBytes($"{{\"access_token\":\"at-{_issued}\",\"refresh_token\":\"rt-{_issued}\",\"expires_in\":900}}");
@@ -64,6 +75,7 @@ namespace Sage.PaymentCenter.OAuth.Tests
         {
             Constants.BaseUrl = _oldBase;
             Constants.TokensUrl = _oldTokens;
+            Constants.AuthorizeUrl = _oldAuthorize;
             _listener.Close();
         }
 
@@ -82,6 +94,31 @@ namespace Sage.PaymentCenter.OAuth.Tests
             var second = client.Authorize("m-1", first.RefreshToken, first.RefreshTokenKey);
             Assert.Equal("at-2", second.AccessToken);
             Assert.Equal(new[] { "rt-0", "rt-1" }, _refreshTokensSeen);
+        }
+
+        [Fact]
+        public void Authorize_WithoutStoredToken_SignsInThroughTheLoginWindow()
+        {
+            var client = new Client("client-1", Secret, "http://127.0.0.1/done");
+            // Plays the browser: once the login window is open it fetches the sign-in page and
+            // hands the browser's BeforeNavigate2 the redirect the page answers with.
+            var timer = new System.Windows.Forms.Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                var form = Application.OpenForms.OfType<LoginForm>().FirstOrDefault();
+                if (form == null || form.DialogResult != DialogResult.None) return;
+                var request = (HttpWebRequest)WebRequest.Create(client.GetAuthorizationUrl());
+                request.AllowAutoRedirect = false;
+                using (var response = (HttpWebResponse)request.GetResponse())
+                    form.Controls.OfType<Browser>().Single().OnBeforeNavigate2(response.Headers["Location"]);
+            };
+            IAuthorizeResult result = null;
+            var thread = new Thread(() => { timer.Start(); result = client.Authorize("m-1"); timer.Dispose(); });
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+            Assert.True(thread.Join(20000), "The login window did not close.");
+            Assert.Equal("at-1", result.AccessToken);
+            Assert.Equal(new string[] { null }, _refreshTokensSeen);
         }
 
         [Fact]
