@@ -655,9 +655,10 @@ namespace Lorvovia.BankingCloud
       set => WriteKey(value);
     }
 
-    public string ApiServiceUrl => Constants.ApiServiceUrl(_environments);
-    public string TokenServiceUrl => Constants.TokenServiceUrl(_environments);
-    public string WebUIEndpoint => Constants.WebUIEndpoint(_environments);
+    // A setting of the same name points the client at another address than the environment's.
+    public string ApiServiceUrl => _settings.ReadValue("ApiServiceUrl", Constants.ApiServiceUrl(_environments));
+    public string TokenServiceUrl => _settings.ReadValue("TokenServiceUrl", Constants.TokenServiceUrl(_environments));
+    public string WebUIEndpoint => _settings.ReadValue("WebUIEndpoint", Constants.WebUIEndpoint(_environments));
     public ILogger Logger { get; }
 
     public int BatchSize

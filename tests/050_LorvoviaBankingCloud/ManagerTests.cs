@@ -5,14 +5,12 @@ using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Sockets;
-using System.Reflection;
 using System.Security;
 using System.Security.Cryptography;
 using System.Text;
 using System.Threading;
 using Lorvovia.BankingCloud;
 using Lorvovia.BankingCloud.Common;
-using Sage.BankingCloud.Client;
 using Xunit;
 
 public class ManagerTests : IDisposable
@@ -32,9 +30,15 @@ public class ManagerTests : IDisposable
         _listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
         _listener.Start();
         new Thread(Serve) { IsBackground = true }.Start();
+        // The setting beside the library points the manager's client at the loopback service.
+        new Settings(Password("s3cret"), "machine-entropy").WriteValue("ApiServiceUrl", _url);
     }
 
-    public void Dispose() => _listener.Close();
+    public void Dispose()
+    {
+        _listener.Close();
+        File.Delete(typeof(Settings).Assembly.Location + ".config");
+    }
 
     // The bank feed service: account b1 of company c1 holds transactions 1 to 3.
     void Serve()
@@ -62,11 +66,10 @@ public class ManagerTests : IDisposable
         }
     }
 
-    // The host's part: a manager whose client is pointed at the loopback service, and an account set up.
+    // The host's part: a manager and an account set up.
     (Manager, Sage.BankingCloud.Common.BusinessLogic.DefaultAppInfo, Sage.BankingCloud.Common.BusinessLogic.DefaultBankCloudCrudManager) Setup(string accountId = "b1")
     {
         var manager = new Manager { Token = "token-1", BatchSize = 2 };
-        ((ApiWrapper)typeof(Manager).GetField("_wrapper", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(manager)).SetBankingCloudAPIBaseAddress(_url);
         var auth = manager.GenerateAuth("SN-100", "CUST-7", "admin@example.com");
         auth.OrgID = "org1";
         auth.CompanyID = "c1";
@@ -110,7 +113,7 @@ public class ManagerTests : IDisposable
     public void DownloadBankTransactions_OfAnUnknownAccount_ThrowsTheServiceError()
     {
         var (manager, appInfo, crud) = Setup("b9");
-        Assert.Throws<HttpRequestException>(() => manager.DownloadBankTransactions(appInfo, crud, ""));
+        Assert.Contains("404", Assert.Throws<HttpRequestException>(() => manager.DownloadBankTransactions(appInfo, crud, "")).Message);
     }
 
     [Fact]

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Configuration;
 using System.Security.Cryptography;
 using System.Text;
 using Lorvovia.BankingCloud.Interfaces;
@@ -7,12 +8,22 @@ using Lorvovia.BankingCloud.Interfaces;
 namespace Lorvovia.BankingCloud.Common
 {
     /// <summary>
-    /// Settings kept for the life of the instance only. Secure values are held encrypted for the
-    /// current user and read back the same way as Settings does from its file.
+    /// Settings that start from the values in the config file next to this assembly, where
+    /// Settings keeps them, and are then kept for the life of the instance only. Secure values
+    /// are held encrypted for the current user and read back the same way as Settings does from
+    /// its file.
     /// </summary>
     public class MemorySettings : ISettings
     {
         private readonly Dictionary<string, string> _values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+
+        public MemorySettings()
+        {
+            foreach (KeyValueConfigurationElement setting in ConfigurationManager.OpenExeConfiguration(GetType().Assembly.Location).AppSettings.Settings)
+            {
+                _values[setting.Key] = setting.Value;
+            }
+        }
 
         private static string EncryptData(string data)
         {
