@@ -1101,7 +1101,11 @@ Partial Public Class SIRibbon
         End Try
     End Sub
     Private Sub executeBridgeGetData()
-
+        ' Each bridge answers through its GetDataComplete event, which loads the sheet.
+        Dim sheetData As IExcelSheet = Nothing
+        For Each objBridge As IExcelIntegrator In Globals.ThisAddIn.ExcelBridges
+            If objBridge.ExcelEvents.BeforeGetData() <> ExcelContinuationAction.eAbort Then objBridge.ExcelEvents.GetData(sheetData)
+        Next
     End Sub
     ''' <summary>
     ''' Rows are zero-based and cells one-based, so Rows(0)(0) lands in A1 and Rows(2)(1) lands in
@@ -1135,7 +1139,12 @@ Partial Public Class SIRibbon
         End If
     End Sub
     Private Sub bridge_GetDataComplete(ByVal SheetData As IExcelSheet)
-
+        Try
+            loadDataIntoExcel(SheetData)
+            afterDataLoad()
+        Catch ex As Exception
+            Call AppErrorHandler(ex.Message)
+        End Try
     End Sub
     Private Sub afterDataLoad()
 
@@ -1156,7 +1165,13 @@ Partial Public Class SIRibbon
 
 #Region "COnnect Flow Test"
     Private Sub btnConnectTest_Click(ByVal sender As System.Object, ByVal e As RibbonControlEventArgs) Handles btnConnectTest.Click
-
+        Try
+            For Each objBridge As IExcelIntegrator In Globals.ThisAddIn.ExcelBridges
+                objBridge.ExcelEvents.Connect()
+            Next
+        Catch ex As Exception
+            Call AppErrorHandler(ex.Message)
+        End Try
     End Sub
 
     Private Sub bridge_ConnectComplete(ByVal Authorized As Boolean)
@@ -1182,7 +1197,14 @@ Partial Public Class SIRibbon
 
 #Region "Get Document Flow Test"
     Private Sub btnGetDocumentTest_Click(ByVal sender As System.Object, ByVal e As RibbonControlEventArgs) Handles btnGetDocumentTest.Click
-
+        Try
+            Dim DocumentPath As String = ""
+            For Each objBridge As IExcelIntegrator In Globals.ThisAddIn.ExcelBridges
+                If objBridge.ExcelEvents.BeforeGetDocument() <> ExcelContinuationAction.eAbort Then objBridge.ExcelEvents.GetDocument(DocumentPath)
+            Next
+        Catch ex As Exception
+            Call AppErrorHandler(ex.Message)
+        End Try
     End Sub
     Private Sub bridge_GetDocumentComplete(ByVal DocumentPath As String)
         Try
@@ -1201,7 +1223,13 @@ Partial Public Class SIRibbon
 #End Region
 #Region "Save Document Flow Test"
     Private Sub btnSaveDocumentTest_Click(ByVal sender As System.Object, ByVal e As RibbonControlEventArgs) Handles btnSaveDocumentTest.Click
-
+        Try
+            For Each objBridge As IExcelIntegrator In Globals.ThisAddIn.ExcelBridges
+                If objBridge.ExcelEvents.BeforeSaveDocument() <> ExcelContinuationAction.eAbort Then objBridge.ExcelEvents.SaveDocument(Globals.ThisAddIn.Application.ActiveWorkbook)
+            Next
+        Catch ex As Exception
+            Call AppErrorHandler(ex.Message)
+        End Try
     End Sub
 
     Private Sub bridge_SaveDocumentComplete()
@@ -1213,7 +1241,8 @@ Partial Public Class SIRibbon
     End Sub
 
     Private Sub saveDocumentComplete()
-
+        ' The bridge holds the document now, so Excel has no changes left to ask about.
+        Globals.ThisAddIn.Application.ActiveWorkbook.Saved = True
     End Sub
 #End Region
 
