@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Linq;
 using Evdavia.NET.ReportingTrees;
 using Evdavia.NET.ReportTreeInterfaces;
@@ -32,6 +33,18 @@ public class ReportTreeTests
         mgr.DeleteTree("Main");
         Assert.Equal(new[] { "Copy" }, mgr.GetTreeList());
         Assert.Null(mgr.GetExistingReportingTree("Main"));
+    }
+
+    [Fact]
+    public void TreeIsSavedAndReadBackInAFolderOfThisMachine()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "Trees");
+        var mgr = new ReportTreeManager(dir);
+        mgr.SaveReportTree(Tree(), "Main");
+        Assert.Equal(new[] { "Main" }, mgr.GetTreeList());
+        var loaded = mgr.GetExistingReportingTree("Main");
+        Assert.Equal(new[] { "Income", "Costs" }, loaded.Children.Cast<ReportTreeEntity>().Select(c => c.Name));
+        Directory.Delete(Path.GetDirectoryName(dir), true);
     }
 
     [Theory]

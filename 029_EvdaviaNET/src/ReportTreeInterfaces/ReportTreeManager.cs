@@ -190,7 +190,7 @@ namespace Evdavia.NET.ReportTreeInterfaces
     private string GetTreeFilePathForTreeName(string treeName)
     {
       string result = WrapPath(_treeFilesPath);
-      // With a null name, the result is only the folder path with its trailing backslash.
+      // With a null name, the result is only the folder path with its trailing separator.
       if ((treeName != null))
       {
         result = result + treeName;
@@ -292,10 +292,10 @@ namespace Evdavia.NET.ReportTreeInterfaces
 
       string result = path;
 
-      // we always require a wrapping backslash
-      if (!result.EndsWith("\\"))
+      // we always require a wrapping separator of this machine, as Directory.GetFiles joins it
+      if (!result.EndsWith(Path.DirectorySeparatorChar.ToString()))
       {
-        result = result + "\\";
+        result = result + Path.DirectorySeparatorChar;
       }
 
       return result;

@@ -8,8 +8,8 @@ namespace Evdavia.NET.ReportingTrees
     public abstract class SupportingFunctions
     {
         /// <summary>
-        /// Value must be an absolute path or the Uri constructor throws; backslashes are allowed as
-        /// folder separators.
+        /// Value must be an absolute path or the Uri constructor throws; backslashes and this
+        /// machine's separator are allowed as folder separators.
         /// </summary>
         public static bool ContainsIllegalFileNameChars(string Value)
         {
@@ -22,6 +22,8 @@ namespace Evdavia.NET.ReportingTrees
                 foreach (char cc in System.IO.Path.GetInvalidFileNameChars())
                 {
                     c = cc;
+                    if (c == System.IO.Path.DirectorySeparatorChar)
+                        continue;
                     switch (c)
                     {
                         case '\\':
@@ -47,8 +49,9 @@ namespace Evdavia.NET.ReportingTrees
                     }//if
                 }
 
-                // A local path must start with a drive letter and a colon, such as "C:".
-                if (!(Char.IsLetter(Value[0]) && (Value[1] == ':')))
+                // A local path must start with a drive letter and a colon, such as "C:", or, where
+                // the volume separator is '/', with it.
+                if (!(Char.IsLetter(Value[0]) && (Value[1] == ':')) && Value[0] != System.IO.Path.VolumeSeparatorChar)
                 {
                     // Some generic folder in the C: drive was Not specified. 
                     //For C: drive, there has to be a colon in the 2nd position of the path.
