@@ -347,6 +347,9 @@ Public Class ucReportingTree
 
             Dim cbCol As DataGridViewComboBoxColumn = CType(dgdEntities.Columns("colCompanyCode"), DataGridViewComboBoxColumn)
 
+            ' The company cell that became current when the grid was created is already being
+            ' edited; Mono's combo column hands its items to that editor, which has no selection.
+            dgdEntities.EndEdit()
             cbCol.Items.Clear()
             ' The blank entry and "@ANY" always come first; workbook values follow in the order
             ' returned.
