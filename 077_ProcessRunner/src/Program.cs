@@ -46,11 +46,16 @@ namespace ProcessRunner
             }
             catch (Exception ex)
             {
-                MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error);
+                ShowError(ex);
                 // Rethrowing after the message box still ends the process with an unhandled
                 // exception.
                 throw;
             }
+        }
+
+        static void ShowError(Exception ex)
+        {
+            MessageBox.Show(ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error);
         }
 
         static bool ExtractBool(string[] args, int index)

@@ -1,5 +1,8 @@
 using System;
+using System.Diagnostics;
+using System.IO;
 using System.Reflection;
+using System.Threading;
 using Xunit;
 
 namespace ProcessRunner.Tests
@@ -16,6 +19,22 @@ namespace ProcessRunner.Tests
             {
                 throw ex.InnerException;
             }
+        }
+
+        [Fact]
+        public void Run_StartsTheProgramWithItsArguments()
+        {
+            string done = Path.Combine(Path.GetTempPath(), "processrunner-" + Guid.NewGuid().ToString("N"));
+            string exe = Path.Combine(Path.GetDirectoryName(typeof(Program).Assembly.Location), "ProcessRunner.exe");
+            using (var p = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\" /bin/sh \"-c 'echo ran > " + done + "'\" false") { UseShellExecute = false }))
+            {
+                Assert.True(p.WaitForExit(20000));
+                Assert.Equal(0, p.ExitCode);
+            }
+            for (int i = 0; i < 100 && !File.Exists(done); i++)
+                Thread.Sleep(100);
+            Assert.Equal("ran", File.ReadAllText(done).Trim());
+            File.Delete(done);
         }
 
         [Fact]
