@@ -81,6 +81,7 @@ namespace Sage.Erp100.Launcher
             // Set this so that the log4net configuration file finds the correct folder locations
             // to write logs to, etc.
             GlobalContext.Properties["pid"] = Process.GetCurrentProcess().Id;
+            XmlConfigurator.Configure();
 
             // Registered before any UI is created, so failures during startup and in the message
             // loop are logged.

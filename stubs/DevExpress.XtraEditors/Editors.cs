@@ -183,7 +183,7 @@ namespace DevExpress.XtraEditors
             }
         }
 
-        public void UnSelectAll() => SelectedIndex = -1;
+        public void UnSelectAll() => ClearSelected();
 
         protected override void OnDrawItem(DrawItemEventArgs e)
         {
