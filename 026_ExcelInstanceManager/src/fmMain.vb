@@ -204,12 +204,18 @@ Public Class fmMain
     Private Function IsSystemProcess(ByRef Process As Process) As Boolean
         Dim bSystem As Boolean = False
 
-        Select Case Process.ProcessName.ToUpper
-            Case "SYSTEM"
-                bSystem = True
-            Case "IDLE"
-                bSystem = True
-        End Select
+        ' ProcessName throws for a process that ended after the list was taken (Mono reads it only
+        ' when asked); such a process is skipped like System and Idle.
+        Try
+            Select Case Process.ProcessName.ToUpper
+                Case "SYSTEM"
+                    bSystem = True
+                Case "IDLE"
+                    bSystem = True
+            End Select
+        Catch ex As Exception
+            bSystem = True
+        End Try
 
         Return bSystem
     End Function
