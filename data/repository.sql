@@ -308,6 +308,9 @@ CREATE TABLE request (
   starttime DATETIME
 );
 
+-- Archived requests: the columns of request, which the archive queries copy with select *.
+CREATE TABLE request_archive AS SELECT * FROM request WHERE 0;
+
 CREATE TABLE tenant_roles (
   id INTEGER PRIMARY KEY,
   tenant_id INTEGER,

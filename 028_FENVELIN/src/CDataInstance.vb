@@ -29,7 +29,9 @@ Partial Public Class CData
 	End Property
 
 	''' <summary>
-	''' The same connection object on every call; it is not opened here.
+	''' The same connection object on every call. The first call connects once, so a connection string
+	''' that does not reach its database fails here, and hands the connection back closed for callers
+	''' that open it themselves.
 	''' </summary>
 	Public ReadOnly Property Connection() As DbConnection
 		Get
@@ -39,6 +41,8 @@ Partial Public Class CData
 				Else
 					mobjConnection = New OleDbConnection(mstrConnStr)
 				End If
+				mobjConnection.Open()
+				mobjConnection.Close()
 			End If
 			Return mobjConnection
 		End Get

@@ -168,7 +168,7 @@ Public Class SDK
         Call AssertReady()
 
         If objApp Is Nothing Then
-            objApp = StubEvdaviaCOMBridge().GetObject(mstrSDKAssemblyPath & "Evdavia.Net.dll", "Evdavia.Net.Application")
+            objApp = StubEvdaviaCOMBridge().GetObject(mstrSDKAssemblyPath & "Evdavia.NET.dll", "Evdavia.Net.Application")
         End If
         StubEvdaviaApplication = objApp
 

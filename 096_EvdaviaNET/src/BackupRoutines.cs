@@ -132,10 +132,8 @@ namespace Evdavia.NET
                 {
                     relativeSourcePath = relativeSourcePath.Substring(0, relativeSourcePath.Length - 1);
                 }
-                // Drops the first three characters, assumed to be a drive root such as "C:\", so
-                // "C:\Rep\Main\" becomes "Rep\Main". A shorter or UNC path gives the wrong prefix
-                // or throws.
-                relativeSourcePath = relativeSourcePath.Substring(3);
+                // Drops the path's root, such as "C:\", so "C:\Rep\Main\" becomes "Rep\Main".
+                relativeSourcePath = relativeSourcePath.Substring(Path.GetPathRoot(relativeSourcePath).Length);
                 Compress(cmd, strActionDirectory, strBackupFile, cmdArgs + "\"" + relativeSourcePath + "\" N ");
 
                 // Success is judged by the cabinet file existing, not by cabarc's exit code alone.

@@ -263,7 +263,7 @@ namespace Evdavia.NET.InternalObjects
 
             bool isAuthenticaed = false;
            
-            string sql = "SELECT accesor.id, accesor.name, accesor.pswd, accesor.type_id FROM (accesor INNER JOIN tenant_accesors ON accesor.id = tenant_accesors.accesor_id) INNER JOIN tenant ON tenant_accesors.tenant_id = tenant.id WHERE (((tenant.name)='" + (TenantCode ?? "").Replace("'", "''") + "')) ORDER BY accesor.name";
+            string sql = "SELECT accesor.id, accesor.name, accesor.pswd, accesor.type_id FROM (accesor INNER JOIN tenant_accesors ON accesor.id = tenant_accesors.accesor_id) INNER JOIN tenant ON tenant_accesors.tenant_id = tenant.id WHERE (((tenant.code)='" + (TenantCode ?? "").Replace("'", "''") + "')) ORDER BY accesor.name";
 
             IDataReader reader = new CData(Evdavia.NET.InternalConnectivity.Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).GetDataReader(sql);
 
