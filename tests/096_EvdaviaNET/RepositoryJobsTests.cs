@@ -1,0 +1,71 @@
+using System;
+using System.Data.Odbc;
+using System.IO;
+using Xunit;
+
+namespace Evdavia.NET.Tests
+{
+    [Collection("repository")]
+    public class RepositoryJobsTests : IDisposable
+    {
+        readonly SampleRepository sample = new SampleRepository();
+
+        public void Dispose() => sample.Dispose();
+
+        static Repository Open() => (Repository)new Application().Repositories[0];
+
+        static void Exec(string sql)
+        {
+            using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + Path.Combine(SampleRepository.Folder, "evdavia.svd")))
+            {
+                cn.Open();
+                using (var cmd = new OdbcCommand(sql, cn)) cmd.ExecuteNonQuery();
+            }
+        }
+
+        // A user is looked up under the code of the tenant they belong to (HQ), not its name.
+        [Fact]
+        public void CheckUserExistsFindsTheUserUnderTheTenantCode()
+        {
+            Exec("INSERT INTO accesor (id, name, pswd, type_id) VALUES (1, 'carol', 'secret', 1)");
+            Exec("INSERT INTO tenant_accesors (id, tenant_id, accesor_id) VALUES (1, 1, 1)");
+            string message = "";
+            Assert.True(Open().CheckUserExists("HQ", "carol", "secret", ref message));
+            Assert.False(Open().CheckUserExists("HQ", "carol", "wrong", ref message));
+            Assert.Equal("Password Incorrect", message);
+        }
+
+        // Within their limits the request and archive tables are counted and left alone; moving
+        // rows into the archive stops at the Jet SQL (TOP, #date#) that SQLite rejects.
+        [Fact]
+        public void ArchiveLimitsCountTheirTablesAndMovingRowsStopsAtJetSql()
+        {
+            Exec("INSERT INTO request_archive (id, name, status) VALUES (5, 'Last year', 1)");
+            Repository repo = Open();
+            repo.ApplyRequestArchiveTableLimit(1);
+            repo.ApplyRequestTableLimit(2);
+            Assert.Contains("syntax error", Assert.Throws<OdbcException>(() => repo.ApplyRequestTableLimit(1)).Message);
+            Assert.Contains("near \"#", Assert.Throws<OdbcException>(() => repo.ArchiveRequestsOlderThan(30)).Message);
+        }
+
+        // A backup of a repository folder (the metadata and its templates) restores into another.
+        [Fact]
+        public void ABackupRestoresTheRepositoryAndItsTemplates()
+        {
+            string root = Path.Combine(Path.GetTempPath(), "backup-" + Guid.NewGuid().ToString("N")).Replace('/', '\\') + "\\";
+            string repository = root + "repository\\", restored = root + "restored\\";
+            Directory.CreateDirectory(repository + "Templates");
+            Directory.CreateDirectory(restored);
+            File.Copy(Path.Combine(SampleRepository.Folder, "evdavia.svd"), repository + "evdavia.svd");
+            File.WriteAllText(repository + "Templates\\Balance.xlt", "balance template");
+            try
+            {
+                new Application().BackupRepository(repository, root + "repository.cab");
+                new Application().RestoreRepository(root + "repository.cab", restored);
+                Assert.Equal(File.ReadAllBytes(repository + "evdavia.svd"), File.ReadAllBytes(restored + "evdavia.svd"));
+                Assert.Equal("balance template", File.ReadAllText(restored + "Templates\\Balance.xlt"));
+            }
+            finally { Directory.Delete(root, true); }
+        }
+    }
+}
