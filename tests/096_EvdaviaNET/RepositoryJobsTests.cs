@@ -5,15 +5,8 @@ using Xunit;
 
 namespace Evdavia.NET.Tests
 {
-    [Collection("repository")]
-    public class RepositoryJobsTests : IDisposable
+    public partial class RepositoryTests
     {
-        readonly SampleRepository sample = new SampleRepository();
-
-        public void Dispose() => sample.Dispose();
-
-        static Repository Open() => (Repository)new Application().Repositories[0];
-
         static void Exec(string sql)
         {
             using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + Path.Combine(SampleRepository.Folder, "evdavia.svd")))

@@ -6,7 +6,7 @@ using Xunit;
 namespace Evdavia.NET.Tests
 {
     [Collection("repository")]
-    public class RepositoryTests : IDisposable
+    public partial class RepositoryTests : IDisposable
     {
         readonly SampleRepository sample = new SampleRepository();
 
