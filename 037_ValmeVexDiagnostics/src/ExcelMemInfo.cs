@@ -34,8 +34,9 @@ namespace ValmeVex.Diagnostics
             else { _bln64BitExcel = false; }
 
             // Only the part before the first dot is kept, e.g. "16.0.1234" gives 16; a version
-            // without a dot makes IndexOf return -1 and Substring throw.
-            var productversion = _excel.MainModule.FileVersionInfo.ProductVersion;
+            // without a dot makes IndexOf return -1 and Substring throw. A host process without a
+            // product version falls back to Excel's own version, e.g. "16.0".
+            var productversion = _excel.MainModule.FileVersionInfo.ProductVersion ?? _application.Version;
             var val = productversion.IndexOf('.');
             productversion = productversion.Substring(0, val);
             _productversionNumber = Convert.ToInt32(productversion);

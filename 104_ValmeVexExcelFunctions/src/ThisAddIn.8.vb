@@ -32,8 +32,8 @@ Partial Public Class ThisAddIn
 
         AddShowTaskPaneMenu()
         SetupTaskPaneForExcelMDIMode()
-        IPCServer.EnsureServerStarted()
         MemoryMonitor.Initialise()
+        IPCServer.EnsureServerStarted()
 
         If _app.ActiveWorkbook IsNot Nothing Then WorkbookOpened(_app.ActiveWorkbook)
     End Sub

@@ -16,7 +16,8 @@ Friend Class XMLSELECTQueryProcessor
             If String.Equals(query.SELECTCONFIG.DISTINCT, "true", StringComparison.OrdinalIgnoreCase) Then q = q.DISTINCT
         End If
         If query.SELECTColumns Is Nothing OrElse query.SELECTColumns.Length = 0 Then
-            q = q.COLUMNS()
+            ' No columns listed selects every column of the FROM table.
+            q = q.COLUMNS(db.GetTable(query.FROM.TableName).ColumnNames)
         Else
             For Each col As ConfigSELECTColumn In query.SELECTColumns
                 If String.Equals(col.Aggregate, "SUM", StringComparison.OrdinalIgnoreCase) Then

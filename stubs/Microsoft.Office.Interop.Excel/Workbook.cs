@@ -81,8 +81,9 @@ namespace Microsoft.Office.Interop.Excel
             var wb = WorkbookFile.Load(Application, full);
             wb.ReadOnly = ReadOnly != null && Convert.ToBoolean(ReadOnly);
             List.Add(wb);
-            Application.OnWorkbookOpen(wb);
+            // As in Excel, WorkbookOpen is raised with the opened book active.
             wb.Activate();
+            Application.OnWorkbookOpen(wb);
             return wb;
         }
 

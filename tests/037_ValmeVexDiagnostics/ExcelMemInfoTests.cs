@@ -1,5 +1,5 @@
 using System;
-using System.Diagnostics;
+using System.Threading;
 using Microsoft.Office.Interop.Excel;
 using ValmeVex.Diagnostics;
 using Xunit;
@@ -7,19 +7,12 @@ using Xunit;
 public class ExcelMemInfoTests
 {
     [Fact]
-    public void CeilingNeedsTheExcelVersionOfTheHostProcess()
+    public void CeilingIsChosenFromTheExcelVersion()
     {
-        var app = new Application();
-        string version = Process.GetCurrentProcess().MainModule.FileVersionInfo.ProductVersion ?? "";
-        if (version.Contains("."))
-        {
-            // Inside a versioned host (Excel) the first reading is the throttled 0.
-            Assert.Equal(0, new ExcelMemInfo(app).GetPercentageOfMaxRamUsed());
-        }
-        else
-        {
-            // The runtime here carries no dotted file version, so there is no Excel major version to choose a ceiling by.
-            Assert.ThrowsAny<SystemException>(() => new ExcelMemInfo(app));
-        }
+        var info = new ExcelMemInfo(new Application());
+        // The first reading within 20 ms is the throttled 0; a later one is a share of the ceiling.
+        Assert.Equal(0, info.GetPercentageOfMaxRamUsed());
+        Thread.Sleep(30);
+        Assert.InRange(info.GetPercentageOfMaxRamUsed(), 0, 100);
     }
 }

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.IO.Pipes;
 using System.Linq;
+using System.Reflection;
 using ExcelDna.Integration;
 using Microsoft.Office.Interop.Excel;
 using ValmeVex.ExcelFunctions;
@@ -46,8 +47,59 @@ public class AddInTests
         var glCurrentYear = ExcelIntegration.RegisteredFunctions["GLCurrentYear"];
         Assert.Equal("The argument Company is empty.", glCurrentYear.Invoke(null, new object[] { "" }));
         NewBIWorkbook(Path.GetTempPath());
-        // An answer comes back as a value or as the cell's error text, never as an exception.
-        Assert.NotNull(glCurrentYear.Invoke(null, new object[] { "01" }));
+        // A workbook without the data model's sheets gives #N/A.
+        Assert.Equal(ExcelError.ExcelErrorNA, glCurrentYear.Invoke(null, new object[] { "01" }));
+    }
+
+    // A data sheet as the data load leaves it: the block named RawData, each column named by its heading.
+    static void DataSheet(Workbook wb, string name, params object[][] rows)
+    {
+        var ws = (Worksheet)wb.Worksheets.Add();
+        ws.Name = name;
+        for (int r = 0; r < rows.Length; r++)
+            for (int c = 0; c < rows[0].Length; c++) ws.Cells[r + 1, c + 1].Value = rows[r][c];
+        ws.Names.Add("RawData", ws.Range[ws.Cells[1, 1], ws.Cells[rows.Length, rows[0].Length]]);
+        for (int c = 0; c < rows[0].Length; c++) ws.Names.Add((string)rows[0][c], ws.Range[ws.Cells[1, c + 1], ws.Cells[rows.Length, c + 1]]);
+    }
+
+    // No licence key is made: the test sets what the activation's and the store's licence checks
+    // leave for a licensed book (valid for the functions; the store's tables set up and checked).
+    static void BeginBehindTheLicence()
+    {
+        const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
+        typeof(ThisAddIn).GetField("_currwbisvalidforfunctions", Private).SetValue(null, true);
+        var store = ThisAddIn.CurrentWBMemStore;
+        typeof(MemStore).GetMethod("SetupMemDBFromDWDataModel", Private).Invoke(store, null);
+        typeof(MemStore).GetField("mblnMemDBSetupDone", Private).SetValue(store, true);
+    }
+
+    [Fact]
+    public void GLFunctionsComputeFromTheDataWorkbookBehindItsLicence()
+    {
+        OpenAddIn();
+        string file = Path.Combine(Path.GetTempPath(), "gl-" + Guid.NewGuid().ToString("N") + ".xlsx");
+        var wb = NewBIWorkbook(Path.GetTempPath());
+        DataSheet(wb, "Companies", new object[] { "CompanyCode", "CompanyName", "CurrentYear", "CurrentPeriod" },
+            new object[] { "01", "Abbey Ltd", "2024", "3" }, new object[] { "02", "Brook Ltd", "2023", "12" });
+        DataSheet(wb, "Accounts", new object[] { "CompanyCode", "AccountKey", "Account", "AccountDesc", "AccountCategory", "AccountCategoryDesc", "AccountGroup", "AccountGroupDesc", "AccountType" },
+            new object[] { "01", "K1", "1000-00", "Cash", "C", "Current", "G", "Assets", "T1" },
+            new object[] { "01", "K2", "4000-00", "Sales", "I", "Income", "R", "Revenue", "T2" });
+        DataSheet(wb, "AccountTypes", new object[] { "CompanyCode", "AccountType", "AccountTypeDesc" }, new object[] { "01", "T1", "Asset" });
+        DataSheet(wb, "BeginningBalances", new object[] { "CompanyCode", "AccountKey", "FiscalYear", "BeginningBalance" },
+            new object[] { "01", "K1", "2024", 150.0 }, new object[] { "01", "K2", "2024", 40.0 }, new object[] { "01", "K1", "2023", 99.0 });
+        DataSheet(wb, "Actuals", new object[] { "CompanyCode", "AccountKey", "FiscalYear", "FiscalPeriod", "Amount" }, new object[] { "01", "K1", "2024", "1", 5.0 });
+        wb.SaveAs(file);
+        wb.Close();
+        ((Application)ExcelDnaUtil.Application).Workbooks.Open(file);
+
+        var fn = ExcelIntegration.RegisteredFunctions;
+        Assert.Equal("Report Designer license required", fn["GLCurrentYear"].Invoke(null, new object[] { "01" }));
+
+        BeginBehindTheLicence();
+        Assert.Equal("2024", fn["GLCurrentYear"].Invoke(null, new object[] { "01" }));
+        Assert.Equal("Abbey Ltd, Brook Ltd", fn["GLCompanyName"].Invoke(null, new object[] { "01,02" }));
+        Assert.Equal(190.0, fn["GLOpeningBalance"].Invoke(null, new object[] { "*", "2024", "01", "", "", "", "", "", "", "", "" }));
+        File.Delete(file);
     }
 
     static int CountMatches(GLLinkOperand op, string[] accounts) =>
