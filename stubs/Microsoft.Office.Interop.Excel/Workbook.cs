@@ -26,7 +26,7 @@ namespace Microsoft.Office.Interop.Excel
         public object Parent => Application;
         public int Count => List.Count;
 
-        /// <summary>1-based index or workbook name.</summary>
+        /// <summary>1-based index or workbook name; a missing one is error 9 (subscript out of range), as VB's Err.Number sees it.</summary>
         public Workbook this[object Index]
         {
             get
@@ -34,9 +34,9 @@ namespace Microsoft.Office.Interop.Excel
                 if (Index is string s)
                     return List.Find(w => string.Equals(w.Name, s, StringComparison.OrdinalIgnoreCase)
                                           || string.Equals(System.IO.Path.GetFileNameWithoutExtension(w.Name), s, StringComparison.OrdinalIgnoreCase))
-                           ?? throw new COMException("Subscript out of range", unchecked((int)0x8002000B));
+                           ?? throw new COMException("Subscript out of range", unchecked((int)0x800A0009));
                 int i = Convert.ToInt32(Index);
-                if (i < 1 || i > List.Count) throw new COMException("Subscript out of range", unchecked((int)0x8002000B));
+                if (i < 1 || i > List.Count) throw new COMException("Subscript out of range", unchecked((int)0x800A0009));
                 return List[i - 1];
             }
         }
@@ -285,13 +285,14 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
+        // A missing sheet is error 9 (subscript out of range), as VB's Err.Number sees it.
         private Worksheet Find(object index)
         {
             if (index is string s)
                 return _sheets.Find(w => string.Equals(w.Name, s, StringComparison.OrdinalIgnoreCase))
-                       ?? throw new COMException("Subscript out of range", unchecked((int)0x8002000B));
+                       ?? throw new COMException("Subscript out of range", unchecked((int)0x800A0009));
             int i = Convert.ToInt32(index);
-            if (i < 1 || i > _sheets.Count) throw new COMException("Subscript out of range", unchecked((int)0x8002000B));
+            if (i < 1 || i > _sheets.Count) throw new COMException("Subscript out of range", unchecked((int)0x800A0009));
             return _sheets[i - 1];
         }
 
