@@ -137,7 +137,7 @@ namespace Microsoft.Office.Interop.Excel
         public Worksheet ActiveSheetInternal => _active;
         public Windows Windows => new Windows { _window };
         public IDictionary<string, object> BuiltinDocumentProperties { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-        public IDictionary<string, object> CustomDocumentProperties { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        public Office.Core.DocumentProperties CustomDocumentProperties { get; } = new Office.Core.DocumentProperties();
 
         /// <summary>There is no VBA project in this stand-in.</summary>
         public object VBProject => throw new COMException("Programmatic access to Visual Basic Project is not trusted");

@@ -1,6 +1,7 @@
 // Stands in for Microsoft Excel's file formats: a workbook is saved and opened in a simple XML form
-// of this stand-in (sheets, cells with value type and formula, names, custom XML parts), whatever
-// format is asked for; sheets publish as a plain HTML table or a plain-text PDF.
+// of this stand-in (sheets, cells with value type and formula, names, custom XML parts, custom
+// document properties), whatever format is asked for; sheets publish as a plain HTML table or a
+// plain-text PDF.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -39,6 +40,7 @@ namespace Microsoft.Office.Interop.Excel
             }
             foreach (var n in wb.Names.List) root.Add(NameElement(n));
             foreach (Office.Core.CustomXMLPart p in wb.CustomXMLParts) root.Add(new XElement("customXml", p.XML));
+            foreach (Office.Core.DocumentProperty p in wb.CustomDocumentProperties) root.Add(new XElement("docProperty", new XAttribute("name", p.Name), new XAttribute("type", (int)p.Type), Convert.ToString(p.Value, CultureInfo.InvariantCulture)));
             new XDocument(root).Save(path);
         }
 
@@ -78,6 +80,7 @@ namespace Microsoft.Office.Interop.Excel
             }
             foreach (var n in root.Elements("name")) wb.Names.Add((string)n.Attribute("name"), (string)n.Attribute("refersTo"), (bool)n.Attribute("visible"));
             foreach (var x in root.Elements("customXml")) wb.CustomXMLParts.Add(x.Value);
+            foreach (var x in root.Elements("docProperty")) wb.CustomDocumentProperties.Add((string)x.Attribute("name"), false, (int)x.Attribute("type"), x.Value);
             if (wb.SheetList.Count > 0) wb.SetActive(wb.SheetList[0]);
             wb.Saved = true;
             return wb;

@@ -55,6 +55,8 @@ namespace Microsoft.Office.Interop.Excel
         public Names Names { get; }
         public ListObjects ListObjects { get; }
         public bool ProtectContents { get; private set; }
+        /// <summary>Whether the sheet shows AutoFilter drop-downs; this stand-in filters nothing, so code only ever turns it off.</summary>
+        public bool AutoFilterMode { get; set; }
         public bool EnableCalculation { get; set; } = true;
         public object Next => Index < _parent.SheetList.Count ? _parent.SheetList[Index] : null;
         public object Previous => Index > 1 ? _parent.SheetList[Index - 2] : null;
