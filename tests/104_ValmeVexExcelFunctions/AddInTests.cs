@@ -87,7 +87,11 @@ public class AddInTests
         DataSheet(wb, "AccountTypes", new object[] { "CompanyCode", "AccountType", "AccountTypeDesc" }, new object[] { "01", "T1", "Asset" });
         DataSheet(wb, "BeginningBalances", new object[] { "CompanyCode", "AccountKey", "FiscalYear", "BeginningBalance" },
             new object[] { "01", "K1", "2024", 150.0 }, new object[] { "01", "K2", "2024", 40.0 }, new object[] { "01", "K1", "2023", 99.0 });
-        DataSheet(wb, "Actuals", new object[] { "CompanyCode", "AccountKey", "FiscalYear", "FiscalPeriod", "Amount" }, new object[] { "01", "K1", "2024", "1", 5.0 });
+        DataSheet(wb, "MainAccounts", new object[] { "CompanyCode", "MainAccountCode", "MainAccountDesc" }, new object[] { "01", "1000", "Bank" });
+        DataSheet(wb, "Actuals", new object[] { "CompanyCode", "AccountKey", "FiscalYear", "FiscalPeriod", "ActualAmount", "DebitAmount", "CreditAmount" },
+            new object[] { "01", "K1", "2024", "1", 5.0, 5.0, 0.0 }, new object[] { "01", "K1", "2024", "2", -2.0, 0.0, 2.0 }, new object[] { "01", "K1", "2024", "3", 7.0, 7.0, 0.0 });
+        DataSheet(wb, "Budgets", new object[] { "CompanyCode", "AccountKey", "BudgetCode", "FiscalYear", "FiscalPeriod", "BudgetAmount", "DebitAmount", "CreditAmount" },
+            new object[] { "01", "K2", "B1", "2024", "1", 30.0, 0.0, 30.0 });
         wb.SaveAs(file);
         wb.Close();
         ((Application)ExcelDnaUtil.Application).Workbooks.Open(file);
@@ -99,6 +103,7 @@ public class AddInTests
         Assert.Equal("2024", fn["GLCurrentYear"].Invoke(null, new object[] { "01" }));
         Assert.Equal("Abbey Ltd, Brook Ltd", fn["GLCompanyName"].Invoke(null, new object[] { "01,02" }));
         Assert.Equal(190.0, fn["GLOpeningBalance"].Invoke(null, new object[] { "*", "2024", "01", "", "", "", "", "", "", "", "" }));
+        Assert.Equal(200.0, fn["GLClosingBalance"].Invoke(null, new object[] { "*", "2024", "3", "01", "", "", "", "", "", "", "", "", "" }));
         File.Delete(file);
     }
 
