@@ -35,7 +35,7 @@ public class QueryToolTests
 
     // QUERY mode with a .sql file: the file opens in the editor of the chosen connection, and
     // Execute fills the grid; with replace, the dialog's answer changes the editor's text.
-    static (string sql, int rows, string first, string told) Query(string sql, Action<frmSQLDebug> more = null)
+    internal static (string sql, int rows, string first, string told) Query(string sql, Action<frmSQLDebug> more = null)
     {
         string file = Path.Combine(Path.GetTempPath(), "q-" + Guid.NewGuid().ToString("N") + ".sql");
         File.WriteAllText(file, sql);

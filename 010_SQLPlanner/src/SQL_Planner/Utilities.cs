@@ -27,7 +27,8 @@ namespace SQL_Planner
             public enum SQLExecutionContext
             {
                 Native,//local SQLServer or mySQL data etc
-                WorkerDB//evdavia worker db on remote machine in cloud
+                WorkerDB,//evdavia worker db on remote machine in cloud
+                SQLServer
             }
             /// <summary>
             /// EvdaviaSQLStandardID starts at -1, which matches no case in the delimiter switches.
