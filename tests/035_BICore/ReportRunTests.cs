@@ -145,16 +145,13 @@ public class ReportRunTests
         }
     }
 
-    // A container marked for the SQL planner runs its query through the bridge, which stops where
-    // the planner's database engine (ALUNISQL.dll) is not to be had.
+    // A container marked for the SQL planner runs its query through the bridge and the planner's
+    // database engine (ALUNISQL.dll).
     [Fact]
     public void PlannerContainerRunsThroughTheBridge()
     {
         using (Start(planner: -1))
-        {
-            CoreStart.Raises("SQL_EXEC_ERROR_0", () => Run(7));
-            Assert.Contains("ALUNISQL.dll", Information.Err().Description);
-        }
+            Assert.Equal("North:10 South:20 North:5", Rows(Run(7)));
     }
 
     // A query the source database refuses stops the run with the database's message.
