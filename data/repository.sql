@@ -1,4 +1,5 @@
--- Repository tables the programs read and write, with the columns their SQL names.
+-- Repository tables the programs read and write, with the columns their SQL names, and the rows a
+-- new repository holds.
 CREATE TABLE master (
   id INTEGER PRIMARY KEY,
   xls BLOB,
@@ -12,6 +13,8 @@ CREATE TABLE master (
   def_login_mode INTEGER,
   name VARCHAR(255)
 );
+-- A new repository holds one master row, with security off.
+INSERT INTO master (id, security_on) VALUES (1, 0);
 
 CREATE TABLE company (
   id INTEGER PRIMARY KEY,
@@ -135,6 +138,8 @@ CREATE TABLE connection_type (
   use_group_by_alias INTEGER,
   download_url VARCHAR(255)
 );
+-- The partner's database type (4, ODBC): the sign-on's database is a data source name.
+INSERT INTO connection_type (id, name, format) VALUES (4, 'ODBC', 'DSN=%CAT%');
 
 CREATE TABLE connection_info (
   id INTEGER PRIMARY KEY,

@@ -202,7 +202,7 @@ ErrLabel:
 
         ' The marquee image is loaded from the Images folder beside the executable; if that fails,
         ' the error is shown in a message box and the remaining setup steps are skipped.
-        BelraTorGIF1.Filename = My.Application.Info.DirectoryPath & "\Images\marquee_progress_bar.gif"
+        BelraTorGIF1.Filename = IO.Path.Combine(My.Application.Info.DirectoryPath, "Images", "marquee_progress_bar.gif")
 
         Call SetWindowOnTop(Handle)
 

@@ -66,7 +66,7 @@ Public Class Launcher
     Public Function LaunchETLManager() As Integer Implements Interfaces.ILauncher.LaunchETLManager
         If Parent.Specifics.FeautrueSupport.ETL Then
             If Parent.ETLLicensed Or Parent.Specifics.Licensing.TrialMechanismDays > 0 Or Parent.Specifics.Licensing.UsesEvdaviaLicensing Then
-                If Parent.Specifics.AppEvents.BeforeOLAPManagerLaunch(False, _ConnectionString(), IntegratedDatabaseConnectionString) = ContinuationAction.Continue Then Return ShellBIModule("ETL", False, True)
+                If Parent.Specifics.AppEvents.BeforeETLManagerLaunch(False, _ConnectionString(), IntegratedDatabaseConnectionString) = ContinuationAction.Continue Then Return ShellBIModule("ETL", False, True)
             Else
                 Throw New Exception(Parent.Specifics.WhiteLabelling.ETLManagerAlias & " not licensed")
             End If
@@ -149,7 +149,7 @@ Public Class Launcher
 
     Private ReadOnly Property GetEngineEXEPath As String
         Get
-            Return Parent.CorePath & "\"
+            Return Parent.CorePath.TrimEnd("\"c) & IO.Path.DirectorySeparatorChar
         End Get
     End Property
 
@@ -474,7 +474,7 @@ Public Class Launcher
                     strArgs = strArgs & " ""-TITLE=" & mstrOverrideSecurityManagerTitle & """"
                 End If
 
-                strEXEFile = GetEngineEXEPath & "SM\EldaTra.exe"
+                strEXEFile = IO.Path.Combine(GetEngineEXEPath, "SM", "EldaTra.exe")
 
                 If IO.File.Exists(strEXEFile) Then
                     Return Process.Start(strEXEFile, strArgs).Id
@@ -500,9 +500,9 @@ Public Class Launcher
             Dim strRepos As String
             Dim strEXEFile As String
 
-            strRepos = Parent.Specifics.Repository.Path & "\evdavia.svd"
+            strRepos = IO.Path.Combine(Parent.Specifics.Repository.Path, "evdavia.svd")
 
-            strEXEFile = GetEngineEXEPath & "\TV\GarbeFen.exe"
+            strEXEFile = IO.Path.Combine(GetEngineEXEPath, "TV", "GarbeFen.exe")
 
             If IO.File.Exists(strEXEFile) Then
                 'Launch the Tenant Viewer passing in the path to the metabase.

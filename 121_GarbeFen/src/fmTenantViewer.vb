@@ -21,8 +21,10 @@ Public Class fmTenantViewer
     ''' </summary>
     Private ReadOnly Property ConnectionString() As String
         Get
-            ' A repository reached through an ODBC driver is named by its connection string.
+            ' A repository reached through an ODBC driver is named by its connection string; here a
+            ' repository file is reached through the SQLite ODBC host.
             If SVDPath Like "Driver=*" Then Return SVDPath
+            If Environment.OSVersion.Platform = PlatformID.Unix Then Return "Driver=SQLite3;Database=" & SVDPath.Replace("\", "/")
             Return "Provider=Microsoft.Jet.OLEDB.4.0;" & _
                         "Data Source=" & SVDPath & ";" _
                             & "Jet OLEDB:Database Password=<JET_DB_PASSWORD>;"

@@ -26,8 +26,8 @@ namespace BISignOn.Tests
             string svd = Path.Combine(Folder, "evdavia.svd");
             File.Copy(repo.File, svd, true);
             var data = new FENVELIN.CData("Driver=SQLite3;Database=" + svd);
-            data.ExecTransaction("insert into connection_type (id, name, format) values (4, 'ODBC', 'Driver=SQLite3;Database=%CAT%;NoCreat=1')");
-            data.ExecTransaction("insert into master (id, security_on) values (1, 1)");
+            data.ExecTransaction("update connection_type set format = 'Driver=SQLite3;Database=%CAT%;NoCreat=1' where id = 4");
+            data.ExecTransaction("update master set security_on = 1");
             foreach (string exe in new[] { "BICore.exe", "SM/EldaTra.exe" })
             {
                 string path = Path.Combine(Folder, exe);
@@ -103,6 +103,37 @@ namespace BISignOn.Tests
             frmSignOn again = Shown(frmSignOn.eLaunchMode.eReportManager);
             Assert.Equal("ann", Field<IXTABEX.ucDBConnection>(again, "appConn").UserID);
             Assert.Equal("pw1", Field<IXTABEX.ucDBConnection>(again, "appConn").Password);
+            again.Close();
+        }
+
+        // A sign-on to the repository as the schema file makes it, the partner's books named as a
+        // data source; the command line the module got comes back.
+        string SignOnToAFreshRepository()
+        {
+            File.Copy(repo.File, Path.Combine(Folder, "evdavia.svd"), true);
+            File.WriteAllText(Path.Combine(Folder, "odbc.ini"), "[books]\nDriver=SQLite3\nDatabase=" + books.File + "\n");
+            Environment.SetEnvironmentVariable("ODBCINI", Path.Combine(Folder, "odbc.ini"));
+            frmSignOn form = Shown(frmSignOn.eLaunchMode.eReportManager);
+            Enter(form, null, null, "books");
+            Assert.Null(PressOK(form));
+            return WaitForLaunch();
+        }
+
+        [Fact]
+        public void AFreshRepositorySignsOnAndStartsTheCoreFromItsFolder()
+        {
+            Assert.StartsWith(Folder + "/BICore.exe RMNG -INO_USER -J{TENANT_CODE=DEFAULT}{DBTYPE=4}", SignOnToAFreshRepository());
+        }
+
+        [Fact]
+        public void TheSignOnStartsAgainWithWhatItKept()
+        {
+            SignOnToAFreshRepository();
+            Properties.Settings.Default.Reload();
+            Assert.True(Convert.ToBoolean(Properties.Settings.Default.AppSavePassword));
+            frmSignOn again = Shown(frmSignOn.eLaunchMode.eReportManager);
+            Assert.Equal("books", Field<IXTABEX.ucDBConnection>(again, "dbConn").Catalog);
+            Assert.True(Field<CheckBox>(again, "chkSaveAppDetails").Checked);
             again.Close();
         }
 

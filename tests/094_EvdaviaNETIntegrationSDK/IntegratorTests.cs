@@ -113,8 +113,26 @@ namespace Evdavia.NET.Integration.SDK.Tests
         public void SecurityManagerAndTenantViewerAreLookedForBesideTheCore()
         {
             Integrator integrator = Loaded();
-            Assert.EndsWith("SM\\EldaTra.exe cannot be found. Please make sure it is installed.", Assert.Throws<Exception>(() => integrator.Launcher.LaunchSecurityManager()).Message);
-            Assert.EndsWith("\\TV\\GarbeFen.exe cannot be found. Please make sure it is installed.", Assert.Throws<Exception>(() => integrator.Launcher.LaunchTenantViewer()).Message);
+            Assert.Equal(Folder + "/SM/EldaTra.exe cannot be found. Please make sure it is installed.", Assert.Throws<Exception>(() => integrator.Launcher.LaunchSecurityManager()).Message);
+            Assert.Equal(Folder + "/TV/GarbeFen.exe cannot be found. Please make sure it is installed.", Assert.Throws<Exception>(() => integrator.Launcher.LaunchTenantViewer()).Message);
+        }
+
+        // The integrator the program's folder holds starts the core from that folder: the core gets
+        // as far as its own start, where it refuses the partner that gives no integration key.
+        [Fact]
+        public void ALaunchedCoreReachesItsOwnStart()
+        {
+            string root = Folder;
+            while (!File.Exists(Path.Combine(root, "Enterprise.sln"))) root = Path.GetDirectoryName(root);
+            string log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "BICoreUnattended.Log");
+            int start = File.Exists(log) ? File.ReadAllText(log).Length : 0;
+            var integrator = new Integrator();
+            integrator.LoadLicenseIntegrationLibrary(Path.Combine(root, "out"));
+            integrator.SystemUser.User = "ann";
+
+            using (var core = System.Diagnostics.Process.GetProcessById(integrator.Launcher.LaunchReportUnattended(1)))
+                Assert.True(core.WaitForExit(60000));
+            Assert.Contains("No integration key was returned", File.ReadAllText(log).Substring(start));
         }
 
         [Fact]
@@ -122,8 +140,7 @@ namespace Evdavia.NET.Integration.SDK.Tests
         {
             Integrator integrator = Loaded();
             var svd = new FENVELIN.CData(integrator.Launcher.RepositoryConnectionString);
-            svd.ExecTransaction("insert into connection_type (id, name, format) values (4, 'ODBC', 'Driver=SQLite3;Database=%CAT%;Uid=%UID%')");
-            svd.ExecTransaction("insert into master (id, security_on) values (1, 0)");
+            svd.ExecTransaction("update connection_type set format = 'Driver=SQLite3;Database=%CAT%;Uid=%UID%' where id = 4");
             integrator.DatabaseConnectionDetails.Catalog = repo.File;
             integrator.DatabaseConnectionDetails.UserName = "sa";
             Assert.Equal("Driver=SQLite3;Database=" + repo.File + ";Uid=sa", integrator.Launcher.IntegratedDatabaseConnectionString);

@@ -68,6 +68,22 @@ namespace GarbeFen.Tests
             }
         }
 
+        // The launcher passes the repository as a plain file.
+        [Fact]
+        public void ARepositoryFileFillsTheGrid()
+        {
+            using (var repo = NewRepository())
+            {
+                modTenantViewer.gStrRepositoryPath = repo.File;
+                using (var form = new fmTenantViewer())
+                {
+                    form.Show();
+                    Assert.Equal(2, Grid(form).RowCount);
+                    Assert.Equal("Acme Ltd", Grid(form).GetCellValue(0, 0));
+                }
+            }
+        }
+
         [Fact]
         public void WithoutAPath_TheRepositoryRegisteredWithTheCoreIsOpened()
         {

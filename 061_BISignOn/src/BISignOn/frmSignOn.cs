@@ -429,6 +429,10 @@ namespace BISignOn
                 Properties.Settings.Default.AppTenant = appConn.Catalog;
             }
 
+            // Mono's settings provider saves a setting never assigned as blank, which the next
+            // start can't read as a Boolean: the kept flag is assigned as it stands.
+            Properties.Settings.Default.AppSavePassword = Properties.Settings.Default.AppSavePassword;
+
 
             BISignOn.Properties.Settings.Default.Save();
 
