@@ -17,7 +17,7 @@ namespace PLPLUGD.Tests
             repo.Scalar("INSERT INTO accesor (id, name, pswd, type_id, barred) VALUES (8, 'bob', 'pw', 1, 0)");
             repo.Scalar("INSERT INTO role (id, name) VALUES (1, 'Administrators')");
             repo.Scalar("INSERT INTO role_assign (id, role_id, accesor_id) VALUES (1, 1, 7)");
-            repo.Scalar("INSERT INTO master (id, def_login_mode) VALUES (1, 0)");
+            repo.Scalar("INSERT OR REPLACE INTO master (id, def_login_mode) VALUES (1, 0)");
             ((PLLIB.ISnapDetails)new PLSecMaster()).ConnectionString = repo.ConnectionString;
             return repo;
         }

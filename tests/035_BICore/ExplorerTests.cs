@@ -81,7 +81,7 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
             var frm = Open(repo, true);
             ExpandAll(frm, 4);
 
-            Assert.Equal(new[] { "Enterprise", " Microsoft SQL Server", " ODBC Data Source", "  Ledger Database", "  Sales Database",
+            Assert.Equal(new[] { "Enterprise", " Microsoft SQL Server", " ODBC", " ODBC Data Source", "  Ledger Database", "  Sales Database",
                 "   Customers", "    Customer Name", "    Region", "   Invoices" }, Names(frm));
             frm.Dispose();
         }

@@ -13,7 +13,7 @@ public class ImportTests
     {
         using (var a = new Repository())
         {
-            a.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");
+            a.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.1.6')");
             a.Scalar("INSERT INTO connection_type (id, name) VALUES (1, 'SQLite')");
             a.Scalar("INSERT INTO connection_info (id, name, connection_type_id) VALUES (3, 'Sales DB', 1)");
             a.Scalar("INSERT INTO container (id, name, connection_info_id, source) VALUES (5, 'Customers', 3, 'customers')");
@@ -34,7 +34,7 @@ public class ImportTests
     static Repository Start()
     {
         var repo = QueryToolTests.Start();
-        repo.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");
+        repo.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.1.6')");
         foreach (var kv in new (string, object)[] { ("DefaultTemplatePath", Path.GetTempPath()), ("UpdateRepositoryPath", ""), ("CompanyName", "Acme Ltd"), ("AbsolutePathing", false), ("DefaultCubeFilePath", "") })
             modMain.GSesh.set_Item(kv.Item1, kv.Item2);
         return repo;

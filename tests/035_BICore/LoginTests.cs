@@ -16,7 +16,7 @@ public class LoginTests
         foreach (var (name, value) in new (string, object)[] { ("@TENANT_ID@", ""), ("@TENANT_CODE@", ""), ("@PSWDAUTOGET@", 0), ("LOGIN_SEED_EXPIRY", 500),
             ("@LANGCODE@", "en"), ("AllowObjectTenanting", false), ("@LOGON_USER@", ""), ("@LOGON_PASSWORD@", ""), ("IsSecurityOn", false) })
             s.set_Item(name, value);
-        repo.Scalar("INSERT INTO master (id, security_on, pswd) VALUES (1, 1, 'mpw')");
+        repo.Scalar("INSERT OR REPLACE INTO master (id, security_on, pswd) VALUES (1, 1, 'mpw')");
         repo.Scalar("INSERT INTO role (id, name, extra_2, extra_3) VALUES (1, 'Administrators', 1, 1), (2, 'Users', 0, 0)");
         repo.Scalar("INSERT INTO accesor (id, name, pswd, type_id, barred) VALUES (5, 'anna', 'secret', 1, 0), (6, 'bob', 'pw', 1, 1), (7, 'carl', 'pw', 1, 0), (8, 'dora', 'pw', 1, 0)");
         repo.Scalar("INSERT INTO role_assign (name, role_id, accesor_id) VALUES ('Administrators', 1, 5), ('Administrators', 1, 6), ('Users', 2, 8)");

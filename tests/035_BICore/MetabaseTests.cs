@@ -15,7 +15,7 @@ public class MetabaseTests
         modMain.GSesh.set_Item("SolutionID", 33);
         modMain.GSesh.set_Item("SQLSVD", false);
         modMain.GSesh.set_Item("SQLCESVD", sqlce);
-        repo.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.0.0')");
+        repo.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.0.0')");
         return repo;
     }
 

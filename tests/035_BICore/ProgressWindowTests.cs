@@ -16,7 +16,7 @@ public class ProgressWindowTests
             frmExecute form = modPLGUI.SetInterActiveGUI(ref parent, ref ui, "Sales", true);
             Assert.True(form.Visible);
             Assert.EndsWith("/Images/marquee_progress_bar.gif", form.BelraTorGIF1.Filename);
-            Assert.Equal(1, form.lstExplore.Columns.Count);
+            Assert.Single(form.lstExplore.Columns);
             form.Close();
         }
     }

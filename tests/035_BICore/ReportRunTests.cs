@@ -18,9 +18,6 @@ public class ReportRunTests
     // same with a parameter on region), both in folder 9.
     static Repository Start(string source = "sales", int planner = 0)
     {
-        // Mono's GDI+ can't open the progress form's animation by the path the form builds, and
-        // the form tells so in a message box: it is closed here.
-        if (!closer) { closer = true; Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) if (f.Visible && f.GetType().Name == "MessageBoxForm" && f.GetType().GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Any(fi => (fi.GetValue(f) as string ?? "").Contains("GDI+"))) f.Close(); }; }
         var repo = CoreStart.Start();
         modCommonExtensions.ErrorStack = null;   // each run is a new process: no errors left pushed
         foreach (var kv in new (string, object)[] { ("SolutionID", 33), ("SQLSVD", true), ("SQLCESVD", false), ("ETL_APPLY_SQL_TRANSLATE", false),
@@ -63,7 +60,6 @@ public class ReportRunTests
         return repo;
     }
 
-    static bool closer;
     static string LogDir;
 
     // The report's rows, as a union or parallel-filter run asks for them (data only, no render).

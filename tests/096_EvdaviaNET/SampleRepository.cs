@@ -17,7 +17,7 @@ namespace Evdavia.NET.Tests
         public SampleRepository()
         {
             foreach (string sql in new[] {
-                "INSERT INTO master (id, security_on) VALUES (1, 0)",
+                "INSERT OR REPLACE INTO master (id, security_on) VALUES (1, 0)",
                 "INSERT INTO groups (id, name, type) VALUES (1, 'Finance', 'report'), (2, 'Sales', 'report')",
                 "INSERT INTO report (id, name, description, published, show_in_pastel, extra_2, extra_3) VALUES (10, 'Balance Sheet', 'Assets', 0, 1, '3', 'GL'), (11, 'Income Statement', 'Profit', 0, 1, '', 'GL'), (12, 'Draft Budget', 'Draft', 1, 1, NULL, NULL), (13, 'Sales by Region', 'Sales', 0, 1, '1', 'AR')",
                 "INSERT INTO group_detail (id, group_id, member_id, member_type) VALUES (1, 1, 10, 1), (2, 1, 11, 1), (3, 1, 12, 1), (4, 2, 13, 1)",

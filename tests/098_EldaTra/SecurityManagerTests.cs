@@ -26,7 +26,7 @@ namespace EldaTra.Tests
         public SecurityManagerTests()
         {
             data = new FENVELIN.CData(repo.ConnectionString);
-            data.ExecTransaction("insert into master (id, security_on, security_paradigm, pswd) values (1, 0, 0, 'pswd')");
+            data.ExecTransaction("insert or replace into master (id, security_on, security_paradigm, pswd) values (1, 0, 0, 'pswd')");
             data.ExecTransaction("insert into container (id, name) values (10, 'Sales lines'), (20, 'Stock')");
             data.ExecTransaction("insert into report (id, name) values (1, 'Zeta'), (2, 'Alpha'), (3, 'Mid')");
             data.ExecTransaction("insert into report_entity (report_id, entity_id, report_entity_type_id) values (1, 10, 1), (2, 20, 1), (3, 10, 9)");

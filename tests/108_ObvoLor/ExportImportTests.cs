@@ -15,7 +15,7 @@ namespace ObvoLor.Tests
 
         static void Seed(Repository a)
         {
-            a.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");
+            a.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.1.6')");
             a.Scalar("INSERT INTO company (id, name) VALUES (1, 'Acme Ltd')");
             a.Scalar("INSERT INTO connection_type (id, name) VALUES (1, 'SQL Server')");
             a.Scalar("INSERT INTO connection_info (id, name, connection_type_id) VALUES (3, 'Sales DB', 1)");
@@ -45,7 +45,7 @@ namespace ObvoLor.Tests
 
         static void Target(Repository b)
         {
-            b.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");
+            b.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.1.6')");
             b.Scalar("INSERT INTO company (id, name) VALUES (1, 'Acme Ltd')");
             b.Scalar("INSERT INTO connection_type (id, name) VALUES (1, 'SQL Server')");
             b.Scalar("INSERT INTO connection_info (id, name, connection_type_id) VALUES (7, 'Warehouse', 1)");
