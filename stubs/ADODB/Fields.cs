@@ -34,6 +34,7 @@ namespace ADODB
         public void Append(string Name, DataTypeEnum Type, int DefinedSize = 0, FieldAttributeEnum Attrib = FieldAttributeEnum.adFldUnspecified, object FieldValue = null)
         {
             if (mRs.IsOpen && mRs.Defs.Count > 0 && mRs.AllRows.Any()) throw Connection.Raise(new Error(3219, "Operation is not allowed in this context."));
+            if (mRs.Defs.Exists(d => string.Equals(d.Name, Name, StringComparison.OrdinalIgnoreCase))) throw Connection.Raise(new Error(3367, "Object is already in collection. Cannot append."));
             int attr = Attrib == FieldAttributeEnum.adFldUnspecified ? 0 : (int)Attrib;
             mRs.Defs.Add(new FieldDef { Name = Name, Type = Type, DefinedSize = DefinedSize, Attributes = attr | (int)FieldAttributeEnum.adFldUpdatable });
         }

@@ -17,7 +17,7 @@ namespace Evdavia.NET.WinUI.InspectExportFile.Tests
         {
             using (var repo = new ObvoLor.Tests.Repository())
             {
-                repo.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");
+                repo.Scalar("INSERT OR REPLACE INTO master (id, metabase_version) VALUES (1, '7.1.6')");
                 repo.Scalar("INSERT INTO report (id, name, report_code, consolidator) VALUES (20, 'Customer list', 'CL1', 0)");
                 string file = Path.Combine(Path.GetTempPath(), "rep-" + Guid.NewGuid().ToString("N") + ".al_");
                 var cn = new ADODB.Connection();
