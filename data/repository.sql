@@ -253,7 +253,9 @@ CREATE TABLE report_entity (
   dimension_id INTEGER,
   dimension_type INTEGER,
   level INTEGER,
-  time_part INTEGER
+  time_part INTEGER,
+  ommit_in_group_by INTEGER,
+  disabled INTEGER
 );
 
 CREATE TABLE instance (

@@ -90,15 +90,31 @@ Partial Module modCommonExtensionsIII
         Next
         rs.Open()
         If IsArray(Data) Then
-            For r = LBound(Data, 2) To UBound(Data, 2)
+            ' Lists filled from 1 (CDSN's DSNs, the ODBC drivers) leave their first column and/or
+            ' row empty: the fields and rows start after it.
+            Dim c0 As Integer = LBound(Data, 1), r0 As Integer = LBound(Data, 2)
+            If IsBlankLine(Data, 1, c0) Then c0 = c0 + 1
+            If IsBlankLine(Data, 2, r0) Then r0 = r0 + 1
+            For r = r0 To UBound(Data, 2)
                 rs.AddNew()
                 For c = 0 To UBound(FieldNames) - LBound(FieldNames)
-                    rs.Fields(c).Value = Data(LBound(Data, 1) + c, r)
+                    rs.Fields(c).Value = Data(c0 + c, r)
                 Next
                 rs.Update()
             Next
         End If
         Return New CArrayBrowsable(rs)
+    End Function
+
+    ''' <summary>
+    ''' Whether every item at Index of the dimension (1 fields, 2 rows) of a 2D array is Nothing.
+    ''' </summary>
+    Private Function IsBlankLine(ByVal Data As Object, ByVal Dimension As Integer, ByVal Index As Integer) As Boolean
+        Dim i As Integer
+        For i = LBound(Data, 3 - Dimension) To UBound(Data, 3 - Dimension)
+            If Not IsNothing(If(Dimension = 1, Data(Index, i), Data(i, Index))) Then Return False
+        Next
+        Return True
     End Function
 
     ''' <summary>

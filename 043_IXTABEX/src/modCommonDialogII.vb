@@ -196,7 +196,9 @@ Module modCommonDialogII
                            GetFileName = Nothing
                        End If
                    Case "SAVE"
-                       .ShowDialog()
+                       ' The name saved to need not exist yet.
+                       .CheckFileExists = False
+                       If .ShowDialog = DialogResult.OK Then GetFileName = If(MapToUNC, PathToUNC(.FileName), .FileName)
                End Select
            End With
            d.Close()

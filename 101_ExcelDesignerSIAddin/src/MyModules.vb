@@ -3,14 +3,14 @@ Public Class MyModules
     ''' <summary>
     ''' The details...
     ''' </summary>
-    ''' <value>Items are AddInPublisher, AddInHelloWorld</value>
+    ''' <value>The one item is Custom, the class that holds the procedures</value>
     ''' <returns>A list of add in modules</returns>
     ''' <remarks></remarks>
     Public ReadOnly Property List()
         Get
             ' Split returns a zero-based array. Item i here must describe the same module as
             ' item i of ListDescs, so both lists must keep the same length and order.
-            List = Split("AddInPublisher;AddInHelloWorld", ";")
+            List = Split("Custom", ";")
         End Get
     End Property
 
@@ -24,7 +24,7 @@ Public Class MyModules
         Get
             ' Keep this in step with List. Adding or reordering a module in one list without
             ' the other mismatches names and descriptions.
-            ListDescs = Split("Publisher to HTML Add-in;Hello World Add-In", ";")
+            ListDescs = Split("Custom Add-ins", ";")
         End Get
     End Property
 

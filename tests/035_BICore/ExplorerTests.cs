@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using BICore;
 using FENVELIN.Tests;
@@ -25,7 +26,7 @@ INSERT INTO report (id, name, published, consolidator, locked, protect_book, hid
 INSERT INTO group_detail (id, group_id, member_id, member_type) VALUES (1, 1, 1, 1), (2, 2, 2, 1), (3, 2, 3, 1);
 INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id) VALUES (1, 'Invoices', 1, 2, 1, 1), (2, 'Customers', 2, 1, 1, 1), (3, 'Customers', 3, 1, 1, 1)";
 
-    static frmIxsaNixAdmin Open(Repository repo, bool admin)
+    internal static frmIxsaNixAdmin Open(Repository repo, bool admin)
     {
         foreach (var kv in MainDefaults.Split(';'))
         {
@@ -54,7 +55,7 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
     }
 
     // Double-clicks every row not yet opened, level by level.
-    static void ExpandAll(frmIxsaNixAdmin frm, int levels)
+    internal static void ExpandAll(frmIxsaNixAdmin frm, int levels)
     {
         for (int i = 0; i < levels; i++)
             foreach (var item in new List<ListViewItem>(Rows(frm)))
@@ -66,7 +67,7 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
     static List<string> Names(frmIxsaNixAdmin frm) { var l = new List<string>(); foreach (var it in Rows(frm)) l.Add(new string(' ', it.IndentCount) + it.Text); return l; }
 
     // Selects a row as a click does, so the menu handlers act on it.
-    static void Click(frmIxsaNixAdmin frm, string name)
+    internal static void Click(frmIxsaNixAdmin frm, string name)
     {
         foreach (var it in Rows(frm))
             if (it.Text == name) { it.Selected = true; it.Focused = true; frm.mnuRefresh_Click(); return; }
@@ -127,7 +128,8 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
     }
 
     // Lock sets the report's locked flag through the property editor's save, and the row then
-    // takes the locked report icon; unlock clears it.
+    // takes the locked report icon; unlock clears it. The password prompts (unlock password and
+    // its confirmation, then the password to unlock) are answered alike.
     [Fact]
     public void LockAndUnlockAReport()
     {
@@ -135,14 +137,19 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
         {
             var frm = Open(repo, false);
             ExpandAll(frm, 2);
+            EventHandler answer = (s, e) => { foreach (var p in Application.OpenForms.OfType<frmPicker>().Where(f => f.Visible).ToList()) { p.txtInput.Text = "pw"; p.cmdOk.PerformClick(); } };
+            Application.Idle += answer;
+            try
+            {
+                Click(frm, "Top Customers");
+                frm.mnuLock_Click(null, EventArgs.Empty);
+                Assert.NotEqual(0L, Convert.ToInt64(repo.Scalar("SELECT locked FROM report WHERE id = 3")));
+                Assert.Contains(Rows(frm), it => it.Text == "Top Customers" && it.ImageKey == "LockedReport");
 
-            Click(frm, "Top Customers");
-            frm.mnuLock_Click(null, EventArgs.Empty);
-            Assert.NotEqual(0L, Convert.ToInt64(repo.Scalar("SELECT locked FROM report WHERE id = 3")));
-            Assert.Contains(Rows(frm), it => it.Text == "Top Customers" && it.ImageKey == "LockedReport");
-
-            frm.mnuUnLock_Click(null, EventArgs.Empty);
-            Assert.Equal(0L, Convert.ToInt64(repo.Scalar("SELECT locked FROM report WHERE id = 3")));
+                frm.mnuUnLock_Click(null, EventArgs.Empty);
+                Assert.Equal(0L, Convert.ToInt64(repo.Scalar("SELECT locked FROM report WHERE id = 3")));
+            }
+            finally { Application.Idle -= answer; }
             frm.Dispose();
         }
     }

@@ -9,7 +9,7 @@ public class ImportTests
 {
     // A report file exported from another repository by the export library, as the explorer's
     // export writes it.
-    static string ExportedReport()
+    internal static string ExportedReport()
     {
         using (var a = new Repository())
         {
@@ -31,7 +31,7 @@ public class ImportTests
         }
     }
 
-    static Repository Start()
+    internal static Repository Start()
     {
         var repo = QueryToolTests.Start();
         repo.Scalar("INSERT INTO master (id, metabase_version) VALUES (1, '7.1.6')");

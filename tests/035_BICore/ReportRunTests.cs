@@ -16,7 +16,7 @@ public class ReportRunTests
     // The repository with the session values Main sets before a report run, the source database
     // "sales", and report 7 "Sales" (region, amount of every sale), report 8 "By region" (the
     // same with a parameter on region), both in folder 9.
-    static Repository Start(string source = "sales", int planner = 0)
+    internal static Repository Start(string source = "sales", int planner = 0)
     {
         // Mono's GDI+ can't open the progress form's animation by the path the form builds, and
         // the form tells so in a message box: it is closed here.
