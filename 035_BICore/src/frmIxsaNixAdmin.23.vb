@@ -111,12 +111,10 @@ Partial Friend Class frmIxsaNixAdmin
     End Property
 
     ''' <summary>
-    ''' True when the window's menu bar is the ribbon rather than the old toolbar: every window but
-    ''' the property view sets the ribbon up when it loads, and the administrator and the report
-    ''' manager build it on the first activation.
+    ''' True when the window's menu bar is the ribbon rather than the old toolbar.
     ''' </summary>
     Private Function IsRibbonAsOpposedToOldToolbarInUse() As Boolean
-        Return Mode <> enumModes.ePropertyView And (eLaunchMode = eRunMode.eAdmin Or eLaunchMode = eRunMode.eClient)
+        Return TypeOf CommandBars.ActiveMenuBar Is XtremeCommandBars.RibbonBar
     End Function
 
 End Class
