@@ -40,6 +40,18 @@ public class VersionPathTests
         }
     }
 
+    // Before it opens the join tool of a container, the core asks the tool's DLL for the interface
+    // level it needs (6.0.5).
+    [Fact]
+    public void JoinToolMeetsTheInterfaceLevelTheCoreAsks()
+    {
+        using (CoreStart.Start())
+        {
+            object tool = new GALVALIO.CJoinTool();
+            modIBrowsableExtensions.AssertIsCompatableDLLVersion(ref tool, "GALVALIO.DLL");
+        }
+    }
+
     // An attended import of a file the export library has just written shows the import window
     // (answered with OK) but no question about a file from a newer library.
     [Fact]
