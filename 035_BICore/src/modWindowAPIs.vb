@@ -42,9 +42,6 @@ Friend Module modWindowAPIs
     Private Const SYNCHRONIZE As Integer = &H100000
 
     Public Declare Function SetParent Lib "user32" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
-    Public Declare Function GetParent Lib "user32" (ByVal hWnd As Integer) As Integer
-    Public Declare Function MoveWindow Lib "user32" (ByVal hWnd As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
-    Public Declare Function GetWindowRect Lib "user32" (ByVal hWnd As Integer, ByRef lpRect As RECT) As Integer
     Public Declare Function SetWindowPos Lib "user32" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As UInteger) As Boolean
     Public Declare Auto Function FindWindow Lib "user32" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
     Public Declare Function GetWindowLongPtr Lib "user32" Alias "GetWindowLongA" (ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
@@ -59,6 +56,28 @@ Friend Module modWindowAPIs
     Public Sub Sleep(ByVal dwMilliseconds As Integer)
         Threading.Thread.Sleep(dwMilliseconds)
     End Sub
+
+    ''' <summary>The window that holds a window of this program; 0 when it has none.</summary>
+    Public Function GetParent(ByVal hWnd As Integer) As Integer
+        Dim ctl As Control = Control.FromHandle(New IntPtr(hWnd))
+        Return If(ctl Is Nothing OrElse ctl.Parent Is Nothing, 0, ctl.Parent.Handle.ToInt32)
+    End Function
+
+    ''' <summary>Places a window of this program within the window that holds it.</summary>
+    Public Function MoveWindow(ByVal hWnd As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
+        Dim ctl As Control = Control.FromHandle(New IntPtr(hWnd))
+        If ctl IsNot Nothing Then ctl.SetBounds(X, Y, nWidth, nHeight)
+        Return ctl IsNot Nothing
+    End Function
+
+    ''' <summary>A window's rectangle on the screen.</summary>
+    Public Function GetWindowRect(ByVal hWnd As Integer, ByRef lpRect As RECT) As Integer
+        Dim ctl As Control = Control.FromHandle(New IntPtr(hWnd))
+        If ctl Is Nothing Then Return 0
+        Dim r As Drawing.Rectangle = If(ctl.Parent Is Nothing, ctl.Bounds, ctl.Parent.RectangleToScreen(ctl.Bounds))
+        lpRect.Left = r.Left : lpRect.Top = r.Top : lpRect.Right = r.Right : lpRect.Bottom = r.Bottom
+        Return 1
+    End Function
 
     ''' <summary>Activates the form that owns the window handle.</summary>
     Public Function SetActiveWindow(ByVal hWnd As Integer) As Integer
