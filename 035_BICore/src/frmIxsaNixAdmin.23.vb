@@ -111,10 +111,12 @@ Partial Friend Class frmIxsaNixAdmin
     End Property
 
     ''' <summary>
-    ''' True when the window's menu bar is the ribbon rather than the old toolbar.
+    ''' True when the window's menu bar is the ribbon rather than the old toolbar: every window but
+    ''' the property view sets the ribbon up when it loads, and the administrator and the report
+    ''' manager build it when the window is activated.
     ''' </summary>
     Private Function IsRibbonAsOpposedToOldToolbarInUse() As Boolean
-        Return TypeOf CommandBars.ActiveMenuBar Is XtremeCommandBars.RibbonBar
+        Return Mode <> enumModes.ePropertyView And (eLaunchMode = eRunMode.eAdmin Or eLaunchMode = eRunMode.eClient)
     End Function
 
 End Class

@@ -86,8 +86,6 @@ Partial Friend Class pageBackstage
         Call MoveFileTabUp()
     End Sub
 
-    Private Declare Function GetParent Lib "User32.dll" (ByVal hwnd As Integer) As Integer
-
     ''' <summary>
     ''' Moves this form's parent window, not the form, to x 0 and y TitleBarHeight, with the form's
     ''' size converted from pixels to twips.

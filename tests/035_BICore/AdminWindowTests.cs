@@ -6,8 +6,8 @@ using System.Windows.Forms;
 using BICore;
 using Xunit;
 
-// The administrator's window as a user works it: a connection type saved to a file, and the
-// DSN picker.
+// The administrator's window as a user works it: its ribbon, a connection type saved to a file,
+// and the DSN picker.
 public class AdminWindowTests
 {
     static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
@@ -21,6 +21,28 @@ public class AdminWindowTests
     }
 
     static IEnumerable<Form> Shown(string type) => Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == type).ToList();
+
+    // The report manager builds its ribbon when first shown, in place of the old menu bar; its
+    // Copy button copies the report, which then pastes into another folder.
+    [Fact]
+    public void RibbonIsShownAndItsCopyRuns()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            var frm = ExplorerTests.Open(repo, false);
+            Application.DoEvents();
+            Assert.False(frm.MainMenu1.Visible);
+            var copy = All(frm.CommandBars).OfType<ToolStrip>().SelectMany(s => s.Items.Cast<ToolStripItem>()).First(i => i.Visible && i.Text == frm.CommandBars.FindControl(null, 3019, null, true).Caption);
+            ExplorerTests.ExpandAll(frm, 2);
+            ExplorerTests.Click(frm, "Monthly Ledger");
+            frm.ActiveControl = frm.lstExplore;
+            copy.PerformClick();
+            ExplorerTests.Click(frm, "Sales");
+            frm.mnuPaste_Click(null, EventArgs.Empty);
+            Assert.Equal(4L, Convert.ToInt64(repo.Scalar("SELECT count(*) FROM report")));
+            frm.Dispose();
+        }
+    }
 
     // A connection type's update script saved under the name chosen in the Save dialog.
     [Fact]
