@@ -170,6 +170,7 @@ CREATE TABLE connection_info (
 CREATE TABLE container (
   id INTEGER PRIMARY KEY,
   name VARCHAR(255),
+  description VARCHAR(255),
   connection_info_id INTEGER,
   source TEXT,
   is_join INTEGER,

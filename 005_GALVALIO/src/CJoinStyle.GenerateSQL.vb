@@ -15,6 +15,7 @@ Friend Module modJoinSQL
     Public Function ChainedJoinSQL(ByVal JoinInfo As String, ByVal SQLStandardID As Integer, ByVal KeyWord As Func(Of CJoin.eJoinType, String)) As String
         Dim aRow As Object, strSQL As String = "", colIn As New Collection
         Dim strLT As String, strRT As String, strOn As String
+        If JoinInfo = "" Then Return ""   ' a new model: no joins yet
         For Each aRow In GetRelations(JoinInfo, SQLStandardID, Nothing, True)
             strLT = modShema.SQLWrap(aRow(IX_LEFTTABLE), SQLStandardID)
             strRT = modShema.SQLWrap(aRow(IX_RIGHTTABLE), SQLStandardID)
@@ -38,6 +39,7 @@ Friend Module modJoinSQL
     ''' </summary>
     Public Function ListedJoinSQL(ByVal JoinInfo As String, ByVal SQLStandardID As Integer) As String
         Dim vTable As Object, strTables As String = ""
+        If JoinInfo = "" Then Return ""
         For Each vTable In GetJoinTables(JoinInfo)
             strTables = strTables & IIf(strTables = "", "", ", ") & modShema.SQLWrap(vTable, SQLStandardID)
         Next

@@ -22,11 +22,12 @@ Module modGUI
     ''' LockWindowUpdate locks only one window at a time, and UnlockWindow releases it.
     ''' </summary>
     Public Sub LockWindow(ByRef hwnd As Integer)
-        LockWindowUpdate(hwnd)
+        ' The lock only defers painting; off Windows the window paints as it goes.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then LockWindowUpdate(hwnd)
     End Sub
     Public Sub UnlockWindow()
         ' Passing 0 releases whichever window is currently locked.
-        LockWindowUpdate(0&)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then LockWindowUpdate(0&)
     End Sub
     Public Function VisHeight(ByRef Ctrl As Control) As Integer
         ' *********************************************************************************

@@ -26,19 +26,14 @@ Module modGUI
     ''' </summary>
     Public Sub LockWindow(ByRef hwnd As Integer)
 
-        ' The lock only defers painting; where user32 lacks the call the window paints as it goes.
-        Try
-            LockWindowUpdate(hwnd)
-        Catch ex As EntryPointNotFoundException
-        End Try
+        ' The lock only defers painting; off Windows the window paints as it goes. A check, not a
+        ' caught error, so an error handler that unlocks still reads its own error.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then LockWindowUpdate(hwnd)
 
     End Sub
     Public Sub UnlockWindow()
 
-        Try
-            LockWindowUpdate(0)
-        Catch ex As EntryPointNotFoundException
-        End Try
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then LockWindowUpdate(0)
 
     End Sub
     ''' <summary>

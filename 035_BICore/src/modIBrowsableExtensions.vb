@@ -240,6 +240,7 @@ Module modIBrowsableExtensions
                 And Not Fields(lngFieldIndex).EditMethod = enumEditMethod.eEditMethHidden _
                 And Not Fields(lngFieldIndex).EditMethod = enumEditMethod.eEditMethHeading _
                 And Not Fields(lngFieldIndex).EditMethod = enumEditMethod.eEditMethNoEdit _
+                And Not Fields(lngFieldIndex).EditMethod = enumEditMethod.emReadOnly _
                 And Not Fields(lngFieldIndex).EditMethod = enumEditMethod.eEditMethButton Then
 
                 BUpdated = True

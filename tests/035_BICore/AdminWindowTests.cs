@@ -2,12 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Data.Odbc;
 using System.Windows.Forms;
 using BICore;
 using Xunit;
 
 // The administrator's window as a user works it: its ribbon, a connection type saved to a file,
-// and the DSN picker.
+// the DSN picker and the join tool of a container.
 public class AdminWindowTests
 {
     static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
@@ -96,6 +97,52 @@ public class AdminWindowTests
                 Assert.Equal("StockDSN", picked);
             }
             finally { Environment.SetEnvironmentVariable("ODBCINI", old); File.Delete(ini); }
+        }
+    }
+
+    // A Graphical Join container opens the join tool in the property panel: both tables picked,
+    // a field of one dropped on a field of the other, Apply stores the model and the container's
+    // SQL joins the two tables.
+    [Fact]
+    public void JoinToolJoinsTwoTablesOfAContainer()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            string db = Path.Combine(Path.GetTempPath(), "join-" + Guid.NewGuid().ToString("N") + ".db");
+            using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + db))
+            {
+                cn.Open();
+                new OdbcCommand("CREATE TABLE customers (id INTEGER, name VARCHAR(20))", cn).ExecuteNonQuery();
+                new OdbcCommand("CREATE TABLE invoices (id INTEGER, customer_id INTEGER, amount INTEGER)", cn).ExecuteNonQuery();
+            }
+            var frm = ExplorerTests.Open(repo, true);
+            repo.Scalar("UPDATE connection_type SET format = 'Driver=SQLite3;Database=%CAT%', sql_standard_id = 1 WHERE id = 1");
+            repo.Scalar("UPDATE connection_info SET catalog = '" + db + "', server = '', uid = '', pwd = '' WHERE id = 1");
+            repo.Scalar("INSERT INTO container (id, name, connection_info_id, source, is_join) VALUES (3, 'Customer invoices', 1, '', 3)");
+            ExplorerTests.ExpandAll(frm, 3);
+            ExplorerTests.Click(frm, "Customer invoices");
+            While((s, e) =>
+            {
+                foreach (Form p in Shown("frmPicker"))
+                {
+                    foreach (ListViewItem i in ((ListView)p.Controls.Find("lvwSelect", true)[0]).Items) i.Checked = true;
+                    ((Button)p.Controls.Find("cmdOk", true)[0]).PerformClick();
+                }
+            }, () => frm.mnuCustomItem_Click(new ToolStripMenuItem { Tag = "JoinTool" }, EventArgs.Empty));
+
+            var join = frm.fraEdit.Controls.OfType<Form>().Single();
+            var tables = (Microsoft.VisualBasic.Compatibility.VB6.ListViewArray)join.GetType().GetProperty("lvwTable").GetValue(join);
+            ListView Table(string name) { for (var t = tables.GetEnumerator(); t.MoveNext();) if ((string)((ListView)t.Current).Tag == name) return (ListView)t.Current; return null; }
+            ListViewItem Field(ListView t, string name) => t.Items.Cast<ListViewItem>().First(i => i.Text == name);
+            ListView customers = Table("customers"), invoices = Table("invoices");
+            // What the drop of customers.id on invoices.customer_id calls, as an inner join.
+            var addJoin = join.GetType().GetMethod("AddJoin");
+            addJoin.Invoke(join, new object[] { (int)tables.GetIndex(customers), Field(customers, "id"), (int)tables.GetIndex(invoices), Field(invoices, "customer_id"), Enum.Parse(addJoin.GetParameters()[4].ParameterType, "eInner") });
+            ((Button)join.GetType().GetProperty("cmdApply").GetValue(join)).PerformClick();
+
+            string model = (string)repo.Scalar("SELECT source FROM container WHERE id = 3");
+            Assert.Equal("customers, invoices WHERE customers.id = invoices.customer_id", new GALVALIO.CJoinTool().TranslateToSQL(model, 1));
+            frm.Dispose();
         }
     }
 }
