@@ -10,8 +10,8 @@ namespace Lorvovia.BankingCloud.Common
     /// <summary>
     /// Settings that start from the values in the config file next to this assembly, where
     /// Settings keeps them, and are then kept for the life of the instance only. Secure values
-    /// are held encrypted for the current user and read back the same way as Settings does from
-    /// its file.
+    /// are protected with ProtectedData for the current user, not with Settings' password-derived key,
+    /// and read back for that user only.
     /// </summary>
     public class MemorySettings : ISettings
     {
