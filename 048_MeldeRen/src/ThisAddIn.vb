@@ -453,8 +453,8 @@ Public Class ThisAddIn
                 Path = Path.Replace("""", "")
                 Path = Path.Replace("=", "")
                 ''Check for the existence of the theme.
-                Path = Path.Substring(0, Path.LastIndexOf("\"))
-                Path += "\BIRES\SKIN\"
+                Path = Path.Substring(0, Path.LastIndexOf(IO.Path.DirectorySeparatorChar))
+                Path = IO.Path.Combine(Path, "BIRES", "SKIN") & IO.Path.DirectorySeparatorChar
                 If Directory.Exists(Path) Then
 
                     Dim ThemeFiles() As String = Directory.GetFiles(Path, "*.xaml")
@@ -691,7 +691,7 @@ Public Class ThisAddIn
                 Globals.Ribbons.SIRibbon.LoadFields()
                 Me.GenieNotLicensedText = modResource.GetResValue("SKIN_GENIE_NOT_LICENSED_TEXT", "Designer Not Licensed")
                 Try
-                    ' strStartupPath ends with a backslash, so the trimming in AttemptLoadHelpfile
+                    ' strStartupPath ends with a separator, so the trimming in AttemptLoadHelpfile
                     ' keeps the add-in folder itself. For example "C:\AddIn\" becomes
                     ' "C:\AddIn\BIRES\Help\<lang>".
                     AttemptLoadHelpfile(strStartupPath)
@@ -1369,12 +1369,12 @@ Public Class ThisAddIn
                 ' As in AttemptLoadTheme, this removes the last path segment. In Excel-only mode a
                 ' Nothing LanguageCode throws at ToLower, and the function returns False. For
                 ' example, "C:\BI\app.exe" with "en" gives "C:\BI\BIRES\Help\en".
-                Path = Path.Substring(0, Path.LastIndexOf("\"))
+                Path = Path.Substring(0, Path.LastIndexOf(IO.Path.DirectorySeparatorChar))
 
                 If Me.IsExcelOnlyMode Then
-                    Path += "\BIRES\Help\" + Me.LanguageCode.ToLower()
+                    Path = IO.Path.Combine(Path, "BIRES", "Help", Me.LanguageCode.ToLower())
                 Else
-                    Path += "\BIRES\Help\" + modResource.GetLanguageCode()
+                    Path = IO.Path.Combine(Path, "BIRES", "Help", modResource.GetLanguageCode())
                 End If
 
 
@@ -1444,10 +1444,10 @@ Public Class ThisAddIn
             If Not String.IsNullOrEmpty(Path) Then
                 Path = Path.Replace("""", "")
                 Path = Path.Replace("=", "")
-                ' Called with BaseDirectory, which ends in a backslash, so this trim keeps the
+                ' Called with BaseDirectory, which ends in a separator, so this trim keeps the
                 ' add-in folder itself.
-                Path = Path.Substring(0, Path.LastIndexOf("\"))
-                Path += "\BIRES"
+                Path = Path.Substring(0, Path.LastIndexOf(IO.Path.DirectorySeparatorChar))
+                Path = IO.Path.Combine(Path, "BIRES")
                 If Directory.Exists(Path) Then
                     ''Load the Config File
                     ''Attempt to find any file with a dat extension, starting with Config

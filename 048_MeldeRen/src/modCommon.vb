@@ -55,11 +55,11 @@ Public Module modCommon
     End Sub
 
     ''' <summary>
-    ''' The text after the last backslash; a name without one comes back whole, Nothing gives "".
+    ''' The text after the last separator; a name without one comes back whole, Nothing gives "".
     ''' </summary>
     Public Function GetFileNameFromPath(ByVal FilePath As String) As String
         If String.IsNullOrEmpty(FilePath) Then Return ""
-        Return FilePath.Substring(FilePath.LastIndexOf("\") + 1)
+        Return FilePath.Substring(FilePath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
     End Function
 
     ''' <summary>

@@ -112,9 +112,9 @@ Module modResource
                 Path = Path.Replace("=", "")
 
                 'Now remove the RowColumn reference from the end
-                Path = Path.Substring(0, Path.LastIndexOf("\"))
+                Path = Path.Substring(0, Path.LastIndexOf(IO.Path.DirectorySeparatorChar))
 
-                Path = Path & "\BIRES\" & LanguageCode & "\"
+                Path = IO.Path.Combine(Path, "BIRES", LanguageCode) & IO.Path.DirectorySeparatorChar
 
 
                 If System.IO.Directory.Exists(Path) Then

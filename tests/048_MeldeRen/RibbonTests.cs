@@ -6,6 +6,7 @@ using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using Microsoft.Office.Tools.Excel;
+using Microsoft.Office.Tools.Ribbon;
 using Microsoft.VisualStudio.Tools.Applications.Runtime;
 using Xunit;
 
@@ -81,6 +82,27 @@ namespace MeldeRen.Tests
             Assert.NotNull(addIn.ExcelBridges);
             Assert.False(ribbon.grpDevModeSI.Visible);
             Assert.False(ribbon.btnConnect.Enabled);
+        }
+
+        [Fact]
+        public void Config_file_beside_the_add_in_shows_the_developer_group_in_developer_mode()
+        {
+            // BIRES is looked for in the add-in's base folder up to its last separator: Excel's base
+            // ends with one, this host's does not, so here that is the folder above.
+            var config = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory), "BIRES")).FullName, "Config.dat");
+            try
+            {
+                File.WriteAllText(config, "IsX3=1\nIsDevMode=1");
+                ribbon.RaiseLoad();
+                Assert.True(ribbon.grpDevModeSI.Visible);
+                Assert.Equal(new[] { "Connect", "Get Document", "Get Data", "Save Document" }, ribbon.grpDevModeSI.Items.Cast<RibbonButton>().Where(b => b.Visible).Select(b => b.Label));
+                Assert.True(ribbon.btnConnectTest.Enabled);
+
+                File.WriteAllText(config, "IsX3=1");
+                ribbon.RaiseLoad();
+                Assert.False(ribbon.grpDevModeSI.Visible);
+            }
+            finally { Directory.Delete(Path.GetDirectoryName(config), true); ribbon.RaiseLoad(); } // back to Excel mode for the other tests
         }
 
         [Fact]
