@@ -444,7 +444,7 @@ Dim BaseDiff As Integer
 End Function
 
 Public Function ConvertToStringArray(ByRef Array) As String()
-Dim y As List(Of Object) = CType(System.Linq.Enumerable.ToList(Array), List(Of Object))
+Dim y As List(Of Object) = System.Linq.Enumerable.ToList(Of Object)(Array)
     ' TypeOf Nothing Is String is False, so one Nothing or non-string element makes the result
     ' {""}.
     Dim AllStrings = y.All(Function(obj) TypeOf obj Is String)

@@ -449,7 +449,7 @@ Module modCommonExtensions
 
         Dim arrData As List(Of Object)
         Dim blnOk As Boolean
-        arrData = CType(Enumerable.ToList(Array), List(Of Object))
+        arrData = Enumerable.ToList(Of Object)(Array)
         'only error if some objects aren't strings
         blnOk = arrData.All(Function(obj) TypeOf obj Is String)
         ' Any non-string element, Nothing included, gives a one-item array holding an empty string

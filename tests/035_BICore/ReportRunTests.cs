@@ -84,6 +84,45 @@ public class ReportRunTests
             Assert.Equal("North:10 South:20 North:5", Rows(Run(7)));
     }
 
+    // A built-in system variable in the report's SQL takes its value under the shipped INI,
+    // which names no variables of its own.
+    [Fact]
+    public void BuiltInSystemVariableInTheSqlIsSubstituted()
+    {
+        using (var repo = Start())
+        {
+            modMain.GSysVars = null;   // a new process: no container variables left from an earlier run
+            repo.Scalar("INSERT INTO expression (id, name, container_id, source, adtype, is_raw_field, use_dropdown) VALUES (12, 'Year', 4, '@YEAR@', 3, 0, 0)");
+            repo.Scalar("INSERT INTO report (id, name, distinct_rows, consolidator, published, top_rows) VALUES (10, 'Year', 0, 0, 0, 0)");
+            foreach (var (id, entity, type) in new[] { (21, 4, 1), (22, 5, 2), (23, 12, 2) })
+                repo.Scalar($"INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id, aggregator, operator_id, boolean_or_filter) VALUES ({id}, 'Year', 10, {entity}, {type}, {id}, 0, 0, 0)");
+            int y = DateTime.Now.Year;
+            Assert.Equal($"North:{y} South:{y} North:{y}", Rows(Run(10)));
+        }
+    }
+
+    // The picker that fills a report filter's value with a system variable lists the built-in
+    // variables under the shipped INI and gives back the one chosen.
+    [Fact]
+    public void SystemVariablePickerListsTheBuiltInVariables()
+    {
+        using (Start())
+        {
+            modMain.GSysVars = null;
+            EventHandler answer = (s, e) =>
+            {
+                foreach (frmPicker p in Application.OpenForms.OfType<frmPicker>().Where(f => f.Visible).ToList())
+                {
+                    p.lvwSelect.Items.Cast<ListViewItem>().First(i => i.Text == "@YEAR@").Selected = true;
+                    p.cmdOk.PerformClick();
+                }
+            };
+            Application.Idle += answer;
+            try { Assert.Equal("@YEAR@", modParameter.SubstituteSysVars("", false, true)); }
+            finally { Application.Idle -= answer; }
+        }
+    }
+
     // An unattended run writes each step of the query's progress to the unattended log.
     [Fact]
     public void UnattendedRunLogsItsProgress()
