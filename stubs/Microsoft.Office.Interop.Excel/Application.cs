@@ -134,7 +134,7 @@ namespace Microsoft.Office.Interop.Excel
         {
             foreach (Workbook wb in Workbooks)
                 foreach (Worksheet ws in wb.Worksheets) ws.Calculate();
-            if (EnableEvents) AfterCalculate?.Invoke();
+            if (EnableEvents) Raise(AfterCalculate, h => h());
         }
 
         public void CalculateFull() => Calculate();
@@ -193,10 +193,16 @@ namespace Microsoft.Office.Interop.Excel
         public event AppEvents_WindowActivateEventHandler WindowActivate;
         public event AppEvents_AfterCalculateEventHandler AfterCalculate;
 
-        internal void OnNewWorkbook(Workbook wb) { if (EnableEvents) NewWorkbook?.Invoke(wb); }
-        internal void OnWorkbookOpen(Workbook wb) { if (EnableEvents) WorkbookOpen?.Invoke(wb); }
-        internal void OnWorkbookNewSheet(Workbook wb, Worksheet sh) { if (EnableEvents) WorkbookNewSheet?.Invoke(wb, sh); }
-        internal void OnWindowResize(Workbook wb, Window wn) { if (EnableEvents) WindowResize?.Invoke(wb, wn); }
+        /// <summary>Calls each handler of an event as Excel does: one that fails stops neither the others nor Excel's own action.</summary>
+        internal static void Raise<T>(T handlers, Action<T> call) where T : Delegate
+        {
+            if (handlers != null) foreach (T h in handlers.GetInvocationList()) try { call(h); } catch (Exception) { }
+        }
+
+        internal void OnNewWorkbook(Workbook wb) { if (EnableEvents) Raise(NewWorkbook, h => h(wb)); }
+        internal void OnWorkbookOpen(Workbook wb) { if (EnableEvents) Raise(WorkbookOpen, h => h(wb)); }
+        internal void OnWorkbookNewSheet(Workbook wb, Worksheet sh) { if (EnableEvents) Raise(WorkbookNewSheet, h => h(wb, sh)); }
+        internal void OnWindowResize(Workbook wb, Window wn) { if (EnableEvents) Raise(WindowResize, h => h(wb, wn)); }
 
         internal void Activate(Workbook wb)
         {
@@ -204,56 +210,56 @@ namespace Microsoft.Office.Interop.Excel
             var old = ActiveWorkbook;
             ActiveWorkbook = wb;
             if (!EnableEvents) return;
-            if (old != null) WorkbookDeactivate?.Invoke(old);
+            if (old != null) Raise(WorkbookDeactivate, h => h(old));
             if (wb != null)
             {
-                WorkbookActivate?.Invoke(wb);
-                WindowActivate?.Invoke(wb, wb.Windows[1]);
+                Raise(WorkbookActivate, h => h(wb));
+                Raise(WindowActivate, h => h(wb, wb.Windows[1]));
             }
         }
 
         internal bool OnBeforeClose(Workbook wb)
         {
             bool cancel = false;
-            if (EnableEvents) { WorkbookBeforeClose?.Invoke(wb, ref cancel); wb.OnBeforeClose(ref cancel); }
+            if (EnableEvents) { Raise(WorkbookBeforeClose, h => h(wb, ref cancel)); cancel = wb.OnBeforeClose(cancel); }
             return cancel;
         }
 
         internal bool OnBeforeSave(Workbook wb, bool saveAsUI)
         {
             bool cancel = false;
-            if (EnableEvents) { WorkbookBeforeSave?.Invoke(wb, saveAsUI, ref cancel); wb.OnBeforeSave(saveAsUI, ref cancel); }
+            if (EnableEvents) { Raise(WorkbookBeforeSave, h => h(wb, saveAsUI, ref cancel)); cancel = wb.OnBeforeSave(saveAsUI, cancel); }
             return cancel;
         }
 
-        internal void OnAfterSave(Workbook wb) { if (EnableEvents) WorkbookAfterSave?.Invoke(wb, true); }
+        internal void OnAfterSave(Workbook wb) { if (EnableEvents) Raise(WorkbookAfterSave, h => h(wb, true)); }
 
         internal void OnSheetActivate(Worksheet sh, Worksheet old)
         {
             if (!EnableEvents) return;
-            if (old != null) { SheetDeactivate?.Invoke(old); }
-            SheetActivate?.Invoke(sh);
+            if (old != null) { Raise(SheetDeactivate, h => h(old)); }
+            Raise(SheetActivate, h => h(sh));
             sh.Parent.OnSheetActivate(sh);
         }
 
         internal void OnSheetChange(Worksheet sh, Range target)
         {
             if (!EnableEvents) return;
-            SheetChange?.Invoke(sh, target);
+            Raise(SheetChange, h => h(sh, target));
             sh.Parent.OnSheetChange(sh, target);
         }
 
         internal void OnSheetSelectionChange(Worksheet sh, Range target)
         {
             if (!EnableEvents) return;
-            SheetSelectionChange?.Invoke(sh, target);
+            Raise(SheetSelectionChange, h => h(sh, target));
             sh.Parent.OnSheetSelectionChange(sh, target);
         }
 
         internal void OnSheetCalculate(Worksheet sh)
         {
             if (!EnableEvents) return;
-            SheetCalculate?.Invoke(sh);
+            Raise(SheetCalculate, h => h(sh));
             sh.Parent.OnSheetCalculate(sh);
         }
     }

@@ -232,12 +232,12 @@ namespace Microsoft.Office.Interop.Excel
         public event WorkbookEvents_BeforeCloseEventHandler BeforeClose;
         public event WorkbookEvents_BeforeSaveEventHandler BeforeSave;
 
-        internal void OnSheetSelectionChange(Worksheet sh, Range target) => SheetSelectionChange?.Invoke(sh, target);
-        internal void OnSheetChange(Worksheet sh, Range target) => SheetChange?.Invoke(sh, target);
-        internal void OnSheetActivate(Worksheet sh) => SheetActivate?.Invoke(sh);
-        internal void OnSheetCalculate(Worksheet sh) => SheetCalculate?.Invoke(sh);
-        internal void OnBeforeClose(ref bool cancel) => BeforeClose?.Invoke(ref cancel);
-        internal void OnBeforeSave(bool saveAsUI, ref bool cancel) => BeforeSave?.Invoke(saveAsUI, ref cancel);
+        internal void OnSheetSelectionChange(Worksheet sh, Range target) => _Application.Raise(SheetSelectionChange, h => h(sh, target));
+        internal void OnSheetChange(Worksheet sh, Range target) => _Application.Raise(SheetChange, h => h(sh, target));
+        internal void OnSheetActivate(Worksheet sh) => _Application.Raise(SheetActivate, h => h(sh));
+        internal void OnSheetCalculate(Worksheet sh) => _Application.Raise(SheetCalculate, h => h(sh));
+        internal bool OnBeforeClose(bool cancel) { _Application.Raise(BeforeClose, h => h(ref cancel)); return cancel; }
+        internal bool OnBeforeSave(bool saveAsUI, bool cancel) { _Application.Raise(BeforeSave, h => h(saveAsUI, ref cancel)); return cancel; }
     }
 
     public class Workbook : _WorkbookSheetIndex
