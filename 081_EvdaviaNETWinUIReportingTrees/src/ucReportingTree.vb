@@ -138,13 +138,17 @@ Public Class ucReportingTree
     End Sub
 
     Public Sub SaveTree()
-        ' An open editor or an unvalidated current row would leave the latest typed values out of
-        ' the entities. EndEdit commits the cell, and the validation handler is called directly to
-        ' copy the row into its entity before saving.
+        ' An open editor or an unvalidated row would leave the latest typed values out of the
+        ' entities. EndEdit commits the cell, and the validation handler is called directly to
+        ' copy every row into its entity before saving, as Mono's grid validates no row it leaves;
+        ' the current row goes last, so RuleChange ends on its unit.
         If dgdEntities.CurrentRow IsNot Nothing Then
             If dgdEntities.EditingControl IsNot Nothing Then
                 dgdEntities.EndEdit()
             End If
+            For Each row As DataGridViewRow In dgdEntities.Rows
+                dgdEntities_RowValidating(dgdEntities, New DataGridViewCellCancelEventArgs(0, row.Index))
+            Next
             dgdEntities_RowValidating(dgdEntities, New DataGridViewCellCancelEventArgs(dgdEntities.CurrentCell.ColumnIndex, dgdEntities.CurrentRow.Index))
         End If
         AssertAllEnititiesHaveNames()

@@ -8,6 +8,9 @@ using Evdavia.NET.ReportTreeInterfaces;
 using Evdavia.NET.WinUI.ReportingTrees;
 using Xunit;
 
+// The window tests share one display connection: they run one after another.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 public class ReportingTreeEditorTests
 {
     readonly List<string> dialogs = new List<string>();
@@ -27,14 +30,21 @@ public class ReportingTreeEditorTests
         return tree;
     }
 
-    [Fact]
-    public void EditedTreeIsSavedAndReadBackByTheEditor()
+    // A fresh folder to save in, and the tree the tests edit: Group with Income and Costs.
+    static ITreeEntity NewTree(out string dir)
     {
-        string dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
         Directory.CreateDirectory(dir);
         ITreeEntity root = new ReportTreeEntity("1", "Group", "1000 TO 5999");
         ((ReportTreeEntity)root).AddChild(new ReportTreeEntity("2", "Income", "4000 TO 4999"));
         ((ReportTreeEntity)root).AddChild(new ReportTreeEntity("3", "Costs", "5*"));
+        return root;
+    }
+
+    [Fact]
+    public void EditedTreeIsSavedAndReadBackByTheEditor()
+    {
+        ITreeEntity root = NewTree(out string dir);
         using (var form = new Form())
         {
             var editor = Show(form, new ucReportingTree(dir, ref root, true, false));
@@ -47,6 +57,31 @@ public class ReportingTreeEditorTests
             var reader = Show(form, new ucReportingTree(dir, "Group.tre"));
             Assert.Equal(new[] { "Income", "Expenses" }, reader.dgdEntities.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => r.Cells["colName"].Value));
             Assert.Equal(new[] { "Income", "Expenses" }, reader.tvReportingTree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
+        }
+        Assert.Empty(dialogs);
+        Directory.Delete(dir, true);
+    }
+
+    [Fact]
+    public void RowsEditedOneAfterAnotherAreAllKeptByOneSave()
+    {
+        ITreeEntity root = NewTree(out string dir);
+        using (var form = new Form())
+        {
+            var editor = Show(form, new ucReportingTree(dir, ref root, true, false));
+            var grid = editor.dgdEntities;
+            foreach (var (row, column, text) in new[] { (2, "colName", "Tax"), (2, "colRule", "6*"), (0, "colName", "Revenue"), (1, "colName", "Expenses") })
+            {
+                grid.CurrentCell = grid.Rows[row].Cells[column];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = text;
+            }
+            editor.SaveTree();
+        }
+        using (var form = new Form())
+        {
+            var reader = Show(form, new ucReportingTree(dir, "Group.tre"));
+            Assert.Equal(new[] { "Revenue=4000 TO 4999", "Expenses=5*", "Tax=6*" }, reader.dgdEntities.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => r.Cells["colName"].Value + "=" + r.Cells["colRule"].Value));
         }
         Assert.Empty(dialogs);
         Directory.Delete(dir, true);
