@@ -83,7 +83,7 @@ Partial Friend Class pageBackstage
         ' height of 600 gives 600.
         lblBackstageSeparator4.Height = VB6.ToPixelsUserHeight(Me.ClientRectangle.Height, 454, 454)
 
-        Call MoveFileTabUp()
+        If Me.IsHandleCreated Then Call MoveFileTabUp()
     End Sub
 
     ''' <summary>

@@ -145,4 +145,20 @@ public class AdminWindowTests
             frm.Dispose();
         }
     }
+
+    // The window's backstage page makes no window of its own while it is built (Mono shows such
+    // a window over the administrator's); the File button shows the page inside the window.
+    [Fact]
+    public void BackstagePageShowsOnlyUnderTheFileButton()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            var frm = ExplorerTests.Open(repo, true);
+            var page = (Form)typeof(frmIxsaNixAdmin).GetField("frmBackStageView", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(frm);
+            Assert.False(page.IsHandleCreated);
+            All(frm.CommandBars).OfType<ToolStrip>().SelectMany(s => s.Items.Cast<ToolStripItem>()).First(i => i is ToolStripDropDownButton && i.Visible).PerformClick();
+            Assert.Contains(All(frm).OfType<pageBackstage>(), p => p.Visible);
+            frm.Dispose();
+        }
+    }
 }
