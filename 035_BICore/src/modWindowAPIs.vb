@@ -63,10 +63,11 @@ Friend Module modWindowAPIs
         Return If(ctl Is Nothing OrElse ctl.Parent Is Nothing, 0, ctl.Parent.Handle.ToInt32)
     End Function
 
-    ''' <summary>Places a window of this program within the window that holds it.</summary>
+    ''' <summary>Places a window of this program within the window that holds it; one that fills its
+    ''' holder is left where the holder's layout puts it.</summary>
     Public Function MoveWindow(ByVal hWnd As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
         Dim ctl As Control = Control.FromHandle(New IntPtr(hWnd))
-        If ctl IsNot Nothing Then ctl.SetBounds(X, Y, nWidth, nHeight)
+        If ctl IsNot Nothing AndAlso ctl.Dock <> DockStyle.Fill Then ctl.SetBounds(X, Y, nWidth, nHeight)
         Return ctl IsNot Nothing
     End Function
 

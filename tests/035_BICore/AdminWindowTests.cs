@@ -157,7 +157,10 @@ public class AdminWindowTests
             var page = (Form)typeof(frmIxsaNixAdmin).GetField("frmBackStageView", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(frm);
             Assert.False(page.IsHandleCreated);
             All(frm.CommandBars).OfType<ToolStrip>().SelectMany(s => s.Items.Cast<ToolStripItem>()).First(i => i is ToolStripDropDownButton && i.Visible).PerformClick();
-            Assert.Contains(All(frm).OfType<pageBackstage>(), p => p.Visible);
+            var shown = All(frm).OfType<pageBackstage>().Single(p => p.Visible);
+            var area = shown.Parent.Bounds;
+            shown.MoveFileTabUp();
+            Assert.Equal(area, shown.Parent.Bounds);
             frm.Dispose();
         }
     }
