@@ -196,8 +196,7 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
             ExpandAll(frm, 2);
 
             Click(frm, "Top Customers");
-            frm.lstExplore.Focus();
-            Application.DoEvents();
+            frm.ActiveControl = frm.lstExplore;
             frm.mnuHistory_Click(null, EventArgs.Empty);
 
             frmIxsaNixAdmin history = null;
