@@ -60,22 +60,21 @@ namespace SQL_Planner.SQL_Patterns
                 this.ConsumedParts.Add(tokensOrPatterns[itsp]);
                 this._OrderByItem = tokensOrPatterns[itsp] as IOperand;
 
-                // With at least three tokens left, the item matches only when whitespace and ASC
-                // or DESC follow; anything else clears the result.
+                // With at least three tokens left, whitespace and ASC or DESC after the operand
+                // are taken as its direction; otherwise the operand alone is the item.
                 if (tokensOrPatterns.Count - itsp >= 3)
                     if (tokensOrPatterns[itsp + 1].GetType() == typeof(WhiteSpaceSequence)
                         && (tokensOrPatterns[itsp + 2].GetType() == typeof(ASC) || tokensOrPatterns[itsp + 2].GetType() == typeof(DESC)))
                     {
                         retVal.Add(tokensOrPatterns[itsp + 1]);
                         retVal.Add(tokensOrPatterns[itsp + 2]);
-                        // ConsumedParts is not cleared on rejection, so it can keep the operand
-                        // even when the returned list is empty.
+                        // ConsumedParts records the same tokens as the returned list.
                         this.ConsumedParts.Add(tokensOrPatterns[itsp + 1]);
                         this.ConsumedParts.Add(tokensOrPatterns[itsp + 2]);
                         this._ASC_DESC = tokensOrPatterns[itsp + 2] as ISQLEater;
                     }
                     else
-                        retVal.Clear();
+                        this._ASC_DESC = null;
             }
 
             this.Parts = retVal;
