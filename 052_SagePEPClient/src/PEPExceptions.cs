@@ -152,8 +152,13 @@ namespace Sage.PEP.Client
                 return new ServerException(soapEx);
             }
 
-            // Any other type is wrapped as GeneralException, including exceptions that are already
-            // PEP exceptions.
+            PEPBaseException pepEx = ex as PEPBaseException;
+            if (pepEx != null)
+            {
+                return pepEx;
+            }
+
+            // Any other type is wrapped as GeneralException.
             return new GeneralException(ex);
         }
     }
