@@ -61,6 +61,7 @@ namespace PelvaNia.AT_AU.Util
                         string parms = string.Format(@"/x {0} /qn", productcode);
                         logger.Trace("Launching {0} {1}", msiexec, parms);
                         Process process;
+                        bool succeeded = true;
                         process = Process.Start(msiexec, parms);
                         // Waits up to 300000 ms, which is 5 minutes, for each msiexec run.
                         process.WaitForExit(300000);
@@ -70,6 +71,11 @@ namespace PelvaNia.AT_AU.Util
                         {
                             logger.Trace("Killing Hung Process");
                             process.Kill();
+                        }
+                        else if (process.ExitCode != 0 && process.ExitCode != 3010 && process.ExitCode != 1641)
+                        {
+                            logger.Trace("Uninstall failed with exit code {0}", process.ExitCode);
+                            succeeded = false;
                         }
                         else
                         {
@@ -85,6 +91,11 @@ namespace PelvaNia.AT_AU.Util
                                 logger.Trace("Killing Hung Process");
                                 process.Kill();
                             }
+                            else if (process.ExitCode != 0 && process.ExitCode != 3010 && process.ExitCode != 1641)
+                            {
+                                logger.Trace("Install failed with exit code {0}", process.ExitCode);
+                                succeeded = false;
+                            }
                             logger.Trace("Install Ended");
                         }
 
@@ -94,7 +105,7 @@ namespace PelvaNia.AT_AU.Util
                         // Directory.Delete without recursion throws if anything else is left in
                         // TempData, and the outer catch then returns false.
                         Directory.Delete(tempdir);
-                        return true;
+                        return succeeded;
                     }
                     else
                     {
