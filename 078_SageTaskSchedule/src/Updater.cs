@@ -190,6 +190,7 @@ namespace Sage.TaskSchedule
             Task<bool> task = System.Threading.Tasks.Task.Run(() =>
             {
                 DateTime beforeTrigger = DateTime.Now;
+                beforeTrigger = beforeTrigger.AddTicks(-(beforeTrigger.Ticks % TimeSpan.TicksPerSecond));
                 using (EventLog eventLog = new EventLog(UpdateEventLogName) { Source = UpdateTaskEventLogSource })
                     eventLog.WriteEntry(EventLogEntry);
 
@@ -202,7 +203,7 @@ namespace Sage.TaskSchedule
                     while (!found)
                     {
                         found = eventLog.Entries.Cast<EventLogEntry>()
-                            .Where(x => x.TimeWritten > beforeTrigger &&
+                            .Where(x => x.TimeWritten >= beforeTrigger &&
                                 x.Source == UpdateExeEventLogSource &&
                                 x.InstanceId == TriggerEventId)
                             .Select(x => new { x.TimeWritten, x.Message, x.InstanceId })
@@ -218,10 +219,11 @@ namespace Sage.TaskSchedule
                     if (!found)
                         return false;
 
+                    timerStart = Environment.TickCount;
                     while (running == false)
                     {
                         var result = eventLog.Entries.Cast<EventLogEntry>()
-                            .Where(x => x.TimeWritten > beforeTrigger &&
+                            .Where(x => x.TimeWritten >= beforeTrigger &&
                                 x.Source == UpdateExeEventLogSource &&
                                 (x.InstanceId == SuccessEventId ||
                                     x.InstanceId == FailureEventId))
@@ -239,6 +241,11 @@ namespace Sage.TaskSchedule
                         }
                         else
                         {
+                            // Gives up once the updater has been gone for the timeout without a result.
+                            if (Process.GetProcessesByName(Path.GetFileNameWithoutExtension(TaskExecutable)).Length > 0)
+                                timerStart = Environment.TickCount;
+                            else if ((Environment.TickCount - timerStart) >= Timeout)
+                                break;
                             Thread.Sleep(3000);
                         }
                     }
