@@ -65,7 +65,7 @@ namespace Sage.Erp100.Launcher.State
             }
             // When minimized or maximized the restore bounds are kept, so the normal size comes
             // back later.
-            _windowState = form.WindowState;
+            _windowState = form.WindowState == FormWindowState.Minimized ? FormWindowState.Normal : form.WindowState;
             _restoreBounds = form.WindowState == FormWindowState.Normal ? form.DesktopBounds : form.RestoreBounds;
         }
 

@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.IO;
+using System.Windows.Forms;
 using Sage.Erp100.Common;
 using Sage.Erp100.Launcher.State;
 using Xunit;
@@ -15,6 +16,8 @@ public class UiStateTests
         {
             var state = new UiState { SkinName = "Sage 2016", AlphaSortMenus = true, NavWidth = 300, ToolBarMode = true, WebAddressIndex = 1, WebAddresses = new List<string> { "a.html", "b.html" } };
             state.FavoriteGroup.Visible = false;
+            // The launcher closed while minimized opens normal again.
+            state.AppState.Save(new Form { WindowState = FormWindowState.Minimized });
             state.Save();
 
             var back = new UiState(true);
@@ -24,6 +27,9 @@ public class UiStateTests
             Assert.Equal(new[] { "a.html", "b.html" }, back.WebAddresses);
             Assert.False(back.FavoriteGroup.Visible);
             Assert.Equal(2, back.FavoriteGroup.Index);
+            var launcher = new Form();
+            back.AppState.Load(launcher);
+            Assert.Equal(FormWindowState.Normal, launcher.WindowState);
 
             // Non-subscription mode reads the same file but keeps its own skin and sorting.
             var restricted = new UiState(true, true);
