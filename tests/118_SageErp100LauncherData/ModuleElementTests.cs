@@ -34,6 +34,17 @@ public class ModuleElementTests
     }
 
     [Fact]
+    public void FileMenuThatFollowsAnOpenMenuIsListedWithItsItems()
+    {
+        File.WriteAllLines(Path.Combine(PathingUtils.Launcher, MenuFile.File), new[] { "menu=Reports", "Aged debtors;0000100010", "menu=Tools", "Backup;0000100020", "menu=*" });
+
+        var menus = FileElement.LoadElements();
+
+        Assert.Equal(new[] { "Reports", "Tools" }, menus.Select(m => m.Description));
+        Assert.Equal("Backup", menus[1].Children.Single().Description);
+    }
+
+    [Fact]
     public void SortsByDescriptionOrNaturalOrder()
     {
         var list = new[] { "b", "A", "c" }.Select((d, i) => (Sage.Erp100.Launcher.Data.Interfaces.ILauncherElement)new FavoriteElement { Description = d, NaturalOrder = 2 - i }).ToList();

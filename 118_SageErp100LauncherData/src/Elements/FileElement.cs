@@ -115,6 +115,9 @@ namespace Sage.Erp100.Launcher.Data.Elements {
                         continue;
                     }
                     element.NaturalOrder = element.ElementType == ElementType.Menu ? menuNaturalOrder++ : naturalOrder++;
+                    if (element.ElementType == ElementType.Menu) {
+                        element.Parent = null;
+                    }
                     if (element.Parent == null) {
                         list.Add(element);
                     }
