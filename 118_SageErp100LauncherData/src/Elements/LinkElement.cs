@@ -61,7 +61,7 @@ namespace Sage.Erp100.Launcher.Data.Elements
                 }
                 // FileMode.Open with default sharing, so a writer holding the file open makes this
                 // throw and return empty.
-                using (var reader = new StreamReader(new FileStream(fileName, FileMode.Open)))
+                using (var reader = new StreamReader(new FileStream(fileName, FileMode.Open, FileAccess.Read)))
                 {
                     var converter = new ElementSerializer(typeof(LinkElement));
                     var context = reader.ReadToEnd();
