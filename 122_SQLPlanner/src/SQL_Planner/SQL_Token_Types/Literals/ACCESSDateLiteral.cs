@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using SQL_Planner.Interfaces;
 
 namespace SQL_Planner.SQL_Token_Types.Literals
@@ -44,11 +45,11 @@ namespace SQL_Planner.SQL_Token_Types.Literals
         public override string ToString()
         {
             // For anything but SQL Server, the date is rewritten as a quoted 'yyyy-MM-dd HH:mm:ss'
-            // string. DateTime.Parse uses the current culture and throws on text it cannot read.
+            // string. DateTime.Parse reads the month-first literal with the invariant culture and throws on text it cannot read.
             if (Utilities.CurrentSQLExecutionContext != SQLExecutionContext.SQLServer)
             {
                 string dateAsString = AtePortion.Replace("#", "");
-                return "'" + DateTime.Parse(dateAsString).ToString("yyyy-MM-dd HH:mm:ss") + "'";
+                return "'" + DateTime.Parse(dateAsString, CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "'";
             }
             else
             {
