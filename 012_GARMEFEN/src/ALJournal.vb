@@ -488,7 +488,7 @@ Public Class ALJournal
         Dim dtStart As DateTime = dtTable.Rows(0)("prior1_start")
         Dim dtEnd As DateTime = dtTable.Rows(0)("per12_end")
         'If the import has come from ACCOSYSW then we will have the dates, from ACCOSYSD (Cloud) we don't
-        If dtStart <= CDate("01 Jan 1900") Then
+        If dtStart <= #1/1/1900# Then
             ' Falls back to two years before the end plus one day: per12_end 31 Dec 2024 gives
             ' 1 Jan 2023.
             dtStart = dtEnd.AddYears(-2).AddDays(1)
