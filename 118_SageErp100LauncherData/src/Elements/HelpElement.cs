@@ -112,6 +112,9 @@ namespace Sage.Erp100.Launcher.Data.Elements {
                     }
                     // Menus and items are numbered separately, each from 0.
                     element.NaturalOrder = element.ElementType == ElementType.Menu ? menuNaturalOrder++ : naturalOrder++;
+                    if (element.ElementType == ElementType.Menu) {
+                        element.Parent = null;
+                    }
                     // Only top-level elements go into the list; children are reached through their
                     // menu.
                     if (element.Parent == null) {
