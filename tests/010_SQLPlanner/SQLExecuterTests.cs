@@ -40,6 +40,14 @@ public class SQLExecuterTests
         Assert.Contains("NumberLiteral:100.5", words);
         Assert.Contains("SingleQuoteStringLiteral:'O''Hara'", words);
         Assert.Contains("Comparator:>=", words);
+
+        // A month-first #date# is read as such on a day-first machine when written out for the worker database.
+        var date = new TokenScanner2().Parse("#02/13/2024#").Single();
+        var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("en-GB");
+        Utilities.CurrentSQLExecutionContext = Utilities.SQLExecutionContext.WorkerDB;
+        try { Assert.Equal("{ts '2024-02-13 00:00:00'}", date.ToString()); }
+        finally { Utilities.CurrentSQLExecutionContext = Utilities.SQLExecutionContext.Native; System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
     }
 
     [Fact]

@@ -1,5 +1,6 @@
 using SQL_Planner.Interfaces;
 using System;
+using System.Globalization;
 
 
 namespace SQL_Planner.SQL_Token_Types.Literals
@@ -67,11 +68,12 @@ namespace SQL_Planner.SQL_Token_Types.Literals
             }
             else
             {
-                // DateTime.Parse uses the current culture, so "#01/02/2000#" may give January 2 or
-                // February 1. The result is always printed in the fixed yyyy-MM-dd HH:mm:ss form.
+                // DateTime.Parse reads the month-first literal with the invariant culture, so
+                // "#01/02/2000#" is January 2. The result is always printed in the fixed
+                // yyyy-MM-dd HH:mm:ss form.
                 string dateVal = AtePortion.Replace("#", "");
                 // Date should be in format: {ts '1997-08-29 02:14:00'}
-                return "{ts '" + DateTime.Parse(dateVal).ToString("yyyy-MM-dd HH:mm:ss") + "'}";
+                return "{ts '" + DateTime.Parse(dateVal, CultureInfo.InvariantCulture).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "'}";
             }
         }
 
