@@ -120,7 +120,7 @@ namespace PhotoView.Utility
                 return;
             }
 
-            _windowState = form.WindowState;
+            _windowState = form.WindowState == FormWindowState.Minimized ? FormWindowState.Normal : form.WindowState;
             if (form.WindowState == FormWindowState.Normal)
             {
                 _restoreBounds = form.DesktopBounds;
