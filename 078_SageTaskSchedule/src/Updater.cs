@@ -209,11 +209,11 @@ namespace Sage.TaskSchedule
                             .Select(x => new { x.TimeWritten, x.Message, x.InstanceId })
                             .FirstOrDefault() != null;
 
-                        if ((Environment.TickCount - timerStart) >= 15000)
+                        if ((Environment.TickCount - timerStart) >= Timeout)
                             break;
 
                         if (!found)
-                            Thread.Sleep(1000);
+                            Thread.Sleep(InitializeDelay);
                     }
 
                     if (!found)
@@ -246,7 +246,7 @@ namespace Sage.TaskSchedule
                                 timerStart = Environment.TickCount;
                             else if ((Environment.TickCount - timerStart) >= Timeout)
                                 break;
-                            Thread.Sleep(3000);
+                            Thread.Sleep(RunningDelay);
                         }
                     }
                     return false;
