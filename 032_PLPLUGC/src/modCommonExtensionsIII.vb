@@ -6,7 +6,7 @@ Imports System.Collections.Generic
 
 ''' <summary>
 ''' Array, file, INI, process and window helpers shared by the PL libraries. The catalogue helpers
-''' (AppendError, AppendLabel, AppendMessage, AppendYesNoQuest) are in modCommonExtensionsIII.2.vb,
+''' (AppendError, AppendLabel, AppendMessage, AppendYesNoQuest) are in modCommonExtensionsIII.MessageCatalogue.vb,
 ''' compiled only where a catalogue is built.
 ''' </summary>
 Partial Module modCommonExtensionsIII
