@@ -491,7 +491,7 @@ Partial Public Class ThisAddIn
         For Each ctrl In _app.CommandBars(1).Controls()
             ' Only the menu carrying this add-in's tag is affected. An untagged menu with the
             ' same caption is left alone.
-            If ctrl.Caption = rdaTaskPaneMenuCaption AndAlso TypeOf (ctrl) Is Office.CommandBarPopup AndAlso CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso (CType(ctrl, Office.CommandBarPopup).Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E") Then
+            If ctrl.Caption = rdaTaskPaneMenuCaption AndAlso TypeOf (ctrl) Is Office.CommandBarPopup AndAlso CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso (CType(ctrl, Office.CommandBarPopup).Tag = SHOWTASKPANE_MENU_ID) Then
                 CType(ctrl, Office.CommandBarPopup).Visible = visible
             End If
         Next
@@ -513,7 +513,7 @@ Partial Public Class ThisAddIn
                     foundExistingMenus = False
                 Else
                     ' If the new Financial Reporting Menu exists, setting it's visibility to True.
-                    If CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso (CType(ctrl, Office.CommandBarPopup).Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E") Then
+                    If CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso (CType(ctrl, Office.CommandBarPopup).Tag = SHOWTASKPANE_MENU_ID) Then
                         foundExistingMenus = True
                         CType(ctrl, Office.CommandBarPopup).Visible = True
                         Exit For
@@ -528,7 +528,7 @@ Partial Public Class ThisAddIn
         If Not foundExistingMenus Then
             Dim mnuNewMenuPopup As Office.CommandBarPopup = CType(_app.CommandBars(1).Controls().Add(Office.MsoControlType.msoControlPopup), Office.CommandBarPopup)
             mnuNewMenuPopup.Caption = rdaTaskPaneMenuCaption
-            mnuNewMenuPopup.Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E"
+            mnuNewMenuPopup.Tag = SHOWTASKPANE_MENU_ID
 
             Dim mnuShowTaskPaneButton As Office.CommandBarButton = CType(mnuNewMenuPopup.Controls().Add(Office.MsoControlType.msoControlButton), Office.CommandBarButton)
             mnuShowTaskPaneButton.Caption = StringResourceTable.GetStringByResourceID("LABEL_EXCEL_ADDINSMENU_RDA_SHOWTASKPANE")
@@ -549,7 +549,7 @@ Partial Public Class ThisAddIn
 
         For Each ctrl In _app.CommandBars(1).Controls()
             ' If the FinancialReporting Menu has already been created
-            If ctrl.Caption = RDATaskpaneMenuCaption AndAlso (TypeOf (ctrl) Is Office.CommandBarPopup) AndAlso CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso CType(ctrl, Office.CommandBarPopup).Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E" Then
+            If ctrl.Caption = RDATaskpaneMenuCaption AndAlso (TypeOf (ctrl) Is Office.CommandBarPopup) AndAlso CType(ctrl, Office.CommandBarPopup).Tag IsNot Nothing AndAlso CType(ctrl, Office.CommandBarPopup).Tag = SHOWTASKPANE_MENU_ID Then
                 outerControl = CType(ctrl, Office.CommandBarPopup)
                 foundExistingMenu = True
                 Exit For
@@ -571,7 +571,7 @@ Partial Public Class ThisAddIn
             ' The outer popup is found again by caption and tag in the menu bar and deleted
             ' from there.
             For index As Integer = Controls.Count To 1 Step -1
-                If Controls(index).Caption = RDATaskpaneMenuCaption And Controls(index).Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E" Then
+                If Controls(index).Caption = RDATaskpaneMenuCaption And Controls(index).Tag = SHOWTASKPANE_MENU_ID Then
                     Controls(index).Delete()
                     Exit For
                 End If

@@ -441,7 +441,7 @@ Partial Public Class ThisAddIn
             ' add-in's drill-down ids are left untouched.
             If _app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Caption = "Drill Down" Then
                 If _app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Tag Is Nothing OrElse _
-                    (_app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Tag <> "16382E6A-F273-48E2-A3FD-1144D7BE0C8E" AndAlso
+                    (_app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Tag <> DRILLDOWN_MENU_ID AndAlso
                      _app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Tag <> DRILLDOWN_MENU_ID_1_0) Then
                     _app.CommandBars(EXCEL_CELLCONTEXTMENU_COMMANDBAR_NAME).Controls(c).Visible = visible
                 End If
@@ -451,7 +451,7 @@ Partial Public Class ThisAddIn
     End Sub
     Private Shared Sub AddDrillDownMenuIfNotExists()
 
-        If Not DoesCellDrillMenuExist("16382E6A-F273-48E2-A3FD-1144D7BE0C8E") Then
+        If Not DoesCellDrillMenuExist(DRILLDOWN_MENU_ID) Then
 
             '************ Add RIGHT CLICK CELL drilldown Menu ***********
             Dim cellRightClickMenuBarDrilldownControl As Office.CommandBarControl
@@ -468,17 +468,17 @@ Partial Public Class ThisAddIn
             ' The tag is the id that DoesCellDrillMenuExist and DoesTableDrillMenuExist look for.
             ' Changing it here without changing those calls would add a duplicate menu on each
             ' run.
-            cellRightClickMenuBarDrilldownControl.Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E"
+            cellRightClickMenuBarDrilldownControl.Tag = DRILLDOWN_MENU_ID
         End If
 
-        If Not DoesTableDrillMenuExist("16382E6A-F273-48E2-A3FD-1144D7BE0C8E") Then
+        If Not DoesTableDrillMenuExist(DRILLDOWN_MENU_ID) Then
             Dim tableCellRightClickMenuBarDrilldownControl As Office.CommandBarControl
             tableCellRightClickMenuBarDrilldownControl = _app.CommandBars(EXCEL_TABLECONTEXTMENU_COMMANDBAR_NAME).Controls.Add(, , , , True)
             tableCellRightClickMenuBarDrilldownControl.Caption = StringResourceTable.GetStringByResourceID("LABEL_EXCEL_RIGHTCLICK_DRILLDOWN")
             CType(tableCellRightClickMenuBarDrilldownControl, Object).Style = Office.MsoButtonStyle.msoButtonCaption
 
             tableCellRightClickMenuBarDrilldownControl.OnAction = "DrillDown3"
-            tableCellRightClickMenuBarDrilldownControl.Tag = "16382E6A-F273-48E2-A3FD-1144D7BE0C8E"
+            tableCellRightClickMenuBarDrilldownControl.Tag = DRILLDOWN_MENU_ID
         End If
 
     End Sub

@@ -425,7 +425,7 @@ Partial Public Class ThisAddIn
 
                     'Remove any custom CoreBI Excel Drilldown menu added to a cell without a function
                     '(e.g. R and C row and column captions in CoreBI workbooks)
-                    RemoveDrillDownMenuIfExists("16382E6A-F273-48E2-A3FD-1144D7BE0C8E")
+                    RemoveDrillDownMenuIfExists(DRILLDOWN_MENU_ID)
 
                     If IsRDA1ShowTaskPaneThere() Then
                         'RDA 1.x had a Show Task Pane menu item. If present show it and hide ours.
@@ -555,7 +555,7 @@ Partial Public Class ThisAddIn
                     ' The 1.2 and CoreBI menus are removed before the current menu is added, so
                     ' only one drill-down menu is present.
                     RemoveDrillDownMenuIfExists(DRILLDOWN_MENU_ID_1_2)
-                    RemoveDrillDownMenuIfExists("16382E6A-F273-48E2-A3FD-1144D7BE0C8E")
+                    RemoveDrillDownMenuIfExists(DRILLDOWN_MENU_ID)
 
                     AddDrillDownMenuIfNotExists()
 
