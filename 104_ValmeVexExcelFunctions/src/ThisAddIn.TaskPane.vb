@@ -99,8 +99,8 @@ Partial Public Class ThisAddIn
             ' Rows
             For x As Long = 1 To dataResultSet.Rows.Count
                 Dim resultRow = dataResultSet.Rows.Item(x - 1)
-                For y As Integer = 0 To DirectCast(resultRow.Values, Object()).Length - 1
-                    objData(intRow, y + 1) = DirectCast(resultRow.Values, Object())(y)
+                For y As Integer = 0 To resultRow.Values.Length - 1
+                    objData(intRow, y + 1) = resultRow.Values(y)
                 Next
                 intRow += 1
             Next

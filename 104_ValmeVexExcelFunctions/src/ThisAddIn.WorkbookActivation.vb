@@ -348,7 +348,7 @@ Partial Public Class ThisAddIn
                 End If
 
                 SetDefaultLanguage() 'set the default language
-                _currwb = CType(workbook, Excel.Workbook)
+                _currwb = workbook
                 If (_app Is Nothing) Then
                     _app = _currwb.Application
                 End If
