@@ -204,10 +204,8 @@ Partial Public Class ThisAddIn
         If workbook Is Nothing Then
             Return False
         End If
-        Dim blnValid As Boolean = False
         Dim infoWorkbook = New BIWorkbookInfo(workbook)
-        blnValid = infoWorkbook.IsBIWorkbook()
-        Return blnValid
+        Return infoWorkbook.IsBIWorkbook()
     End Function
 
     Private Shared Function GetExcelVersion(app As Excel.Application) As Int64
@@ -216,8 +214,7 @@ Partial Public Class ThisAddIn
         ' swapped for Excel's decimal separator first. For example, "16.0" becomes 16 under either
         ' separator.
         Dim strVersion = app.Version.ToString.Replace(".", decimalChar)
-        Dim lngVersion As Int64 = CLng(strVersion)
-        Return lngVersion
+        Return CLng(strVersion)
     End Function
 
 
