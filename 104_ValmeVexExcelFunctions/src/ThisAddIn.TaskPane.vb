@@ -99,8 +99,8 @@ Partial Public Class ThisAddIn
             ' Rows
             For x As Long = 1 To dataResultSet.Rows.Count
                 Dim resultRow = dataResultSet.Rows.Item(x - 1)
-                For y As Integer = 0 To DirectCast(resultRow.Values, Object()).Length - 1
-                    objData(intRow, y + 1) = DirectCast(resultRow.Values, Object())(y)
+                For y As Integer = 0 To resultRow.Values.Length - 1
+                    objData(intRow, y + 1) = resultRow.Values(y)
                 Next
                 intRow += 1
             Next
@@ -204,10 +204,8 @@ Partial Public Class ThisAddIn
         If workbook Is Nothing Then
             Return False
         End If
-        Dim blnValid As Boolean = False
         Dim infoWorkbook = New BIWorkbookInfo(workbook)
-        blnValid = infoWorkbook.IsBIWorkbook()
-        Return blnValid
+        Return infoWorkbook.IsBIWorkbook()
     End Function
 
     Private Shared Function GetExcelVersion(app As Excel.Application) As Int64
@@ -216,8 +214,7 @@ Partial Public Class ThisAddIn
         ' swapped for Excel's decimal separator first. For example, "16.0" becomes 16 under either
         ' separator.
         Dim strVersion = app.Version.ToString.Replace(".", decimalChar)
-        Dim lngVersion As Int64 = CLng(strVersion)
-        Return lngVersion
+        Return CLng(strVersion)
     End Function
 
 
