@@ -173,7 +173,7 @@ Partial Public Class FmMain
                             ' then security is switched off (0 is Unchecked) before the form
                             ' closes.
                             If txtPassword.Tag.ToLower = "pswd" Or txtPassword.Tag.ToLower = "" Then
-                                chkSecurityOn.CheckState = 0
+                                chkSecurityOn.CheckState = CheckState.Unchecked
                                 MsgBox(My.Resources.DEFAULT_PASSWORD_DETECTED_SECURITY_DISABLED, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation,
                                        My.Resources.DEFAULT_PASSWORD_DETECTED_SECURITY_DISABLED_HEADER)
                             End If

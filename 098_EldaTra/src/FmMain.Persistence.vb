@@ -329,7 +329,7 @@ Partial Public Class FmMain
 
         SetProperty(chkSecurityOn, PropertyTypes.CheckboxChecked, gBlnSecurityOn, Nothing)
         ' The mode box is checked only when the stored paradigm is exactly 2.
-        SetProperty(chkSecurityParadigm, PropertyTypes.CheckboxChecked, CBool(gIntSecurityParadigm = 2), Nothing)
+        SetProperty(chkSecurityParadigm, PropertyTypes.CheckboxChecked, CBool(gIntSecurityParadigm = eSecurityModel.eWebReportingSecurity), Nothing)
 
         SetProperty(chkSecurityOn, PropertyTypes.CheckboxTag, "", Nothing)
         SetProperty(chkSecurityParadigm, PropertyTypes.CheckboxTag, "", Nothing)
