@@ -254,7 +254,7 @@ Partial Public Class FmMain
                     End If
 
                     For i As Integer = iStartIndex To treeRoles.Nodes.Count - 1
-                        trnTary = CType(treeRoles.Nodes.Item(i), TreeNode)
+                        trnTary = treeRoles.Nodes.Item(i)
                         ' Inserts before the first node that sorts after the new name, keyed by
                         ' the new ID. Example: with "Alpha" and "Gamma", "Beta" goes to index 1.
                         If String.Compare(strNewRoleName, trnTary.Text) = -1 Then

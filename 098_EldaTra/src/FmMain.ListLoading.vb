@@ -400,7 +400,7 @@ Partial Public Class FmMain
         For Each objOCD As clsObjectControlDefinition In Array
             If objOCD.ObjectId = ReportId Then
                 Array.Remove(objOCD)
-                Return CLng(objOCD.ID)
+                Return objOCD.ID
             End If
         Next
         Return Nothing
@@ -421,7 +421,7 @@ Partial Public Class FmMain
     Private Function GetContainerOCDId(ByVal ContainerId As Integer, ByRef Array As ArrayList) As Long
         For Each objOCD As clsObjectControlDefinition In Array
             If objOCD.ObjectId = ContainerId Then
-                Return CLng(objOCD.ID)
+                Return objOCD.ID
             End If
         Next
         Return Nothing
