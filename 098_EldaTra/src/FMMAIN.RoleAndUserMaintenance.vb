@@ -242,7 +242,7 @@ Partial Public Class FmMain
 
                     End If
 
-                    Dim trnTary As TreeNode
+                    Dim trnRoleNode As TreeNode
                     Dim iStartIndex As Integer = 0
                     Dim iRoleIndex As Integer = -1
                     Dim bInserted As Boolean = False
@@ -254,10 +254,10 @@ Partial Public Class FmMain
                     End If
 
                     For i As Integer = iStartIndex To treeRoles.Nodes.Count - 1
-                        trnTary = treeRoles.Nodes.Item(i)
+                        trnRoleNode = treeRoles.Nodes.Item(i)
                         ' Inserts before the first node that sorts after the new name, keyed by
                         ' the new ID. Example: with "Alpha" and "Gamma", "Beta" goes to index 1.
-                        If String.Compare(strNewRoleName, trnTary.Text) = -1 Then
+                        If String.Compare(strNewRoleName, trnRoleNode.Text) = -1 Then
                             treeRoles.Nodes.Insert(i, objRoleInstance.ID, strNewRoleName)
                             iRoleIndex = i
                             bInserted = True

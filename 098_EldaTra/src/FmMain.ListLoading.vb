@@ -152,12 +152,12 @@ Partial Public Class FmMain
     Private Sub LoadRoleTree()
         If gStrTenantCode = vbNullString Then
             Dim roleArray As ArrayList = New clsRole(Main.GetConfigSVDConnectionString).GetListOf
-            For Each soleItem As clsRole In roleArray
+            For Each roleItem As clsRole In roleArray
                 Dim roleCanBeAdded As Boolean = False
-                If (Not IsHiddenRole((soleItem.Name))) Then
+                If (Not IsHiddenRole((roleItem.Name))) Then
                     If IsDCSStartMode() Then
                         ' In DCS start mode, only roles flagged DCSRole are listed.
-                        roleCanBeAdded = soleItem.DCSRole
+                        roleCanBeAdded = roleItem.DCSRole
                     Else
                         roleCanBeAdded = True
                     End If
@@ -167,19 +167,19 @@ Partial Public Class FmMain
 
                         ' A role counts as admin only when all four access modes equal 2; one
                         ' differing mode puts it in the ordinary node list.
-                        If soleItem.AccessMode = 2 And soleItem.ObjectAccessMode = 2 And soleItem.AdminAccessMode = 2 And soleItem.AdminObjectAccessMode = 2 Then
+                        If roleItem.AccessMode = 2 And roleItem.ObjectAccessMode = 2 And roleItem.AdminAccessMode = 2 And roleItem.AdminObjectAccessMode = 2 Then
                             isAdmin = True
                         End If
 
                         If isAdmin Then
-                            SetProperty(treeRoles, PropertyTypes.AddTreeNodeAdmin, soleItem.ID, soleItem.Name)
+                            SetProperty(treeRoles, PropertyTypes.AddTreeNodeAdmin, roleItem.ID, roleItem.Name)
                         Else
                             ' Under IsAllaRixBI, the "users" role is inserted as a priority node
                             ' instead of being appended. The name check ignores case.
-                            If IsAllaRixBI() And soleItem.Name.ToLower = "users" Then
-                                SetProperty(treeRoles, PropertyTypes.InsertPriorityTreeNode, soleItem.ID, soleItem.Name)
+                            If IsAllaRixBI() And roleItem.Name.ToLower = "users" Then
+                                SetProperty(treeRoles, PropertyTypes.InsertPriorityTreeNode, roleItem.ID, roleItem.Name)
                             Else
-                                SetProperty(treeRoles, PropertyTypes.AddTreeNode, soleItem.ID, soleItem.Name)
+                                SetProperty(treeRoles, PropertyTypes.AddTreeNode, roleItem.ID, roleItem.Name)
                             End If
                         End If
                     End If
