@@ -143,7 +143,7 @@ Partial Public Class PLRepOut
 		Next fld
 		rst2.Update()
 		' The ID is read after Update. member_type is 2 when consolidator is 5, otherwise 1.
-		strSQL = "INSERT INTO group_detail (group_id,member_id,member_type) VALUES (" & GroupID & ", " & rst2.Fields("ID").Value & "," & IIf(rst2.Fields("consolidator").Value = 5, 2, 1) & ")"
+		strSQL = "INSERT INTO group_detail (group_id,member_id,member_type) VALUES (" & GroupID & ", " & rst2.Fields("ID").Value & "," & IIf(rst2.Fields("consolidator").Value = enumReportTypes.eCubeDef, 2, 1) & ")"
 		CreateReport = rst2.Fields("ID").Value
 		GData.GetDataRecordset(strSQL)
 		rst2.Close()

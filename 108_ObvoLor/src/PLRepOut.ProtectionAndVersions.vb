@@ -18,12 +18,12 @@ Partial Public Class PLRepOut
     ' -----
     If (Not GData.IsConnectionForSQLCE) Then
       SQLString = "SELECT id, entity_id FROM report_entity " & _
-        " WHERE report_id = " & ReportID & " AND report_entity_type_id = " & 9
+        " WHERE report_id = " & ReportID & " AND report_entity_type_id = " & enumRptEntityGroups.eUnionChildReport
 
       newrecset = GData.GetUpdateableRecordset(SQLString, "")
     Else
       newrecset = GData.GetUpdateableRecordsetForWholeTable("report_entity")
-      newrecset.Filter = "report_id = " + ReportID.ToString + " AND report_entity_type_id = " + CStr(9)
+      newrecset.Filter = "report_id = " + ReportID.ToString + " AND report_entity_type_id = " + CStr(enumRptEntityGroups.eUnionChildReport)
     End If
     ' -----
 
@@ -63,7 +63,7 @@ Partial Public Class PLRepOut
     ' -----
     If (Not GData.IsConnectionForSQLCE) Then
       SQLString = "SELECT id, comparator FROM report_entity " & _
-       " WHERE report_id = " & ReportID & " AND report_entity_type_id IN (" & 3 & ", " & 7 & ") AND operator_id IN (" & OperatorsThatNeedSubQueries & ")"
+       " WHERE report_id = " & ReportID & " AND report_entity_type_id IN (" & enumRptEntityGroups.eFilter & ", " & enumRptEntityGroups.eAggFilter & ") AND operator_id IN (" & OperatorsThatNeedSubQueries & ")"
 
       newrecset = GData.GetUpdateableRecordset(SQLString, "")
     Else
@@ -77,7 +77,7 @@ Partial Public Class PLRepOut
       Do While Not (.EOF)
         If (GData.IsConnectionForSQLCE) Then
           ' CSV mapping in memory
-          If (Not IsInCSVList(CStr(3) + ", " + CStr(7), MapNull(.Fields("report_entity_type_id"), ""))) Then
+          If (Not IsInCSVList(CStr(enumRptEntityGroups.eFilter) + ", " + CStr(enumRptEntityGroups.eAggFilter), MapNull(.Fields("report_entity_type_id"), ""))) Then
             GoTo skip
           End If
 
@@ -103,7 +103,7 @@ skip:
   End Sub
 
   Private Sub UpdateReportWithImportFileStamp(ByVal ReportID As Integer, ByVal ImportFileTimeStamp As DateTime)
-    If (Not FeatureSupported(37)) Then
+    If (Not FeatureSupported(F_REPORT_IMPORTFILE_FILETIMESTAMP)) Then
       Exit Sub
     End If
 
@@ -572,7 +572,7 @@ ErrHand:
   End Function
 
   Public Function GetMetabaseVersion() As String
-    If FeatureSupported(20) Then
+    If FeatureSupported(F_METABASE_VERSION) Then
       GetMetabaseVersion = MapNull(GData.GetDataValue("SELECT MAX([metabase_version]) FROM [master];"), "")
     Else
       Exit Function

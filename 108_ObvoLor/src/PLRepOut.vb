@@ -181,7 +181,7 @@ Partial Public Class PLRepOut
     Private ReadOnly Property OperatorsThatNeedSubQueries() As String
         Get
             ' Returns the comma-and-space separated text "21, 19, 22, 20" in this fixed order.
-            Return CStr(21) & ", " & CStr(19) & ", " & CStr(22) & ", " & CStr(20)
+            Return CStr(eOperators.eInParallelQuery) & ", " & CStr(eOperators.eInSubQuery) & ", " & CStr(eOperators.eNotInParallelQuery) & ", " & CStr(eOperators.eNotInSubQuery)
         End Get
     End Property
 
