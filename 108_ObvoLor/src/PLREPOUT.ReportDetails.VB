@@ -16,7 +16,6 @@ Partial Public Class PLRepOut
 	Private Function GetContainerInfo(ByVal ContainerID As Integer, ByVal strCompatableMBVersion As String) As String
 		Dim rsTemp As ADOR.Recordset
 		Dim strSQL As String
-		Dim strXML As String
 		Dim strFields As String
 		
 		If strCompatableMBVersion = "" Then
@@ -37,8 +36,7 @@ Partial Public Class PLRepOut
             End If
         End With
 		
-		strXML = GData.GetDataXMLString(rsTemp)
-		GetContainerInfo = strXML
+		GetContainerInfo = GData.GetDataXMLString(rsTemp)
 	End Function
 	
 	Private Function GetContainerExpressionInfo(ByVal ContainerID As Integer, ByVal strCompatableMBVersion As String) As String

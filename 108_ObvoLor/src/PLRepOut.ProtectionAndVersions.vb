@@ -443,7 +443,6 @@ ErrHand:
   End Function
 
   Private Function IncludeFieldsUpToForReport(Optional ByVal MetabaseVersion As String = "") As String
-    Dim ReportFields As String
     Dim GreatestMetabaseVersionPossibleForThisField As String
     If (MetabaseVersion = "5.0.0") Then
       'Alphabetic Order
@@ -473,12 +472,10 @@ ErrHand:
       'Just choose a field name with no chance of ever being the first field parsed.
       GreatestMetabaseVersionPossibleForThisField = "__dummy_never_used_field_name__"
     End If
-    ReportFields = GreatestMetabaseVersionPossibleForThisField
-    IncludeFieldsUpToForReport = ReportFields
+    IncludeFieldsUpToForReport = GreatestMetabaseVersionPossibleForThisField
   End Function
 
   Private Function IncludeFieldsUpToForContainer(Optional ByVal MetabaseVersion As String = "") As String
-    Dim ContainerSQLFields As String
     Dim GreatestMetabaseVersionPossibleForThisField As String
     If (MetabaseVersion = "5.0.0") Then
       'Alphabetic Order
@@ -505,11 +502,9 @@ ErrHand:
       'Just choose a field name with no chance of ever being the first field parsed.
       GreatestMetabaseVersionPossibleForThisField = "__dummy_never_used_field_name__"
     End If
-    ContainerSQLFields = GreatestMetabaseVersionPossibleForThisField
-    IncludeFieldsUpToForContainer = ContainerSQLFields
+    IncludeFieldsUpToForContainer = GreatestMetabaseVersionPossibleForThisField
   End Function
   Private Function IncludeFieldsUpToForRptEntity(Optional ByVal MetabaseVersion As String = "") As String
-    Dim inclfields As String
     Dim GreatestMetabaseVersionPossibleForThisField As String
     If (MetabaseVersion = "5.0.0") Then
       'Alphabetic Order
@@ -536,11 +531,9 @@ ErrHand:
       'Just choose a field name with no chance of ever being the first field parsed.
       GreatestMetabaseVersionPossibleForThisField = "__dummy_never_used_field_name__"
     End If
-    inclfields = GreatestMetabaseVersionPossibleForThisField
-    IncludeFieldsUpToForRptEntity = inclfields
+    IncludeFieldsUpToForRptEntity = GreatestMetabaseVersionPossibleForThisField
   End Function
   Private Function IncludeFieldsUpToForExpressions(Optional ByVal MetabaseVersion As String = "") As String
-    Dim inclfields As String
     Dim GreatestMetabaseVersionPossibleForThisField As String
     If (MetabaseVersion = "5.0.0") Then
       'Alphabetic Order
@@ -567,8 +560,7 @@ ErrHand:
       'Just choose a field name with no chance of ever being the first field parsed.
       GreatestMetabaseVersionPossibleForThisField = "__dummy_never_used_field_name__"
     End If
-    inclfields = GreatestMetabaseVersionPossibleForThisField
-    IncludeFieldsUpToForExpressions = inclfields
+    IncludeFieldsUpToForExpressions = GreatestMetabaseVersionPossibleForThisField
   End Function
 
   Public Function GetMetabaseVersion() As String

@@ -483,11 +483,8 @@ BAD_CLEARBOOKRANGES:
 
         Dim Data As String
 
-        Dim TargetFile As String
-        TargetFile = File
-
-        If DoesFileExist(TargetFile, False) Then
-            Data = GetFileAsString(TargetFile)
+        If DoesFileExist(File, False) Then
+            Data = GetFileAsString(File)
             Return Split(Trim(Data), vbCrLf)
         Else
             Return Nothing
