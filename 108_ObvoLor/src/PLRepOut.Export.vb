@@ -13,7 +13,7 @@ Partial Public Class PLRepOut
 	''' </summary>
 	Private Const UPDATE_SCREEN_INCREMENT As Integer = 5000
 
-    Private l As String
+    Private mstrExportMetabaseVersion As String
 
     ''' <summary>
     ''' Writes one report into a temporary file (header record, Unicode attribute text, then the
@@ -36,7 +36,7 @@ Partial Public Class PLRepOut
         Dim lngCur As Integer
         Dim lngEnd As Integer
         Dim strRetVal As String
-        Dim strFormSQL As String
+        Dim strClearRanges As String
         Dim blnHasAttributes As Boolean
         Dim bytBinaryAttributes() As Byte
         Dim lngNewLine As Integer
@@ -45,11 +45,11 @@ Partial Public Class PLRepOut
         Dim blnOKToExport As Boolean
         Dim blnIsUnion As Boolean
         Dim blnIsSQL As Boolean
-        Dim blnDBPumpTemplateCopy As Boolean
-        Dim lngLastExcelSaveSize As Integer
+        Dim blnFileWritten As Boolean
+        Dim lngLastProgressMark As Integer
         Dim lngPathNum As Integer
         Dim strPath() As String
-        Dim strClearSheetFormula As String
+        Dim strTemplateFile As String
         Dim blnClearRanges As Boolean
         Dim blnRangesBeingCleared As Boolean
 
@@ -104,7 +104,7 @@ Partial Public Class PLRepOut
         Dim strCompatableMBVersion As String = GetMetabaseVersion()
 
         'Prompt the user to select a metabase version to export report, before exporting
-        If l = vbNullString Then
+        If mstrExportMetabaseVersion = vbNullString Then
             Dim intIndex As Integer
             ' Versions compare as text, character by character, not numerically: "5.0.2" >
             ' "5.0.1".
@@ -114,21 +114,21 @@ Partial Public Class PLRepOut
                 If UBound(strVers) > LBound(strVers) Then ' There are some versions to choose from.
                     If PromptExportMetabaseVersion Then
                         intIndex = UserSelectOption(GetIndexArray(strVers.Length), strVers, GRES.TITLE_OBVOLOR_EXPORTREPORT_MBASEVER, GRES.LABEL_OBVOLOR_EXPORTREPORT_MBASEVER, "article.asp?CODE=REP_EXP_MB&SOLID=" & mlngSolutionID, "OK", GRES.LAB_BUTTON_CANCEL)
-                        l = strVers(intIndex)
+                        mstrExportMetabaseVersion = strVers(intIndex)
                     Else
-                        l = strCompatableMBVersion
+                        mstrExportMetabaseVersion = strCompatableMBVersion
                     End If
                 Else
-                    l = strCompatableMBVersion
+                    mstrExportMetabaseVersion = strCompatableMBVersion
                 End If
                 ' "-1" counts as cancelling the version choice.
-                If l = "-1" Then
+                If mstrExportMetabaseVersion = "-1" Then
                     GLOB.ObvoLor.Errors("EXPORT_CANCELLED").RaiseMe()
                 End If
             Else
                 '5.0.1 block version two cannot be imported in multiple 5.0.1 updates.  To avoid confusion this
                 'wizard is not displayed to the user and the block is exported as it was in the database.
-                l = strCompatableMBVersion
+                mstrExportMetabaseVersion = strCompatableMBVersion
             End If
         End If
 
@@ -177,17 +177,17 @@ Partial Public Class PLRepOut
         End If
         '++++++++++++++++++++
 
-        strExportBuffer = GetRepInfo(ReportID, IIf(l = strCompatableMBVersion, "", l)) & SPLITTER & GetContainerInfo(ContainerID, IIf(l = strCompatableMBVersion, "", l)) & SPLITTER & GetContainerExpressionInfo(ContainerID, IIf(l = strCompatableMBVersion, "", l)) & SPLITTER & GetReportExpressionInfo(ReportID, IIf(l = strCompatableMBVersion, "", l), False) & SPLITTER
+        strExportBuffer = GetRepInfo(ReportID, IIf(mstrExportMetabaseVersion = strCompatableMBVersion, "", mstrExportMetabaseVersion)) & SPLITTER & GetContainerInfo(ContainerID, IIf(mstrExportMetabaseVersion = strCompatableMBVersion, "", mstrExportMetabaseVersion)) & SPLITTER & GetContainerExpressionInfo(ContainerID, IIf(mstrExportMetabaseVersion = strCompatableMBVersion, "", mstrExportMetabaseVersion)) & SPLITTER & GetReportExpressionInfo(ReportID, IIf(mstrExportMetabaseVersion = strCompatableMBVersion, "", mstrExportMetabaseVersion), False) & SPLITTER
         ' Export cube defs
-        strExportBuffer &= IIf(blnIsCubeDefinition, GetReportExpressionInfo(ReportID, IIf(l = strCompatableMBVersion, "", l), True) & SPLITTER, "")
+        strExportBuffer &= IIf(blnIsCubeDefinition, GetReportExpressionInfo(ReportID, IIf(mstrExportMetabaseVersion = strCompatableMBVersion, "", mstrExportMetabaseVersion), True) & SPLITTER, "")
 
-        strClearSheetFormula = GetTemplateName(ReportID)
+        strTemplateFile = GetTemplateName(ReportID)
         If AbsolutePathing Then
             ' Only a non-blank template name gets TemplatesFolder in front. A blank name stays
             ' blank and skips the template section. TemplatesFolder is joined directly, so it must
             ' end with its own separator.
-            If Trim(strClearSheetFormula) > vbNullString Then
-                strClearSheetFormula = TemplatesFolder & strClearSheetFormula
+            If Trim(strTemplateFile) > vbNullString Then
+                strTemplateFile = TemplatesFolder & strTemplateFile
             End If
         End If
 
@@ -216,48 +216,48 @@ Partial Public Class PLRepOut
 
                 ' Progress refreshes only after more than 5000 bytes: first at byte 5001, then at
                 ' 10002.
-                If lngCur - lngLastExcelSaveSize > UPDATE_SCREEN_INCREMENT Then
+                If lngCur - lngLastProgressMark > UPDATE_SCREEN_INCREMENT Then
                     Call ShowSimpleProgress(lngCur, UBound(bytBinaryAttributes) + 1, LBound(bytBinaryAttributes), "Exporting Report Information [" & ReportName & "]...") ' 4965BLL Msgbox removed
-                    lngLastExcelSaveSize = lngCur
+                    lngLastProgressMark = lngCur
                 End If
             Next lngCur
             Call ShowSimpleProgress(-1, 1, 1, "")  '4965BLL Msgbox removed
-            If Len(Trim(strClearSheetFormula)) > 0 Then '     Export could be from a spreadsheet report
-                strFormSQL = GetExportClearRanges(ReportID)
-                If strFormSQL > vbNullString Then '      There are ranges that should be cleared before the export
-                    If UCase(strFormSQL) Like "CONFIRM:*" Then
+            If Len(Trim(strTemplateFile)) > 0 Then '     Export could be from a spreadsheet report
+                strClearRanges = GetExportClearRanges(ReportID)
+                If strClearRanges > vbNullString Then '      There are ranges that should be cleared before the export
+                    If UCase(strClearRanges) Like "CONFIRM:*" Then
                         ' "CONFIRM:" is 8 characters, so "CONFIRM:A1:B2" leaves "A1:B2". The
                         ' prefix is matched case-insensitively and makes the user confirm; without
                         ' it the ranges are cleared without asking.
-                        strFormSQL = Mid(strFormSQL, 9)
-                        blnClearRanges = MsgBox(GRES.PROMPT_EXPORTREPORT_CLEARRANGE(strFormSQL), MsgBoxStyle.Question + MsgBoxStyle.YesNo, GRES.PROMPT_TITLE_EXPORTREPORT_CLEARRANGE) = MsgBoxResult.Yes
+                        strClearRanges = Mid(strClearRanges, 9)
+                        blnClearRanges = MsgBox(GRES.PROMPT_EXPORTREPORT_CLEARRANGE(strClearRanges), MsgBoxStyle.Question + MsgBoxStyle.YesNo, GRES.PROMPT_TITLE_EXPORTREPORT_CLEARRANGE) = MsgBoxResult.Yes
                     Else
                         blnClearRanges = True
                     End If
                     If blnClearRanges Then
                         blnRangesBeingCleared = True
                         Call ShowSimpleProgress(1, 2, 0, GRES.ARG_SIMPLEPROGRESS_EXPORTREPORT_CLEARINGRANGES(ReportName))
-                        strClearSheetFormula = ClearBookRanges(Trim(strClearSheetFormula), strFormSQL)
+                        strTemplateFile = ClearBookRanges(Trim(strTemplateFile), strClearRanges)
                         Call ShowSimpleProgress(2, 2, 0, GRES.ARG_SIMPLEPROGRESS_EXPORTREPORT_CLEAREDRANGES(ReportName))
                     End If
                 End If
 
                 intExpFH = FreeFile()
-                FileOpen(intExpFH, strClearSheetFormula, OpenMode.Binary)
+                FileOpen(intExpFH, strTemplateFile, OpenMode.Binary)
                 lngNext = 1
 
-                lngEnd = CInt(FileLen(strClearSheetFormula))
+                lngEnd = CInt(FileLen(strTemplateFile))
 
                 For lngCur = 1 To LOF(intExpFH)
                     FileGet(intExpFH, bytTmp) ' Append Need Write File Spec
                     FilePut(intTmpFH, bytTmp) ' Append Need Write File Spec
 
-                    ' lngLastExcelSaveSize is not reset after the attribute loop, so the first
+                    ' lngLastProgressMark is not reset after the attribute loop, so the first
                     ' template refresh waits until the template position passes the last attribute
                     ' refresh position by more than 5000.
-                    If lngCur - lngLastExcelSaveSize > UPDATE_SCREEN_INCREMENT Then
+                    If lngCur - lngLastProgressMark > UPDATE_SCREEN_INCREMENT Then
                         Call ShowSimpleProgress(lngCur, lngEnd + 1, 1, GRES.ARG_SIMPLEPROGRESS_EXPORTREPORT_EXPORTINGTEMPLATE(ReportName))
-                        lngLastExcelSaveSize = lngCur
+                        lngLastProgressMark = lngCur
                     End If
                 Next lngCur
 
@@ -265,7 +265,7 @@ Partial Public Class PLRepOut
                 intExpFH = 0
                 If blnRangesBeingCleared Then
                     ' Deleted only when the path came from ClearBookRanges.
-                    Kill(strClearSheetFormula)
+                    Kill(strTemplateFile)
                 End If
                 Call ShowSimpleProgress(-1, lngEnd + 1, 1, "")
             End If
@@ -346,9 +346,9 @@ Partial Public Class PLRepOut
                             End If
                             ' Records whether a file was written; the success message depends on
                             ' it.
-                            blnDBPumpTemplateCopy = True
+                            blnFileWritten = True
                         Else
-                            blnDBPumpTemplateCopy = False
+                            blnFileWritten = False
                         End If
                     Else
                         If UCase(Right(Trim(strRetVal), 4)) = ".AL_" Or UCase(Right(Trim(strRetVal), 4)) = ".OL_" Or UCase(Right(Trim(strRetVal), 4)) = ".EL_" Then '     Name the file like this and still do a compressed import?
@@ -356,14 +356,14 @@ Partial Public Class PLRepOut
                         Else
                             FileCopy(strNewTmpFile, strRetVal)
                         End If
-                        blnDBPumpTemplateCopy = True
+                        blnFileWritten = True
                     End If
                     If mblnCreateTextFileForVersionControl Then
                         ' The text copy holds only this report's attribute buffer, not the header
                         ' or template bytes. Its name is the export name with ".txt" appended.
                         Call msubCreateTextFileForVersionControl(strExportBuffer, strRetVal & ".txt", True)
                     End If
-                    If PromptExportSucceed And blnDBPumpTemplateCopy Then
+                    If PromptExportSucceed And blnFileWritten Then
                         MsgBox(GRES.MSG_EXPORTSUCCEEDED(mstrAdminToolAlias, mstrReportManagerAlias), MsgBoxStyle.Information, GRES.MSG_TITLE_EXPORTSUCCEEDED_FILEEXISTS)
                     End If
                 Else

@@ -30,12 +30,12 @@ Partial Public Class PLRepOut
         '-------------------------------------------------------------------------------
         Dim udtReportInfo As udtRepInfo
         Dim blnGetNewFile As Boolean
-        Dim ReportID As Integer
+        Dim intReportsImported As Integer
         Dim frmImpRep As frmImportRep
-        Dim FileNameLen As Integer
+        Dim intImportFileNum As Integer
         Dim intTemplateFileNum As Integer
         Dim strLine(100) As String
-        Dim strChar As Byte
+        Dim bytReadByte As Byte
         Dim arrLine() As Byte
         Dim LineIndex As Integer
         Dim Separator As Byte()
@@ -56,8 +56,8 @@ Partial Public Class PLRepOut
         Dim NewEntityIDs As Object
         Dim NewConnectionID As Integer
 
-        Dim intReportCnt As Integer
-        Dim intLineCountImportTable As Integer
+        Dim intLastProgressMark As Integer
+        Dim intBytesRead As Integer
 
         Dim NewReportID As Integer
         Dim strTemplateFileToTempLocation As String
@@ -65,10 +65,10 @@ Partial Public Class PLRepOut
 
         Dim clReportFileInfo As Collection
 
-        Dim ReportPastedIndex As Integer
+        Dim intSeparatorMatch As Integer
         Dim ReportsPastedIndex As Integer
         Dim strImportFileName As String
-        Dim intFileExists As Integer
+        Dim intImportFileLength As Integer
 
         Dim intReportIDs As Object
         Dim intReportDateTimeStampes As Object
@@ -78,7 +78,7 @@ Partial Public Class PLRepOut
 
         Dim blnDefaultViewSame As Boolean
         Dim intDestIndex As Integer
-        Dim DoEvery As Integer
+        Dim intNextReportStart As Integer
         Dim bool_BeginTransSuccess As Boolean
 
         Dim GroupType As String
@@ -172,23 +172,23 @@ Partial Public Class PLRepOut
             End If
         End If
 
-        FileNameLen = FreeFile()
-        FileOpen(FileNameLen, strImportFileName, OpenMode.Binary)
+        intImportFileNum = FreeFile()
+        FileOpen(intImportFileNum, strImportFileName, OpenMode.Binary)
 
         ' Each pass imports one report. Bundled reports follow one another in the same file.
         Do While True
 
             strTemplateFileToTempLocation = ""
             ' The file length in bytes is used as the progress total.
-            intFileExists = FileLen(strImportFileName)
+            intImportFileLength = FileLen(strImportFileName)
             LineIndex = 0
             ItemCount = 1
-            ReportPastedIndex = 1
+            intSeparatorMatch = 1
             ' Seek is 1-based and Loc gives the last byte read, so adding 1 resumes on the
             ' first byte after the previous report.
-            If StartFileReadByteLoc <> 0 Then Seek(FileNameLen, StartFileReadByteLoc + 1)
+            If StartFileReadByteLoc <> 0 Then Seek(intImportFileNum, StartFileReadByteLoc + 1)
 
-            FileGet(FileNameLen, udtReportInfo)
+            FileGet(intImportFileNum, udtReportInfo)
 
 
             ' The export version is checked once, on the first report of the file, and only
@@ -196,7 +196,7 @@ Partial Public Class PLRepOut
             If StartFileReadByteLoc = 0 Then
                 If Not RunUnAttended Then
                     If Not Me.AssertVersionCompatability(udtReportInfo.ExportLibVersion) Then
-                        FileClose(FileNameLen)
+                        FileClose(intImportFileNum)
                         Exit Function
                     End If
                 End If
@@ -208,7 +208,7 @@ Partial Public Class PLRepOut
             frmImpRep = New frmImportRep
             ' The file is read one byte at a time. arrLine collects the bytes of the current
             ' section only.
-            Do Until EOF(FileNameLen)
+            Do Until EOF(intImportFileNum)
 
                 ' The dialog block runs once per report. Later reports in a bundle may skip
                 ' it, depending on the answer about using the same folder.
@@ -357,24 +357,24 @@ Partial Public Class PLRepOut
 
                 End If
 
-                FileGet(FileNameLen, strChar)
+                FileGet(intImportFileNum, bytReadByte)
 
                 ReDim Preserve arrLine(LineIndex)
-                arrLine(LineIndex) = strChar
+                arrLine(LineIndex) = bytReadByte
                 LineIndex = LineIndex + 1
-                intLineCountImportTable = intLineCountImportTable + 1
+                intBytesRead = intBytesRead + 1
 
 
-                If Separator(ReportPastedIndex) = strChar Then
-                    ReportPastedIndex = ReportPastedIndex + 1
+                If Separator(intSeparatorMatch) = bytReadByte Then
+                    intSeparatorMatch = intSeparatorMatch + 1
                 Else
-                    ReportPastedIndex = 1
+                    intSeparatorMatch = 1
                 End If
 
                 ' The match counter starts at 1, so a section ends once bytes 1 to 15 of the
                 ' 16-byte separator have matched in a row. The trim then drops 16 bytes, which
                 ' assumes the byte just before the run was the separator's first byte.
-                If ReportPastedIndex = UBound(Separator) + 1 Then
+                If intSeparatorMatch = UBound(Separator) + 1 Then
                     ReDim Preserve arrLine(UBound(arrLine) - Separator.Length)
 
                     ' Sections are UTF-16 text, with XML recordsets in sections 1 to 5.
@@ -428,18 +428,18 @@ Partial Public Class PLRepOut
 
                     ' Reset state for the next section.
                     strLine(ItemCount) = ""
-                    ReportPastedIndex = 1
+                    intSeparatorMatch = 1
                     ItemCount = ItemCount + 1
                     LineIndex = 0
                     Erase arrLine
 
                 End If
 
-                ' The progress display is refreshed about every 5000 bytes. intReportCnt holds
+                ' The progress display is refreshed about every 5000 bytes. intLastProgressMark holds
                 ' the count at the last refresh.
-                If intLineCountImportTable - intReportCnt > UPDATE_SCREEN_INCREMENT Then
-                    Call ShowSimpleProgress(intLineCountImportTable, intFileExists + 5, 1, GRES.ARG_SIMPLEPROGRESS_IMPORTREPORT_READINGIMPORTFILE)
-                    intReportCnt = intLineCountImportTable
+                If intBytesRead - intLastProgressMark > UPDATE_SCREEN_INCREMENT Then
+                    Call ShowSimpleProgress(intBytesRead, intImportFileLength + 5, 1, GRES.ARG_SIMPLEPROGRESS_IMPORTREPORT_READINGIMPORTFILE)
+                    intLastProgressMark = intBytesRead
                 End If
 
             Loop
@@ -447,20 +447,20 @@ Partial Public Class PLRepOut
 
             ' More data after the break means another report follows. Its restart offset is
             ' kept, and the outer loop reads the next header from there.
-            If Not EOF(FileNameLen) Then
-                DoEvery = Loc(FileNameLen)
+            If Not EOF(intImportFileNum) Then
+                intNextReportStart = Loc(intImportFileNum)
             Else
-                ' FileNameLen = 0 marks the import file as closed. The temp cleanup and the
+                ' intImportFileNum = 0 marks the import file as closed. The temp cleanup and the
                 ' error handler both test for it.
-                FileClose(FileNameLen)
-                FileNameLen = 0
+                FileClose(intImportFileNum)
+                intImportFileNum = 0
 
                 Call ShowSimpleProgress(-1, 0, 0, "")
-                DoEvery = -1
+                intNextReportStart = -1
             End If
 
-            ' intReportCnt is reused as the progress mark while the template is written.
-            intReportCnt = 1    'reset to 1
+            ' intLastProgressMark is reused as the progress mark while the template is written.
+            intLastProgressMark = 1    'reset to 1
 
             ' A block with fewer than 4 parsed sections (5 in cube mode) is not imported.
             If ItemCount >= IIf(bool_CubeDefMode = True, 5, 4) Then
@@ -478,9 +478,9 @@ Partial Public Class PLRepOut
                     For LineIndex = LBound(arrLine) To UBound(arrLine)
                         FilePut(intTemplateFileNum, arrLine(LineIndex))
 
-                        If LineIndex - intReportCnt > UPDATE_SCREEN_INCREMENT Then
+                        If LineIndex - intLastProgressMark > UPDATE_SCREEN_INCREMENT Then
                             ShowSimpleProgress(LineIndex, UBound(arrLine) + 1, LBound(arrLine), GRES.ARG_SIMPLEPROGRESS_IMPORTREPORT_GENERATINGTEMPLATEFILE)
-                            intReportCnt = LineIndex
+                            intLastProgressMark = LineIndex
                         End If
                     Next LineIndex
 
@@ -529,9 +529,9 @@ Partial Public Class PLRepOut
                         ReportsPastedIndex = NewReportID
                         ReDim intReportIDs(1)
                         ReDim intReportDateTimeStampes(1)
-                        ReportID = 1
+                        intReportsImported = 1
                     Else
-                        ReportID = ReportID + 1
+                        intReportsImported = intReportsImported + 1
                         ReDim Preserve intReportIDs(UBound(intReportIDs) + 1)
                         ReDim Preserve intReportDateTimeStampes(UBound(intReportDateTimeStampes) + 1)
                     End If
@@ -594,27 +594,27 @@ Partial Public Class PLRepOut
                 If Len(Trim(strTempUnprotectedFileName)) > 0 Then
                     ' While more reports remain, the expanded file is still open for reading,
                     ' so it is only deleted once closed.
-                    If FileNameLen = 0 Then
+                    If intImportFileNum = 0 Then
                         SafeKillTempFile(strTempUnprotectedFileName, False)
                     End If
                 End If
 
             End If
 
-            ' DoEvery is -1 once the end of file was reached, which ends the bundle.
-            If DoEvery <= 0 Then
+            ' intNextReportStart is -1 once the end of file was reached, which ends the bundle.
+            If intNextReportStart <= 0 Then
                 Exit Do
             Else
-                If DoEvery <= 1 Then
+                If intNextReportStart <= 1 Then
                     Exit Do
                 End If
 
                 ' The next pass starts reading the header at this offset.
-                StartFileReadByteLoc = DoEvery
+                StartFileReadByteLoc = intNextReportStart
 
-                ' ReportID is 1 only right after the first report. The user is asked once
+                ' intReportsImported is 1 only right after the first report. The user is asked once
                 ' whether the rest of the bundle goes to the same folder.
-                If ReportID = 1 Then
+                If intReportsImported = 1 Then
                     blnDefaultViewSame = SameFolderForAllReportsInBundle
 
                     If ForceImportName > "" Then
@@ -683,8 +683,8 @@ Import_Report_Error:
         End If
 
         ' A value above 0 means the import file is still open.
-        If FileNameLen > 0 Then
-            FileClose(FileNameLen)
+        If intImportFileNum > 0 Then
+            FileClose(intImportFileNum)
         End If
 
         SafeKillTempFile(strTemplateFileToTempLocation, True)

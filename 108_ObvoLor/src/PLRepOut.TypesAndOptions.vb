@@ -264,8 +264,8 @@ Partial Public Class PLRepOut
         On Error GoTo BAD_CLEARBOOKRANGES
 
         Dim CurWorkBook As Object
-        Dim LF As String
-        Dim Found As Boolean
+        Dim strRangeName As String
+        Dim blnTempCopyMade As Boolean
         Dim oXL As Object
 
         oXL = TryGetObject("Excel.Application", True, "CANT_GET_OBJECT")
@@ -279,7 +279,7 @@ Partial Public Class PLRepOut
 
         ' Set only after the copy succeeds, so the error handler deletes the temp file only when
         ' this call created it.
-        Found = True
+        blnTempCopyMade = True
 
         CurWorkBook = oXL.Workbooks.Open(TempName, 0, , , , , , , , Editable:=True)
 
@@ -293,13 +293,13 @@ Partial Public Class PLRepOut
         'loop through all the available variables in the rangesstring
         'remove all the named ranges assoc with a spec. variable
         For I = LBound(Ranges) To UBound(Ranges)
-            LF = Trim(Ranges(I))
+            strRangeName = Trim(Ranges(I))
             'removes single name.
-            ClearBookRangeName(CurWorkBook, LF, False, False)
+            ClearBookRangeName(CurWorkBook, strRangeName, False, False)
         Next
 
         ' Cleared so a failure after the loop is not reported against the last range name.
-        LF = vbNullString
+        strRangeName = vbNullString
 
         If Not (CurWorkBook Is Nothing) Then
             CurWorkBook.Application.Visible = True
@@ -336,13 +336,13 @@ BAD_CLEARBOOKRANGES:
             oXL = Nothing
         End If
 
-        If Found Then
+        If blnTempCopyMade Then
             Kill(TempName)
         End If
 
         ' Re-raises with the original error number. The text is prefixed with the range name only
         ' if the failure happened while clearing a name.
-        Err.Raise(llngERR, , IIf(LF > vbNullString, GRES.ERROR_OBVOLOR_CLEARBOOKRANGES(LF), "") & lstrErr)
+        Err.Raise(llngERR, , IIf(strRangeName > vbNullString, GRES.ERROR_OBVOLOR_CLEARBOOKRANGES(strRangeName), "") & lstrErr)
 
     End Function
 
