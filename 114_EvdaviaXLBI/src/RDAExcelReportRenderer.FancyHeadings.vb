@@ -178,7 +178,7 @@ Partial Public Class RDAExcelReportRenderer
             If strThisRangeBatchAddress <> "" Then
                 objThisXLRangeBatch = mobjSheetTarget.Range(strThisRangeBatchAddress)
                 With objThisXLRangeBatch
-                    .HorizontalAlignment = -4108 'xlCenter
+                    .HorizontalAlignment = xlCenter
                     .MergeCells = True
                     RenderDisplayStyle(mobjWB, objThisXLRangeBatch, HeadingArea)
                 End With

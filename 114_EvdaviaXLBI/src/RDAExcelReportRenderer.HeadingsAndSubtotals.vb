@@ -23,7 +23,7 @@ Partial Public Class RDAExcelReportRenderer
             Dim aryGroupHeadingInfo As Object = Nothing
             'Insert 2 caption rows
             Dim lngRow As Long = HeadingRow
-            modExcel.InsertMultipleRows(mobjSheetTarget.Rows(HeadingRow & ":" & HeadingRow), 2)
+            modExcel.InsertMultipleRows(mobjSheetTarget.Rows(HeadingRow & ":" & HeadingRow), HEADING_ROW_COUNT)
             ' Existing group coordinates move down by the two inserted rows so subtotal rows
             ' still point at their data.
             mobjRowGroupCoords.ShiftCoords(HEADING_ROW_COUNT)
@@ -118,10 +118,10 @@ Partial Public Class RDAExcelReportRenderer
 
                     objRange.Value = aryGroupHeadingInfo(0, i)
                     ' -4108 is Excel's xlCenter.
-                    objRange.HorizontalAlignment = -4108
+                    objRange.HorizontalAlignment = xlCenter
                     objRange.MergeCells = True
                     objSecondRowRange.Value = aryGroupHeadingInfo(3, i)
-                    objSecondRowRange.HorizontalAlignment = -4108
+                    objSecondRowRange.HorizontalAlignment = xlCenter
                     objSecondRowRange.MergeCells = True
 
 

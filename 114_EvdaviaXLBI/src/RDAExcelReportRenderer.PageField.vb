@@ -40,12 +40,12 @@ Partial Public Class RDAExcelReportRenderer
 
 		' Older versions lack PivotCaches.Create and take an R1C1 address string.
 		If GetExcelVersion() >= 12 Then
-			With mobjWB.PivotCaches.Create(SourceType:=1, SourceData:=objSourceData, Version:=3)
-				.CreatePivotTable(TableDestination:=mobjSheetTarget.Cells(lngPrevPTStartRow, lngCol), TableName:=strPivotFieldName, DefaultVersion:=3)
+			With mobjWB.PivotCaches.Create(SourceType:=xlDatabase, SourceData:=objSourceData, Version:=xlPivotTableVersion12)
+				.CreatePivotTable(TableDestination:=mobjSheetTarget.Cells(lngPrevPTStartRow, lngCol), TableName:=strPivotFieldName, DefaultVersion:=xlPivotTableVersion12)
 			End With
 
 		Else
-			With mobjWB.PivotCaches.Add(SourceType:=1, SourceData:=objSourceData)
+			With mobjWB.PivotCaches.Add(SourceType:=xlDatabase, SourceData:=objSourceData)
 				.CreatePivotTable(TableDestination:="'" & mobjSheetTarget.Name & "'!R" & lngPrevPTStartRow & "C" & lngCol, TableName:=strPivotFieldName)
 			End With
 		End If

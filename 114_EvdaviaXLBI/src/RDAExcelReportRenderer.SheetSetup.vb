@@ -206,7 +206,7 @@ DoWidth:
     End Sub
 
     Private Sub SwitchOffAutoCalculation()
-        mobjWB.Application.Calculation = -4135 'xlCalculationManual
+        mobjWB.Application.Calculation = xlCalculationManual
     End Sub
 
     Private Sub SwitchOnAutoCalculation()
