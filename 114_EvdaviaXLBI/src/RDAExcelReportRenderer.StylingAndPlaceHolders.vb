@@ -282,8 +282,7 @@ Partial Public Class RDAExcelReportRenderer
             End If
         Next
 
-        Dim strCalcWithoutPlaceHolderText As String = sbCalculation.ToString()
-        Return strCalcWithoutPlaceHolderText
+        Return sbCalculation.ToString()
 
     End Function
 
@@ -443,8 +442,7 @@ Partial Public Class RDAExcelReportRenderer
                 sbResults.Append(biExcelFunction(i))
             End If
         Next
-        Dim strResults As String = sbResults.ToString()
-        Return strResults
+        Return sbResults.ToString()
 
     End Function
 
