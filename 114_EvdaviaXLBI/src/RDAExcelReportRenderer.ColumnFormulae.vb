@@ -8,7 +8,7 @@ Partial Public Class RDAExcelReportRenderer
 #Region "Rendering methods"
 
     Private Sub RenderColumnsFormulae()
-        Dim xfr As Boolean
+        Dim blnOldScreenUpdating As Boolean
         Dim strColFormula As String = ""
         Dim strColFormulaNegated As String = ""
 
@@ -17,7 +17,7 @@ Partial Public Class RDAExcelReportRenderer
         Call LoadParamNamedRangeDetails()
         ' Screen updating is turned off during the bulk writes and set back to its previous state
         ' at the end.
-        xfr = mobjWB.Application.ScreenUpdating
+        blnOldScreenUpdating = mobjWB.Application.ScreenUpdating
         mobjWB.Application.ScreenUpdating = False
 
         ' Clears old measure values before the new formulas are written.
@@ -171,7 +171,7 @@ Partial Public Class RDAExcelReportRenderer
             End If
         Next
 
-        mobjWB.Application.ScreenUpdating = xfr
+        mobjWB.Application.ScreenUpdating = blnOldScreenUpdating
     End Sub
 
     Private Function GetParamR1C1(ByVal parameterName As String) As String

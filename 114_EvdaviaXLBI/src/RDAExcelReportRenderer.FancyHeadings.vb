@@ -17,17 +17,17 @@ Partial Public Class RDAExcelReportRenderer
         Dim colGrV As New List(Of Variable)
         Dim HeadingArea As StyleInfo
         Dim FoundOne As Boolean
-        Dim blnBlanketReportVarUser As Boolean
-        Dim xlappLocalSettings As Boolean
+        Dim blnOldDisplayAlerts As Boolean
+        Dim blnOldScreenUpdating As Boolean
         Dim objXLRangeBatcher As New ExcelSafeRangeBatcher
         Dim objThisXLRangeBatch As Object
         Dim strThisRangeBatchAddress As String
 
         ' Both Excel settings are saved before they change and are put back at the end, so the
         ' caller's Application state comes back unchanged.
-        xlappLocalSettings = mobjWB.Application.ScreenUpdating
+        blnOldScreenUpdating = mobjWB.Application.ScreenUpdating
         mobjWB.Application.ScreenUpdating = False
-        blnBlanketReportVarUser = mobjWB.Application.DisplayAlerts
+        blnOldDisplayAlerts = mobjWB.Application.DisplayAlerts
         ' Alerts stay off so that merging cells that hold values does not stop for an Excel
         ' prompt.
         mobjWB.Application.DisplayAlerts = False
@@ -185,8 +185,8 @@ Partial Public Class RDAExcelReportRenderer
             End If
         Next
 
-        mobjWB.Application.DisplayAlerts = blnBlanketReportVarUser
-        mobjWB.Application.ScreenUpdating = xlappLocalSettings
+        mobjWB.Application.DisplayAlerts = blnOldDisplayAlerts
+        mobjWB.Application.ScreenUpdating = blnOldScreenUpdating
 
     End Sub
 
