@@ -33,7 +33,7 @@ namespace Sage.Erp100.Common
 
             try
             {
-                using (var stream = new StreamReader(new FileStream(fileName, FileMode.Open)))
+                using (var stream = new StreamReader(new FileStream(fileName, FileMode.Open, FileAccess.Read)))
                 {
                     while (!stream.EndOfStream)
                     {
