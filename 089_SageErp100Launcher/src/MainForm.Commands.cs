@@ -44,7 +44,7 @@ public partial class MainForm : RibbonForm, ILauncher
 
 	private void SupportItemClick(object sender, ItemClickEventArgs e)
 	{
-		CommandHandler.PostExternal(new IntPtr(102), new IntPtr(TechId), true);
+		CommandHandler.PostExternal(new IntPtr(CommandMessageParams.Task), new IntPtr(TechId), true);
 	}
 
 	private void BarItemInvoke(object sender, ItemClickEventArgs e)
@@ -430,7 +430,7 @@ public partial class MainForm : RibbonForm, ILauncher
 				// environment variable is set.
 				if (_loaded)
 				{
-					CommandHandler.PostExternal(new IntPtr(193), new IntPtr(8), false);
+					CommandHandler.PostExternal(new IntPtr(CommandMessageParams.SetScaling), new IntPtr(8), false);
 				}
 			}
 			else
@@ -443,7 +443,7 @@ public partial class MainForm : RibbonForm, ILauncher
 				NativeMethods.SetUserEnvValue("PVXFONTPOINT", pvxFontPoint.ToString(CultureInfo.InvariantCulture));
 				if (_loaded)
 				{
-					CommandHandler.PostExternal(new IntPtr(193), new IntPtr(pvxFontPoint), false);
+					CommandHandler.PostExternal(new IntPtr(CommandMessageParams.SetScaling), new IntPtr(pvxFontPoint), false);
 				}
 			}
 		}

@@ -625,13 +625,13 @@ namespace Sage.Erp100.Launcher
                 // Queues one internal command when there are no saved addresses and another when
                 // there are. _pageQueueCount counts only the posts that succeeded.
                 _pageQueueCount += CommandHandler.PostInternal(
-                    new IntPtr(134),
+                    new IntPtr(CommandMessageParams.HomePage),
                     IntPtr.Zero) ? 1 : 0;
             }
             else
             {
                 _pageQueueCount += CommandHandler.PostInternal(
-                    new IntPtr(186),
+                    new IntPtr(CommandMessageParams.LaunchSaved),
                     IntPtr.Zero) ? 1 : 0;
             }
         }
@@ -715,7 +715,7 @@ namespace Sage.Erp100.Launcher
             // Asks the external application to confirm the close. The Launcher then closes later,
             // once _closeNotification is set, and this handler lets that close pass.
             CommandHandler.PostExternal(
-                new IntPtr(103),
+                new IntPtr(CommandMessageParams.Quit),
                 IntPtr.Zero,
                 false);
 

@@ -355,7 +355,7 @@ namespace Sage.Erp100.Launcher
 					_log.Debug("CloseAllUserBased()");
 					_webTaskMgr.CloseAllUserBased();
 					if (_webTaskMgr.Count == 0 && _pageQueueCount == 0)
-						_pageQueueCount += CommandHandler.PostInternal(new IntPtr(134), IntPtr.Zero) ? 1 : 0;
+						_pageQueueCount += CommandHandler.PostInternal(new IntPtr(CommandMessageParams.HomePage), IntPtr.Zero) ? 1 : 0;
 				}
 			}
 		}

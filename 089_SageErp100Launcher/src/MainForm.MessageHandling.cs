@@ -49,7 +49,7 @@ namespace Sage.Erp100.Launcher
             switch (m.WParam.ToInt32())
             {
                 // Close command received
-                case 103:
+                case CommandMessageParams.Quit:
                     _closeNotification = m.LParam != IntPtr.Zero;
                     WatchDog.ExpectedClose = _closeNotification;
 
@@ -61,19 +61,19 @@ namespace Sage.Erp100.Launcher
 
                     break;
                 // Company changed
-                case 104:
+                case CommandMessageParams.CoChange:
                     Company = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // Date changed
-                case 105:
+                case CommandMessageParams.DateChange:
                     SystemDate = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // UserDisplay changed
-                case 106:
+                case CommandMessageParams.UserChange:
                     UserDisplay = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // Server path changed
-                case 107:
+                case CommandMessageParams.ServerPath:
                     _flags |= LoadFlags.Server;
                     ServerPath = NativeMethods.AtomToStr(m.LParam);
                     if (!_favoritesLoaded)
@@ -91,17 +91,17 @@ namespace Sage.Erp100.Launcher
                     CheckLoaded();
                     break;
                 // Help File Changed
-                case 108:
+                case CommandMessageParams.HelpFile:
                     HelpFile = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // Terminal id changed
-                case 109:
+                case CommandMessageParams.TechSupport:
                     _flags |= LoadFlags.Terminal;
                     TechId = m.LParam.ToInt32();
                     CheckLoaded();
                     break;
                 // ModuleId changed
-                case 113:
+                case CommandMessageParams.SwitchModule:
                     if (!_ignoreModuleChange)
                     {
                         SetCurrentModule(m.LParam.ToInt32());
@@ -110,7 +110,7 @@ namespace Sage.Erp100.Launcher
                     _ignoreModuleChange = false;
                     break;
                 // Enable command received
-                case 114:
+                case CommandMessageParams.DisableWin:
                     var enable = m.LParam != IntPtr.Zero;
                     CommandHandler.Enabled = enable;
                     if (enable)
@@ -123,86 +123,86 @@ namespace Sage.Erp100.Launcher
                     }
                     break;
                 // UserId changed
-                case 116:
+                case CommandMessageParams.UserId:
                     _flags |= LoadFlags.User;
                     UserId = NativeMethods.AtomToStr(m.LParam);
                     CheckLoaded();
                     break;
                 // Reload the file system
-                case 120:
+                case CommandMessageParams.Reload:
                     ReloadFileSystem();
                     break;
                 // Execute a task
-                case 121:
-                case 127:
+                case CommandMessageParams.Passthrough:
+                case CommandMessageParams.Direct:
                     CommandHandler.ExecuteTask(m.LParam.ToInt32());
                     break;
                 // Execute file
-                case 122:
+                case CommandMessageParams.Execute:
                     NativeMethods.ShellExecute(IntPtr.Zero, null, NativeMethods.AtomToStr(m.LParam), null, null, 5);
                     break;
                 // Application.Idle
-                case 134:
+                case CommandMessageParams.HomePage:
                     _pageQueueCount--;
                     CommandHandler.ExecutePage(_homePage.LocalUrl, false, null);
                     break;
                 // Minimize
-                case 135:
+                case CommandMessageParams.Minimize:
                     WindowState = FormWindowState.Minimized;
                     break;
                 // Web Execute
-                case 139:
+                case CommandMessageParams.LaunchUrl:
                     CommandHandler.ExecutePage(NativeMethods.AtomToStr(m.LParam), false, null);
                     break;
                 // Dashboard Enabled
-                case 142:
+                case CommandMessageParams.MyBusiness:
                     DashboardEnabled = m.LParam != IntPtr.Zero;
                     break;
                 // Public Modify
-                case 149:
+                case CommandMessageParams.PubModify:
                     _publicModify = m.LParam != IntPtr.Zero;
                     break;
                 // SecondaryCompany
-                case 152:
+                case CommandMessageParams.CoChange2:
                     SecondaryCompany = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // Password
-                case 160:
+                case CommandMessageParams.Password:
                     Password = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // ProcessSageBieQueue
-                case 161:
+                case CommandMessageParams.QueueView:
                     BieInstance.QueueSession(NativeMethods.AtomToStr(m.LParam),UserId, Password, Company);
                     CommandHandler.PostInternal(new IntPtr((int)ProvideXRequest.ExecuteExceptionQueue), IntPtr.Zero);
                     break;
                 // CloseSageBieSession
-                case 163:
+                case CommandMessageParams.CleanupBie:
                     BieInstance.Cleanup();
                     break;
                 // RunSageBieSession
-                case 164:
+                case CommandMessageParams.StartView:
                     Task.Run(() => StartBieSession());
                     break;
                 // AdministratorMode
-                case 165:
+                case CommandMessageParams.BieAdmin:
                     BieInstance.Admin = m.LParam == IntPtr.Zero ? false : true;
                     break;
                 // Help path changed
-                case 166:
+                case CommandMessageParams.HelpPath:
                     HelpPath = NativeMethods.AtomToStr(m.LParam);
                     break;
-                case 180:
+                case CommandMessageParams.CustomerId:
                     CustomerId = NativeMethods.AtomToStr(m.LParam);
                     break;
-                case 181:
+                case CommandMessageParams.MasVersion:
                     Version = NativeMethods.AtomToStr(m.LParam);
                     break;
                 // nav/url/html change
-                case 182:
+                case CommandMessageParams.LaunchEmbedded:
                     CommandHandler.ExecutePage(NativeMethods.AtomToStr(m.LParam), false, null);
                     break;
                 // nav/url/html change
-                case 186:
+                case CommandMessageParams.LaunchSaved:
                     var pages = ConfigureAddresses(_homePage, _state.WebAddresses);
                     _pageQueueCount--;
                     if (CommandHandler.ExecutePages(pages))
@@ -220,7 +220,7 @@ namespace Sage.Erp100.Launcher
 
                     break;
                 // Execute Task by Id
-                case 192:
+                case CommandMessageParams.DirectByName:
                     var taskid = FindTask(NativeMethods.AtomToStr(m.LParam));
                     if (taskid == 0)
                     {
@@ -231,40 +231,40 @@ namespace Sage.Erp100.Launcher
                     m.Result = new IntPtr((int)ProvideXRequest.Working);
                     break;
                 // Screen Scale %
-                case 193:
+                case CommandMessageParams.SetScaling:
                     m.Result = new IntPtr(8 + (_state.Scale * 4));
                     break;
                 // Launcher version
-                case 194:
+                case CommandMessageParams.LauncherVersion:
                     m.Result = new IntPtr(2016);
                     break;
                 // Set Default Corporate Stylesheet / Set corporate skin
-                case 202:
+                case CommandMessageParams.IsSubscriptionLauncher:
                     m.Result = new IntPtr(1);
                     break;
                 // SetNonSubscriptionSkin
-                case 203:
+                case CommandMessageParams.ResetTheme:
                     UserLookAndFeel.Default.SkinName = "Office 2013";
                     OnNonSubscription();
                     m.Result = new IntPtr(1);
                     break;
                 // IsToolBarMode
-                case 204:
+                case CommandMessageParams.IsToolbar:
                     m.Result = _toolBarHeight == 0 ? IntPtr.Zero : new IntPtr(1);
                     break;
                 // ExitToolbarMode
-                case 205:
+                case CommandMessageParams.ExitToolbar:
                     if (_toolBarHeight > 0)
                     {
                         ExitToolBarMode();
                     }
                     break;
                 // GetScreenScalingSetting
-                case 206:
+                case CommandMessageParams.DpiChanged:
                     SetApplicationScale(_state.Scale);
                     break;
                 // SetFocusWindowHandle
-                case 207:
+                case CommandMessageParams.SetFocus:
                     SetProvideXFocus(m.LParam);
                     break;
                 // LoggingLevel
@@ -337,62 +337,62 @@ namespace Sage.Erp100.Launcher
             switch (code)
             {
                 // Company changed
-                case 104:
+                case CommandMessageParams.CoChange:
                     Company = lpData;
                     break;
                 // 107=server path changed
-                case 107:
+                case CommandMessageParams.ServerPath:
                     _flags |= LoadFlags.Server;
                     ServerPath = lpData;
                     CheckLoaded();
                     break;
                 // 108=help file changed
-                case 108:
+                case CommandMessageParams.HelpFile:
                     HelpFile = lpData;
                     break;
                 // 122=execute file
-                case 122:
+                case CommandMessageParams.Execute:
                     NativeMethods.ShellExecute(IntPtr.Zero, null, lpData, null, null, 5);
                     break;
                 // 139=navigate to a url
-                case 139:
+                case CommandMessageParams.LaunchUrl:
                     CommandHandler.ExecutePage(lpData, false, null);
                     break;
                 // 160=password
-                case 160:
+                case CommandMessageParams.Password:
                     Password = lpData;
                     break;
                 // 161=Process Bie Exception Queue
-                case 161:
+                case CommandMessageParams.QueueView:
                     BieInstance.QueueSession(lpData, UserId, Password, Company);
                     CommandHandler.PostInternal(new IntPtr((int)ProvideXRequest.ExecuteExceptionQueue), IntPtr.Zero);
                     break;
                 // 152=Secondary Company
-                case 152:
+                case CommandMessageParams.CoChange2:
                     SecondaryCompany = lpData;
                     break;
                 // 166=help path changed
-                case 166:
+                case CommandMessageParams.HelpPath:
                     HelpPath = lpData;
                     break;
                 // 191=SetDisabledTasks
-                case 191:
+                case CommandMessageParams.DisabledTasks:
                     SetDisabledTasks(lpData);
                     ValidateCurrentModule();
                     break;
                 // SpsMerchantDashboard
-                case 200:
+                case CommandMessageParams.MerchantSubmission:
                     _spsWaitHandle.Reset();
                     CommandHandler.ExecutePage(_webConfig.IntergationUrl("SpsMerchant"), false, lpData);
                     break;
                 // SpsEcommerceDashboard
-                case 201:
+                case CommandMessageParams.PaymentDashboard:
                     _spsWaitHandle.Reset();
                     CommandHandler.ExecutePage(_webConfig.IntergationUrl("SpsDashboard"), false, lpData);
                     break;
                 // intentionally ignored
-                case 106:
-                case 105: // date
+                case CommandMessageParams.UserChange:
+                case CommandMessageParams.DateChange: // date
                     break;
             }
         }

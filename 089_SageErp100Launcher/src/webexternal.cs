@@ -121,7 +121,7 @@ namespace Sage.Erp100.Launcher
             WaitCursor.Show();
             try
             {
-                Command.CommandHandler.PostInternal(new IntPtr(121), new IntPtr(taskId));
+                Command.CommandHandler.PostInternal(new IntPtr(Command.CommandMessageParams.Passthrough), new IntPtr(taskId));
             }
             finally
             {
