@@ -295,7 +295,7 @@ public partial class MainForm : RibbonForm, ILauncher
 		double height = Screen.FromHandle(base.Handle).WorkingArea.Height;
 		Graphics graphics = CreateGraphics();
 		double[] lineHeights = new double[4] { 11.0, 16.0, 21.0, 27.0 };
-		double dpiFactor = (double)graphics.DpiY / 96.0;
+		double dpiFactor = graphics.DpiY / 96.0;
 		BarCheckItem[] scaleItems = new BarCheckItem[4] { scaleDefault, scaleMedium, scaleLarge, scaleExtraLarge };
 		_log.Debug($"Working area height: {height}, {graphics.DpiY} DPI");
 		// All items are enabled again first, so a move to a taller screen brings back steps that
