@@ -118,9 +118,9 @@ namespace Sage.Erp100.Launcher
         {
             if (!File.Exists(importFile))
                 return;
-            var leftFavoriteFilePath = Path.Combine(PathingUtils.User, "favorites.json");
-            var rightFavoriteFilePath = GetServerFavoriteFile();
-            var favoriteFiles = new[] { leftFavoriteFilePath, rightFavoriteFilePath };
+            var localFavoriteFilePath = Path.Combine(PathingUtils.User, "favorites.json");
+            var serverFavoriteFilePath = GetServerFavoriteFile();
+            var favoriteFiles = new[] { localFavoriteFilePath, serverFavoriteFilePath };
             try
             {
                 // The import overwrites both the local and the server favorites file. Either copy
@@ -502,9 +502,9 @@ namespace Sage.Erp100.Launcher
 
         private void SaveFavorites()
         {
-            var leftFavoriteFilePath = Path.Combine(PathingUtils.User, "favorites.json");
-            var rightFavoriteFilePath = GetServerFavoriteFile();
-            var favoriteFiles = new[] { leftFavoriteFilePath, rightFavoriteFilePath };
+            var localFavoriteFilePath = Path.Combine(PathingUtils.User, "favorites.json");
+            var serverFavoriteFilePath = GetServerFavoriteFile();
+            var favoriteFiles = new[] { localFavoriteFilePath, serverFavoriteFilePath };
             var serializer = new ElementSerializer(typeof(FavoriteElement));
             // Removes the non user-defined entries, the public folder and its trailing separator,
             // from the live list before serializing. The pane keeps showing them, but after a save
