@@ -44,7 +44,7 @@ public partial class MainForm : RibbonForm, ILauncher
 
 	private void SupportItemClick(object sender, ItemClickEventArgs e)
 	{
-		CommandHandler.PostExternal(new IntPtr(102), new IntPtr(TechId), true);
+		CommandHandler.PostExternal(new IntPtr(CommandMessageParams.Task), new IntPtr(TechId), true);
 	}
 
 	private void BarItemInvoke(object sender, ItemClickEventArgs e)
@@ -295,7 +295,7 @@ public partial class MainForm : RibbonForm, ILauncher
 		double height = Screen.FromHandle(base.Handle).WorkingArea.Height;
 		Graphics graphics = CreateGraphics();
 		double[] lineHeights = new double[4] { 11.0, 16.0, 21.0, 27.0 };
-		double dpiFactor = (double)graphics.DpiY / 96.0;
+		double dpiFactor = graphics.DpiY / 96.0;
 		BarCheckItem[] scaleItems = new BarCheckItem[4] { scaleDefault, scaleMedium, scaleLarge, scaleExtraLarge };
 		_log.Debug($"Working area height: {height}, {graphics.DpiY} DPI");
 		// All items are enabled again first, so a move to a taller screen brings back steps that
@@ -430,7 +430,7 @@ public partial class MainForm : RibbonForm, ILauncher
 				// environment variable is set.
 				if (_loaded)
 				{
-					CommandHandler.PostExternal(new IntPtr(193), new IntPtr(8), false);
+					CommandHandler.PostExternal(new IntPtr(CommandMessageParams.SetScaling), new IntPtr(8), false);
 				}
 			}
 			else
@@ -443,7 +443,7 @@ public partial class MainForm : RibbonForm, ILauncher
 				NativeMethods.SetUserEnvValue("PVXFONTPOINT", pvxFontPoint.ToString(CultureInfo.InvariantCulture));
 				if (_loaded)
 				{
-					CommandHandler.PostExternal(new IntPtr(193), new IntPtr(pvxFontPoint), false);
+					CommandHandler.PostExternal(new IntPtr(CommandMessageParams.SetScaling), new IntPtr(pvxFontPoint), false);
 				}
 			}
 		}
