@@ -45,7 +45,8 @@ namespace SQL_Planner.SQL_Token_Types.Literals
         public override string ToString()
         {
             // For anything but SQL Server, the date is rewritten as a quoted 'yyyy-MM-dd HH:mm:ss'
-            // string. DateTime.Parse reads the month-first literal with the invariant culture and throws on text it cannot read.
+            // string. DateTime.Parse reads the month-first literal with the invariant culture and
+            // throws on text it cannot read.
             if (Utilities.CurrentSQLExecutionContext != SQLExecutionContext.SQLServer)
             {
                 string dateAsString = AtePortion.Replace("#", "");
