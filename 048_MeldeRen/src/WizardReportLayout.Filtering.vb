@@ -323,8 +323,8 @@ Partial Public Class WizardReportLayout
     ''' them.
     ''' </summary>
     Private Sub btnLargeButtons_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnLargeButtons.Click
-        Resources("ColumnTBWidth") = CDbl(100)
-        Resources("RowTBWidth") = CDbl(100)
+        Resources("ColumnTBWidth") = dblMaxItemWidth
+        Resources("RowTBWidth") = dblMaxItemWidth
     End Sub
 
     Private Sub btnSmallButtons_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnSmallButtons.Click

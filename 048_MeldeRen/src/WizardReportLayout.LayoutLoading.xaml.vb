@@ -133,9 +133,9 @@ Partial Public Class WizardReportLayout
     ''' </summary>
     Private Function GetWidth(ByVal Group As Boolean) As Double
         If Group Then
-            GetWidth = 90
+            GetWidth = dblRowPanelWidth
         Else
-            GetWidth = 20
+            GetWidth = dblColumnPanelWidth
         End If
     End Function
 
@@ -144,7 +144,7 @@ Partial Public Class WizardReportLayout
     ''' </summary>
     Private Function GetHeight(ByVal Group As Boolean) As Double
         If Group Then
-            GetHeight = 22
+            GetHeight = dblRowPanelHeight
         Else
             GetHeight = dblColumnPanelHeight
         End If

@@ -429,19 +429,19 @@ Partial Public Class WizardReportLayout
         ' The width slider runs from dblMinItemWidth (62) to 100. The height slider has minimum
         ' and maximum both 30, so tile height stays fixed at 30.
         sliderItemSize.Minimum = dblMinItemWidth
-        sliderItemSize.Maximum = 100
-        sliderItemSizeHeight.Minimum = 30
-        sliderItemSizeHeight.Maximum = 30
-        sliderItemSize.Value = 100
-        sliderItemSizeHeight.Value = 30
+        sliderItemSize.Maximum = dblMaxItemWidth
+        sliderItemSizeHeight.Minimum = dblMinItemHeight
+        sliderItemSizeHeight.Maximum = dblMaxItemHeight
+        sliderItemSize.Value = dblValueItemWidth
+        sliderItemSizeHeight.Value = dblValueItemHeight
 
         ' These resource values match the slider values set above, so the tiles and the sliders
         ' agree after a reset.
-        Me.Resources("ColumnTBWidth") = 100.0
-        Me.Resources("RowTBWidth") = 100.0
+        Me.Resources("ColumnTBWidth") = dblValueItemWidth
+        Me.Resources("RowTBWidth") = dblValueItemWidth
 
-        Me.Resources("ColumnTBHeight") = 30.0
-        Me.Resources("RowTBHeight") = 30.0
+        Me.Resources("ColumnTBHeight") = dblValueItemHeight
+        Me.Resources("RowTBHeight") = dblValueItemHeight
 
     End Sub
 

@@ -236,10 +236,10 @@ Partial Public Class WizardReportLayoutMetro
             If [switch] Then
 
                 If Vertical Then
-                    ddThis.Width = 90
-                    ddThis.Height = 22
+                    ddThis.Width = dblCollapsedRowPanelWidth
+                    ddThis.Height = dblCollapsedRowPanelHeight
                 Else
-                    ddThis.Width = 20
+                    ddThis.Width = dblCollapsedColumnPanelWidth
                     ddThis.Height = dblCollapsedColumnPanelHeight
                 End If
 
@@ -271,12 +271,12 @@ Partial Public Class WizardReportLayoutMetro
 
                 Select Case CStr(ddThis.Tag)
                     Case "DataColumn", "CalcColumn"
-                        ddThis.Width = 20
+                        ddThis.Width = dblColumnPanelWidth
                     Case "LeftColumn"
-                        ddThis.Width = 20
+                        ddThis.Width = dblLeftColumnPanelWidth
                     Case "RowGroup", "RowGroupCustom"
-                        ddThis.Width = 90
-                        ddThis.Height = 22
+                        ddThis.Width = dblRowPanelWidth
+                        ddThis.Height = dblRowPanelHeight
                 End Select
 
                 If boolIsSpacer Then

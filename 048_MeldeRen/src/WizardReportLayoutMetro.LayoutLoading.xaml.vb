@@ -96,14 +96,14 @@ Partial Public Class WizardReportLayoutMetro
     ''' </summary>
     Private Function GetWidth(ByVal Group As Boolean) As Double
         If Group = True Then
-            Return 90
+            Return dblRowPanelWidth
         Else
-            Return 20
+            Return dblColumnPanelWidth
         End If
     End Function
     Private Function GetHeight(ByVal Group As Boolean) As Double
         If Group = True Then
-            Return 22
+            Return dblRowPanelHeight
         Else
             Return dblColumnPanelHeight
         End If
