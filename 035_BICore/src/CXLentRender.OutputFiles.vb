@@ -363,12 +363,12 @@ ErrHand:
         PreRunBringExcelToFront = False
         PostRunSendExcelToBack = False
 
-        If Left(MacroName, 1) = "*" Then
+        If Left(MacroName, 1) = MACRO_EXCEL_WINDOW_ZORDER_CONTROL_SYMBOL Then
             PreRunBringExcelToFront = True
             MacroName = Mid(MacroName, 2)
         End If
 
-        If Right(MacroName, 1) = "*" Then
+        If Right(MacroName, 1) = MACRO_EXCEL_WINDOW_ZORDER_CONTROL_SYMBOL Then
             PostRunSendExcelToBack = True
             ' A lone "*" is emptied by the leading check, so it sets only the bring-to-front flag.
             MacroName = Left(MacroName, Len(MacroName) - 1)
@@ -386,7 +386,7 @@ ErrHand:
         PostRunSkipRefreshLinks = False
 
         ' Only one leading "~" is removed, so "~~M" gives "~M".
-        If Left(MacroName, 1) = "~" Then
+        If Left(MacroName, 1) = MACRO_EXCEL_NO_REFRESH_AFTER_RUN_SYMBOL Then
             PostRunSkipRefreshLinks = True
             MacroName = Mid(MacroName, 2)
         End If

@@ -351,15 +351,15 @@ Partial Module modMain
         GSesh.Item("RequestUpdateLockRetries") = GetUpdateRequestLockRetries()
         GSesh.Item("RequestUpdateLockRetryLogging") = GetUpdateRequestLockRetryLogging()
 
-        GSesh.Item("SQLConnectTimeoutGlobal") = MapBlank(GAPP.Item("SQLConnectTimeout", "Publisher"), 30)
+        GSesh.Item("SQLConnectTimeoutGlobal") = MapBlank(GAPP.Item("SQLConnectTimeout", "Publisher"), SQL_CONNECT_TIMEOUT_DEFAULT)
 
         GSesh.Item("SQLExecTimeoutDefault") = MapBlank(GAPP.Item("SQLExecTimeoutDefault", "Publisher"), SQL_EXEC_TIMEOUT_DEFAULT)
 
         GSesh.Item("LookupLimit") = CInt(MapBlank(GAPP.Item("LookupLimit", "Publisher"), LOOKUP_LIMIT_DEFAULT))
 
-        GSesh.Item("SQLLookupTimeout") = CInt(MapBlank(GAPP.Item("SQLLookupTimeout", "Publisher"), 30))
+        GSesh.Item("SQLLookupTimeout") = CInt(MapBlank(GAPP.Item("SQLLookupTimeout", "Publisher"), SQL_LOOKUP_EXEC_TIMEOUT_DEFAULT))
 
-        GSesh.Item("SampleLimit") = CInt(MapBlank(GAPP.Item("SampleLimit", "Publisher"), 50))
+        GSesh.Item("SampleLimit") = CInt(MapBlank(GAPP.Item("SampleLimit", "Publisher"), SAMPLE_DATA_DEFAULT))
 
         GSesh.Item("ExcelBusyTimeout") = CInt(MapBlank(GAPP.Item("ExcelBusyTimeout", "Publisher"), LOOKUP_LIMIT_DEFAULT))
 
