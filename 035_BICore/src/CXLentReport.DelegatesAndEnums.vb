@@ -61,7 +61,6 @@ Partial Friend Class CXLentReport
     Private Function GetReportAliasesAndColumnNames(ReportID As Integer)
         Dim sSQL As String
         Dim rs As ADODB.Recordset
-        Dim data
 
         ' Only entities of type 2 that have a matching expression row are returned, in sequence_id
         ' order.
@@ -76,9 +75,7 @@ Partial Friend Class CXLentReport
 
         rs = GData.GetDataRecordset(sSQL)
         ' No return type is declared, so callers receive the recordset as an Object.
-        data = rs
-
-        Return data
+        Return rs
 
     End Function
 

@@ -585,13 +585,10 @@ Partial Class CXLentReport
     Public ReadOnly Property TemplateFile As String
         Get
             Dim strTemplateName As String
-            Dim strTemplateFileName As String
 
             strTemplateName = Trim(MapNull(RawData.Fields("output_template").Value, ""))
 
-            strTemplateFileName = modIxsaNixReport.GetFullTemplateFilePath(strTemplateName, IsUsingBluePrintTemplate(), DerivedField("DynamicTemplePath"))
-
-            Return strTemplateFileName
+            Return modIxsaNixReport.GetFullTemplateFilePath(strTemplateName, IsUsingBluePrintTemplate(), DerivedField("DynamicTemplePath"))
         End Get
     End Property
 

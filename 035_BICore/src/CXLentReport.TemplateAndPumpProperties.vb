@@ -602,9 +602,7 @@ Partial Class CXLentReport
 
 			' Reports that are not cube definitions return 0.
 			If IsCubeDefinition() Then
-				Dim lintDimensionCount As Integer
-				lintDimensionCount = GetCubeDefDimensionCount(ID)
-				Return lintDimensionCount
+				Return GetCubeDefDimensionCount(ID)
 			End If
 
 		End Get

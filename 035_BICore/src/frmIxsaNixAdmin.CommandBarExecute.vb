@@ -652,8 +652,7 @@ ErrorHandler:
         Dim strKey As String = "png" + id.ToString
         ' TryCast gives Nothing when the resource is missing or is not a Bitmap. Callers must
         ' allow for a command with no image.
-        Dim img = TryCast(My.Resources.ResourceManager.GetObject(strKey), Drawing.Bitmap)
-        Return img
+        Return TryCast(My.Resources.ResourceManager.GetObject(strKey), Drawing.Bitmap)
     End Function
 
 End Class
