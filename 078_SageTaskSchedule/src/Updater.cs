@@ -190,6 +190,7 @@ namespace Sage.TaskSchedule
             Task<bool> task = System.Threading.Tasks.Task.Run(() =>
             {
                 DateTime beforeTrigger = DateTime.Now;
+                beforeTrigger = beforeTrigger.AddTicks(-(beforeTrigger.Ticks % TimeSpan.TicksPerSecond));
                 using (EventLog eventLog = new EventLog(UpdateEventLogName) { Source = UpdateTaskEventLogSource })
                     eventLog.WriteEntry(EventLogEntry);
 
@@ -202,26 +203,27 @@ namespace Sage.TaskSchedule
                     while (!found)
                     {
                         found = eventLog.Entries.Cast<EventLogEntry>()
-                            .Where(x => x.TimeWritten > beforeTrigger &&
+                            .Where(x => x.TimeWritten >= beforeTrigger &&
                                 x.Source == UpdateExeEventLogSource &&
                                 x.InstanceId == TriggerEventId)
                             .Select(x => new { x.TimeWritten, x.Message, x.InstanceId })
                             .FirstOrDefault() != null;
 
-                        if ((Environment.TickCount - timerStart) >= 15000)
+                        if ((Environment.TickCount - timerStart) >= Timeout)
                             break;
 
                         if (!found)
-                            Thread.Sleep(1000);
+                            Thread.Sleep(InitializeDelay);
                     }
 
                     if (!found)
                         return false;
 
+                    timerStart = Environment.TickCount;
                     while (running == false)
                     {
                         var result = eventLog.Entries.Cast<EventLogEntry>()
-                            .Where(x => x.TimeWritten > beforeTrigger &&
+                            .Where(x => x.TimeWritten >= beforeTrigger &&
                                 x.Source == UpdateExeEventLogSource &&
                                 (x.InstanceId == SuccessEventId ||
                                     x.InstanceId == FailureEventId))
@@ -239,7 +241,12 @@ namespace Sage.TaskSchedule
                         }
                         else
                         {
-                            Thread.Sleep(3000);
+                            // Gives up once the updater has been gone for the timeout without a result.
+                            if (Process.GetProcessesByName(Path.GetFileNameWithoutExtension(TaskExecutable)).Length > 0)
+                                timerStart = Environment.TickCount;
+                            else if ((Environment.TickCount - timerStart) >= Timeout)
+                                break;
+                            Thread.Sleep(RunningDelay);
                         }
                     }
                     return false;
