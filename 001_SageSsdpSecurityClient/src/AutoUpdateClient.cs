@@ -561,9 +561,8 @@ namespace Sage.Ssdp.Security.Client
 			UpdateDownloader dl = new UpdateDownloader(this.GetProxy(), resolvedUpdate, this.DownloadDir, this.ConnectTimeout, requestId);
 			
 			// Both dictionaries get their entry before the handlers are attached and the thread
-			// starts. dl_Message, dl_ProgressUpdated and dl_Complete index
-			// _raisedEvents[requestId] directly and would throw KeyNotFoundException for an id
-			// that is not registered yet.
+			// starts. dl_Message, dl_ProgressUpdated and dl_Complete drop the events of an id
+			// that is not registered, or no longer is.
 			lock(_sharedSyncRoot)
 			{
 				// The caller's own update object is stored, not resolvedUpdate, so event handlers
@@ -669,6 +668,7 @@ namespace Sage.Ssdp.Security.Client
 				if(timeOutTime < DateTime.UtcNow)
 				{
 					this.OnDownloadCompleted(command, false, "Download has timed out.");
+					this.CancelDownload(command);
 					processingComplete = true;
 				}
 				System.Threading.Thread.Sleep(10);
@@ -722,7 +722,8 @@ namespace Sage.Ssdp.Security.Client
 		{
 			lock(_raisedEventsSyncRoot)
 			{
-				_raisedEvents[args.EventData.RequestId].Enqueue(args);
+				Queue<EventArgs> q;
+				if(_raisedEvents.TryGetValue(args.EventData.RequestId, out q)) q.Enqueue(args);
 			}
 		}
 		[ComVisible(false)]				
@@ -730,7 +731,8 @@ namespace Sage.Ssdp.Security.Client
 		{
 			lock(_raisedEventsSyncRoot)
 			{
-				_raisedEvents[args.EventData.RequestId].Enqueue(args);
+				Queue<EventArgs> q;
+				if(_raisedEvents.TryGetValue(args.EventData.RequestId, out q)) q.Enqueue(args);
 			}
 		}
 		[ComVisible(false)]				
@@ -738,7 +740,8 @@ namespace Sage.Ssdp.Security.Client
 		{
 			lock(_raisedEventsSyncRoot)
 			{
-				_raisedEvents[args.EventData.RequestId].Enqueue(args);
+				Queue<EventArgs> q;
+				if(_raisedEvents.TryGetValue(args.EventData.RequestId, out q)) q.Enqueue(args);
 			}
 		}		
 
