@@ -44,8 +44,9 @@ namespace Evdavia.NET.Metadata
             get { return _ID; }
             set
             {
-                // Unlike Report.ID, setting this does not clear the cached Reports list.
+                // Like Report.ID, setting this clears the cached Reports list.
                 _ID = value;
+                _reports = null;
             }
         }
 
