@@ -396,8 +396,8 @@ namespace Evdavia.NET.Metadata
                 // If the right table is the same as the previous right table, only the extra join condition is added.
                 if (rightTable == previousRightTable)
                 {
-                    // These names are not passed through the delimiting calls used for a new join.
-                    output += string.Format(" AND {0}.{1} = {2}.{3}", leftTable, leftField, rightTable, rightField);
+                    // These names are passed through the same delimiting calls used for a new join.
+                    output += string.Format(" AND {0}.{1} = {2}.{3}", _report.Connection.GetTableNameDelimited(leftTable), _report.Connection.GetFieldNameDelimited(leftField), _report.Connection.GetTableNameDelimited(rightTable), _report.Connection.GetFieldNameDelimited(rightField));
                     continue;
                 }
 
