@@ -175,6 +175,8 @@ namespace ValmeVex.Data.MemoryDB
             string key = GetUsageOrderQueueKey(tableName, indexKey);
             KeyValuePair<string, string> kvp = _indexusageorderqueue[key];
             _indexusageorderqueue.Remove(key);
+            // Copying compacts the entries, so the next Add cannot reuse the freed slot.
+            _indexusageorderqueue = new Dictionary<string, KeyValuePair<string, string>>(_indexusageorderqueue);
             _indexusageorderqueue.Add(key, kvp);
         }
         
