@@ -14,11 +14,12 @@ namespace ValmeVex.Data.MemoryDB
         }
 
         /// <summary>
-        /// No table name is added here, unlike the other steps, so the table-name list gains no
+        /// An empty table name is added here, as in the other steps, so the table-name list gains an
         /// entry for this column.
         /// </summary>
         public ISELECTCOLUMN COLUMN(string columnName)
         {
+            _select.AddColumnTableName("");
             _select.AddColumn(columnName, SELECT.AggregateTypes.NONE);
 
             return new SELECTCOLUMN(_select);
