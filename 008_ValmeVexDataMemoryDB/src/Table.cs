@@ -306,6 +306,16 @@ namespace ValmeVex.Data.MemoryDB
 
             c = _columns[columnName];
 
+            // With no filter columns, every row (optionally narrowed by the extra row numbers) is summed.
+            if (filterColumns.Length == 0)
+            {
+                foreach (int rn in FilterAndGetRowNumbersList(filterColumns, filterColumnValues, additionalRowNumbersToFilter))
+                {
+                    s = s + Convert.ToDouble(c[rn]);
+                }
+                return s;
+            }
+
             // Note: The code below dynamically creates a set of nested for loops for n loops. 
             // The nested for loops have the effect of finding the cartesian 
             // product of multiple lists of the column values in the predicate.
@@ -436,9 +446,8 @@ namespace ValmeVex.Data.MemoryDB
 
             foreach (int rn in filteredRowNumbers)
             {
-                // The unboxing cast requires each cell to be a boxed double. A boxed int or
-                // decimal throws InvalidCastException.
-                s = s + (double)c[rn];
+                // Each cell is converted to double, so boxed int or decimal values are accepted.
+                s = s + Convert.ToDouble(c[rn]);
             }
 
             // Release the index out of memory
@@ -590,7 +599,7 @@ namespace ValmeVex.Data.MemoryDB
                     newcbase.Clear();
 
                     // All column values
-                    foreach (string c in rowvallist)
+                    foreach (string c in rowvallist.Select(v => v == null ? null : v.ToString()))
                     {
                         // All different combinations so far                 
                         foreach (List<string> l in cbase)
