@@ -154,6 +154,7 @@ namespace Evdavia.UNISQL.SQL_Patterns.ComplexPatterns
                         IsContained = true;
                         ConsumedParts.Add(tokensOrPatterns[i]);
                         i++;
+                        if (i >= tokensOrPatterns.Count) { break; }
                         continue;
                     }
                     else if (last_added == null && IsContained)
@@ -166,7 +167,9 @@ namespace Evdavia.UNISQL.SQL_Patterns.ComplexPatterns
                 else if (tokensOrPatterns[i].GetType() == typeof(WhiteSpaceSequence))
                 {
                     ConsumedParts.Add(tokensOrPatterns[i]);
-                    i++; continue;
+                    i++;
+                    if (i >= tokensOrPatterns.Count) { break; }
+                    continue;
                 }
                 else
                 {
