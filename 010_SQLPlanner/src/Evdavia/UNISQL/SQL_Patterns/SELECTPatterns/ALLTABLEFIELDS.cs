@@ -255,7 +255,8 @@ public class ALLTABLEFIELDS : ISQLPatternEater
             ConsumedParts.Add(tokensOrPatterns[itsp + 1]);
             ConsumedParts.Add(tokensOrPatterns[itsp + 2]);
             consumed.Add(tokensOrPatterns[itsp]);
-            consumed.Add(tokensOrPatterns[itsp]);
+            consumed.Add(tokensOrPatterns[itsp + 1]);
+            consumed.Add(tokensOrPatterns[itsp + 2]);
             TableName = (tokensOrPatterns[itsp] as UNKOWNWord).AtePortion;
         }
 
