@@ -13,7 +13,7 @@ namespace Evdavia.UNISQL
         /// </summary>
         public ISQLEater GetNew()
         {
-            return Type.Assembly.CreateInstance(Type.Name) as ISQLEater;
+            return Type.Assembly.CreateInstance(Type.FullName) as ISQLEater;
         }
     }
 
