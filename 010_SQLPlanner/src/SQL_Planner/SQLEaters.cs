@@ -533,9 +533,11 @@ namespace SQL_Planner
             eatResult.AteSomething = false;
             eatResult.AtePortion = "";
 
-            // Prefix match only: a table named T also eats the start of "TABLE", as no word
-            // boundary is checked.
-            if (SQLDinner.ToUpper().IndexOf(this.Name.ToUpper()) == 0)
+            // The name must not be followed by an identifier character, so a table named T does
+            // not eat the start of "TABLE".
+            if (SQLDinner.ToUpper().IndexOf(this.Name.ToUpper()) == 0
+                && (SQLDinner.Length == this.Name.Length
+                    || !(char.IsLetterOrDigit(SQLDinner[this.Name.Length]) || SQLDinner[this.Name.Length] == '_')))
             {
                 eatResult.AteSomething = true;
                 eatResult.AtePortion = SQLDinner.Substring(0, this.Name.Length);
