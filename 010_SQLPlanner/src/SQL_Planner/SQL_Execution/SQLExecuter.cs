@@ -470,6 +470,12 @@ namespace SQL_Planner.SQL_Execution
             {
                 if (fromPart is IJOIN)
                 {
+                    // The ON clause of a LEFT JOIN only narrows the joined table. The preserved
+                    // table keeps all of its rows.
+                    if (fromPart is LEFTJOIN && !fortables.Exists(t => t.TableName.ToUpper() == (fromPart as IJOIN).Table.TableName.ToUpper()))
+                    {
+                        continue;
+                    }
                     // Only joins whose conditions sit in a container are used. Filters from
                     // different joins are ORed, so rows that any one join needs are kept.
                     if ((fromPart as IJOIN).JoinConditions == null)
@@ -1166,12 +1172,26 @@ namespace SQL_Planner.SQL_Execution
 
                     var optimFilter = "";
                     var joinFilter = "";
-                    // Each pass overwrites optimFilter, so the filter that is kept comes from the
-                    // last SELECT in the list.
+                    // The filters of all SELECTs are ORed. If any SELECT needs all rows, no
+                    // filter is applied.
+                    var allRowsNeeded = false;
                     foreach (var objSELQuery in objSELQueries)
                     {
-                        optimFilter = GetOptimizationFilter(fortables, objSELQuery);
+                        var queryFilter = GetOptimizationFilter(fortables, objSELQuery);
+                        if (queryFilter == "")
+                        {
+                            allRowsNeeded = true;
+                        }
+                        else
+                        {
+                            if (optimFilter != "")
+                            {
+                                optimFilter += "\r\n OR ";
+                            }
+                            optimFilter += "(" + queryFilter + ")";
+                        }
                     }
+                    optimFilter = (allRowsNeeded || optimFilter == "") ? "" : "(" + optimFilter + ")";
 
                     if (_hints != null)
                     {
