@@ -278,7 +278,8 @@ namespace SQL_Planner.SQL_Execution
         public void CreateTablesFromDataTable(DataTable dataTable, List<TABLEFIELDSPECIFIER> selectedFields)
         {
             System.Data.Odbc.OdbcConnection conn = new OdbcConnection(_workerADODBConnStr);
-
+            try
+            {
             conn.Open();
 
             List<string> TableNames = new List<string>();
@@ -310,7 +311,8 @@ namespace SQL_Planner.SQL_Execution
                     if (tableSQL_Fields != "")
                         tableSQL_Fields = tableSQL_Fields + ",";
 
-                    // Only string, Int16/32/64, double/float and DateTime are mapped here.
+                    // String, Int16/32/64, double/float and DateTime are mapped here. Bool, decimal
+                    // and byte use GetFieldSQLDefinition.
                     if (col.DataType == typeof(string))
                     {
                         tableSQL_Fields = tableSQL_Fields + string.Format("[{0}] TEXT({1}) NULL", selectedFields[cRec].FieldName, 255);
@@ -327,6 +329,10 @@ namespace SQL_Planner.SQL_Execution
                     {
                         tableSQL_Fields = tableSQL_Fields + string.Format("[{0}] Date NULL", selectedFields[cRec].FieldName);
                     }
+                    if (col.DataType == typeof(bool) || col.DataType == typeof(decimal) || col.DataType == typeof(byte))
+                    {
+                        tableSQL_Fields = tableSQL_Fields + GetFieldSQLDefinition(col, selectedFields[cRec].FieldName);
+                    }
                 }
 
                 tableSQL = tableSQL + tableSQL_Fields + ")";
@@ -335,6 +341,7 @@ namespace SQL_Planner.SQL_Execution
                 cmdSetDatabase.CommandText = tableSQL;
 
                 cmdSetDatabase.ExecuteNonQuery();
+                cmdSetDatabase.Dispose();
             }
             //*************insert into table***********************
             foreach (DataRow row in dataTable.Rows)
@@ -371,8 +378,8 @@ namespace SQL_Planner.SQL_Execution
                                 if (_dbType == "ACCESS")
                                 {
                                     // Access date literals use # delimiters around the value's
-                                    // default ToString text.
-                                    tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                    // month-first invariant text.
+                                    tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                                 }
                                 else
                                 {
@@ -405,7 +412,13 @@ namespace SQL_Planner.SQL_Execution
                     cmdSetDatabase.CommandText = tableSQL;
 
                     cmdSetDatabase.ExecuteNonQuery();
+                    cmdSetDatabase.Dispose();
                 }
+            }
+            }
+            finally
+            {
+                conn.Dispose();
             }
         }
 
@@ -1958,9 +1971,9 @@ namespace SQL_Planner.SQL_Execution
                 rs.Fields[fname].Precision = fieldIn.Precision;
                 rs.Fields[fname].NumericScale = fieldIn.NumericScale;
                 const int isNull = 0x00000040;
-                // Clears every attribute bit except the one in isNull. The field's nullability
-                // therefore matches the source and no other flags are copied.
-                rs.Fields[fname].Attributes = fieldIn.Attributes & isNull;
+                // Clears every attribute bit except the one in isNull and the is-nullable bit. The
+                // field's nullability therefore matches the source and no other flags are copied.
+                rs.Fields[fname].Attributes = fieldIn.Attributes & (isNull | (int)ADODB.FieldAttributeEnum.adFldIsNullable);
             }
 
             return rs;
