@@ -142,6 +142,7 @@ namespace SQL_Planner.SQL_Patterns.AGGREGATEPatterns
                     per.OriginalBeforEat.Add(sqlParts[i]);
                 }
                 this.AtePortion = per.AtePortion;
+                this.Parts = per.AtePortion.Cast<object>().ToList();
             }
 
             return per;
@@ -213,8 +214,8 @@ namespace SQL_Planner.SQL_Patterns.AGGREGATEPatterns
             return this.ToString(null);
         }
         /// <summary>
-        /// Parts[0] supplies the function name, so this needs TryEatMixed to have succeeded first;
-        /// after TryEat alone Parts is null.
+        /// Parts[0] supplies the function name, so this needs TryEat or TryEatMixed to have
+        /// succeeded first.
         /// </summary>
         public string ToString(Utilities.Renamer renamer)
         {
