@@ -111,17 +111,20 @@ namespace SQL_Planner.SQL_Patterns
                                     {
                                         if (!(capturedConditions[t] is OpenRoundBracket))
                                         {
-                                            if (capturedConditions[t] is IValue && !(capturedConditions[t - 1] is OpenRoundBracket) && !(capturedConditions[t - 1] is Comma))
+                                            int p = t - 1;
+                                            while (capturedConditions[p] is WhiteSpaceSequence)
+                                                p--;
+                                            if (capturedConditions[t] is IValue && !(capturedConditions[p] is OpenRoundBracket) && !(capturedConditions[p] is Comma))
                                             {
                                                 abort = false;
                                                 break;
                                             }
-                                            if (capturedConditions[t] is Comma && !(capturedConditions[t - 1] is IValue))
+                                            if (capturedConditions[t] is Comma && !(capturedConditions[p] is IValue))
                                             {
                                                 abort = false;
                                                 break;
                                             }
-                                            if (capturedConditions[t] is CloseRoundBracket && !(capturedConditions[t - 1] is IValue))
+                                            if (capturedConditions[t] is CloseRoundBracket && !(capturedConditions[p] is IValue))
                                             {
                                                 abort = false;
                                                 break;
