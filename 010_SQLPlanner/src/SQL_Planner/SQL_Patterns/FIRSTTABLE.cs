@@ -69,8 +69,8 @@ namespace SQL_Planner.SQL_Patterns
                                         typeof(UNKOWNWord)
                                     };
 
-            // The four checks are not exclusive, so a later match overwrites matchType while the
-            // flags set by earlier matches stay true.
+            // The four checks are not exclusive, so a later match keeps the longer matchType already
+            // set, and the flags set by earlier matches stay true.
             bool isPattern = false;
             bool isFullDBDotTable = false;
             bool isAsAlias = false;
@@ -85,7 +85,7 @@ namespace SQL_Planner.SQL_Patterns
             {
                 isPattern = true;
                 isFullDBDotTable = true;
-                matchType = firstTable;
+                matchType = matchType ?? firstTable;
             }
             if (Utilities.DoesSQLPatternMatch(firstTableOnlyAS, sqlParts))
             {
@@ -96,7 +96,7 @@ namespace SQL_Planner.SQL_Patterns
             if (Utilities.DoesSQLPatternMatch(firstTableNoAS, sqlParts))
             {
                 isPattern = true;                
-                matchType = firstTableNoAS;
+                matchType = matchType ?? firstTableNoAS;
             }
 
 
