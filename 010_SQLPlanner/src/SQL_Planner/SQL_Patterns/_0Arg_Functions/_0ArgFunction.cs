@@ -57,11 +57,12 @@ namespace SQL_Planner.SQL_Patterns._0Arg_Functions
                     {
                         if (tokensOrPatterns[itsp] is NOW)
                         {
-                            // When NOW is directly followed by something other than a bracket, it
-                            // stays matched on its own. After a bracket, any other token rejects
-                            // the match.
-                            if (i == itsp + 1) //NOW directly followed by something other than a bracket: keep NOW on its own
+                            // When NOW is followed by something other than a bracket, it stays
+                            // matched on its own and consumes nothing after it. After a bracket,
+                            // any other token rejects the match.
+                            if (pp.Count == 1) //NOW followed by something other than a bracket: keep NOW on its own
                             {
+                                ConsumedParts.RemoveRange(1, ConsumedParts.Count - 1);
                                 break;
                             }
                             else
