@@ -175,6 +175,7 @@ namespace SQL_Planner
                     }
                     working.AtePortion += remainingString.Substring(0, 1);
                     remainingString = remainingString.Substring(1);
+                    startAteWorkingStrPtr += 1;
 
                 }
 
