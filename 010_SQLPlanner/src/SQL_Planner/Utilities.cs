@@ -319,11 +319,12 @@ namespace SQL_Planner
         public static bool DoesSQLPatternMatch(System.Type[] pattern, List<ISQLEater> sqlParts)
         {
             bool matches = true;
+            int extraEaten = 0;
             for (int currentPatternSize = 0; currentPatternSize < pattern.Length; currentPatternSize++)
             {
                 // A pattern longer than the remaining tokens fails here, before any index goes out
                 // of range.
-                if (currentPatternSize > sqlParts.Count -1)
+                if (currentPatternSize + extraEaten > sqlParts.Count -1)
                 {//2015-08-20 this check for myClass = 0+1 to get out of loop at end if the pattern being matching against is bigger than the sql remaining t omatch (see below for <= ...>=
                     matches = false;
                     break;
@@ -351,7 +352,7 @@ namespace SQL_Planner
 
                 if (isEater)
                 {
-                    if (sqlParts[currentPatternSize].GetType() != pattern[currentPatternSize])
+                    if (sqlParts[currentPatternSize + extraEaten].GetType() != pattern[currentPatternSize])
                     {
                         matches = false;
                         break;
@@ -359,13 +360,15 @@ namespace SQL_Planner
                  }
                 else if(isPatternEater)
                 {
-                    // Only success is checked here, not how many tokens the pattern eater used.
-                    // The next pattern slot is still compared against the next single token.
-                    if (((ISQLPatternEater)Activator.CreateInstance(pattern[currentPatternSize])).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize)).AteSomething == false)
+                    // The next pattern slot is compared against the first token after the ones
+                    // the pattern eater used.
+                    PatternEatResult patternEaten = ((ISQLPatternEater)Activator.CreateInstance(pattern[currentPatternSize])).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize + extraEaten));
+                    if (patternEaten.AteSomething == false)
                     {
                         matches = false;
                         break;
                     }
+                    extraEaten += patternEaten.AtePortion.Count() - 1;
                 }
             }
             return matches;
@@ -378,12 +381,13 @@ namespace SQL_Planner
           public static bool DoesSQLPatternMatch2(System.Type[] pattern, List<SQL_Planner.Interfaces.ISQLEater> sqlParts, int itsp)
         {
             bool matches = true;
+            int extraEaten = 0;
              
             for (int currentPatternSize = 0; currentPatternSize < pattern.Length; currentPatternSize++)
             {
                 // Fails once pattern position plus offset runs past the last token, so a pattern
                 // that would reach beyond the end never matches.
-                if (currentPatternSize + itsp > sqlParts.Count - 1)
+                if (currentPatternSize + itsp + extraEaten > sqlParts.Count - 1)
                 {//2015-08-20 this check for myClass = 0+1 to get out of loop at end if the pattern being matching against is bigger than the sql remaining t omatch (see below for <= ...>=
                     matches = false;
                     break;
@@ -408,7 +412,7 @@ namespace SQL_Planner
 
                 if (isEater)
                 {
-                if (sqlParts[currentPatternSize + itsp].GetType() != pattern[currentPatternSize])
+                if (sqlParts[currentPatternSize + itsp + extraEaten].GetType() != pattern[currentPatternSize])
                 {
                     matches = false;
                     break;
@@ -416,11 +420,13 @@ namespace SQL_Planner
                 }
                 else if (isPatternEater)
                 {
-                    if (((ISQLPatternEater)Activator.CreateInstance(pattern[currentPatternSize])).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize + itsp)).AteSomething == false)
+                    PatternEatResult patternEaten = ((ISQLPatternEater)Activator.CreateInstance(pattern[currentPatternSize])).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize + itsp + extraEaten));
+                    if (patternEaten.AteSomething == false)
                     {
                         matches = false;
                         break;
                     }
+                    extraEaten += patternEaten.AtePortion.Count() - 1;
                 }
             }
             return matches;
@@ -433,7 +439,7 @@ namespace SQL_Planner
         public static bool DoesMixedSQLPatternMatch(Type[] pattern, List<object> tokensOrPatterns, int itsp)
         {
             bool matches = true;
-            if (pattern.Length > tokensOrPatterns.Count) return false;
+            if (pattern.Length + itsp > tokensOrPatterns.Count) return false;
             for (int currentPatternSize = 0; currentPatternSize < pattern.Length; currentPatternSize++)
             {
                 if (pattern[currentPatternSize] != tokensOrPatterns[currentPatternSize + itsp].GetType() )
@@ -530,7 +536,7 @@ namespace SQL_Planner
                     break;
                 }
 
-                if (pattern[currentPatternSize] is ISQLEater)
+                if (typeof(ISQLEater).IsAssignableFrom(pattern[currentPatternSize]))
                 {
                     if (sqlParts[currentPatternSize].GetType() != pattern[currentPatternSize])
                     {
@@ -538,9 +544,9 @@ namespace SQL_Planner
                         break;
                     }
                 }
-                else if (pattern[currentPatternSize] is ISQLPatternEater)
+                else if (typeof(ISQLPatternEater).IsAssignableFrom(pattern[currentPatternSize]))
                 {
-                    if (((ISQLPatternEater)pattern[currentPatternSize]).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize)).AteSomething == false)
+                    if (((ISQLPatternEater)Activator.CreateInstance(pattern[currentPatternSize])).TryEat(Utilities.CopyListOfSQLEaters(sqlParts, currentPatternSize)).AteSomething == false)
                     {
                         matches = false;
                         break;
