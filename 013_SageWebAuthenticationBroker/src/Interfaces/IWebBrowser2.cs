@@ -98,6 +98,10 @@ namespace Sage.WebAuthenticationBroker.Interfaces
 
         [DispId(500)]
         void Navigate2([In] ref object url, [In] ref object flags, [In] ref object targetFrameName, [In] ref object postData, [In] ref object headers);
+        [DispId(0x1f5)]
+        int QueryStatusWB([In] int cmdID);
+        [DispId(0x1f6)]
+        void ExecWB([In] int cmdID, [In] int cmdexecopt, [In] ref object pvaIn, [In, Out] ref object pvaOut);
         [DispId(0x1f7)]
         void ShowBrowserBar([In] ref object pvaClsid, [In] ref object pvarShow, [In] ref object pvarSize);
         [DispId(-525)]
