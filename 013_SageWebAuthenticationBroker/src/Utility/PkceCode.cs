@@ -18,8 +18,8 @@ namespace Sage.WebAuthenticationBroker.Utility
         {
             using (RandomNumberGenerator random = RandomNumberGenerator.Create())
             {
-                char[] text = new char[32];
-                // Four random bytes are drawn for each of the 32 characters, and each group of
+                char[] text = new char[43];
+                // Four random bytes are drawn for each of the 43 characters, and each group of
                 // four is read as one UInt32.
                 byte[] buffer = new byte[text.Length * 4];
 
