@@ -152,7 +152,7 @@ namespace RenteTo.Reporting
             if (typical.Checked)
             {
                 constantColumnWidthTextBox.Text = "36.0";
-                exportObjectFormatting.Checked = false;
+                exportObjectFormatting.Checked = true;
                 exportImages.Checked = false;
                 useWorksheetFunctions.Checked = true;
                 maintainRelativeObjectPosition.Checked = false;
