@@ -287,8 +287,8 @@ namespace Evdavia.NET.Metabase
 			string dateString = "";
 			// The # delimiters make this a date literal in Access SQL. The month is written as an
 			// abbreviated name so day and month cannot be swapped, but that name comes from the
-			// current culture.
-			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss") + "#";
+			// invariant culture.
+			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
 
 			return "insert into request_archive select * from request WHERE (starttime < " + dateString + ")";
 		}
@@ -299,7 +299,7 @@ namespace Evdavia.NET.Metabase
 		public static string DeleteRequestsOlderThan(System.DateTime date)
 		{
 			string dateString = "";
-			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss") + "#";
+			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
 
 			return "delete from request WHERE StartTime < " + dateString;
 		}
@@ -310,7 +310,7 @@ namespace Evdavia.NET.Metabase
 		public static string DeleteArchivedRequestsOlderThan(System.DateTime date)
 		{
 			string dateString = "";
-			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss") + "#";
+			dateString = "#" + date.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
 
 			return "delete from request_archive WHERE StartTime < " + dateString;
 		}		
@@ -321,7 +321,7 @@ namespace Evdavia.NET.Metabase
 		public static string HangingOrTerminationRequestedRequests(int runningStatus, System.DateTime hangDateCompare)
 		{
 			String dateString = "";
-			dateString = "#" + hangDateCompare.ToString("dd/MMM/yyyy HH:mm:ss") + "#";
+			dateString = "#" + hangDateCompare.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
 			// A row matches only while it has the running status, either because it started before
 			// the cutoff or because RequestTerminate is -1. Rows are limited to this machine
 			// through MachineName.
