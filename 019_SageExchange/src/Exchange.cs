@@ -295,7 +295,7 @@ namespace Sage.Exchange
             {
                 // Any failure to start the process, including a Win32Exception, is reported as
                 // false.
-                return ProcessAsUser.StartAsCurrentUser(exe, false) != null;
+                return ProcessAsUser.StartAsCurrentUser("\"" + exe + "\"", false) != null;
             }
             catch
             {
