@@ -210,9 +210,9 @@ namespace Sage.Erp100.Launcher.BootstrapState
 			}
 			catch (Exception)
 			{
-				// An unreadable or malformed file yields a fresh state with no settings loaded,
-				// not the defaults, so its fields stay null or zero.
-				return new State(false);
+				// An unreadable or malformed file yields no state, so the other file or the
+				// defaults apply.
+				return null;
 			}
 		}
 	}
