@@ -94,10 +94,12 @@ namespace Sage.Fenrerix.Models
         /// ContactEmailTrxReceiptDefault's setter writes.
         /// </summary>
         public bool ShouldSerializeEmailTrxReceipt() { return _shouldSerialize.ContainsKey("ContactEmailTrxReceiptDefault") && _shouldSerialize["ContactEmailTrxReceiptDefault"]; }
+        public bool ShouldSerializeContactEmailTrxReceiptDefault() { return ShouldSerializeEmailTrxReceipt(); }
         public bool ShouldSerializeDefaultCC() { return _shouldSerialize.ContainsKey("DefaultCC") && _shouldSerialize["DefaultCC"]; }
         public bool ShouldSerializeDefaultAch() { return _shouldSerialize.ContainsKey("DefaultAch") && _shouldSerialize["DefaultAch"]; }
         public bool ShouldSerializeShowContactNotes() { return _shouldSerialize.ContainsKey("ShowContactNotes") && _shouldSerialize["ShowContactNotes"]; }
         public bool ShouldSerializeShowContactFiles() { return _shouldSerialize.ContainsKey("ShowContactFiles") && _shouldSerialize["ShowContactFiles"]; }
+        public bool ShouldSerializeRecurringNotificationDaysDefault() { return _shouldSerialize.ContainsKey("RecurringNotificationDaysDefault") && _shouldSerialize["RecurringNotificationDaysDefault"]; }
         /// <summary>
         /// Links assigned null is still omitted by ToString because null values are ignored.
         /// </summary>
