@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Net.Http;
 using System.Reflection;
+using System.Globalization;
 using System.Text;
 using Newtonsoft.Json;
 using System.Net.Http.Headers;
@@ -129,7 +130,7 @@ namespace Sage.Fenrerix.Models
                             foreach (var item in _itemList)
                             {
 
-                                StringContent scItemList = new StringContent(item.Value.ToString());
+                                StringContent scItemList = new StringContent(item.Value.ToString(CultureInfo.InvariantCulture));
 
                                 string itemList = FormContentName + "[" + attribute.PropertyName + "]" + "[" + item.Key + "]";
 
@@ -157,7 +158,7 @@ namespace Sage.Fenrerix.Models
                                 val = (bool)val == true ? 1 : 0;
                             }
 
-                            StringContent value = new StringContent(val.ToString());
+                            StringContent value = new StringContent(Convert.ToString(val, CultureInfo.InvariantCulture));
 
                             string itemValue = FormContentName + "[" + attribute.PropertyName + "]";
 
@@ -387,6 +388,11 @@ namespace Sage.Fenrerix.Models
         public bool ShouldSerializeDateOfBirthYear()
         {
             return this._shouldSerialize.ContainsKey("DateOfBirthYear") && this._shouldSerialize["DateOfBirthYear"];
+        }
+
+        public bool ShouldSerializeSsnLastFour()
+        {
+            return this._shouldSerialize.ContainsKey("SsnLastFour") && this._shouldSerialize["SsnLastFour"];
         }
 
         public bool ShouldSerializeSendEmail()
