@@ -129,12 +129,10 @@ namespace Evdavia.NET.ReportingTrees
                 object otherRange = otherTheSelectedRange.GetType().InvokeMember("Value",
                            System.Reflection.BindingFlags.GetProperty, null, otherTheSelectedRange, null);
 
-                // The cast fails when startRow equals endRow, because a single cell's Value is a
-                // scalar and not an array.
-                otherColumnRanges.Add((Array)otherRange);
+                otherColumnRanges.Add(ToCellArray(otherRange));
             }
 
-            Array aRange = (Array)aRange1;
+            Array aRange = ToCellArray(aRange1);
             // Values are stored in a 2-dimensional array in the following diagram. 
 
             /*
@@ -187,7 +185,7 @@ namespace Evdavia.NET.ReportingTrees
                         {
                             // The filter array shares row indexes with the searched range because
                             // both were read over startRow to endRow.
-                            object valfilterObj = (cellFilterRange as Array).GetValue(i, 1);
+                            object valfilterObj = ToCellArray(cellFilterRange).GetValue(i, 1);
 
                             if (valfilterObj != null)
                             {
@@ -231,6 +229,16 @@ namespace Evdavia.NET.ReportingTrees
             return foundValues;
         }
 
+
+        /// Returns a range value as a 2-D array based at 1, wrapping the scalar of a single cell.
+        private static Array ToCellArray(object value)
+        {
+            Array values = value as Array;
+            if (values != null) return values;
+            Array single = Array.CreateInstance(typeof(object), new int[] { 1, 1 }, new int[] { 1, 1 });
+            single.SetValue(value, 1, 1);
+            return single;
+        }
 
         /// Function to get all the Reporting Tree entities
         private static List<ReportTreeEntity> GetAllReportingTreeEntities(ReportTreeEntity startingFrom, int level)
