@@ -7,7 +7,7 @@ namespace Evdavia.NET.ReportingTrees
     {
         private string LHS
         {
-            // Only the parts before and after the first " OR " are used; later ones are dropped.
+            // The parts before and after the first " OR ".
             get { string s = Regex.Split(this.MatchRuleString, " OR ", RegexOptions.IgnoreCase)[0]; if (!string.IsNullOrEmpty(s)) { s = s.Trim(); } return s; }
         }
         private string RHS
@@ -21,8 +21,12 @@ namespace Evdavia.NET.ReportingTrees
         }
         public bool IsMatch(string stringToCheck)
         {
-            // Either side matching as a simple pattern is enough.
-            return (MatchUtilities.IsSimpleMatch(stringToCheck, LHS) || MatchUtilities.IsSimpleMatch(stringToCheck, RHS));
+            // Any alternative matching as a simple pattern is enough.
+            foreach (string part in Regex.Split(this.MatchRuleString, " OR ", RegexOptions.IgnoreCase))
+            {
+                if (MatchUtilities.IsSimpleMatch(stringToCheck, part.Trim())) { return true; }
+            }
+            return false;
         }
 
 
