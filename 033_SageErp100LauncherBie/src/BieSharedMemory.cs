@@ -49,7 +49,7 @@ namespace Sage.Erp100.Launcher.Bie {
 			// opener rather than the creator.
 			_created = !(NativeMethods.GetLastError() == ErrorAlreadyExists);
 
-			_data = NativeMethods.MapViewOfFile(_handle, NativeMethods.FileMapAccess.FileMapAllAccess, 0, 0, new UIntPtr((uint) _size));
+			_data = NativeMethods.MapViewOfFile(_handle, NativeMethods.FileMapAccess.FileMapAllAccess, 0, 0, new UIntPtr((uint) (_size + 4)));
 			if (_data == IntPtr.Zero) {
 				return;
 			}
