@@ -115,6 +115,7 @@ namespace ValmeVex.Diagnostics
                         {
                             maxAdditionalAllowedRAMSize = (Convert.ToInt64(AvailablePhysicalMemory) + excelRAMUsageForCalculation);
                         }
+                        maxExcelRAMSize = maxAdditionalAllowedRAMSize;
                         break;
                     }
                 case 11:
@@ -125,6 +126,7 @@ namespace ValmeVex.Diagnostics
                         {
                             maxAdditionalAllowedRAMSize = (Convert.ToInt64(AvailablePhysicalMemory) + excelRAMUsageForCalculation);
                         }
+                        maxExcelRAMSize = maxAdditionalAllowedRAMSize;
                         break;
                     }
                 case 12:
