@@ -46,9 +46,10 @@ namespace Sage.Erp100.Launcher.Command
 
         private static bool IsDelayed()
         {
-            // Environment.TickCount wraps after about 24.9 days, so near the wrap this comparison
-            // can briefly report the wrong answer.
-            return Environment.TickCount < _ignoreUntil;
+            // Environment.TickCount wraps after about 24.9 days, so the remaining time is taken as
+            // a wrapping difference and must lie within the suppression window.
+            int remaining = unchecked((int)_ignoreUntil - Environment.TickCount);
+            return remaining > 0 && remaining <= _ignoreTime;
         }
         
         public static void SetCommandLine(string[] arguments)
