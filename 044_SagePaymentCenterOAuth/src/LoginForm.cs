@@ -118,9 +118,9 @@ namespace Sage.PaymentCenter.OAuth
             var uri = new Uri(url);
             try
             {
-                AccessCode = UrlDecode(HttpUtility.ParseQueryString(uri.Query).Get(Constants.CodeValue));
-                var error = UrlDecode(HttpUtility.ParseQueryString(uri.Query).Get(Constants.ErrorKey));
-                var errorText = UrlDecode(HttpUtility.ParseQueryString(uri.Query).Get(Constants.ErrorDescriptionKey));
+                AccessCode = HttpUtility.ParseQueryString(uri.Query).Get(Constants.CodeValue);
+                var error = HttpUtility.ParseQueryString(uri.Query).Get(Constants.ErrorKey);
+                var errorText = HttpUtility.ParseQueryString(uri.Query).Get(Constants.ErrorDescriptionKey);
                 // An error parameter wins over a code in the same URL.
                 if (!string.IsNullOrEmpty(error))
                 {
