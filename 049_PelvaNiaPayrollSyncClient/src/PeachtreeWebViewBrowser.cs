@@ -140,7 +140,7 @@ namespace PelvaNia.Payroll.SyncClient
 			{
 				// TrySuspendAsync is not awaited, so a caller may query the page before the
 				// suspend has finished.
-				WebBrowserControl?.CoreWebView2.TrySuspendAsync();
+				WebBrowserControl?.CoreWebView2?.TrySuspendAsync();
 			}
 		}
 
@@ -159,7 +159,10 @@ namespace PelvaNia.Payroll.SyncClient
 
 		public async void Print()
 		{
-			await WebBrowserControl?.CoreWebView2.ExecuteScriptAsync($"window.print();");
+			if (WebBrowserControl?.CoreWebView2 != null)
+			{
+				await WebBrowserControl.CoreWebView2.ExecuteScriptAsync($"window.print();");
+			}
 		}
 
 		/// <summary>
