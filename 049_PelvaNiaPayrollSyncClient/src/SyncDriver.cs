@@ -170,12 +170,13 @@ namespace PelvaNia.Payroll.SyncClient
                     // the result info reports an authentication failure.
                     if (ProcessErrorResults())
                     {
-                        // The retry's return value is returned directly, without checking
+                        // The retry is checked the same way as the first attempt, including
                         // GetResult.
                         return _Meldevik_Snc_SyncDriver.GetCompanyInfo(_Email, 
                                                                     _SecurityToken, 
                                                                     strExternalCoId, 
-                                                                    strDesktopProductId);
+                                                                    strDesktopProductId) == true &&
+                               _Meldevik_Snc_SyncDriver.GetResult() == true;
                     }
                     // The token is kept only after a successful GetCompanyInfo, so a following
                     // Sync can skip the login dialog.
@@ -221,7 +222,8 @@ namespace PelvaNia.Payroll.SyncClient
                                                                     strCoId, 
                                                                     strDesktopProductId, 
                                                                     strExternalCoId, 
-                                                                    strUserDefined);
+                                                                    strUserDefined) == true &&
+                                       _Meldevik_Snc_SyncDriver.GetResult() == true;
                         ResetSecurity();
                         return success;
                     }
