@@ -101,8 +101,8 @@ namespace PelvaNia.Payroll.SyncClient
         }
 
         /// <summary>
-        /// Routing is decided only by a case-sensitive substring of the full URL, so a query value
-        /// that contains "Success" or "Error" also takes that branch.
+        /// Routing is decided only by a case-sensitive substring of the URL up to its path, so a
+        /// query value that contains "Success" or "Error" does not take that branch.
         /// </summary>
         private async void webBrowser1_DocumentCompleted(object sender, EventArgs e)
         {
@@ -111,7 +111,7 @@ namespace PelvaNia.Payroll.SyncClient
             // still counts as the start page and is shown.
             if (uri != new Uri(_StartUrl))
             {
-                if (uri.AbsoluteUri.Contains(_UriSubstringSuccess))
+                if (uri.GetLeftPart(UriPartial.Path).Contains(_UriSubstringSuccess))
                 {
                     HideLogon();
                     await ProcessHtmlForJWTReturnValue();
@@ -132,7 +132,7 @@ namespace PelvaNia.Payroll.SyncClient
                         Close();
                     }
                 }
-                else if (uri.AbsoluteUri.Contains(_UriSubstringError))
+                else if (uri.GetLeftPart(UriPartial.Path).Contains(_UriSubstringError))
                 {
                     HideLogon();
                     await ProcessHtmlForErrorReasonReturnValue();
