@@ -116,10 +116,10 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
             Decoder decoder = Encoding.UTF8.GetDecoder();
 
             // BitConverter reads only the first 4 bytes of the 5-byte buffer.
-            fromPipeServer.Read(byteCountBytes, 0, 4);
+            ReadHeaderField(fromPipeServer, byteCountBytes);
             byteCount = BitConverter.ToInt32(byteCountBytes, 0);
 
-            fromPipeServer.Read(reqestTypeBytes, 0, 4);
+            ReadHeaderField(fromPipeServer, reqestTypeBytes);
             int requestTypeValue = BitConverter.ToInt32(reqestTypeBytes, 0);
 
             messageBytes = ReadMessageBytes(fromPipeServer, byteCount);
@@ -159,10 +159,10 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
 
             Decoder decoder = Encoding.UTF8.GetDecoder();
 
-            pipeClient.Read(byteCountBytes, 0, 4);
+            ReadHeaderField(pipeClient, byteCountBytes);
             byteCount = BitConverter.ToInt32(byteCountBytes, 0);
 
-            pipeClient.Read(resposeTypeBytes, 0, 4);
+            ReadHeaderField(pipeClient, resposeTypeBytes);
             responseTypeAsInt = BitConverter.ToInt32(resposeTypeBytes, 0);
 
             // The body may come back shorter than byteCount when the pipe ends or the message
@@ -176,6 +176,21 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
             string messageString = new string(messageText, 0, charCount);
 
             return new Response((Response.ResponseTypes)responseTypeAsInt, messageString);
+        }
+
+        private static void ReadHeaderField(PipeStream pipe, byte[] buffer)
+        {
+            // Reads exactly 4 header bytes, looping over short reads.
+            int total = 0;
+            while (total < 4)
+            {
+                int read = pipe.Read(buffer, total, 4 - total);
+                if (read <= 0)
+                {
+                    throw new EndOfStreamException("The pipe closed before a full message header was read.");
+                }
+                total += read;
+            }
         }
 
         /// <summary>
