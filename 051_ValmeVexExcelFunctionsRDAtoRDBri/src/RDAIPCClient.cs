@@ -25,6 +25,9 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         // This value gets set if there are problems with the IPC communication processes.
         private Exception _error;
 
+        // The process ID of the server, kept so a fresh pipe client can be made for each call.
+        private int _serverProcessID;
+
         // This is the string that is used to separate parameters that get sent to the method that gets called in the server process.
         private const string PARAM_DELIMITER = "^%&PARAMDELIM&%^";
 
@@ -59,6 +62,7 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         private void SetupClient(int processID)
         {
             // Get the named pipe up with the process ID appended to the name in order to make a unique pipe endpoint name.
+            _serverProcessID = processID;
             _pipeClient = new NamedPipeClientStream("RDASERVER_17e133d4-4395-4a13-9435-b6b5b1af061d_" + processID.ToString());
         }
 
@@ -70,6 +74,9 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         {
             try
             {
+                // Each call closes its pipe, so a new client stream is made before connecting.
+                SetupClient(_serverProcessID);
+
                 // Waits at most TIMEOUT, which is 1000 ms, for the server to accept.
                 _pipeClient.Connect(RDAIPCClient.TIMEOUT);
                 error = null;
