@@ -49,16 +49,18 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         /// <returns>A string containing all params delimited in the string.</returns>
         public static string MakeParamsString(params string[] parameters)
         {
-            // The delimiter goes in only once retVal is non-empty. For example, ("a", "b") gives
+            // The delimiter goes before every parameter except the first. For example, ("a", "b") gives
             // "a" + PARAM_DELIMITER + "b".
             string retVal = "";
+            bool isFirst = true;
 
             foreach (string param in parameters)
             {
-                if (!string.IsNullOrEmpty(retVal))
+                if (!isFirst)
                 {
                     retVal += PARAM_DELIMITER;
                 }
+                isFirst = false;
                 retVal += param;
             }
 
