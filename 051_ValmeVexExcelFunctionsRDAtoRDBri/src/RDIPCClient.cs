@@ -19,6 +19,9 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         // The Client in the IPC process.  
         private NamedPipeClientStream _pipeClient;
 
+        // The ID of the server process, kept so that a new pipe can be made for each call.
+        private int _serverProcessID;
+
         // This value gets set if there are problems with the IPC communication processes.
         private Exception _error;
 
@@ -58,6 +61,7 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
 
         private void SetupClient(int processID)
         {
+            _serverProcessID = processID;
             // Get the named pipe up with the process ID appended to the name in order to make a unique pipe endpoint name.
             _pipeClient = new NamedPipeClientStream("RDASERVER_21FB708B-EC56-479F-AEA7-987172B53542_" + processID.ToString());
         }
@@ -68,6 +72,8 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         /// </summary>
         private bool ConnectPipe(ref Exception error)
         {
+            _pipeClient.Dispose();
+            SetupClient(_serverProcessID);
             try
             {
                 _pipeClient.Connect(RDIPCClient.TIMEOUT);
