@@ -62,16 +62,18 @@ namespace ValmeVex.ExcelFunctions.RDAtoRDBridge
         /// <returns>A string containing all params delimited in the string.</returns>
         public static string MakeParamsString(params string[] parameters)
         {
-            // The delimiter goes in only once retVal is non-empty. For example, ("a", "b") gives
+            // The delimiter goes in before every parameter but the first. For example, ("a", "b") gives
             // "a" + PARAM_DELIMITER + "b".
             string retVal = "";
+            bool isFirstParam = true;
 
             foreach (string param in parameters)
             {
-                if (!string.IsNullOrEmpty(retVal))
+                if (!isFirstParam)
                 {
                     retVal += PARAM_DELIMITER;
                 }
+                isFirstParam = false;
                 retVal += param;
             }
 
