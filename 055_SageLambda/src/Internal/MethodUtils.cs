@@ -34,6 +34,13 @@ namespace Sage.Lambda.Internal
             return true;
         }        
 
+        private static LambdaExpression AsLambda(Expression expression, Type inputType)
+        {
+            if (expression is LambdaExpression lambda) return lambda;
+            ParameterExpression p = Expression.Parameter(inputType);
+            return Expression.Lambda(Expression.Invoke(expression, p), p);
+        }
+
         private static bool IsPredicateFuncCompatible(Type func, Type predicate, Type[] genericTypes)
         {
             Type[] funcParams = func.GetGenericArguments();
@@ -131,12 +138,14 @@ namespace Sage.Lambda.Internal
                         }
 
                         // An open generic parameter such as List<T> may still match when its base
-                        // type accepts the argument's base type. Any other unassignable form moves
+                        // type accepts the argument's base type; a closed one such as List<int>
+                        // matches only a type assignable to it. Any other unassignable form moves
                         // on to the next interface.
-                        if (!parameterType.ContainsGenericParameters ||
+                        if (parameter.ParameterType.ContainsGenericParameters ?
                             parameterType.BaseType == null ||
                             argument.BaseType == null ||
-                            !parameterType.BaseType.IsAssignableFrom(argument.BaseType)) continue;
+                            !parameterType.BaseType.IsAssignableFrom(argument.BaseType) :
+                            !parameter.ParameterType.IsAssignableFrom(argument)) continue;
                     }
                     if (parameterType.IsGenericType && argType.IsGenericType)
                     {
@@ -247,11 +256,11 @@ namespace Sage.Lambda.Internal
                     if (arguments[i].Type.Name.Equals(FPName) && parameterType.Name.Equals(PName))
                     {
                         // The argument is rebuilt as a lambda of the delegate type returned by
-                        // ggtMethod, keeping its body and parameters. This works only when the
-                        // argument expression is a LambdaExpression.
+                        // ggtMethod, keeping its body and parameters. Any other delegate-typed
+                        // argument is first wrapped in a lambda that invokes it.
                         Type[] funcGenerics = arguments[i].Type.GetGenericArguments();
                         Type predicate = ggtMethod(PTypeName, new[] { funcGenerics[0] });
-                        LambdaExpression le = arguments[i] as LambdaExpression;
+                        LambdaExpression le = AsLambda(arguments[i], funcGenerics[0]);
                         arguments[i] = Expression.Lambda(predicate, le.Body, le.Parameters);
                         continue;
                     }
@@ -260,7 +269,7 @@ namespace Sage.Lambda.Internal
                     {
                         Type[] implicitGenerics = arguments[i].Type.GetGenericArguments();
                         Type func = ggtMethod(FPTypeName, new[] { implicitGenerics[0], typeof(bool) });
-                        LambdaExpression le = arguments[i] as LambdaExpression;
+                        LambdaExpression le = AsLambda(arguments[i], implicitGenerics[0]);
                         arguments[i] = Expression.Lambda(func, le.Body, le.Parameters);
                         continue;
                     }
@@ -370,8 +379,9 @@ namespace Sage.Lambda.Internal
                         // Applies when every fixed parameter has an argument. The extra arguments,
                         // or none, must each fit the params element type. Otherwise this overload
                         // is skipped.
-                        if (parameters.Length <= aTypes.Length ||
-                            aTypes.Length == (parameters.Length - 1))
+                        if ((parameters.Length <= aTypes.Length ||
+                            aTypes.Length == (parameters.Length - 1)) &&
+                            (parameters.Length != aTypes.Length || !aTypes[parameters.Length - 1].IsArray))
                         {
                             bool arrayElementAssignable = true;
                             Type elementType = parameters[parameters.Length - 1].ParameterType.GetElementType();
