@@ -112,9 +112,9 @@ namespace Sage.Lambda.Internal
 
         /// <summary>
         /// Handles #if SYM, #if !SYM and #if (SYM). Tokens are kept only while the branch is
-        /// active, and #else flips it once.
+        /// active, and #else flips it once. bActive is false inside an excluded enclosing branch.
         /// </summary>
-        private void ParseIf(Token token, List<Token> tokens)
+        private void ParseIf(Token token, List<Token> tokens, bool bActive = true)
         {
             var tok = GetNext();
             var bInvert = false;
@@ -158,20 +158,20 @@ namespace Sage.Lambda.Internal
             {
                 if (token.TokType == TokenType.PreProcessor)
                 {
-                    // Defines and undefines inside an inactive branch are still applied.
+                    // Defines and undefines are applied only inside an active branch.
                     if (token.Value.Equals("#define"))
                     {
-                        ParseDefine(token);
+                        if (bActive && bValid) ParseDefine(token); else GetNext();
                     }
                     else if (token.Value.Equals("#undef"))
                     {
-                        ParseDefine(token, true);
+                        if (bActive && bValid) ParseDefine(token, true); else GetNext();
                     }
                     else if (token.Value.Equals("#if"))
                     {
-                        // Nested #if blocks add their kept tokens directly to the output list even
-                        // when the enclosing branch is inactive.
-                        ParseIf(token, tokens);
+                        // Nested #if blocks keep their tokens and defines only when the enclosing
+                        // branch is active.
+                        ParseIf(token, tokens, bActive && bValid);
                     }
                     else if (token.Value.Equals("#else"))
                     {
@@ -190,7 +190,7 @@ namespace Sage.Lambda.Internal
                         Parser.Assert(false, $"Invalid preprocessor directive: '{token.Value}'.", token, "ParseIf");
                     }
                 }
-                else if (bValid)
+                else if (bActive && bValid)
                 {
                     tokens.Add(token);
                 }
