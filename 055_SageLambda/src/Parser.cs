@@ -179,6 +179,14 @@ namespace Sage.Lambda
             return false;
         }
 
+        private static bool IsNullPropagation(Expression expression)
+        {
+            return expression is ConditionalExpression conditional &&
+                conditional.IfTrue is ConstantExpression ifTrue && ifTrue.Value == null &&
+                conditional.Test.NodeType == ExpressionType.Equal &&
+                conditional.Test is BinaryExpression test && test.Right is ConstantExpression right && right.Value == null;
+        }
+
         private Func<Expression, Type, UnaryExpression> GetConvert()
         {
             var convert = _checked ? Expression.ConvertChecked : (Func<Expression, Type, UnaryExpression>)Expression.Convert;
@@ -483,8 +491,9 @@ namespace Sage.Lambda
                 jumpInfo.BreakLabel = Expression.Label(Expression.Label());
             }
             var loopExpression = Expression.Loop(Expression.Block(body,
+                   (Expression)jumpInfo.ContinueLabel ?? Expression.Empty(),
                    Expression.IfThenElse(test, Expression.Empty(), Expression.Break(jumpInfo.BreakLabel.Target))),
-                   jumpInfo.BreakLabel.Target, jumpInfo.ContinueLabel?.Target);
+                   jumpInfo.BreakLabel.Target);
             return loopExpression;
         }
 
@@ -706,7 +715,8 @@ namespace Sage.Lambda
         private Expression ParseSwitch(TokenStore store, ParseInfo parseInfo)
         {
             parseInfo.LocalVariableStack.Push(new Dictionary<string, ParameterExpression>());
-            parseInfo.JumpInfoStack.Push(new JumpInfo());
+            var outerJump = parseInfo.JumpInfoStack.Count > 0 ? parseInfo.JumpInfoStack.Peek() : null;
+            parseInfo.JumpInfoStack.Push(new JumpInfo { ContinueLabel = outerJump?.ContinueLabel });
             Assert(store.Next() != null && store.CurrentValue.Equals("("), string.Format("Expecting a valid opening operator '{0}'.", "("), store.Current);
             var ts1 = store.GetUntilOperatorClose();
             var test = ParseNextExpression(ts1, null, parseInfo);
@@ -776,6 +786,10 @@ namespace Sage.Lambda
             if (jumpInfo.BreakLabel == null)
             {
                 jumpInfo.BreakLabel = Expression.Label(Expression.Label());
+            }
+            if (outerJump != null && outerJump.ContinueLabel == null)
+            {
+                outerJump.ContinueLabel = jumpInfo.ContinueLabel;
             }
             var switchExpression = Expression.Switch(test, defaultBody, cases.ToArray());
             return Expression.Block(locals.Values, switchExpression, jumpInfo.BreakLabel);
@@ -1070,13 +1084,13 @@ namespace Sage.Lambda
                     case TokenType.ULong:
                         return Expression.Constant(ulong.Parse(token.Value));
                     case TokenType.Float:
-                        return Expression.Constant(float.Parse(token.Value));
+                        return Expression.Constant(float.Parse(token.Value, System.Globalization.CultureInfo.InvariantCulture));
                     case TokenType.Double:
-                        return Expression.Constant(double.Parse(token.Value));
+                        return Expression.Constant(double.Parse(token.Value, System.Globalization.CultureInfo.InvariantCulture));
                     case TokenType.Decimal:
                         return Expression.Constant(token.Value.Contains("e") || token.Value.Contains("E")
-                            ? decimal.Parse(token.Value, System.Globalization.NumberStyles.AllowExponent)
-                            : decimal.Parse(token.Value, System.Globalization.NumberStyles.Number));
+                            ? decimal.Parse(token.Value, System.Globalization.NumberStyles.AllowExponent, System.Globalization.CultureInfo.InvariantCulture)
+                            : decimal.Parse(token.Value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture));
                     case TokenType.Bool:
                         return Expression.Constant(bool.Parse(token.Value));
                     case TokenType.Text:
@@ -1279,7 +1293,7 @@ namespace Sage.Lambda
                 // string has no Item indexer, so s[i] uses get_Chars. Other types use the
                 // operator's overload name.
                 var oper = expression.Type.Equals(typeof(string)) ? "get_Chars" : token.Op.OverloadName;
-                var elemenType = IsCollectionType(expression.Type) ? GetCollectionType(expression.Type) : null;
+                var elemenType = IsCollectionType(expression.Type) && expression.Type.GetInterface("IDictionary") == null ? GetCollectionType(expression.Type) : null;
                 if (string.Equals(store.Current?.Value, "="))
                 {
                     store.Next();
@@ -1337,6 +1351,7 @@ namespace Sage.Lambda
                 {
                     // ReSharper disable once PossibleNullReferenceException
                     var test = Expression.Equal(expression, Expression.Constant(null));
+                    elemType = methodCallExpression.Type;
                     if (elemType.IsValueType)
                     {
                         elemType = typeof(Nullable<>).MakeGenericType(elemType);
@@ -1682,7 +1697,7 @@ namespace Sage.Lambda
             {
                 // A trailing "[]" after "new T[...]" makes the element type an array. For example,
                 // new int[2][] creates int[][] with bounds 2.
-                if (store.CurrentValue.Equals("["))
+                if (string.Equals(store.CurrentValue, "["))
                 {
                     token = store.Next();
                     Assert(token != null && token.Value.Equals("]"), string.Format("Expected '{0}'.", "]"), store.Current);
@@ -1690,7 +1705,7 @@ namespace Sage.Lambda
                     store.Next();
                 }
             }
-            return store.CurrentValue.Equals("{")
+            return string.Equals(store.CurrentValue, "{")
                 ? Expression.NewArrayInit(type, MakeCompatible(exprType, ParseParameters(store, parseInfo, null)))
                 : Expression.NewArrayBounds(type, expressions);
         }
@@ -1823,9 +1838,9 @@ namespace Sage.Lambda
             {
                 return ParseConditionalMemberOperator(store, parseInfo, expression, token);
             }
-            // A '.' applied to a conditional result continues the null-propagating chain instead
-            // of accessing a member of the conditional itself.
-            if (expression is ConditionalExpression)
+            // A '.' applied to a null-propagating result continues that chain instead of
+            // accessing a member of the conditional itself.
+            if (IsNullPropagation(expression))
             {
                 return ParseConditionalMemberOperator(store, parseInfo, expression, token);
             }
@@ -2561,12 +2576,20 @@ namespace Sage.Lambda
         public T RunAs<T>(LambdaExpression lambda, params object[] inlineValues)
         {
             var value = Run(lambda, inlineValues);
+            if (value == null)
+            {
+                return default(T);
+            }
             return value.GetType().Equals(typeof(T)) ? (T)value : (T)Convert.ChangeType(value, typeof(T));
         }
 
         public T RunAs<T>(string expression, params object[] inlineValues)
         {
             var value = Run(expression, inlineValues);
+            if (value == null)
+            {
+                return default(T);
+            }
             return value.GetType().Equals(typeof(T)) ? (T)value : (T)Convert.ChangeType(value, typeof(T));
         }
 
