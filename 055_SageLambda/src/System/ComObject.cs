@@ -25,28 +25,26 @@ namespace System {
         private const BindingFlags SetPropertyBindingFlags = BindingFlags.IgnoreCase | BindingFlags.SetProperty;
         //================================= DecRefCountToZero =================================
         	//	Description:	
-        	//		Helper function to invoke Release() a sufficient
-        	//		number of times to take the RCW's ref count down to zero.
+        	//		Helper function to invoke Release() once to drop the
+        	//		reference added by GetIUnknownForObject.
         	//	Arguments:		None.
         	//	Return Value:	None.
         	//
         	//=====================================================================================
         private void DecRefCountToZero() {
             // Plain managed objects have no reference count to drop, so only a runtime callable
-            // wrapper goes through the Release loop.
+            // wrapper goes through the Release below.
             if (!Marshal.IsComObject(_object))
                 return;
 
             unchecked {
                 try {
-                    // GetIUnknownForObject adds one reference of its own, so the loop below
-                    // releases that reference along with any others held.
+                    // GetIUnknownForObject adds one reference of its own, so the call below
+                    // releases that reference only.
                     IntPtr intPointer = Marshal.GetIUnknownForObject(_object);
-                    // Release returns the remaining count after each call, so the loop stops once
-                    // it reaches zero. With a count of 3 plus the one just added, it runs four
-                    // times.
-                    while (Marshal.Release(intPointer) > 0)
-                        ;
+                    // References held by the runtime wrapper and other clients are left to
+                    // FinalReleaseComObject and their owners.
+                    Marshal.Release(intPointer);
                 }
                 catch { // in case we get the 0x80070006 exception that says, "The handle is invalid."
                 }
@@ -72,12 +70,12 @@ namespace System {
                 // disposed without anything being released.
                 if (_object == null) return;
                 try {
-                    // Because of the way VBScript (and JavaScript - probably also VBA) uses SafeArrays for their
-                    // Script-safe mechanism, we need to decrement the count fully to zero BEFORE disposing the object,
-                    // this prevents the object from staying in memory by having the COM count off by 1.
+                    // DecRefCountToZero takes and drops one reference of its own. References that other clients
+                    // (VBScript's or JavaScript's SafeArrays, for example) still hold are left to them, so such an
+                    // object stays in memory until they release it.
                     DecRefCountToZero();
 
-                    // This runs after the count is already zero, so any exception it throws falls
+                    // This releases the runtime wrapper's references; any exception it throws falls
                     // to the catch below, and _object is still cleared.
                     Marshal.FinalReleaseComObject(_object);
                 }
