@@ -754,7 +754,7 @@ namespace BISignOn
             if (
                 !autoConnPromptRequired &&
                 !loginPromptRequired && !tenantPromptRequired &&
-                ucRepos.Value.ToString().Length > 0)
+                (ucRepos != null ? ucRepos.Value.ToString() : Convert.ToString(integrator.Specifics.Repository.Path)).Length > 0)
             {
                 return true;
             }
