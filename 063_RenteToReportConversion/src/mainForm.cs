@@ -233,10 +233,10 @@ namespace RenteTo.ReportConversion {
             Action<decimal> ShowSearchProgress = (decimal progress) => {
                 reportSearchProgressLabel.Text = progress.ToString("##0%");
             };
-            string[] reportPaths = Directory.GetFiles((string)path, "*.rpt", SearchOption.AllDirectories);
-            decimal progressCount = 0;
-            decimal progressMax = (decimal)reportPaths.Length;
             try {
+                string[] reportPaths = Directory.GetFiles((string)path, "*.rpt", SearchOption.AllDirectories);
+                decimal progressCount = 0;
+                decimal progressMax = (decimal)reportPaths.Length;
                 foreach (string reportPath in reportPaths) {
                     if (_stopThread) {
                         return;
@@ -286,6 +286,10 @@ namespace RenteTo.ReportConversion {
                         }
                     }
                 }
+            } catch (Exception exception) {
+                Invoke((Action)(() => {
+                    MessageBox.Show(this, exception.GetBaseException().Message, "Error", MessageBoxButtons.OK);
+                }));
             } finally {
                 //---------------------------
                 // clean everything up
