@@ -15,15 +15,22 @@ namespace Sage.Sync.Meldevik.Configuration {
         #endregion
 
         /// <summary>
-        /// Reads go to the base section, and the value read is also recorded in _settingsCache.
+        /// A value set here is read back from _settingsCache; any other read goes to the base
+        /// section and is recorded there. A section read from the config file is read-only, so
+        /// only a writable one takes the value as well.
         /// </summary>
         private object this[string valueName] {
             get {
-                var value = base[valueName];
-                _settingsCache[valueName] = value;
+                object value;
+                if (!_settingsCache.TryGetValue(valueName, out value)) {
+                    value = base[valueName];
+                    _settingsCache[valueName] = value;
+                }
                 return value;
             }
             set {
+                if (!IsReadOnly())
+                    base[valueName] = value;
                 _settingsCache[valueName] = value;
             }
         }
