@@ -41,18 +41,18 @@ namespace FENLEVIO
 		{
 			if (new Type[]{typeof(Int16), typeof(Int32), typeof(Int64)}.Contains(columnType))
 			{
-				Int32 anInt32;
+				Int64 anInt64;
 
-				if(Int32.TryParse(fieldValueAsText, out anInt32))
+				if(Int64.TryParse(fieldValueAsText, out anInt64))
 				{
-					return anInt32;
+					return Convert.ChangeType(anInt64, columnType);
 				}
 				
 				double aDouble;
 
 				if(double.TryParse(fieldValueAsText, out aDouble))
 				{
-					return Convert.ToInt32(Convert.ToDouble(fieldValueAsText));
+					return Convert.ChangeType(Convert.ToInt64(aDouble), columnType);
 				}
 
 				return 0;
@@ -62,7 +62,7 @@ namespace FENLEVIO
 			{
 				double aDouble;
 
-				if (double.TryParse(fieldValueAsText, out aDouble))
+				if (double.TryParse(fieldValueAsText, System.Globalization.NumberStyles.Float | System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, out aDouble))
 				{
 					return aDouble;
 				}
