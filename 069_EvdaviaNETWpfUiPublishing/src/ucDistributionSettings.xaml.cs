@@ -62,7 +62,9 @@ namespace Evdavia.NET.WpfUi.Publishing
                 settings.ExchangeServer = txtExchangeServer.Text;
                 settings.ExchUserName = txtExchangeUserName.Text;
                 // For SMTP and Office 365, validation has already rejected an empty port.
-                settings.PortNumber = Convert.ToInt32(txtPortNumber.Text);
+                int portNumber;
+                int.TryParse(txtPortNumber.Text, out portNumber);
+                settings.PortNumber = portNumber;
                 settings.SMTPEmailAddr = txtEmailAdress.Text;
                 // IsChecked is a bool?, so a null state counts as false.
                 settings.useSSL = chkUseSSl.IsChecked == true;
