@@ -71,8 +71,15 @@ namespace Evdavia.NET.WpfUi.Publishing
             {
                 this.txtFileName.Text = value.FileName;
                 // A null Format leaves the current format selection and all enable states
-                // untouched.
+                // untouched. A stored format that the list does not offer (e.g. Access) is added
+                // to it, so it is selected and read back.
                 if (value.Format != null) this.cboFileFormat.SelectedValue = value.Format.fileFormat;
+                if (value.Format != null && this.cboFileFormat.SelectedItem == null)
+                {
+                    ((ArrayList)this.cboFileFormat.ItemsSource).Add(new eFileFormatInfo(value.Format.fileFormat));
+                    this.cboFileFormat.Items.Refresh();
+                    this.cboFileFormat.SelectedValue = value.Format.fileFormat;
+                }
                 if (value.Format != null)
                 {
                     this.chkDistribute.IsChecked = value.DistributeSeparateDocs;
