@@ -459,8 +459,8 @@ namespace PelvaNia.AT_AU.Util
             logger.Warn("PluginManager: Plugin Folder located at {0}", pluginFolder);
 
             // Every event goes through Send on this context, so handlers run on the thread that
-            // constructed the manager.
-            this.creationContext = SynchronizationContext.Current;
+            // constructed the manager; without a context they run on the raising thread.
+            this.creationContext = SynchronizationContext.Current ?? new SynchronizationContext();
         }
 
         /// <summary>
@@ -1012,7 +1012,7 @@ namespace PelvaNia.AT_AU.Util
                 // then points at that DLL.
                 UpdatePluginInfoCacheFromProductsFile(this.PluginFolder);
                 // Identify the product/update list of plugins.
-                var folders = Directory.GetDirectories(PluginFolder);
+                var folders = Directory.Exists(PluginFolder) ? Directory.GetDirectories(PluginFolder) : new string[0];
                 logger.Debug("UpdateManagedProducts: {0} plugin folder(s) found.", folders.GetLength(0));
                 foreach (var folder in folders)
                 {
