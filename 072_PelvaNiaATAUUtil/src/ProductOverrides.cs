@@ -212,10 +212,11 @@ namespace PelvaNia.AT_AU.Util
                     string overridecode = BindListProductOverride[i].OverrideCode;
                     if (!string.IsNullOrEmpty(overridecode))
                     {
-                        // A code without '=', or with '=' first, is left as it is. DateTime.Parse
-                        // uses the current culture and throws on a prefix that is not a date.
+                        // A code without '=', or with '=' first, is left as it is. The prefix is
+                        // read in the current culture; a prefix that is not a date is left as it is.
                         int year = overridecode.IndexOf("=");
-                        if ((year > 0) && (DateTime.Parse(overridecode.Substring(0, year)) < DateTime.Now))
+                        DateTime codeDate;
+                        if ((year > 0) && DateTime.TryParse(overridecode.Substring(0, year), out codeDate) && (codeDate < DateTime.Now))
                         {
                             BindListProductOverride[i].OverrideCode = string.Empty;
                             retVal = true;
