@@ -18,10 +18,9 @@ namespace PelvaNia.AT_AU.Util
         
         public SAU_InstallParms() { }
         /// <summary>
-        /// The finalizer deletes the stored file whenever any instance is collected, including the
-        /// temporary one made during deserialization in ReadMe.
+        /// The finalizer leaves the stored file in place; call DeleteMe to remove it.
         /// </summary>
-        ~SAU_InstallParms() { DeleteMe(); }
+        ~SAU_InstallParms() { }
         public SAU_InstallParms(string tcmdline, string tgoString, bool tselfupdate) 
         {
             this.cmdline = tcmdline;
