@@ -93,13 +93,14 @@ namespace PelvaNia.AT_AU.Util
         public static bool Stop()
         {
             // Starts as true, so a service that is not installed counts as stopped. An exception
-            // after the lookup keeps the result true.
+            // after the lookup returns false.
             bool success = true;
             try
             {
                 ServiceController _ServiceController = ServiceController.GetServices().Where(s => s.ServiceName == SERVICENAME).FirstOrDefault();
                 if (_ServiceController != null)
                 {
+                    success = false;
                     TimeSpan _ServiceTimeout = TimeSpan.FromMilliseconds(60000);
                     if (_ServiceController.Status == ServiceControllerStatus.Running)
                     {
