@@ -223,8 +223,8 @@ namespace PelvaNia.AT_AU.Console
         {
             // Gives the first column whatever width the two button columns leave. For example, an
             // 800 wide control with 150 and 120 columns leaves 530. A negative result makes
-            // GridLength throw.
-            GridSize.Width = new GridLength(e.NewSize.Width - ColDownAndInstall.ActualWidth - ColDownOnly.ActualWidth);
+            // GridLength throw, so the width is kept at zero or more.
+            GridSize.Width = new GridLength(Math.Max(0, e.NewSize.Width - ColDownAndInstall.ActualWidth - ColDownOnly.ActualWidth));
         }
     }
 }
