@@ -149,9 +149,9 @@ namespace PelvaNia.AT_AU.Console
         private bool SaveGlobalDownloadActions()
         {
             SAU_Environment env = new SAU_Environment(true);
-            // Throws when nothing is selected in the combo, because SelectedItemValue is then
+            // Throws when nothing is selected in the combo, because SelectedItem is then
             // null.
-            Config_Download_Action newaction =(Config_Download_Action)comboGlobalSettings.SelectedItemValue;
+            Config_Download_Action newaction =(Config_Download_Action)comboGlobalSettings.SelectedItem;
              env.download.actions = (SAU_Download.dnActions)newaction.DownloadActions;
             return env.StoreMe();
         }
