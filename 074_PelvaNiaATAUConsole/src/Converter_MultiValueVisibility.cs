@@ -25,9 +25,9 @@ namespace PelvaNia.AT_AU.Console
             inpuValues = values;
             string param = parameter.ToString();
             string updatelink = string.Empty;
-            // Only the first bound value is read; a null first value or a null parameter throws
-            // here.
-            updatelink = values[0].ToString();
+            // Only the first bound value is read; a null first value counts as an empty link,
+            // while a null parameter throws above.
+            updatelink = values[0] == null ? string.Empty : values[0].ToString();
            
             
 
