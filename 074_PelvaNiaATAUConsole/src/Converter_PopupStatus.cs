@@ -31,8 +31,8 @@ namespace PelvaNia.AT_AU.Console
             {
                 //to get the name of the image based on expiry status use the function below
                 string strExpiryStatus = string.Empty;
-                // A null value throws on ToString here before the empty check is reached.
-                if (!string.IsNullOrEmpty(value.ToString()))
+                // A null value is treated as empty before ToString is called.
+                if (value != null && !string.IsNullOrEmpty(value.ToString()))
                 {
                     strExpiryStatus = value.ToString();
                 }
