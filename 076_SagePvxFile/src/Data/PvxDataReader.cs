@@ -174,9 +174,8 @@ namespace Sage.Pvx.File.Data
         public Int64 GetInt64(int i)
         {
             CheckDisposed();
-            // This is a direct unbox, unlike the other getters. It throws unless the value is a
-            // boxed Int64, which FillColumnData never produces.
-            return (Int64)this[i];
+            // Converts the value, like the other getters.
+            return Convert.ToInt64(this[i]);
         }
 
         public float GetFloat(int i)
@@ -220,7 +219,7 @@ namespace Sage.Pvx.File.Data
             CheckDisposed();
 
             // In-case it wasn't null-terminated properly.
-            return (_columns[i].DefaultValue == null);
+            return (_columns[i].DefaultValue == null || _columns[i].DefaultValue is DBNull);
         }
 
         public string GetDataTypeName(int i)
