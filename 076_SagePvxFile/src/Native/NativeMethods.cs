@@ -251,7 +251,7 @@ namespace Sage.Pvx.File.Native
             int index = 1;
 
             // DescribeFile takes the lock and clears the error code itself. The dictionary loop
-            // below runs outside the lock.
+            // below takes the lock as well.
             if (!DescribeFile(file, ref fileInfo))
             {
                 return false;
@@ -260,6 +260,7 @@ namespace Sage.Pvx.File.Native
             #region Read Index Names
 
             // Read dictionary items.
+            lock (_lock)
             while (NativeDictionary(file, index++, keyBuffer, keyBuffer.Length) > 0)
             {
                 // An entry is an "index" if it starts with the key header.
