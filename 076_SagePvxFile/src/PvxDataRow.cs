@@ -183,7 +183,7 @@ namespace Sage.Pvx.File
 
         public bool IsNull(DataColumn column)
         {
-            return this[column] == null;
+            return this[column] == null || this[column] is DBNull;
         }
 
         [SuppressMessage(
@@ -203,12 +203,12 @@ namespace Sage.Pvx.File
 
         public bool IsNull(int columnIndex)
         {
-            return this[columnIndex] == null;
+            return this[columnIndex] == null || this[columnIndex] is DBNull;
         }
 
         public bool IsNull(string columnName)
         {
-            return this[columnName] == null;
+            return this[columnName] == null || this[columnName] is DBNull;
         }
 
         /// <summary>
