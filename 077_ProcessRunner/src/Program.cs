@@ -33,8 +33,8 @@ namespace ProcessRunner
                 if (waitForMSI)
                 {
 
-                    // The first msiexec window title found becomes the name to match; an empty
-                    // title or no msiexec process means no wait.
+                    // The first non-blank msiexec window title found becomes the name to match; no
+                    // msiexec process with such a title means no wait.
                     var installerProcess = GetRunningMSI();
                     if (installerProcess != null)
                     {
@@ -77,7 +77,8 @@ namespace ProcessRunner
         {
             Process[] processes = Process.GetProcessesByName("msiexec");
             foreach (Process process in processes)
-                return process.MainWindowTitle;
+                if (!String.IsNullOrWhiteSpace(process.MainWindowTitle))
+                    return process.MainWindowTitle;
             return null;
         }
 
