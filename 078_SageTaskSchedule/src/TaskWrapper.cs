@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Linq;
 using Microsoft.Win32.TaskScheduler;
 
@@ -100,6 +101,8 @@ namespace Sage.TaskSchedule
             double version;
             bool success = double.TryParse(
                 Environment.OSVersion.Version.ToString(2),
+                NumberStyles.Float,
+                CultureInfo.InvariantCulture,
                 out version
             );
 
@@ -112,7 +115,7 @@ namespace Sage.TaskSchedule
             if (version > 6.1)
                 return TaskCompatibility.V2_2;
 
-            if (version == 6.0)
+            if (version == 6.1)
                 return TaskCompatibility.V2_1;
 
             return TaskCompatibility.V2;
