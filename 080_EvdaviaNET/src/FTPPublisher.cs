@@ -206,8 +206,8 @@ namespace Evdavia.NET
                 FtpWebRequest reqFTP;
                 if (ftpFolder != "" && ftpFolder != null)
                 {
-                    fileToSendFullPath = "ftp://" + ftpServer + "/" + ftpFolder + "/" + file.Name;
-                    reqFTP = (FtpWebRequest)FtpWebRequest.Create(new Uri("ftp://" + ftpServer + "/" + ftpFolder + @"/" + file.Name));
+                    fileToSendFullPath = (ftpServer.ToLower().Contains("ftp://") ? ftpServer : "ftp://" + ftpServer) + "/" + ftpFolder + "/" + file.Name;
+                    reqFTP = (FtpWebRequest)FtpWebRequest.Create(new Uri(fileToSendFullPath));
                 }
                 else
                 {
