@@ -56,7 +56,8 @@ public sealed partial class ClrBinder : Binder
             }
             // A single value given for an array parameter is wrapped in a one-element array; for
             // example, 5 for int[] becomes { 5 }.
-            if (formalType.IsArray && !actualType.IsArray)
+            if (formalType.IsArray && !actualType.IsArray &&
+                !actualType.Equals(typeof(Missing)))
             {
                 Array array = Array.CreateInstance(
                     formalType.GetElementType(), 1);
