@@ -50,6 +50,12 @@ public sealed class ClrExtensions
                     argumentType.GetGenericTypeDefinition() : argumentType;
                 // Compares open generic definitions, so the type arguments are checked separately
                 // below.
+                if (type.IsGenericParameter)
+                {
+                    genericTypes[type.GenericParameterPosition] = argumentType;
+                    passed = true;
+                    break;
+                }
                 if (!type.IsAssignableFrom(typeTest))
                     continue;
                 if (type.IsGenericType && argumentType.IsGenericType)
@@ -60,12 +66,25 @@ public sealed class ClrExtensions
                         argumentType.GetGenericArguments();
                     if (genericArguments.Length != queryArguments.Length)
                         continue; // wrong generic arguments count?
+                    bool fits = true;
                     for (int argumentIndex = 0;
                          argumentIndex < genericArguments.Length;
                          argumentIndex++)
                     {
                         // A method type parameter goes into its declared slot. A concrete generic
-                        // argument uses its own index.
+                        // argument must equal the argument's own, unless the closed parameter type
+                        // accepts the argument as it is (IEnumerable<object> takes List<string>).
+                        if (!genericArguments[argumentIndex].IsGenericParameter)
+                        {
+                            if (!genericArguments[argumentIndex].ContainsGenericParameters &&
+                                genericArguments[argumentIndex] != queryArguments[argumentIndex] &&
+                                !methodParameter.ParameterType.IsAssignableFrom(argumentType))
+                            {
+                                fits = false;
+                                break;
+                            }
+                            continue;
+                        }
                         int genericPosition = genericArguments[argumentIndex].IsGenericParameter ?
                             genericArguments[argumentIndex].GenericParameterPosition : argumentIndex;
                         if (genericPosition >= genericTypes.Length)
@@ -73,6 +92,8 @@ public sealed class ClrExtensions
                         genericTypes[genericPosition] =
                             queryArguments[argumentIndex];
                     }
+                    if (!fits)
+                        continue;
                 }
                 passed = true;
                 break;
