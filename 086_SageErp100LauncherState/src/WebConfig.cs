@@ -209,9 +209,9 @@ namespace Sage.Erp100.Launcher.State
             }
             var key = value.Substring(0, index);
             var number = value.Remove(0, index + 1);
-            // Keys are stored lower case for case-free lookup; a repeated key throws from
-            // Dictionary.Add and ends the load.
-            _integration.Add(key.ToLower(), number);
+            // Keys are stored lower case for case-free lookup; a repeated key replaces the
+            // earlier value.
+            _integration[key.ToLower()] = number;
         }
 
         /// <summary>
@@ -273,13 +273,10 @@ namespace Sage.Erp100.Launcher.State
         /// <param name="fileName">Name of the file.</param>
         private void Load(string fileName)
         {
-            if (!File.Exists(fileName))
-            {
-                return;
-            }
             var state = WebConfigParseState.None;
             // Opened with ReadWrite sharing so the file can be read while another process has it
-            // open for writing.
+            // open for writing. A missing file still gets the defaults below.
+            if (File.Exists(fileName))
             using (var reader = new StreamReader(new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
             {
                 while (!reader.EndOfStream)
