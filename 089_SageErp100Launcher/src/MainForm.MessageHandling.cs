@@ -641,6 +641,7 @@ namespace Sage.Erp100.Launcher
 
                     if (!_state.AlphaSortTasks)
                     {
+                        ReloadUiState();
                         return;
                     }
 
