@@ -389,10 +389,10 @@ public partial class MainForm : RibbonForm, ILauncher
 						else
 						{
 							// SortByRect orders by height, tallest first, so after sorting the
-							// last element is the shortest. A window whose rectangle cannot be
+							// first element is the tallest. A window whose rectangle cannot be
 							// read compares equal to any other.
 							windows.Sort(SortByRect);
-							NativeMethods.SetForegroundWindow(windows[windows.Count - 1]);
+							NativeMethods.SetForegroundWindow(windows[0]);
 						}
 					}
 					break;
