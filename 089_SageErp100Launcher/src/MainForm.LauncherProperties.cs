@@ -279,7 +279,7 @@ namespace Sage.Erp100.Launcher
 				statusCompany.Caption = _company = value;
 				// The secondary company follows the primary company until it is set on its own.
 				if (String.IsNullOrEmpty(_secondaryCompany))
-					SecondaryCompany = value;
+					openAltItem.Caption = $"Secondary Company ({SecondaryCompanyCode})";
 			}
 		}
 
