@@ -444,7 +444,7 @@ namespace Sage.Erp100.Launcher
             {
                 // Hovering over a link tagged with nbgFavorites loads the root favorite folder,
                 // and the hover state is cleared so this runs once per hover.
-                if (_lastDragDest.Item.Tag.Equals(nbgFavorites))
+                if ((_lastDragDest.Item.Tag != null) && _lastDragDest.Item.Tag.Equals(nbgFavorites))
                     LoadFavoriteFolder(null);
                 _lastDragDest = null;
                 return;
@@ -493,7 +493,8 @@ namespace Sage.Erp100.Launcher
                             item.SuperTip = ToolTipHelper.CreateToolTip(element);
                             item.LinkClicked += NavItemInvoke;
                             link = e.Group.ItemLinks.Add(item);
-                            e.Group.ItemLinks.Move(link.Index(), e.InsertPosition);
+                            if (e.InsertPosition >= 0)
+                                e.Group.ItemLinks.Move(link.Index(), e.InsertPosition);
                             return;
                         }
                         _log.Info($"{links.Count} external object(s) were dropped and handled.");
