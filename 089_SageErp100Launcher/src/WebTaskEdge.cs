@@ -450,7 +450,7 @@ namespace Sage.Erp100.Launcher
 
         void OnCoreWebView2PermissionRequested(object sender, CoreWebView2PermissionRequestedEventArgs e)
         {
-            e.State = CoreWebView2PermissionState.Allow;
+            e.State = CoreWebView2PermissionState.Default;
         }
 
         async void OnDOMContentLoaded(object sender, CoreWebView2DOMContentLoadedEventArgs e)
@@ -766,10 +766,10 @@ namespace Sage.Erp100.Launcher
             {
                 throw new ArgumentNullException(nameof(address));
             }
-            address = WebUtility.UrlDecode(address);
+            var decoded = WebUtility.UrlDecode(address);
 
             var merchant = _manager.Launcher.WebConfig.IntergationUrl("SpsMerchant");
-            _merchantPage = string.Equals(address, merchant, StringComparison.OrdinalIgnoreCase);
+            _merchantPage = string.Equals(decoded, merchant, StringComparison.OrdinalIgnoreCase);
 
             if (_merchantPage)
             {
