@@ -109,7 +109,7 @@ namespace Sage.Erp100.Launcher
 
                 pathOrUrl = pathOrUrl[0] == '/'
                     ? pathOrUrl.Substring(1).Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
-                    : $@"\{pathOrUrl.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)}";
+                    : $@"\\{pathOrUrl.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)}";
             }
 
             return System.IO.File.Exists(pathOrUrl);
