@@ -14,7 +14,10 @@ namespace Evdavia.NET.IO {
             ArrayList gridELm = new ArrayList();
             int colCount =0;
             string data;
-            System.IO.StreamReader objStreamReader = new System.IO.StreamReader(FileName, System.Text.Encoding.UTF7);
+            // Latin-1 reads each byte of a file without a byte order mark as the character of that
+            // code, as UTF-7 did for the resource files' accented letters, but keeps "+" as it is.
+            // A file with a byte order mark is read in the encoding the mark names.
+            System.IO.StreamReader objStreamReader = new System.IO.StreamReader(FileName, System.Text.Encoding.GetEncoding(28591));
 
             ArrayList _listparsecsv;
             long RowCount=0;
