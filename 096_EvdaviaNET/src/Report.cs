@@ -404,7 +404,11 @@ namespace Evdavia.NET
                 // by another caller may be returned instead.
                 objData.ExecuteScalar(strInsert);
                 String strMax = GetMaxRequestIdCommand();
-                iRequestID = GetFirstValue(objData.GetDataReader(strMax));
+                using (System.Data.IDataReader oReader = objData.GetDataReader(strMax))
+                {
+                    iRequestID = GetFirstValue(oReader);
+                }
+                objData.DisConnect();
             }
             catch (Exception objException)
             {
