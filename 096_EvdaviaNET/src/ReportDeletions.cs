@@ -47,7 +47,7 @@ namespace Evdavia.NET
         const string SQL_GET_REP_CONTAINER_ID = "SELECT entity_id FROM report_entity WHERE report_entity_type_id = 1 AND report_id = {0}";
         const string SQL_COUNT_OTHER_REPS_THAT_USE_CONTAINER = "SELECT COUNT(entity_id) FROM report_entity WHERE report_entity_type_id = 1 AND report_id <> {0} AND entity_id = {1}";
         const string SQL_GET_CONTAINER_NAME = "SELECT name FROM [container] WHERE id in ({0})";
-        const string SQL_DELETE_SCOPE_RECORDS_FOR_REPORT = "SELECT tenant_id FROM tenant_access WHERE object_id = {0} AND object_type_id = 6";
+        const string SQL_DELETE_SCOPE_RECORDS_FOR_REPORT = "DELETE FROM tenant_access WHERE object_id = {0} AND object_type_id = 6";
         const string SQL_DELETE_ACE_RECORDS_FOR_REPORT = "DELETE FROM ace WHERE acl_id IN (SELECT acl.id FROM acl where acl.object_type_id = 6 AND acl.object_id = {0})";
         const string SQL_DELETE_ACL_RECORDS_FOR_REPORT = "DELETE FROM acl where acl.object_type_id = 6 AND acl.object_id = {0}";
         const string SQL_DELETE_SCHEDULER_RECORDS_FOR_REPORT = "DELETE FROM simple_schedule WHERE report_id = {0}";
@@ -225,7 +225,7 @@ namespace Evdavia.NET
 
         private void DoReportScopeRecordDelete(int ID)
         {
-            //select tenants for reportType & ID
+            //delete tenants for reportType & ID
             objData.ExecTransaction(string.Format(SQL_DELETE_SCOPE_RECORDS_FOR_REPORT, ID));
         }
 
