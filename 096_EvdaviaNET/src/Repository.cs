@@ -700,13 +700,13 @@ namespace Evdavia.NET
 			int iEvdavia4RId = 0;
 			string sNewRepName = "";
 
-			// The existence check runs on the expanded session file path, not on importFile, so
-			// the expanded path also goes to ImportReport as a separate argument.
+			// The existence check runs on importFile; the path of the expander (UR\expand.exe),
+			// which unpacks a compressed file, goes to ImportReport as a separate argument.
 			string expandedPath = GlobalSessionState.ExpandFilePath();
 			// The check happens before any reflection work, so a missing file fails without the
 			// import library being loaded.
-			if (!File.Exists(expandedPath))
-				throw new Exception("The file " + expandedPath + " does not exist");
+			if (!File.Exists(importFile))
+				throw new Exception("The file " + importFile + " does not exist");
 
 			try
 			{
