@@ -291,26 +291,35 @@ namespace System.IO
 
             _innerStream = new FileStream(path, mode, access, share, (Int32)AesConstants.BlockSize, FileOptions.RandomAccess);
 
-            _canRead = _innerStream.CanRead;
-            _canReadSeek = _innerStream.CanRead && _innerStream.CanSeek;
-
-            _canWrite = _innerStream.CanWrite;
-            _canWriteSeek = _innerStream.CanWrite && _innerStream.CanSeek;
-
-            ComputeKey(password);
-
-            if (_innerStream.Length > 0 && _innerStream.Length < AesConstants.HeaderSize)
+            try
             {
-                throw new CryptographicException(AesConstants.ErrorInvalid);
+                _canRead = _innerStream.CanRead;
+                _canReadSeek = _innerStream.CanRead && _innerStream.CanSeek;
+
+                _canWrite = _innerStream.CanWrite;
+                _canWriteSeek = _innerStream.CanWrite && _innerStream.CanSeek;
+
+                ComputeKey(password);
+
+                if (_innerStream.Length > 0 && _innerStream.Length < AesConstants.HeaderSize)
+                {
+                    throw new CryptographicException(AesConstants.ErrorInvalid);
+                }
+
+                if (_innerStream.Length >= AesConstants.HeaderSize)
+                {
+                    InitializeExisting();
+                }
+                else
+                {
+                    InitializeNew();
+                }
             }
-
-            if (_innerStream.Length >= AesConstants.HeaderSize)
+            catch
             {
-                InitializeExisting();
-            }
-            else
-            {
-                InitializeNew();
+                _innerStream.Dispose();
+                _innerStream = null;
+                throw;
             }
         }
 
