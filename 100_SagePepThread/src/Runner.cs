@@ -96,9 +96,13 @@ namespace Sage.Pep.Thread
                 });
 
                 // Task.Wait treats -1 as no limit, and 0 as a check that returns at once.
-                task.Wait(timeout);
+                try {
+                    task.Wait(timeout);
+                } catch (AggregateException) {
+                    // A faulted call is reported below with the client error text.
+                }
                 if (task.IsFaulted) {
-                    throw new ApplicationException(task.Exception == null ? string.Format("Unknown exception in {0}", operation) : task.Exception.Message);
+                    throw new ApplicationException(task.Exception == null ? string.Format("Unknown exception in {0}", operation) : task.Exception.GetBaseException().Message);
                 }
 
                 // With a timeout of 0 the current result is returned, even if the call has not
