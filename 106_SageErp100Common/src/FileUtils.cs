@@ -66,9 +66,8 @@ namespace Sage.Erp100.Common
                         var key = line.Substring(0, index).Trim().ToLower();
                         var value = line.Substring(index + 1).Trim();
 
-                        // A duplicate key makes Add throw, and the catch below then discards every
-                        // property in the file.
-                        data.Add(key, value);
+                        // A duplicate key keeps the last value found in the file.
+                        data[key] = value;
                     }
                 }
             }
