@@ -31,9 +31,8 @@ namespace Sage.Erp100.Common
         {
             var path = Assembly.GetExecutingAssembly().Location;
 
-            // For an exe the full file path is returned, not its folder. For that reason Server,
-            // Mas90 and Launcher-based paths differ between an exe host and a dll host.
-            if (!Path.GetExtension(path).ToLower().Contains(".dll")) return path;
+            // For an exe or a dll host the folder holding the file is returned.
+            if (!Path.GetExtension(path).ToLower().Contains(".dll")) return Path.GetDirectoryName(path);
 
             return Path.GetDirectoryName(path);
         }
@@ -48,14 +47,13 @@ namespace Sage.Erp100.Common
         /// <returns></returns>
         public static string ResolveLocalAddress(string address)
         {
-            // Relative strings pass this check but make new Uri(address) throw outside the try
+            // Relative strings pass this check but make new Uri(address) throw inside the try
             // below.
             if (!Uri.IsWellFormedUriString(address, UriKind.RelativeOrAbsolute)) return address;
 
-            var uri = new Uri(address);
-
             try
             {
+                var uri = new Uri(address);
                 if (!string.Equals(uri.Scheme, "file", StringComparison.OrdinalIgnoreCase)) return address;
                 return uri.LocalPath;
             }
