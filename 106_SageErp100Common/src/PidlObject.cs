@@ -26,12 +26,11 @@ namespace Sage.Erp100.Common
         // Private constants.
         //
 
-        private const SHGFI SmallFlags = SHGFI.DisplayName | SHGFI.Icon | SHGFI.PIDL | SHGFI.SmallIcon | SHGFI.TypeName | SHGFI.UseFileAttributes;
+        private const SHGFI SmallFlags = SHGFI.DisplayName | SHGFI.Icon | SHGFI.PIDL | SHGFI.SmallIcon | SHGFI.TypeName;
         /// <summary>
-        /// UseFileAttributes together with FileAttributeNormal makes the shell answer from
-        /// attributes rather than probing the item itself.
+        /// The item is identified by its pidl, so the shell answers from the item itself.
         /// </summary>
-        private const SHGFI LargeFlags = SHGFI.DisplayName | SHGFI.Icon | SHGFI.PIDL | SHGFI.TypeName | SHGFI.UseFileAttributes;
+        private const SHGFI LargeFlags = SHGFI.DisplayName | SHGFI.Icon | SHGFI.PIDL | SHGFI.TypeName;
         private const int FileAttributeNormal = 128;
 
         /// <summary>
@@ -74,7 +73,10 @@ namespace Sage.Erp100.Common
                         using (var stream = new MemoryStream())
                         {
                             bitmap.Save(stream, System.Drawing.Imaging.ImageFormat.Png);
-                            return Image.FromStream(stream);
+                            using (var image = Image.FromStream(stream))
+                            {
+                                return new Bitmap(image);
+                            }
                         }
                     }
                 }
