@@ -186,9 +186,9 @@ namespace Sage.Erp100.Common
                 var stream = (MemoryStream)data.GetData("UserActivityJsonArray");
                 var temp = new byte[stream.Length];
                 stream.Read(temp, 0, temp.Length);
-                // The JSON is decoded as ASCII, so non-ASCII characters in titles or URIs are
-                // lost. Only a single object is handled, not an array.
-                return JsonConvert.DeserializeObject<JsonActivity>(Encoding.ASCII.GetString(temp));
+                // The JSON is decoded as UTF-8 and read as an array; the first activity is returned.
+                var activities = JsonConvert.DeserializeObject<List<JsonActivity>>(Encoding.UTF8.GetString(temp));
+                return activities != null ? activities.FirstOrDefault() : null;
             }
 
             return null;
