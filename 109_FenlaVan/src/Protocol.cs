@@ -50,8 +50,7 @@ namespace FenlaVan
         }
 
         /// <summary>
-        /// Reads one request frame. The two header reads each assume all 4 bytes arrive in a single
-        /// call.
+        /// Reads one request frame. The two header reads each loop until all 4 bytes arrive.
         /// </summary>
         public static Request GetRequest(NamedPipeServerStream fromPipeServer)
         {
@@ -65,9 +64,9 @@ namespace FenlaVan
             int charCount = 0;
             Decoder decoder = Encoding.UTF8.GetDecoder();
 
-            fromPipeServer.Read(byteIntBuffer, 0, 4);
+            ReadHeaderInt(fromPipeServer, byteIntBuffer);
             messageLength = BitConverter.ToInt32(byteIntBuffer, 0);
-            fromPipeServer.Read(byteRequestBuffer, 0, 4);
+            ReadHeaderInt(fromPipeServer, byteRequestBuffer);
 
             // The code is cast without a range check, so an unknown value becomes an undefined
             // RequestTypes member.
@@ -97,9 +96,9 @@ namespace FenlaVan
             int charCount = 0;
             Decoder decoder = Encoding.UTF8.GetDecoder();
 
-            pipeClient.Read(byteIntBuffer, 0, 4);
+            ReadHeaderInt(pipeClient, byteIntBuffer);
             messageLength = BitConverter.ToInt32(byteIntBuffer, 0);
-            pipeClient.Read(byteMessageBuffer, 0, 4);
+            ReadHeaderInt(pipeClient, byteMessageBuffer);
 
             Response.ResponseTypes responseType = (Response.ResponseTypes)BitConverter.ToInt32(byteMessageBuffer, 0);
 
@@ -136,6 +135,18 @@ namespace FenlaVan
                 body.Write(chunk, 0, read);
             }
             return body.ToArray();
+        }
+
+        private static void ReadHeaderInt(PipeStream pipe, byte[] buffer)
+        {
+            int offset = 0;
+            while (offset < 4)
+            {
+                int read = pipe.Read(buffer, offset, 4 - offset);
+                if (read <= 0)
+                    throw new EndOfStreamException("Pipe closed before the message header was read.");
+                offset += read;
+            }
         }
     }
 }
