@@ -11,13 +11,16 @@ namespace FenlaVan
         private const string PIPE_MESSAGE_TEXT = " ";
 
         /// <summary>
-        /// SendMessage closes and disposes this stream after the first exchange, so later calls on
-        /// the same instance act on a disposed stream.
+        /// SendMessage closes and disposes this stream after each exchange and replaces it with a
+        /// new stream for the same pipe, so later calls on the same instance connect again.
         /// </summary>
         private NamedPipeClientStream _pipeClient;
 
+        private readonly string _pipeName;
+
         public X3AddInIPCClient(string pipeName)
         {
+            _pipeName = pipeName;
             _pipeClient = new NamedPipeClientStream(pipeName);
         }
 
@@ -199,6 +202,7 @@ namespace FenlaVan
 
             pipeClient.Close();
             pipeClient.Dispose();
+            _pipeClient = new NamedPipeClientStream(_pipeName);
         }
     }
 }
