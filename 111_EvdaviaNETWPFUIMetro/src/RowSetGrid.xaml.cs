@@ -93,7 +93,7 @@ namespace Evdavia.NET.WPFUI.Metro
             if (_editingrule && this.RowSetRowBeforeRuleEditEnd != null && e.EditAction == DataGridEditAction.Commit)
             {
                 bool cancel = false;
-                this.RowSetRowBeforeRuleEditEnd.Invoke("", ref cancel);
+                this.RowSetRowBeforeRuleEditEnd.Invoke((e.EditingElement as TextBox)?.Text ?? "", ref cancel);
                 e.Cancel = cancel;
             }
         }
@@ -115,7 +115,7 @@ namespace Evdavia.NET.WPFUI.Metro
                     {
                         type = ((RowSetItem)dgRowSets.CurrentItem).Type;
                     }
-                    this.RowSetRowSelectionChanged.Invoke(type, (srcElem as TextBox).Text);
+                    this.RowSetRowSelectionChanged?.Invoke(type, (srcElem as TextBox).Text);
                 }
             }
         }
@@ -131,16 +131,16 @@ namespace Evdavia.NET.WPFUI.Metro
                 if (dgRowSets.CurrentItem.GetType() == typeof(RowSetItem))
                 {
                     RowSetItem rowSetItem = (RowSetItem)dgRowSets.CurrentItem;
-                    RowSetRowSelectionChanged.Invoke(rowSetItem.Type, rowSetItem.Rule);
+                    RowSetRowSelectionChanged?.Invoke(rowSetItem.Type, rowSetItem.Rule);
                 }
                 else
                 {
-                    RowSetRowSelectionChanged.Invoke("", "");
+                    RowSetRowSelectionChanged?.Invoke("", "");
                 }
             }
             else
             {
-                RowSetRowSelectionChanged.Invoke("", "");
+                RowSetRowSelectionChanged?.Invoke("", "");
             }
         }
 
