@@ -207,9 +207,13 @@ namespace Evdavia.NET.WinUI
                 this.tvReports.Sort();
                 this.tvReports.Focus();
 
-                // After sorting, selection moves to the first root node, which is a folder. The
-                // description box keeps the text set above.
-                if (this.tvReports.Nodes.Count > 0)
+                // After sorting, the report selected above is selected again, so it matches the
+                // description box. Otherwise selection moves to the first root node.
+                if (tnForcedSelectedNode != null)
+                {
+                    this.tvReports.SelectedNode = tnForcedSelectedNode;
+                }
+                else if (this.tvReports.Nodes.Count > 0)
                 {
                     this.tvReports.SelectedNode = this.tvReports.Nodes[0];
                 }
