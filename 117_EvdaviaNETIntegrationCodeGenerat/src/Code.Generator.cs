@@ -83,13 +83,13 @@ namespace Evdavia.NET.Integration.Code.Generator
         public static string SDKSetTenant(string TenantCode)
         {
             // The template wraps the code in single quotes, which C# reads as a char literal, so
-            // only a one-character value compiles.
-            return Resources.SDKSetTenant.Replace("@TENANTCODE@", TenantCode);
+            // the quoted placeholder is replaced with a double-quoted string literal.
+            return Resources.SDKSetTenant.Replace("'@TENANTCODE@'", "\"" + TenantCode + "\"").Replace("@TENANTCODE@", TenantCode);
         }
 
         public static string SDKSetSystemUser(string SystemUser)
         {
-            return Resources.SDKSetSystemUser.Replace("@SYSTEMUSER@", SystemUser);
+            return Resources.SDKSetSystemUser.Replace("'@SYSTEMUSER@'", "\"" + SystemUser + "\"").Replace("@SYSTEMUSER@", SystemUser);
         }
     }
 
