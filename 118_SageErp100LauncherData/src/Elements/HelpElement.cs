@@ -13,6 +13,7 @@ namespace Sage.Erp100.Launcher.Data.Elements {
                 throw new ArgumentNullException("value");
             }
             ElementType = ElementType.Menu;
+            Parent = null;
             Children = new List<ILauncherElement>();
             ImageId = "folder";
             Description = value;
