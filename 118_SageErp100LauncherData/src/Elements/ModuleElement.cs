@@ -158,14 +158,23 @@ namespace Sage.Erp100.Launcher.Data.Elements
             try
             {
                 ILauncherElement parent = null;
+                ILauncherElement module = null;
                 foreach (var value in BaseElement.LoadElementFile(MenuFile.Module, logger))
                 {
-                    var element = new ModuleElement(parent);
+                    var isModuleLine = value.StartsWith("module=", StringComparison.OrdinalIgnoreCase);
+                    var isMenuLine = value.StartsWith("menu=", StringComparison.OrdinalIgnoreCase);
+                    // A menu line hangs under the last module line, not under a menu that failed
+                    // before it.
+                    var element = new ModuleElement(isMenuLine ? module : parent);
                     // Parse gets no logger here, so per-line failures are not logged.
                     element.Parse(value);
-                    // A failed line also becomes the new parent, so tasks after a bad menu line
-                    // attach to it and are lost.
-                    if (parent == null || element.ElementType != ElementType.Task)
+                    if (isModuleLine)
+                    {
+                        module = element;
+                    }
+                    // A failed task line leaves the current parent in place; a failed module or
+                    // menu line becomes the parent, so only the lines under it are dropped.
+                    if (parent == null || isModuleLine || isMenuLine)
                     {
                         parent = element;
                         if (element.ElementType == ElementType.Module)
