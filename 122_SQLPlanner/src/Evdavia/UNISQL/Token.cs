@@ -9,12 +9,12 @@ namespace Evdavia.UNISQL
         public Type Type { get; set; }
 
         /// <summary>
-        /// Looks up Type.Name, without namespace; returns null if nothing matches or it isn't an
+        /// Looks up Type.FullName, with namespace; returns null if nothing matches or it isn't an
         /// ISQLEater.
         /// </summary>
         public ISQLEater GetNew()
         {
-            return Type.Assembly.CreateInstance(Type.Name) as ISQLEater;
+            return Type.Assembly.CreateInstance(Type.FullName) as ISQLEater;
         }
     }
 }
