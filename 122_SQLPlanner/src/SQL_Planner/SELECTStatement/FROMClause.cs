@@ -80,14 +80,13 @@ namespace SQL_Planner.SELECTStatement
 
         public override string ToString()
         {
-            // Renders the whole list, because the stop table is the last one. This throws when
-            // there are no tables.
-            return ToString(Tables[Tables.Count - 1].TableName, Tables[Tables.Count - 1].AliasName);
+            // Renders the whole list, because a null stop table matches none of the parts.
+            return ToString(null, null);
         }
 
         /// <summary>
         /// Renders parts up to and including the first table matching upToTable, ignoring case.
-        /// When upToTableAlias is given, the alias must match as well.
+        /// When upToTableAlias is given, the alias must match as well. A null upToTable renders every part.
         /// </summary>
         public string ToString(string upToTable, string upToTableAlias)
         {
@@ -172,7 +171,7 @@ namespace SQL_Planner.SELECTStatement
 
                 // Runs after the current table has been appended, so the matching table is
                 // included in the output.
-                if (tableName.ToUpper() == upToTable.ToUpper())
+                if (upToTable != null && tableName.ToUpper() == upToTable.ToUpper())
                 {
                     // With no alias requested, the first table whose name matches ends the list,
                     // whatever its alias.
