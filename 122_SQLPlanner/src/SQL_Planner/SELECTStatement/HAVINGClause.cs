@@ -29,6 +29,7 @@ namespace SQL_Planner.SELECTStatement
                 foreach (ISQLPatternEater condition in _HAVINGparts)
                 {
                     CONDITION haveCondition = condition as CONDITION;
+                    if (haveCondition == null) continue;
                     foreach (object conditionSide in new object[] { haveCondition.LHS, 
                                                                     haveCondition.RHS })
                     {
@@ -110,7 +111,7 @@ namespace SQL_Planner.SELECTStatement
                         aggregates.Add(conditionInHaving.LHS as
                             SQL_Patterns._1Arg_Functions._1ArgFunction);
                     }
-                    else if (conditionInHaving.RHS.GetType() == typeof(SQL_Patterns._1Arg_Functions._1ArgFunction))
+                    if (conditionInHaving.RHS.GetType() == typeof(SQL_Patterns._1Arg_Functions._1ArgFunction))
                     {
                         aggregates.Add(conditionInHaving.RHS as
                             SQL_Patterns._1Arg_Functions._1ArgFunction);
@@ -148,7 +149,7 @@ namespace SQL_Planner.SELECTStatement
                         aggregates.Add(conditionInHaving.LHS as
                             SQL_Patterns._1Arg_Functions._1ArgFunction);
                     }
-                    else if (conditionInHaving.RHS.GetType() == typeof(SQL_Patterns._1Arg_Functions._1ArgFunction))
+                    if (conditionInHaving.RHS.GetType() == typeof(SQL_Patterns._1Arg_Functions._1ArgFunction))
                     {
                         aggregates.Add(conditionInHaving.RHS as
                             SQL_Patterns._1Arg_Functions._1ArgFunction);
