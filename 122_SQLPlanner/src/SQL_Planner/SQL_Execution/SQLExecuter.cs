@@ -1335,8 +1335,9 @@ namespace SQL_Planner.SQL_Execution
 
                 // From here on, Utilities renders SQL in the worker database dialect.
                 Utilities.CurrentSQLExecutionContext = Utilities.SQLExecutionContext.WorkerDB;
-                // wdb is null when ExecuteInMemory is set, so this line throws in that mode.
-                Utilities.WorkerDBType = wdb.DBType;
+                // wdb is null when ExecuteInMemory is set, so the type is only taken from an existing worker database.
+                if (wdb != null)
+                    Utilities.WorkerDBType = wdb.DBType;
 
                 // Scoot through worker db, starting at workertable
                 object result = null;
@@ -1606,6 +1607,11 @@ namespace SQL_Planner.SQL_Execution
             for (int o = 0; o < this._WHEREparts.Count; o++)
             {
                 ISQLPatternEater wherepart = this._WHEREparts[o];
+
+                if (wherepart is IBooleanOperator)
+                {
+                    wherecond += " " + wherepart.ToString();
+                }
 
                 if (wherepart.GetType() == typeof(CONDITION))
                 {
