@@ -202,15 +202,17 @@ namespace SQL_Planner.SQL_Execution
 					// Integer types
 					if (column.DataType.FullName == typeof(Int16).FullName 
 						|| column.DataType.FullName == typeof(Int32).FullName
-						|| column.DataType.FullName == typeof(Int64).FullName)
+						|| column.DataType.FullName == typeof(Int64).FullName
+						|| column.DataType.FullName == typeof(byte).FullName
+						|| column.DataType.FullName == typeof(bool).FullName)
 					{
 						fields += string.Format(@"[{0}] LONG NULL", selectedFields[fieldNumber].FieldName); 
 					}
 
 					// Float
-					if (column.DataType.FullName == typeof(double).FullName || column.DataType.FullName == typeof(float).FullName)
+					if (column.DataType.FullName == typeof(double).FullName || column.DataType.FullName == typeof(float).FullName || column.DataType.FullName == typeof(decimal).FullName)
 					{          
-						fields += string.Format(@"{0} Double NULL", selectedFields[fieldNumber].FieldName); 
+						fields += string.Format(@"[{0}] Double NULL", selectedFields[fieldNumber].FieldName); 
 					} 
 
 					// Date
@@ -544,7 +546,7 @@ namespace SQL_Planner.SQL_Execution
 							DateTime d = (DateTime)dr[fieldNumber]; 
 							// The month name keeps the date unambiguous whatever the day/month
 							// order. For example, 3 April 2020 becomes '03/Apr/2020 00:00:00'.
-							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 						}
 					}
 					else if (dataTable.Columns[fieldNumber].DataType == typeof(bool))
@@ -576,7 +578,7 @@ namespace SQL_Planner.SQL_Execution
 					}
 					else
 					{
-						values += dr[fieldNumber].ToString(); 
+						values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 					}
 				}
 				insert += values + ")"; 
@@ -876,7 +878,7 @@ namespace SQL_Planner.SQL_Execution
 					fieldClause += ",";
 				if (columnNames != "")
 					columnNames += ","; 
-				columnNames += column.ColumnName; 
+				columnNames += "[" + column.ColumnName + "]"; 
 
 				// The column keeps its DataTable name unchanged, and its type comes from
 				// GetFieldSQLDefinition, which throws on unsupported types.
@@ -903,7 +905,7 @@ namespace SQL_Planner.SQL_Execution
 			{
 				// The explicit column list keeps values matched to columns by name order, not by
 				// the table's layout.
-				string insert = "INSERT INTO " + tableName + "(" + columnNames + ") VALUES("; 
+				string insert = "INSERT INTO [" + tableName + "](" + columnNames + ") VALUES("; 
 
 				string values = ""; 
 				for (int fieldNumber=0; fieldNumber < dataTable.Columns.Count; fieldNumber++)
