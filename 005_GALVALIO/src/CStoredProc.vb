@@ -39,6 +39,7 @@ Public Class CStoredProc
         End With
 
         lfrmStoredProc.Close()
+        lfrmStoredProc.Dispose()
         lfrmStoredProc = Nothing
     End Function
 
