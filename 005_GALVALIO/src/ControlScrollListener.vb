@@ -50,6 +50,9 @@ Class ControlScrollListener
     Private Overloads Sub Dispose(ByVal disposing As Boolean)
         If Disposed Then Return
         If disposing Then
+            _mwScrollRefreshTimer.Stop()
+            RemoveHandler _mwScrollRefreshTimer.Tick, AddressOf mwScrollRefreshTimer_Tick
+            _mwScrollRefreshTimer.Dispose()
         End If
 
         ReleaseHandle()
