@@ -23,7 +23,7 @@ Friend Class frmJoin
     Private Const SIF_POS = &H4
     Private Const SIF_DISABLENOSCROLL = &H8
     Private Const SIF_TRACKPOS = &H10
-    Private Const SIF_ALL As Boolean = (SIF_RANGE Or SIF_PAGE Or SIF_POS Or SIF_TRACKPOS)
+    Private Const SIF_ALL As Integer = (SIF_RANGE Or SIF_PAGE Or SIF_POS Or SIF_TRACKPOS)
     Private Const SB_LINEUP As Short = 0
     Private Const SB_LINEDOWN As Short = 1
     Private Const SB_PAGEUP As Short = 2
@@ -337,6 +337,8 @@ EventExceptionHandler:
         While eventSender.Items.Count > 0
             eventSender.Tag.DropDownItems.Add(eventSender.Items(0))
         End While
+        Dim cms As ContextMenuStrip = DirectCast(eventSender, ContextMenuStrip)
+        Me.BeginInvoke(New MethodInvoker(AddressOf cms.Dispose))
     End Sub
 
     ''' <summary>
@@ -504,13 +506,18 @@ EventExceptionHandler:
                     mlvwTableDragItem = lvwTable.Item(Index)
                     mlvwTableDragItemOffset = New Point(eventArgs.X, eventArgs.Y)
                     ' Join lines are hidden while a table moves. picERs_DragDrop redraws them and
-                    ' shows them again.
+                    ' shows them again, or the lines after DoDragDrop do when it was not dropped.
                     ToggleJoinVisibility(False)
                     ' The source refuses drops during its own drag, so a table cannot be joined to
                     ' itself or dropped onto itself. QueryContinueDrag turns AllowDrop back on.
                     lvwTable.Item(Index).AllowDrop = False
                     'DO the drag thing!!
                     lvwTable.Item(Index).DoDragDrop(lvwTable.Item(Index), System.Windows.Forms.DragDropEffects.Move)
+                    If Not mlvwTableDragItem Is Nothing Then
+                        mlvwTableDragItem = Nothing
+                        DrawJoins()
+                        ToggleJoinVisibility(True)
+                    End If
                     DragX = X
                     DragY = Y
                 Else
@@ -1314,8 +1321,8 @@ EventExceptionHandler:
         End If
     End Sub
     ''' <summary>
-    ''' Set on MouseDown over empty table space and cleared on drop. While it is Nothing, the canvas
-    ''' rejects drops.
+    ''' Set on MouseDown over empty table space and cleared when the drag ends, dropped or not. While
+    ''' it is Nothing, the canvas rejects drops.
     ''' </summary>
     Private mlvwTableDragItem As Control = Nothing
     Private mlvwTableDragItemOffset As New Point(0, 0)
@@ -1661,7 +1668,7 @@ EventExceptionHandler:
 
     ''' <summary>
     ''' Scroll values run from 0 to 100, and Tag holds the hidden overflow in twips. Example: canvas
-    ''' 3000 twips, client 1500. Tag = 1500 and step = 50, so Maximum = 149 and LargeChange = 50.
+    ''' 3000 twips, holder frame 1500. Tag = 1500 and step = 50, so Maximum = 149 and LargeChange = 50.
     ''' The highest reachable value is 149 - 50 + 1 = 100. When no scrolling is needed, Maximum = 99
     ''' and LargeChange = 100, which leaves only the value 0.
     ''' </summary>
@@ -1672,12 +1679,12 @@ EventExceptionHandler:
         Dim intStep As Short
         On Error Resume Next
 
-        If VB6.PixelsToTwipsX(picERs.Width) > VB6.PixelsToTwipsX(Me.ClientRectangle.Width) Then
+        If VB6.PixelsToTwipsX(picERs.Width) > VB6.PixelsToTwipsX(fraERsHolder.Width) Then
             hsbERs.Minimum = 0
             hsbERs.Maximum = 100 + hsbERs.LargeChange - 1
-            hsbERs.Tag = VB6.PixelsToTwipsX(picERs.Width) - VB6.PixelsToTwipsX(Me.ClientRectangle.Width)
+            hsbERs.Tag = VB6.PixelsToTwipsX(picERs.Width) - VB6.PixelsToTwipsX(fraERsHolder.Width)
             hsbERs.SmallChange = 10
-            intStep = CShort(VB6.PixelsToTwipsX(Me.ClientRectangle.Width) / VB6.PixelsToTwipsX(picERs.Width) * 100)
+            intStep = CShort(VB6.PixelsToTwipsX(fraERsHolder.Width) / VB6.PixelsToTwipsX(picERs.Width) * 100)
             hsbERs.Maximum = hsbERs.Maximum + intStep - hsbERs.LargeChange
             hsbERs.LargeChange = CInt(intStep)
         Else
