@@ -227,7 +227,9 @@ Module modShema
          Next
          SelectMultipleResult = UserSelectMultiple(ArrayToIBrowsable(SelectMultipleArrayState, {"id", "Name"}), True, enumSelectMode.eMultiple, "Choose Table(s) to add Expressions from", Nothing, Nothing, Nothing, 0, "", {4000, 4000}, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
          System.Windows.Forms.Application.DoEvents()
-         Err.Raise(vbObjectError, , "User cancelled operation")
+         If Not IsArray(SelectMultipleResult) Then
+            Err.Raise(vbObjectError, , "User cancelled operation")
+         End If
       Else
 
          FROM_Renamed(LBound(FROM_Renamed)) = Trim(CStr(FROM_Renamed(LBound(FROM_Renamed))))
@@ -303,6 +305,9 @@ Module modShema
                   ' The "1 = 0" condition returns no rows, so only the column metadata is fetched.
                   SQLSelect = "SELECT * FROM " & SourceTable & " " & IIf(HasWhereClause, "AND", "WHERE") & " 1 = 0"
 
+                  If Not SRs Is Nothing AndAlso SRs.State = ObjectStateEnum.adStateOpen Then
+                     SRs.Close()
+                  End If
                   SRs = OpenWithMaximumFacilities(SQLSelect, Connection, 1)
 
                   For Each Field In SRs.Fields
