@@ -260,9 +260,9 @@ Public Class ALJournal
 
                         '@Write out each row of the Journal Entry
                         str = str & WCSVField(.JournalPeriod) & ","
-                        ' In a custom format "/" is replaced by the current culture's date
-                        ' separator, so the output depends on the machine's culture.
-                        str = str & WCSVField(.JournalDate.ToString("dd/MM/yyyy")) & ","
+                        ' The invariant culture is used, so "/" is always written as the date
+                        ' separator whatever the machine's culture.
+                        str = str & WCSVField(.JournalDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) & ","
                         str = str & WCSVField("G") & ","
                         str = str & WCSVField(.AccountCode) & ","
                         str = str & WCSVField(.Reference) & ","
@@ -398,16 +398,16 @@ Public Class ALJournal
     End Sub
 
     ''' <summary>
-    ''' Null or empty gives an empty field. Quotes are added only when the value contains a
-    ''' comma; double quotes and line breaks inside a value are written unchanged.
+    ''' Null or empty gives an empty field. Quotes are added when the value contains a comma,
+    ''' a double quote or a line break; double quotes inside a value are doubled.
     ''' </summary>
     Private Function WCSVField(ByVal FieldStr As String) As String
         '@POST: Returns it as a csv field (with quotes if needed)
         If String.IsNullOrEmpty(FieldStr) Then
             Return ""
         End If
-        If FieldStr.Contains(",") Then
-            FieldStr = Chr(34) & FieldStr & Chr(34)
+        If FieldStr.Contains(",") OrElse FieldStr.Contains("""") OrElse FieldStr.Contains(vbCr) OrElse FieldStr.Contains(vbLf) Then
+            FieldStr = Chr(34) & FieldStr.Replace("""", """""") & Chr(34)
         End If
         Return FieldStr
     End Function
