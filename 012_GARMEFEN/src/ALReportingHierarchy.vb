@@ -59,6 +59,7 @@ Public Class ALReportingHierarchy
             'Only one can be active
             Dim oData As New CData(ConnectionString)
             oData.ExecTransaction("UPDATE hierarchy SET active = 0 WHERE id <> " & ID) 'turn all off
+            oData.DisConnect()
             Save()
 
         End Set
@@ -87,6 +88,7 @@ Public Class ALReportingHierarchy
         Dim oData As New CData(ConnectionString)
         oData.ExecTransaction("DELETE FROM accounthierarchy WHERE hierarchy_id = " & ID.ToString)
         oData.ExecTransaction("DELETE FROM hierarchy WHERE id = " & ID.ToString)
+        oData.DisConnect()
     End Sub
 
 #End Region
