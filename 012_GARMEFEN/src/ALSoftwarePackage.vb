@@ -1071,9 +1071,12 @@ Public Class ALSoftwarePackage
         objNameSpaces.Add("", "")
         Dim objXMLSerializer As New XmlSerializer(GetType(ALSoftwarePackage))
         Dim objSoftwarePackage As ALSoftwarePackage
-        objSoftwarePackage = objXMLSerializer.Deserialize(objFStream)
-        objFStream.Close()
-        objFStream.Dispose()
+        Try
+            objSoftwarePackage = objXMLSerializer.Deserialize(objFStream)
+        Finally
+            objFStream.Close()
+            objFStream.Dispose()
+        End Try
         DePersistsFromFile = objSoftwarePackage
 
     End Function
@@ -1214,12 +1217,12 @@ Public Class ALSoftwarePackage
                         Throw New Exception("Error occurred trying to delete the folder " & strTemplatesFile & "." & Environment.NewLine & Environment.NewLine & ex.Message)
                     End Try
                 End If
-            End If
 
-            ' Handlers get the stored package name and run before Save, so they fire even if the
-            ' save then fails.
-            RaiseEvent SoftwarePackageTypeUpdated(objSoftwarePackage.Name)
-            objSoftwarePackage.Save()
+                ' Handlers get the stored package name and run before Save, so they fire even if the
+                ' save then fails.
+                RaiseEvent SoftwarePackageTypeUpdated(objSoftwarePackage.Name)
+                objSoftwarePackage.Save()
+            End If
 
             objSoftwarePackage = Nothing
             objPersistedSoftwarePackage = Nothing
@@ -1238,6 +1241,7 @@ Public Class ALSoftwarePackage
         Dim strElementVal As String
         ' With no resolver, external DTDs and entities referenced by the file are not fetched.
         objXMLReader.XmlResolver = Nothing
+        Try
         While objXMLReader.Read
             If objXMLReader.NodeType = XmlNodeType.Element Then
                 If (objXMLReader.Name = ElementName) Then
@@ -1248,7 +1252,9 @@ Public Class ALSoftwarePackage
                 End If
             End If
         End While
-        objXMLReader.Close()
+        Finally
+            objXMLReader.Close()
+        End Try
     End Function
 
     ''' <summary>
@@ -1448,26 +1454,26 @@ Public Class ALSoftwarePackage
             Not String.IsNullOrEmpty(Me.DeriveVariable19) Or
             Not String.IsNullOrEmpty(Me.DeriveVariable20) Then
 
-                If Me.DeriveVariable1.StartsWith("USER") Or
-                Me.DeriveVariable2.StartsWith("USER") Or
-                Me.DeriveVariable3.StartsWith("USER") Or
-                Me.DeriveVariable4.StartsWith("USER") Or
-                Me.DeriveVariable5.StartsWith("USER") Or
-                Me.DeriveVariable6.StartsWith("USER") Or
-                Me.DeriveVariable7.StartsWith("USER") Or
-                Me.DeriveVariable8.StartsWith("USER") Or
-                Me.DeriveVariable9.StartsWith("USER") Or
-                Me.DeriveVariable10.StartsWith("USER") Or
-                Me.DeriveVariable11.StartsWith("USER") Or
-                Me.DeriveVariable12.StartsWith("USER") Or
-                Me.DeriveVariable13.StartsWith("USER") Or
-                Me.DeriveVariable14.StartsWith("USER") Or
-                Me.DeriveVariable15.StartsWith("USER") Or
-                Me.DeriveVariable16.StartsWith("USER") Or
-                Me.DeriveVariable17.StartsWith("USER") Or
-                Me.DeriveVariable18.StartsWith("USER") Or
-                Me.DeriveVariable19.StartsWith("USER") Or
-                Me.DeriveVariable20.StartsWith("USER") Then
+                If If(Me.DeriveVariable1, "").StartsWith("USER") Or
+                If(Me.DeriveVariable2, "").StartsWith("USER") Or
+                If(Me.DeriveVariable3, "").StartsWith("USER") Or
+                If(Me.DeriveVariable4, "").StartsWith("USER") Or
+                If(Me.DeriveVariable5, "").StartsWith("USER") Or
+                If(Me.DeriveVariable6, "").StartsWith("USER") Or
+                If(Me.DeriveVariable7, "").StartsWith("USER") Or
+                If(Me.DeriveVariable8, "").StartsWith("USER") Or
+                If(Me.DeriveVariable9, "").StartsWith("USER") Or
+                If(Me.DeriveVariable10, "").StartsWith("USER") Or
+                If(Me.DeriveVariable11, "").StartsWith("USER") Or
+                If(Me.DeriveVariable12, "").StartsWith("USER") Or
+                If(Me.DeriveVariable13, "").StartsWith("USER") Or
+                If(Me.DeriveVariable14, "").StartsWith("USER") Or
+                If(Me.DeriveVariable15, "").StartsWith("USER") Or
+                If(Me.DeriveVariable16, "").StartsWith("USER") Or
+                If(Me.DeriveVariable17, "").StartsWith("USER") Or
+                If(Me.DeriveVariable18, "").StartsWith("USER") Or
+                If(Me.DeriveVariable19, "").StartsWith("USER") Or
+                If(Me.DeriveVariable20, "").StartsWith("USER") Then
                     Return True
                 Else
                     Return False
