@@ -784,6 +784,7 @@ Public Class ALWorkingSet
         Try
             Dim objConnection = New FENVELIN.CData(AutoConnectString("#Sp0@!_*&~!+lapq-#WEOa_882532-asdnsdf-123123+&!@#*#$asd--asdr712!@#!@SSPSIOWERH@#+_!@#&*$")).Connection
             objConnection.Open()
+            objConnection.Close()
         Catch ex As Exception
             Throw ex
         End Try
@@ -794,6 +795,7 @@ Public Class ALWorkingSet
             ' provider.
             Dim objConnection As Object = New FENVELIN.CData(DWConnectString).Connection
             objConnection.Open()
+            objConnection.Close()
         Catch ex As Exception
             Throw ex
         End Try
@@ -802,6 +804,7 @@ Public Class ALWorkingSet
         Try
             Dim objConnection = New FENVELIN.CData(MetaDataConnectString).Connection
             objConnection.Open()
+            objConnection.Close()
         Catch ex As Exception
             Throw ex
         End Try
@@ -810,6 +813,7 @@ Public Class ALWorkingSet
         Try
             Dim objConnection As Object = New FENVELIN.CData(ETLMetaDataConnectString).Connection
             objConnection.Open()
+            objConnection.Close()
         Catch ex As Exception
             Throw ex
         End Try
@@ -977,7 +981,13 @@ Public Class ALWorkingSet
             oConnection.Open()
             ' The restriction order for OleDbSchemaGuid.Tables is catalog, schema, table name,
             ' table type. The presence of company_dim is the only marker used for "created".
-            Dim dt As DataTable = oConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, "company_dim", "TABLE"})
+            Dim dt As DataTable
+            Try
+                dt = oConnection.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, "company_dim", "TABLE"})
+            Finally
+                oConnection.Close()
+                oConnection.Dispose()
+            End Try
             ' If table exists        
             If dt.Rows.Count > 0 Then
                 blncreated = True
@@ -1119,9 +1129,13 @@ Public Class ALWorkingSet
         Dim nsp As New System.Xml.Serialization.XmlSerializerNamespaces
         nsp.Add("", "")
         Dim s As New System.Xml.Serialization.XmlSerializer(GetType(ALWorkingSet))
-        Dim objET As ALWorkingSet = s.Deserialize(objstream)
-        objstream.Close()
-        objstream.Dispose()
+        Dim objET As ALWorkingSet
+        Try
+            objET = s.Deserialize(objstream)
+        Finally
+            objstream.Close()
+            objstream.Dispose()
+        End Try
 
         Return objET
     End Function
