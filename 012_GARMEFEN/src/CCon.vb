@@ -238,14 +238,14 @@ Friend Class CCon
                 PickListCat = CType(CPickList, String)
             End If
 
-            CServer = CType(dvData.Item(miCurrRow).Item("Server"), String)
+            CServer = CType(MapNull(dvData.Item(miCurrRow).Item("Server"), ""), String)
             PickListServer = CType(CPickList, String)
 
 
-            CUID = CType(dvData.Item(miCurrRow).Item("UID"), String)
+            CUID = CType(MapNull(dvData.Item(miCurrRow).Item("UID"), ""), String)
             PickListUID = CType(CPickList, String)
 
-            CPWD = dvData.Item(miCurrRow).Item("PWD")
+            CPWD = CType(MapNull(dvData.Item(miCurrRow).Item("PWD"), ""), String)
 
             CConnStr = Replace(Replace(Replace(Replace(CType(dvData.Item(miCurrRow).Item("Format"), String), "%CAT%", CCat), "%UID%", CUID), "%PWD%", CPWD), "%SERVER%", CServer)
 
