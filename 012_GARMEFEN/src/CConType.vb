@@ -225,8 +225,8 @@ Friend Class CConType
 	End Property
 
 	''' <summary>
-	''' Reloads every row and resets the cursor to 0. If the load fails, the error is logged, dvData
-	''' stays Nothing, and later row accessors throw.
+	''' Reloads every row and resets the cursor to 0. If the load fails, the error is logged and dvData
+	''' is left as an empty view.
 	''' </summary>
 	Public Sub Refresh() Implements IBrowsable.Refresh
 
@@ -250,6 +250,7 @@ Friend Class CConType
 
 			Catch excep As Exception
 				LogEvent("ConnectionType_Refresh - " & excep.Message, "Error")
+				dvData = New DataTable("report").DefaultView
 
 			Finally
 
