@@ -55,7 +55,6 @@ Public Class CCountry
 		Get
 			If mobjCurrency Is Nothing Then
 				Dim objCountryCurrency As New CSAASCountryCurrency
-				mobjCurrency = New CSAASCurrencyMaster
 				Dim filter As FENVELIN.CDataEntityFilter
 				filter = objCountryCurrency.GetNewFilter
 				filter.AddExpression(Nothing, _
@@ -66,6 +65,7 @@ Public Class CCountry
                ' This resolves the country's own currency through CSAASCountryCurrency, separately
                ' from the site currency.
                objCountryCurrency = DirectCast(objCountryCurrency.GetListOf(filter).Item(0), CSAASCountryCurrency)
+	            mobjCurrency = New CSAASCurrencyMaster
 	            mobjCurrency.GetByID(objCountryCurrency.FKCurrencyMasterID)
 			End If
 
