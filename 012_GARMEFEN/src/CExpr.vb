@@ -216,7 +216,7 @@ Friend Class CExpr
 
 	ReadOnly Property UseDropDown() As Boolean
 		Get
-			Return (MapNull(dvData.Item(miCurrRow).Item("lookup"), 0) = -1)
+			Return (MapNull(dvData.Item(miCurrRow).Item("use_dropdown"), 0) = -1)
 		End Get
 	End Property
 
@@ -260,7 +260,7 @@ Friend Class CExpr
 		If mlngThisExprID <> -1 Then
 			' With container 7 and id 12 the query reads "WHERE container_id = 7" followed by "
 			' AND ex.ID = 12". With no container filter, the id clause opens the WHERE itself.
-			sSQL = sSQL & IIf(mlngContainerID <> -1, " AND", " WHERE ") & "ex.ID = " & mlngThisExprID & vbNewLine
+			sSQL = sSQL & IIf(mlngContainerID <> -1, " AND ", " WHERE ") & "ex.ID = " & mlngThisExprID & vbNewLine
 		End If
 
 		sSQL = sSQL & "ORDER BY name;"
