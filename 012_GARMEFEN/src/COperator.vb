@@ -50,8 +50,7 @@ Friend Class COperator
     End Property
 
     ''' <summary>
-    ''' The cursor is past the end when it equals the row count, which is also where MoveLast
-    ''' leaves it.
+    ''' The cursor is past the end when it equals the row count.
     ''' </summary>
     Private ReadOnly Property EOF() As Boolean Implements IBrowsable.EOF
         Get
@@ -74,7 +73,7 @@ Friend Class COperator
     End Sub
 
     Private Sub MoveLast() Implements IBrowsable.MoveLast
-        miCurrRow = dvData.Count
+        miCurrRow = dvData.Count - 1
     End Sub
 
     Private Sub MoveNext() Implements IBrowsable.MoveNext
