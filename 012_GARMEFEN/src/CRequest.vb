@@ -37,7 +37,6 @@ Public Class CRequest
 
 			' Use base class' connection and transaction
 			daDataAdapter.InsertCommand = GetInsertCommand()
-			daDataAdapter.InsertCommand.Connection.Open()
 
 			Dim dr As DataRow = dsDataSet.Tables(Table).NewRow()
 
@@ -56,6 +55,7 @@ Public Class CRequest
 
 			Dim i As Integer
 			Try
+				daDataAdapter.InsertCommand.Connection.Open()
 				i = daDataAdapter.Update(dsDataSet, Table)
 
 				Return miIdentity
@@ -88,6 +88,7 @@ Public Class CRequest
 			miIdentity = CType(cmd.ExecuteScalar, Int32)
 			e.Row("id") = miIdentity
 		End If
+		cmd.Dispose()
 	End Sub
 
 	Private Function GetLoadCommand() As OleDbCommand
@@ -167,7 +168,9 @@ Public Class CRequest
 				Return False
 			End If
 		Catch
+			strErrorDesc = Err.Description
 			LogEvent("Request GetRequestStatus: " & Err.Description, "Error")
+			Return False
 		End Try
 	End Function
 
@@ -314,6 +317,7 @@ Public Class CRequest
 		Catch
 			LogEvent("Request UpdateRequest: " & Err.Description, "Error")
 			dsDataSet.RejectChanges()
+			Throw
 		Finally
 			With daDataAdapter
 				.UpdateCommand.Connection.Close()
@@ -426,6 +430,8 @@ Public Class CRequest
 				.Fill(dsDataSet, Table)
 				dvData = dsDataSet.Tables(Table).DefaultView
 			Catch ex As Exception
+				LogEvent("Request Refresh: " & ex.Message, "Error")
+				Throw
 			Finally
 				If Not .SelectCommand Is Nothing Then
 					If Not .SelectCommand.Connection Is Nothing Then
