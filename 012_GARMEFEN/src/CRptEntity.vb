@@ -102,8 +102,7 @@ Friend Class CRptEntity
 			dvData = Nothing
 		End If
 		
-        ' If the load throws, the error is only logged and dvData stays Nothing, so later reads of
-        ' the view throw.
+        ' If the load throws, the error is logged and dvData is set to an empty view.
         miCurrRow = 0
 		With daDataAdapter
 			Try
@@ -116,6 +115,7 @@ Friend Class CRptEntity
 				End With
 			Catch ex As Exception
 				LogEvent("RptEntity_Refresh - " & ex.Message, "Error")
+				dvData = New DataView(New DataTable("entity"))
 			Finally
 				'UPGRADE_NOTE: Object .SelectCommand may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.9/commoner/redir/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
 				If Not .SelectCommand Is Nothing Then
@@ -176,10 +176,14 @@ Friend Class CRptEntity
 				moOperator = New COperator
 				moOperator.Refresh()
 			End If
-			' operator_id must match a COperator row for Name to belong to this entity. The result
-			' of SSeek is not checked.
-			moOperator.SSeek(dvData.Item(miCurrRow)("operator_id"))
-			OperatorName = moOperator.Name
+			' operator_id must match a COperator row for Name to belong to this entity. A null or
+			' unmatched operator_id gives "".
+			Dim lvOperatorID As Object = dvData.Item(miCurrRow)("operator_id")
+			If Not IsDBNull(lvOperatorID) AndAlso moOperator.SSeek(lvOperatorID) Then
+				OperatorName = moOperator.Name
+			Else
+				OperatorName = ""
+			End If
 		End Get
 	End Property
 	
@@ -296,19 +300,20 @@ Friend Class CRptEntity
     ''' </summary>
     Private Function GetLoadCommand() As OleDbCommand
         Dim strSQL As String
+        Dim blnGrpParent As Boolean
 
         strSQL = "SELECT re.*, re.sequence_id as entity_order " & vbNewLine
         strSQL = strSQL & "FROM report_entity re" & vbNewLine
         If Not Parent Is Nothing Then
             If TypeOf Parent Is CRptEntityGrp Then
                 strSQL = strSQL & "WHERE report_entity_type_id = " & Parent.ID & vbNewLine
+                blnGrpParent = True
             End If
         End If
 
-        ' This clause starts with AND, so a nonzero report ID needs the CRptEntityGrp parent that
-        ' adds the WHERE above.
+        ' This clause starts with AND after the CRptEntityGrp WHERE above, and with WHERE otherwise.
         If miReportID <> 0 Then
-            strSQL = strSQL & "AND report_id=" & miReportID & vbNewLine
+            strSQL = strSQL & IIf(blnGrpParent, "AND", "WHERE") & " report_id=" & miReportID & vbNewLine
             ' The union adds rows of every report that this report names through an entity of type
             ' 9 (re.entity_id = re2.report_id). Each added row takes the linking entity's
             ' sequence_id as entity_order.
@@ -318,9 +323,10 @@ Friend Class CRptEntity
             strSQL = strSQL & "WHERE re.report_entity_type_id=" & 9 & " and re.report_id = " & miReportID
             If Not Parent Is Nothing Then
                 If TypeOf Parent Is CRptEntityGrp Then
-                    strSQL = strSQL & " and re2.report_entity_type_id = " & Parent.ID & vbNewLine
+                    strSQL = strSQL & " and re2.report_entity_type_id = " & Parent.ID
                 End If
             End If
+            strSQL = strSQL & vbNewLine
         End If
         strSQL = strSQL & "ORDER BY re.report_id, re.report_entity_type_id, re.sequence_id" & vbNewLine
         strSQL = strSQL & ";" & vbNewLine
