@@ -474,8 +474,8 @@ Public Class CSAASConnectionType
                 strFlags = Split(AddFlags, ":")
             End If
 
-            If IsArray(strFlags) Then
-                ' AddFlags must contain at least one colon here, otherwise there is no second
+            If IsArray(strFlags) AndAlso UBound(strFlags) > LBound(strFlags) Then
+                ' Only reached when AddFlags contains at least one colon, so there is a second
                 ' element to read.
                 strCatFlag = strFlags(LBound(strFlags) + 1)
                 Select Case strCatFlag
