@@ -13,7 +13,7 @@ Public Class CSAASErrorLog
     Private mstrErrSource As String
     Private mstrErrReport As String
     Private mstrErrTrace As String
-    Private mstrErrVersion As Integer
+    Private mstrErrVersion As String
     Private mdtStamp As Date
 
     Public Property Login() As Long
