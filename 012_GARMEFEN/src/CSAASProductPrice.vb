@@ -83,6 +83,7 @@ Imports FENVELIN
             If mobjCurrency Is Nothing Then
                 mobjCurrency = New CSAASCurrencyMaster()
                 If Not mobjCurrency.GetByID(mlngFKCurrencyID) Then
+                    mobjCurrency = Nothing
                     Throw New Exception("Invalid currency id : " & mlngFKCurrencyID)
                 End If
             End If
