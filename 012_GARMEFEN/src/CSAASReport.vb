@@ -133,8 +133,8 @@ Public Class CSAASReport
 
     ''' <summary>
     ''' Each read replaces the stored field with the ID of the container found through
-    ''' report_entity, so a set value is not read back directly. Setting assigns the ID to the
-    ''' container loaded for this report and saves that container.
+    ''' report_entity, so a set value is not read back directly. Setting points this report's
+    ''' report_entity link at that container; the containers themselves are not changed.
     ''' </summary>
     Public Property ContainerID As Long
         Get
@@ -144,8 +144,21 @@ Public Class CSAASReport
         Set(vContainerID As Long)
             mlngContainerID = vContainerID
 
-            ReportContainer.ID = mlngContainerID
-            ReportContainer.Save()
+            With New CData(Me.ConnectionString)
+                Try
+                    .Connection.Open()
+                    Dim cmd As System.Data.Common.DbCommand = .Connection.CreateCommand()
+                    cmd.CommandText = "UPDATE report_entity SET entity_id = ? WHERE report_id = ? AND report_entity_type_id = 1"
+                    For Each lngValue As Long In New Long() {mlngContainerID, ID}
+                        Dim prm As System.Data.Common.DbParameter = cmd.CreateParameter()
+                        prm.Value = lngValue
+                        cmd.Parameters.Add(prm)
+                    Next
+                    cmd.ExecuteNonQuery()
+                Finally
+                    .DisConnect()
+                End Try
+            End With
         End Set
     End Property
 
