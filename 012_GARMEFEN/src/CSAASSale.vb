@@ -102,8 +102,9 @@ Public Class CSAASSale
             ' Loaded once and then cached. Changing FKCurrencyID afterwards does not reload this
             ' object.
             If mobjCurrency Is Nothing Then
-                mobjCurrency = New CSAASCurrencyMaster
-                If Not mobjCurrency.GetByID(mlngFKCurrencyID) Then Throw New Exception("Invalid currency id : " & mlngFKCurrencyID)
+                Dim objCurrency As New CSAASCurrencyMaster
+                If Not objCurrency.GetByID(mlngFKCurrencyID) Then Throw New Exception("Invalid currency id : " & mlngFKCurrencyID)
+                mobjCurrency = objCurrency
             End If
             Return mobjCurrency
         End Get
