@@ -223,7 +223,7 @@ Public Class CSAASSaleItem
     End Function
 
     Protected Overrides Sub SetForeignObjectExposers()
-        MyBase.AddForeignObjectExposer("FkProductId", "Product", GUIEditMethodEnum.eEditInDropDownGUI, New CSAASAddresstype)
+        MyBase.AddForeignObjectExposer("FkProductId", "Product", GUIEditMethodEnum.eEditInDropDownGUI, New CSAASProduct)
     End Sub
 
     Protected Overrides Sub SetChildObjectExposers()
