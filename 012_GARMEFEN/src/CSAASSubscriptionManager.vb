@@ -548,7 +548,7 @@ Public Class CSAASSubscriptionManager
         aSFilter = [aS].GetNewFilter
 
         aSFilter.AddExpression(Nothing, New CDataEntityProperty("Active"), New CDEExprOperator(CDEExprOperator.Types.eEquals), 1)
-        aSFilter.AddExpression(New CDEExprJoiner(CDEExprJoiner.Types.eAND), New CDataEntityProperty("FKCountryID"), New CDEExprOperator(CDEExprOperator.Types.eEquals), 1L)
+        aSFilter.AddExpression(New CDEExprJoiner(CDEExprJoiner.Types.eAND), New CDataEntityProperty("FKCountryID"), New CDEExprOperator(CDEExprOperator.Types.eEquals), countryID)
         aSFilter.AddExpression(New CDEExprJoiner(CDEExprJoiner.Types.eAND), New CDataEntityProperty("FKDummyCurrencyID"), New CDEExprOperator(CDEExprOperator.Types.eEquals), 1L)
 
         aSList = [aS].GetListOf(aSFilter)
