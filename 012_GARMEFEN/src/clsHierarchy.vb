@@ -286,12 +286,12 @@ Public Class ALHierarchy
         Get
             Dim lvl As Long
             Dim p As ALHierarchy
-            p = Me.Parent
-            While Not p Is Nothing
+            p = Me
+            While p.ParentId <> 0
                 lvl += 1
                 p = p.Parent
             End While
-            Return 1
+            Return lvl
         End Get
     End Property
 
@@ -340,7 +340,7 @@ Public Class ALHierarchy
         ' A leaf counts as badly assigned when it has a parent (h2) but its chain ends before h6.
         ' With the level at 6, a leaf with only three ancestors matches and one with five does
         ' not.
-        SQLWHERE = SQLWHERE & " AND (h2.code IS NOT NULL) "
+        SQLWHERE = SQLWHERE & " AND (h1.hierarchy_id = " & Me.HierarchyId & ") AND (h2.code IS NOT NULL) "
         SQLWHERE = SQLWHERE & " AND (h" & Me.LeafAssignEnforceLevel & ".code IS NULL )"
         SQL = SQL & vbNewLine & SQLSelect & vbNewLine & SQLJoin & vbNewLine & SQLWHERE
         dt = objData.GetDataTable(SQL)
@@ -488,6 +488,7 @@ Public Class ALHierarchy
         For Each idPart As String In Split(ChildrenIDs, ",")
             If Long.TryParse(Trim(idPart).Trim("'"c), idValue) Then safeIDs.Add(idValue.ToString)
         Next
+        If safeIDs.Count = 0 Then Exit Sub
         SQL = "UPDATE accounthierarchy SET parent_id = " & ParentID & " WHERE id IN (" & String.Join(",", safeIDs) & ")"
         objData.ExecTransaction(SQL)
     End Sub
