@@ -172,10 +172,10 @@ Module modAdmin
             Case OleDb.OleDbType.Currency : WorkValue = CDec(Value)
             ' Switch returns the first true pair, so ISO8601 must stay ahead of ANSI, matching the
             ' stripping order above.
-            Case OleDb.OleDbType.Date : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & System.Enum.Format(System.Type.GetType(CStr(18)), CDate(Value), UseFormatMask)
-            Case OleDb.OleDbType.DBDate : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & System.Enum.Format(System.Type.GetType(CStr(18)), CDate(Value), UseFormatMask)
-            Case OleDb.OleDbType.DBTime : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & System.Enum.Format(System.Type.GetType(CStr(18)), CDate(Value), UseFormatMask)
-            Case OleDb.OleDbType.DBTimeStamp : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & System.Enum.Format(System.Type.GetType(CStr(18)), CDate(Value), UseFormatMask)
+            Case OleDb.OleDbType.Date : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & Format(CDate(Value), UseFormatMask)
+            Case OleDb.OleDbType.DBDate : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & Format(CDate(Value), UseFormatMask)
+            Case OleDb.OleDbType.DBTime : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & Format(CDate(Value), UseFormatMask)
+            Case OleDb.OleDbType.DBTimeStamp : WorkValue = Switch(OPTION_AMER, "{d", OPTION_ISO8601, "{ts", OPTION_ANSI, "{t") & Format(CDate(Value), UseFormatMask)
             Case OleDb.OleDbType.Decimal : WorkValue = CDec(Value)
             Case OleDb.OleDbType.Double : WorkValue = CDbl(Value)
             Case OleDb.OleDbType.Empty
@@ -197,9 +197,9 @@ Module modAdmin
                 Else
                     If Not ReturnCastValue Then Err.Raise(5)
                 End If
-            Case OleDb.OleDbType.SmallInt : WorkValue = CInt(Value)
+            Case OleDb.OleDbType.SmallInt : WorkValue = CShort(Value)
             Case OleDb.OleDbType.Single : WorkValue = CSng(Value)
-            Case OleDb.OleDbType.TinyInt : WorkValue = CInt(Value)
+            Case OleDb.OleDbType.TinyInt : WorkValue = CSByte(Value)
             Case OleDb.OleDbType.UnsignedBigInt : WorkValue = CLng(Value)
             Case OleDb.OleDbType.UnsignedInt : WorkValue = CLng(Value)
             Case OleDb.OleDbType.UnsignedSmallInt : WorkValue = CInt(Value)
