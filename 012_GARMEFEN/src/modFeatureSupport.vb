@@ -364,12 +364,18 @@ Module modFeatureSupport
         Dim objCommand As New System.Data.OleDb.OleDbCommand(strSQL, New System.Data.OleDb.OleDbConnection(GConfig.SVDConnectionString))
         objCommand.CommandType = CommandType.Text
 
-        With da
-            .SelectCommand = objCommand
-            .SelectCommand.Connection.Open()
-            GetDataValue = .SelectCommand.ExecuteScalar()
-            .SelectCommand.Connection.Close()
-        End With
+        Try
+            With da
+                .SelectCommand = objCommand
+                .SelectCommand.Connection.Open()
+                GetDataValue = .SelectCommand.ExecuteScalar()
+                .SelectCommand.Connection.Close()
+            End With
+        Finally
+            objCommand.Connection.Dispose()
+            objCommand.Dispose()
+            da.Dispose()
+        End Try
 
     End Function
 
