@@ -11,13 +11,14 @@ Module modLog
     Public Sub LogEvent(ByVal strLogMessage As String, ByVal strType As String)
         Dim strLogFile As String
 
-        strLogFile = Replace(Application.ExecutablePath, ".exe", ".log")
+        strLogFile = Path.ChangeExtension(Application.ExecutablePath, ".log")
 
         Try
-            Dim w As StreamWriter = File.AppendText(strLogFile)
+            Using w As StreamWriter = File.AppendText(strLogFile)
 
-            LogError(strLogMessage, strType, w)
-            w.Close()
+                LogError(strLogMessage, strType, w)
+                w.Close()
+            End Using
         Catch
             Dim errEventLog As New EventLog()
             If Not EventLog.SourceExists("Evdavia Web Application") Then
@@ -25,7 +26,7 @@ Module modLog
             End If
             errEventLog.Source = "Evdavia Web Application"
             Dim strErrMessage As String = Err.Description
-            EventLog.WriteEntry("Evdavia Web Application Log", "Unable to log to " & strLogFile & " due to the following error: " & strErrMessage & Environment.NewLine & _
+            errEventLog.WriteEntry("Unable to log to " & strLogFile & " due to the following error: " & strErrMessage & Environment.NewLine & _
                                 "Attempted to log the following: " & strLogMessage, EventLogEntryType.Error)
         End Try
     End Sub
