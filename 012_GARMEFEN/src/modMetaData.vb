@@ -28,7 +28,7 @@ Public Module modMetaData
                  "FROM " & _
                  "     report_entity " & _
                  "WHERE " & _
-                 "    report_id = " & reportID & "AND " & _
+                 "    report_id = " & reportID & " AND " & _
                  "      report_entity_type_id = " & 4
 
         objCommand = New OleDbCommand(strSql, New OleDbConnection(GConfig.SVDConnectionString))
