@@ -8,11 +8,11 @@ Module modParameter
         ' requested.
         If InStr(Data, "@") > 0 Or GetList Or UserSelect Or GetListString Then
             If GSysVars Is Nothing Then GSysVars = TryGetObject("PLPLUGD.CSystemVariable", False)
-            GSysVars.SysVarINIFile = GAPP.ININame
-            If ContainerVarList IsNot Nothing Then GSysVars.ContainerVars = ContainerVarList
-            ' The forced value is cached for Data before any of the lookups below run.
-            If ForceCacheVarValue IsNot Nothing Then GSysVars.CacheSysVar(Data, ForceCacheVarValue)
             If GSysVars IsNot Nothing Then
+                GSysVars.SysVarINIFile = GAPP.ININame
+                If ContainerVarList IsNot Nothing Then GSysVars.ContainerVars = ContainerVarList
+                ' The forced value is cached for Data before any of the lookups below run.
+                If ForceCacheVarValue IsNot Nothing Then GSysVars.CacheSysVar(Data, ForceCacheVarValue)
                 ' The flags are checked in this order. GetList wins over GetListString, which wins
                 ' over UserSelect. With none set, Data itself is substituted.
                 If GetList Then
