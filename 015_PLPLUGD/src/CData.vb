@@ -163,9 +163,10 @@ Public Class CData
         Dim lngSpecificDBErrCode As Integer
         
         On Error GoTo ConnectErr
-        ' The connection is built once and cached. ConnectionString, Mode and BridgedConnection
-        ' are only read here, so changing them later has no effect until Reconnect or DisConnect.
-        If connDB Is Nothing Then
+        ' The connection is built once and cached, and built again while it has not connected.
+        ' ConnectionString, Mode and BridgedConnection are only read here, so changing them later
+        ' has no effect until Reconnect or DisConnect.
+        If connDB Is Nothing OrElse Not mblnConnected Then
             If Len(mstrConnection) = 0 Then
                 GLOB.CData.Errors.Item("NO_CONN_STRING").RaiseMe()
             Else
@@ -444,6 +445,7 @@ HandleErr:
         Else
             GetDataArray = rstcurRecordset.GetRows
         End If
+        rstcurRecordset.Close()
 
     End Function
     
@@ -467,6 +469,7 @@ HandleErr:
     Public Sub Reconnect()
         ' Dropping the cached reference makes Connection() build and open a new one from the
         ' current settings.
+        If connDB IsNot Nothing AndAlso connDB IsNot mobjBridgedConnection AndAlso connDB.State = ADODB.ObjectStateEnum.adStateOpen Then connDB.Close()
         connDB = Nothing
         Connection()
     End Sub
@@ -512,6 +515,7 @@ HandleErr:
             If (UBound(tmp) = LBound(tmp)) And (UBound(tmp, 2) = LBound(tmp, 2)) Then
                 outData = tmp(LBound(tmp), LBound(tmp, 2))
             Else
+                If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
                 GLOB.CData.Errors("TO_MANY_RESULTS").RaiseMe(strSQL)
             End If
         End If
@@ -934,9 +938,8 @@ HandleTerminate:
         If IsArray(OutParams) Then
             For lngCnt = LBound(OutParams, 2) To UBound(OutParams, 2)
                 strCurrParam = OutParams(LBound(OutParams), lngCnt)
-                ' Output names are appended after Refresh, as untyped output parameters of size 0.
-                prmCurr = cmdCurrent.CreateParameter(strCurrParam, ADODB.DataTypeEnum.adEmpty, ADODB.ParameterDirectionEnum.adParamOutput, 0)
-                cmdCurrent.Parameters.Append(prmCurr)
+                ' Output parameters come from Refresh with their types, and are looked up by name.
+                prmCurr = cmdCurrent.Parameters(strCurrParam)
             Next
         End If
         
@@ -952,6 +955,13 @@ HandleTerminate:
             rstData = rstData.NextRecordset()
         Loop
         rstData = Nothing
+
+        If IsArray(OutParams) Then
+            For lngCnt = LBound(OutParams, 2) To UBound(OutParams, 2)
+                strCurrParam = OutParams(LBound(OutParams), lngCnt)
+                OutParams(UBound(OutParams), lngCnt) = cmdCurrent.Parameters(strCurrParam).Value
+            Next
+        End If
 
     End Sub
     
