@@ -258,7 +258,7 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "No item selected", "NO_ITEM_SELECTED")
         AppendLabel(oModule, "No Data Returned", "NO_DATA_RETURNED")
         AppendLabel(oModule, "No Target SQL specified", "ASRT_NO_TARGET_SQL")
-        AppendLabel(oModule, "Too few Target Fields. There are %1 fields in the Target SELECT statement and %1 source fields specified for the Data Pump.", "ASRT_TOO_FEW_TARGET_FIELDS")
+        AppendLabel(oModule, "Too few Target Fields. There are %1 fields in the Target SELECT statement and %2 source fields specified for the Data Pump.", "ASRT_TOO_FEW_TARGET_FIELDS")
         ' %1 is the number of source fields and %2 the number of fields in the target SELECT
         ' statement, in that order.
         AppendLabel(oModule, "Too few Source Fields. There are %1 source fields specified for the Data Pump and %2 fields in the Target SELECT statement.", "ASRT_TOO_FEW_SOURCE_FIELDS")
@@ -511,10 +511,10 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "Pivot Tables", "OBJ_PLURAL_PIVOT_TABLE")
         AppendLabel(oModule, "Copy of %1", "OBJ_COPY_OF")
 
-        AppendLabel(oModule, "OBJ_MESSAGES", "Messages")
-        AppendLabel(oModule, "OBJ_PROMPTS", "Prompts")
-        AppendLabel(oModule, "OBJ_LABELS", "Labels")
-        AppendLabel(oModule, "OBJ_ERRORS", "Errors")
+        AppendLabel(oModule, "Messages", "OBJ_MESSAGES")
+        AppendLabel(oModule, "Prompts", "OBJ_PROMPTS")
+        AppendLabel(oModule, "Labels", "OBJ_LABELS")
+        AppendLabel(oModule, "Errors", "OBJ_ERRORS")
         AppendLabel(oModule, "Report User Level : %1", "OBJ_REP_USER_LEVEL")
         AppendLabel(oModule, "Report Maitenance Level : %1", "OBJ_REP_MAINT_LEVEL")
 
