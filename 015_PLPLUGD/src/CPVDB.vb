@@ -24,6 +24,7 @@ Public Class CPVDB
             .Children.RawData.AddNew(New Object() {"id", "name"}, New Object() {-1, "[Create New Pervasive DB Name]"})
             .Children.RawData.UpdateBatch(ADOR.AffectEnum.adAffectAll)
             .Children.RawData.Sort = "id"
+            Try
 
             Dim varTemp As Object
             varTemp = modPLGUI.UserSelectMultiple(.Children, False, _
@@ -53,10 +54,12 @@ Public Class CPVDB
                 GLOB.AXLentAdmin.Errors("USER_CANCELLED").RaiseMe()
             End If
 
+            Finally
             If Not oServ Is Nothing Then
                 UpgradeSupport.PLLIBICast_definst.CastXSignalUI(oServ).UI = Nothing
                 oServ = Nothing
             End If
+            End Try
 
         End With
 
