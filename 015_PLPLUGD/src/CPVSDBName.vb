@@ -149,12 +149,15 @@ Public Class CPVSDBName
                     End If
                 End If
                 .Connect()
-                mblnCredsSet = True
-                rstData = .GetDBNames()
-                ' Rows are kept in ID order. GetExpectedID re-sorts this same recordset by name,
-                ' so ID order holds only until the next Refresh.
-                rstData.Sort = "id"
-                .DisConnect()
+                Try
+                    mblnCredsSet = True
+                    rstData = .GetDBNames()
+                    ' Rows are kept in ID order. GetExpectedID re-sorts this same recordset by name,
+                    ' so ID order holds only until the next Refresh.
+                    rstData.Sort = "id"
+                Finally
+                    .DisConnect()
+                End Try
             End With
         End With
     End Sub
@@ -255,7 +258,7 @@ Public Class CPVSDBName
     Public Shadows Function DeleteMsg() As MsgBoxResult Implements IDeleteOwnMessage.DeleteMsg
         DeleteMsg = MsgBox("Deleting this object will delete the Pervasive Database name from the Server." _
                 & " Other applications may be using the Database Name. Are you sure you want to delete it?", _
-                MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.YesNo, "Confirm Delete")
+                MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm Delete")
     End Function
     ''' <summary>
     ''' Name still holds the current row's name here, which identifies the entry while Fields
@@ -264,10 +267,13 @@ Public Class CPVSDBName
     Public Sub Update(ByVal Fields As Collection) Implements PLLIB.IEditable.Update
         With PVSServerConn
             .Connect()
-            ' These keys must match the keys added in EditFields.
-            .ModifyDataBase(Name, Fields("name").Value, Fields("DDF").Value, Fields("DAT").Value)
-            msub_IEditable_Update(Fields, Me, False, True, "", Nothing, True)
-            .DisConnect()
+            Try
+                ' These keys must match the keys added in EditFields.
+                .ModifyDataBase(Name, Fields("name").Value, Fields("DDF").Value, Fields("DAT").Value)
+                msub_IEditable_Update(Fields, Me, False, True, "", Nothing, True)
+            Finally
+                .DisConnect()
+            End Try
         End With
     End Sub
 
@@ -303,7 +309,7 @@ Public Class CPVSDBName
     Public Function GetExpectedID(ByVal Name As String) As String
         Dim objRS As ADOR.Recordset, lngIndex As Integer
         objRS = rstData
-        objRS.MoveFirst()
+        If Not (objRS.BOF And objRS.EOF) Then objRS.MoveFirst()
         ' objRS refers to the same recordset as rstData, so this changes rstData's sort order and
         ' position too.
         objRS.Sort = "name"
@@ -390,6 +396,8 @@ Public Class CPVSDBName
 L0:
         CanReadWritePath = False
         ErrBuff = Err.Description
+        On Error GoTo -1
+        On Error Resume Next
         ' The write may fail before the file exists, so only delete a leftover test file.
         If DoesFileExist(FName, False) Then
             Kill(FName)
