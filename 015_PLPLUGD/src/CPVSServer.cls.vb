@@ -94,8 +94,11 @@ Public Class CPVSServer
                     ' the engine call has not raised.
                     With PVSServerConn
                         .Connect()
-                        .CreateDBName(strResponse, DDFPath0, DataPath)
-                        .DisConnect()
+                        Try
+                            .CreateDBName(strResponse, DDFPath0, DataPath)
+                        Finally
+                            .DisConnect()
+                        End Try
                     End With
                     With Me.IBrowsable_Children.RawData
                         objDBName = CType(Me.IBrowsable_Children, CPVSDBName)
