@@ -668,12 +668,12 @@ Friend Class frmPicker
         Dim rtnvarDays() As Object
 
         '// Populate the day name array UK English locale
-        varDays(0) = "M"
-        varDays(1) = "T"
-        varDays(2) = "W"
-        varDays(3) = "T"
-        varDays(4) = "F"
-        varDays(5) = "S"
+        varDays(0) = "S"
+        varDays(1) = "M"
+        varDays(2) = "T"
+        varDays(3) = "W"
+        varDays(4) = "T"
+        varDays(5) = "F"
         varDays(6) = "S"
 
 
@@ -791,7 +791,7 @@ Friend Class frmPicker
         intItem = FindItem(Me.cboMonth, SafeMonthName(Month(DDate)))
         Me.cboMonth.SelectedIndex = intItem
 
-        If Me.cboYear.SelectedIndex > 0 And Me.cboMonth.SelectedIndex > 0 Then
+        If Me.cboYear.SelectedIndex >= 0 And Me.cboMonth.SelectedIndex >= 0 Then
             ' BuildDays gives day n the label index n, so Day(DDate) is also the label index; for
             ' 17 March the label with index 17 is clicked.
             Call lblDay_Click(Me.lblDay.Item(DateAndTime.Day(DDate)), New System.EventArgs())
