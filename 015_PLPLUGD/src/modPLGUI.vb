@@ -14,6 +14,8 @@ Module modPLGUI
     ''' </summary>
     Public gobjUIConsole As Object 'PLBIC.clsConsole
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Public Enum enumSelectMode
         eSingle = 1
         eMultiple = 2
@@ -116,7 +118,9 @@ Module modPLGUI
 
                         If IsSelectedInList Then
                             'Tell the control we want this item to be selected currently
-                            If TypeOf Display Is System.Windows.Forms.ListBox Then
+                            If TypeOf Display Is System.Windows.Forms.CheckedListBox Then
+                                CType(Display, System.Windows.Forms.CheckedListBox).SetItemChecked(CType(Display, System.Windows.Forms.CheckedListBox).Items.Count - 1, True)
+                            ElseIf TypeOf Display Is System.Windows.Forms.ListBox Then
                                 CType(Display, System.Windows.Forms.ListBox).SelectedItems.Add(objKey)
                             ElseIf TypeOf Display Is System.Windows.Forms.ComboBox Then
                                 ' A combo holds one selection, so when several items match the
@@ -373,6 +377,7 @@ Module modPLGUI
 
         ' The dialog is modal, so all results below are read from the form's controls after it
         ' returns and before Close.
+        Try
         objFrm.ShowDialog()
 
         If objFrm.Cancelled Then
@@ -509,8 +514,11 @@ Module modPLGUI
 
         End If
 
-        objFrm.Close()
-        objFrm = Nothing
+        Finally
+            objFrm.Close()
+            objFrm.Dispose()
+            objFrm = Nothing
+        End Try
     End Function
 
     ''' <summary>
@@ -585,7 +593,7 @@ Module modPLGUI
                         End Using
                         RawImage = memoryImage
                     End If
-                    imgList.Images.Add(O.TypeKEY, i)
+                    imgList.Images.Add(O.TypeKEY, RawImage)
                 End If
             End If
 
@@ -597,8 +605,9 @@ Module modPLGUI
     End Sub
 
     ''' <summary>
-    ''' The image must be a Bitmap for the cast, and it is scaled to 16x16. Icon.FromHandle does not
-    ''' take ownership of the handle from GetHicon, so disposing the returned icon does not free it.
+    ''' The image must be a Bitmap for the cast, and it is scaled to 16x16. The returned icon is a
+    ''' copy that owns its own handle; on Windows the handle from GetHicon is released here, and
+    ''' elsewhere there is no user32 to release it with.
     ''' </summary>
     Private Function ImageToIcon(ByVal image As System.Drawing.Image) As System.Drawing.Icon
         'a kludgy method to convert from image to icon
@@ -608,7 +617,12 @@ Module modPLGUI
         'keep in mind, iconHandle is an unmanaged resource -- you will need to release it
         Dim iconHandle As IntPtr = myImage.GetHicon()
         'We can now wrap it in a managed class
-        Return System.Drawing.Icon.FromHandle(iconHandle)
+        Dim tempIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(iconHandle)
+        Dim result As System.Drawing.Icon = CType(tempIcon.Clone(), System.Drawing.Icon)
+        tempIcon.Dispose()
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(iconHandle)
+        myImage.Dispose()
+        Return result
     End Function
 
     ''' <summary>
