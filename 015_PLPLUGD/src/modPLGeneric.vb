@@ -152,15 +152,13 @@ Module modPLGeneric
                 GenericAddChildren_UserAdd = UserAddRole(ParentObject, ChildTypeKey, ChildTypeName)
             Case "RoleAssignment" 'Add RoleAssignment
                 GenericAddChildren_UserAdd = UserAddRoleAssignment(ParentObject, ChildTypeKey, ChildTypeName)
-            Case "OCD"
-            Case "OCD_P"
+            Case "OCD", "OCD_P"
                 GenericAddChildren_UserAdd = UserAddOCD(ParentObject, ChildTypeKey, ChildTypeName, eRestrictiveStatus.Grant)
             Case "OCD_R"
                 GenericAddChildren_UserAdd = UserAddOCD(ParentObject, ChildTypeKey, ChildTypeName, eRestrictiveStatus.Revoke)
             Case "OCE" 'Add OCE
                 GenericAddChildren_UserAdd = UserAddOCEMulti(ParentObject, ChildTypeKey, ChildTypeName)
-            Case "FCD"
-            Case "FCD_P"
+            Case "FCD", "FCD_P"
                 GenericAddChildren_UserAdd = UserAddFCD(ParentObject, ChildTypeKey, ChildTypeName, eRestrictiveStatus.Grant)
             Case "FCD_R"
                 GenericAddChildren_UserAdd = UserAddFCD(ParentObject, ChildTypeKey, ChildTypeName, eRestrictiveStatus.Revoke)
