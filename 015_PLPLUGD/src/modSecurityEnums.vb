@@ -169,7 +169,7 @@ Module modSecurityEnums
         ' not seen. While the stored result is not an array, the query runs again on each call.
         ' The other lists in this module are cached the same way.
         If Not IsArray(mvntLoginIDs) Then
-            mvntLoginIDs = GData.GetDataArray("SELECT id FROM accesor")
+            mvntLoginIDs = GData.GetDataArray("SELECT id FROM accesor ORDER BY id")
             mvntLoginIDs = Array2DTo1D(mvntLoginIDs, -1)
         End If
 
@@ -181,7 +181,7 @@ Module modSecurityEnums
         ' Callers pair these names with GetLoginIDs by position, and each comes from its own read
         ' of the table.
         If Not IsArray(mvntLoginDescs) Then
-            mvntLoginDescs = GData.GetDataArray("SELECT name FROM accesor")
+            mvntLoginDescs = GData.GetDataArray("SELECT name FROM accesor ORDER BY id")
             mvntLoginDescs = Array2DTo1D(mvntLoginDescs, -1)
         End If
 
@@ -191,7 +191,7 @@ Module modSecurityEnums
     Dim mvntRoleIDs As Object
     Public Function GetRoleIDs() As Object
         If Not IsArray(mvntRoleIDs) Then
-            mvntRoleIDs = GData.GetDataArray("SELECT id FROM role")
+            mvntRoleIDs = GData.GetDataArray("SELECT id FROM role ORDER BY id")
             mvntRoleIDs = Array2DTo1D(mvntRoleIDs, -1)
         End If
 
@@ -201,7 +201,7 @@ Module modSecurityEnums
     Dim mvntRoleDescs As Object
     Public Function GetRoleDescs() As Object
         If Not IsArray(mvntRoleDescs) Then
-            mvntRoleDescs = GData.GetDataArray("SELECT name FROM role")
+            mvntRoleDescs = GData.GetDataArray("SELECT name FROM role ORDER BY id")
             mvntRoleDescs = Array2DTo1D(mvntRoleDescs, -1)
         End If
 
