@@ -132,7 +132,7 @@ Public Class fmMain
                 ' False stops this refresh from calling back into activation and prompting again.
                 RefreshExcelProcesses(False)
             Catch ex As Exception
-
+                HandleError(ex.Message)
             End Try
         End If
 
