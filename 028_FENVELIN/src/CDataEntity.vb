@@ -308,7 +308,7 @@ Public MustInherit Class CDataEntity
     Dim mstrSQL As String = "INSERT INTO " & Me.GetSafeTableName(mstrTableName) & " ("
 
     For Each fldpropmap In mlstFldPropMappings
-      If Not (IsPropertyReadonly(fldpropmap.PropertyName) And Not IsDateStamp(fldpropmap.FieldName)) Then
+      If Not (IsPropertyReadonly(fldpropmap.PropertyName) And Not IsDateStamp(fldpropmap.FieldName) And Not Me.CanWriteReadonlyPropertyToDB(fldpropmap.PropertyName)) Then
         If firstfield Then
           firstfield = False
         Else
@@ -331,6 +331,10 @@ Public MustInherit Class CDataEntity
         If fldpropmap.FieldType = FieldTypeEnum.eNumber Then
           If (TypeOf objValue Is Double) Or (TypeOf objValue Is [Single]) Then
             cmd.Parameters.Add("@" & fldpropmap.FieldName, OleDbType.[Double], 8, fldpropmap.FieldName)
+          ElseIf TypeOf objValue Is Decimal Then
+            cmd.Parameters.Add("@" & fldpropmap.FieldName, OleDbType.[Decimal], 8, fldpropmap.FieldName)
+          ElseIf TypeOf objValue Is Long AndAlso (CLng(objValue) > Integer.MaxValue OrElse CLng(objValue) < Integer.MinValue) Then
+            cmd.Parameters.Add("@" & fldpropmap.FieldName, OleDbType.BigInt, 8, fldpropmap.FieldName)
           Else
             cmd.Parameters.Add("@" & fldpropmap.FieldName, OleDbType.[Integer], 8, fldpropmap.FieldName)
           End If
@@ -339,7 +343,7 @@ Public MustInherit Class CDataEntity
     Next
     If Not mblnARegularForeignKeyHasAlreadyBeenSavedInTheDB And Me.ForeignKey <> "" Then
       mstrSQL_Fields &= ", " & Me.GetSafeFieldName(Me.ForeignKey)
-      mstrSQL_Values &= ", @" & Me.ForeignKey
+      mstrSQL_Values &= ", ?"
       cmd.Parameters.Add("@" & Me.ForeignKey, OleDbType.[Integer], 8, Me.ForeignKey)
     End If
 
@@ -468,6 +472,7 @@ Public MustInherit Class CDataEntity
     Dim Data As New CData(mstrConnStr)
     Dim sql As String = "select * from " & Me.GetSafeTableName(mstrTableName) & " where " & Me.GetSafeFieldName(mstrIDField) & " = " & id
     drd = Data.GetDataReader(sql)
+    Try
     If drd.Read Then
       GetByID = True
       Me.EditState = RecordState.eUpdateable
@@ -479,7 +484,10 @@ Public MustInherit Class CDataEntity
     Else
       GetByID = False
     End If
-    Data.Connection.Close()
+    Finally
+      drd.Close()
+      Data.Connection.Close()
+    End Try
     Data = Nothing
   End Function
 
@@ -519,7 +527,7 @@ Public MustInherit Class CDataEntity
           Else
             strSearch &= " AND "
           End If
-          strSearch &= " " & Me.GetSafeFieldName("ID") & " = " & CData.SQLFormatVal(searchWhat(1, i), CData.SQLFormatEnum.eNumber, False)
+          strSearch &= " " & Me.GetSafeFieldName(mstrIDField) & " = " & CData.SQLFormatVal(searchWhat(1, i), CData.SQLFormatEnum.eNumber, False)
         End If
         For Each fieldPropMap In FieldPropertyMappings
           If fieldPropMap.PropertyName.ToUpper = searchWhat(0, i).ToString.ToUpper Then
@@ -728,7 +736,7 @@ Public MustInherit Class CDataEntity
       objDadapter.Update(dat)
 
       Me.EditState = RecordState.eUpdateable
-      Me.ID = dat.Rows(0)(mstrIDProperty)
+      Me.ID = dat.Rows(0)(mstrIDField)
     End If
 
     If data.ProviderType = "ODBC" Then
@@ -794,6 +802,7 @@ Public MustInherit Class CDataEntity
 			End If
 			If auditAction = AuditActionEnum.eUpdate Then
 				objOldValue = mclnEntityValuesForAudit(fieldPropMap.PropertyName)
+				If TypeOf objOldValue Is Boolean Then objOldValue = IIf(CBool(objOldValue), 1, 0)
 			End If
 			If auditAction = AuditActionEnum.eInsert Then
 				mblnShouldSaveAuditInfo = True
@@ -845,6 +854,8 @@ Public MustInherit Class CDataEntity
 				data.ExecTransaction(mstrSQL)
 			End If
 		Next
+
+		data.DisConnect()
 
 		If auditAction <> AuditActionEnum.eDelete Then
 			Me.KeepEntityValuesForAudit()
@@ -910,7 +921,7 @@ Public MustInherit Class CDataEntity
 
   Public Sub HandleRowUpdated(ByVal sender As Object, ByVal e As OleDb.OleDbRowUpdatedEventArgs)
     If e.Status = UpdateStatus.Continue And e.StatementType = StatementType.Insert Then
-      e.Row("ID") = Integer.Parse(cmdGetIdentity.ExecuteScalar().ToString())
+      e.Row(mstrIDField) = Integer.Parse(cmdGetIdentity.ExecuteScalar().ToString())
       e.Row.AcceptChanges()
     End If
   End Sub
@@ -986,7 +997,7 @@ Public MustInherit Class CDataEntity
   Public Sub DeleteCurrent()
     Dim sql As String
     Dim data As New CData(Me.mstrConnStr)
-    sql = "DELETE FROM " & Me.GetSafeTableName(mstrTableName) & " WHERE " & Me.GetSafeFieldName(mstrIDField) & " = " & CallByName(Me, mstrIDField, CallType.Get)
+    sql = "DELETE FROM " & Me.GetSafeTableName(mstrTableName) & " WHERE " & Me.GetSafeFieldName(mstrIDField) & " = " & Me.ID
     data.ExecTransaction(sql)
     data.DisConnect()
     data = Nothing
@@ -1014,7 +1025,6 @@ Public MustInherit Class CDataEntity
     Dim sql As String = "select * from " & Me.GetSafeTableName(mstrTableName) & " where " & Me.GetSafeFieldName(mstrIDField) & " = " & id
     drd = Data.GetDataReader(sql)
     If drd.Read Then
-      Me.EditState = RecordState.eUpdateable
       obj = GetNewInstance()
       PopulateObjectFromRecord(drd, obj, True)
     End If
