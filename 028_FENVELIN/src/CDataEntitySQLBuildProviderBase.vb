@@ -61,6 +61,8 @@ Friend Class CDataEntitySQLBuildProviderBase
 			' A mapping named ID takes priority. IDField is used only when no mapping matched.
 			If Not bFound And CType(exprVal, CDataEntityProperty).Value.ToUpper = "ID" Then
 				strOut = mobjDataEntity.IDField
+			ElseIf Not bFound Then
+				Throw New System.Exception("Invalid property name " & CType(exprVal, CDataEntityProperty).Value & " on " & mobjDataEntity.ToString)
 			End If
 
 		ElseIf TypeOf exprVal Is ArrayList Then
