@@ -340,6 +340,7 @@ Public Class CDescribedMacro
             strStr = Mid(strStr, InStr(strStr, "(") + 1)
         Else
             strPlugFuncName = strStr
+            strStr = ""
         End If
         ' The ";" is checked before the ")" so that a call written as "f(a);" loses both.
         If Right(strStr, 1) = ";" Then strStr = Left(strStr, Len(strStr) - 1)
@@ -363,7 +364,7 @@ Public Class CDescribedMacro
         'Initialise The OLE Object
         Dim oPlug As Object = TryGetPlugInObject(strPlugDLL & "." & strPlugClass, True)
         ' When the add-in does not support the wizard, the field arrays keep whatever an earlier
-        ' Refresh left in them.
+        ' Refresh left in them, or hold only "id" and "Name" on the first Refresh.
         If oPlug.SupportsWizard Then
 
             Dim oPWFactDefn As Object
@@ -414,6 +415,21 @@ Public Class CDescribedMacro
 
             oPWFactDefn = Nothing
 
+        ElseIf vntFields Is Nothing Then
+            ReDim vntValues(ADDITIONAL_FIELDS - 1)
+            ReDim vntFields(ADDITIONAL_FIELDS - 1)
+            ReDim vntFieldTypes(ADDITIONAL_FIELDS - 1)
+            ReDim vntFieldDefault(ADDITIONAL_FIELDS - 1)
+            ReDim vntFieldExample(ADDITIONAL_FIELDS - 1)
+            ReDim vntFieldLongDesc(ADDITIONAL_FIELDS - 1)
+
+            vntFields(0) = "id"
+            vntValues(0) = 1
+            vntFieldTypes(0) = eParamEditTypes.ePPText
+
+            vntFields(1) = "Name"
+            vntValues(1) = strPlugFuncName & " - (MODULE: " & strPlugDLL & "." & strPlugClass & ")"
+            vntFieldTypes(1) = eParamEditTypes.ePPText
         End If
 
         oPlug = Nothing
@@ -488,26 +504,32 @@ Public Class CDescribedMacro
 
         Dim idx As Integer
         Dim strScratchString As String
+        Dim lngLast As Integer
 
         mstrCallSyntax = strPlugDLL & "." & strPlugClass & "." & strPlugFuncName & "({***PARAMS_HERE***})"
+
+        lngLast = Fields.Count
+        While lngLast > 4 AndAlso CStr(Fields.Item(lngLast).Value & "") = ""
+            lngLast = lngLast - 1
+        End While
 
 
         ' The collection from EditFields holds "defaults" (1), "example" (2) and "Name" (3) before
         ' the parameters, so parameters start at item 4. The call arguments are rebuilt in that
         ' order.
-        For idx = 4 To Fields.Count
+        For idx = 4 To lngLast
 
 
             ' This is the inverse of the escaping in Refresh: every comma inside a value becomes
             ' ":,", so it survives the next split as part of one argument.
             strScratchString = strScratchString & Replace(Fields.Item(idx).Value, ",", ":,")
-            If idx <> Fields.Count Then strScratchString = strScratchString & ","
+            If idx <> lngLast Then strScratchString = strScratchString & ","
 
         Next idx
 
         ' Trailing empty arguments are dropped, but empty ones in the middle stay. Example: values
-        ' "a", "", "" give "a,," and then "a"; values "", "b" give ",b".
-        While Right(strScratchString, 1) = ","
+        ' "a", "", "" give "a"; values "", "b" give ",b".
+        While Right(strScratchString, 1) = "," And Right(strScratchString, 2) <> ":,"
             strScratchString = Left(strScratchString, Len(strScratchString) - 1)
         End While
 
