@@ -10,7 +10,7 @@ Public Function IsIn(ByRef DataArray, Value) As Boolean
     Com = False
     IsIn = False
     
-    If Value.GetType.Name = "__ComObject" Then
+    If Value IsNot Nothing AndAlso Value.GetType.Name = "__ComObject" Then
         Com = True
     End If
     
@@ -210,10 +210,13 @@ Dim intFile As Integer
 
     intFile = FreeFile()
     FileOpen(intFile, strFile, OpenMode.Input)
-    ' The whole file is read in one call. LOF is the length in bytes, and CInt limits it to the
-    ' Integer range.
-    GetFileAsString = InputString(intFile, CInt(LOF(intFile)))
-    FileClose(intFile)
+    Try
+        ' The whole file is read in one call. LOF is the length in bytes, and CInt limits it to the
+        ' Integer range.
+        GetFileAsString = InputString(intFile, CInt(LOF(intFile)))
+    Finally
+        FileClose(intFile)
+    End Try
 End Function
 
 Function Union2DArrays(ByRef Array1, ByRef Array2)
@@ -577,6 +580,8 @@ Dim NewTmpStr As String
             NewTmpStr = Replace(NewTmpStr, ",", "[----_----]")
             If QuoteIndex1 > 1 Then
                 TmpStr = Left(sCSVString, QuoteIndex1 - 1)
+            Else
+                TmpStr = ""
             End If
             TmpStr = TmpStr & NewTmpStr
             If QuoteIndex2 < Len(sCSVString) Then
