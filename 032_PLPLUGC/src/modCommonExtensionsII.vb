@@ -39,7 +39,7 @@ Friend Module modCommonExtensionsII
 
         ' An empty collection returns False before any item is read.
         If Data.Count = 0 Then Return False
-        If TypeOf Value Is Object Then
+        If IsReference(Value) AndAlso Not TypeOf Value Is String Then
             Dim Exist As Boolean
 
             Exist = False
@@ -231,8 +231,6 @@ Friend Module modCommonExtensionsII
 
             If UseUnicode Then
 
-                If AscW(Mid$(DataString, i, 1)) > 65000 Then Stop
-
                 Data2.WriteText(Right$("00000" & AscW(Mid$(DataString, i, 1)), 5))
 
             Else
@@ -247,6 +245,7 @@ Friend Module modCommonExtensionsII
         ' Writing leaves the stream at its end, so it is rewound before reading.
         Data2.Position = 0
         StringToASCStreamString = Data2.ReadText
+        Data2.Close()
 
     End Function
     Public Function ASCStreamStringToString(DataString As String, Optional UseUnicode As Boolean = False) As String
@@ -275,6 +274,7 @@ Friend Module modCommonExtensionsII
 
         Data2.Position = 0
         ASCStreamStringToString = Data2.ReadText
+        Data2.Close()
 
     End Function
     ''' <summary>
