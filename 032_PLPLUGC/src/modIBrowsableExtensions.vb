@@ -29,7 +29,7 @@ Module modIBrowsableExtensions
         ' Description:  Creates a Variant of type Cfield, populates it and returns it
         ' *************************************************************************************************
         Dim Ret As New Cfield
-        If EditMethod = enumEditMethod.eEditMethodComboWithRef Or Ret.EditMethod = enumEditMethod.eEditMethodComboLBWithRef Then
+        If EditMethod = enumEditMethod.eEditMethodComboWithRef Or EditMethod = enumEditMethod.eEditMethodComboLBWithRef Then
             ' Both reference arrays must be real arrays, or the call raises a program logic error
             ' naming the field's alias.
             If Not (IsArray(ComboIDArray) And IsArray(ComboDescArray)) Then Err.Raise(vbObjectError, "", "Program Logic Error: Reference values must be supplied to a Combo Edit Field: [" & [Alias] & "]")
