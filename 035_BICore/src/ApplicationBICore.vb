@@ -143,6 +143,8 @@ Friend Class ApplicationBICore
                 ' read and execute.
                 If objFolder.SSeek(arrRprt(3, intLoop)) Then
                     blnCanBrowse = XCast.CastIPermissionCheck(objFolder).PermissionCheck(New Object() {eSecuredActions.eRead, eSecuredActions.eExecute}, -1)
+                Else
+                    blnCanBrowse = False
                 End If
                 If blnCanBrowse Then
                     objTempReports = New ReportBICore
