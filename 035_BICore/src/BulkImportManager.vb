@@ -43,6 +43,9 @@ Public Class BulkImportManager
         End If
 
         If Not NewImportReportsAvailable Then
+            If IO.Directory.EnumerateFiles(ImportPath.WrapPath, "*.al_", IO.SearchOption.AllDirectories).Any() Then
+                Return eBulkImportAction.eNoNewImportReportsExist
+            End If
             Return eBulkImportAction.eNoImportReportsExist
         End If
 
@@ -339,10 +342,10 @@ Public Class BulkImportManager
             rs.Close()
 
         Catch ex As Exception
-            ' Errors are only written to the console. The pairs read before the error are cached
-            ' and returned. If the store cannot be read at all, the list is empty and every file
-            ' counts as new.
+            ' Errors are written to the console and passed on. Nothing is cached, so a partial or
+            ' empty list is never used to decide which files are new.
             Console.WriteLine($"Error retrieving existing reports: {ex.Message}")
+            Throw
         End Try
 
         _existingReports = reportsWithGroups
@@ -352,9 +355,9 @@ Public Class BulkImportManager
     End Function
 
     ''' <summary>
-    ''' Hashes the file name plus the UTC last-write ticks of every .al_ file. One file gives
-    ''' "Sales.al_638400000000000000", for example. Adding, removing, renaming or resaving a file
-    ''' changes the 44-character Base64 result.
+    ''' Hashes the full path plus the UTC last-write ticks of every .al_ file. One file gives its
+    ''' path followed by "638400000000000000", for example. Adding, removing, renaming, moving or
+    ''' resaving a file changes the 44-character Base64 result.
     ''' </summary>
     Private Function CalculateFolderChecksum(ByVal folderPath As String) As String
         If gblnTracing Then
@@ -364,7 +367,7 @@ Public Class BulkImportManager
         Dim concatenatedInfo As New Text.StringBuilder()
         For Each filePath In files
             Dim fileInfo As New IO.FileInfo(filePath)
-            concatenatedInfo.Append(fileInfo.Name & fileInfo.LastWriteTimeUtc.Ticks)
+            concatenatedInfo.Append(fileInfo.FullName & fileInfo.LastWriteTimeUtc.Ticks)
         Next
         Using sha256 As New Security.Cryptography.SHA256Managed()
             Dim hashBytes As Byte() = sha256.ComputeHash(Text.Encoding.UTF8.GetBytes(concatenatedInfo.ToString()))
