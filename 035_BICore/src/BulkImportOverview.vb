@@ -85,4 +85,8 @@ Public Class BulkImportOverview
         Me.btnCancel.Enabled = False
     End Sub
 
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+        btnCancel_MouseDown(sender, Nothing)
+    End Sub
+
 End Class
