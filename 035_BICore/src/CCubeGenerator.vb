@@ -11,6 +11,8 @@ Friend Class CCubeGenerator
 	Private mblnComplete As Boolean
 	
 	Private mblnCancel As Boolean
+	Private mlngConnectErrorNum As Integer
+	Private mstrConnectErrorDescription As String
 	
 	Private mstrProvider As String
 	Private mstrSourceConnection As String
@@ -152,9 +154,14 @@ Friend Class CCubeGenerator
 		
 		Dim frmProcess As frmExecute
 		
-		' Only NoDataForCube is reset here. The other failure flags and LastNativeError keep
-		' values from earlier builds on the same instance.
+		' Only NoDataForCube, LastNativeError and the cancel flag are reset here. The other
+		' failure flags keep values from earlier builds on the same instance.
 		NoDataForCube = False
+		LastNativeError = 0
+		mblnCancel = False
+		If Not mconnExec Is Nothing Then
+			mconnExec.Errors.Clear()
+		End If
 		
 		If Interactive = True Then
             frmProcess = modPLGUI.SetInterActiveGUI(Me, UIInfo, "Generating Cube " & CubeFile, False)
@@ -173,6 +180,8 @@ Friend Class CCubeGenerator
 		RaiseEvent CreatingCube()
 		mconnExec = New ADODB.Connection
 		mblnComplete = False
+		mlngConnectErrorNum = 0
+		mstrConnectErrorDescription = ""
 		
 		' The connect is asynchronous. The build runs while connecting, and completion is
 		' signalled through ConnectComplete.
@@ -182,6 +191,12 @@ Friend Class CCubeGenerator
 		Do While Not mblnComplete
 			modCommonExtensionsIII.DelaySleep((100), True, 10)
 		Loop 
+		
+		If mblnCancel Then
+			Failed = True
+		ElseIf mlngConnectErrorNum <> 0 Then
+			Err.Raise(mlngConnectErrorNum, , mstrConnectErrorDescription)
+		End If
 		
 		RaiseEvent DisConnecting()
 		' Close only when open, since a cancelled or failed connect may leave the connection
@@ -295,11 +310,23 @@ Build_Block:
                     CubeFailingButContainerOK = True
                 Else
                     RaiseEvent ErrorsAnalysed()
+                    If Interactive = True Then
+                        If Not frmProcess Is Nothing Then
+                            frmProcess.Close()
+                            frmProcess = Nothing
+                        End If
+                    End If
                     RaiseEvent Error_Renamed(LastError, LastErrorNum)
                 End If
             Else
                 ' Unclassified errors are passed on through Error_Renamed.
                 RaiseEvent ErrorsAnalysed()
+                If Interactive = True Then
+                    If Not frmProcess Is Nothing Then
+                        frmProcess.Close()
+                        frmProcess = Nothing
+                    End If
+                End If
                 RaiseEvent Error_Renamed(LastError, LastErrorNum)
             End If
 		End If
@@ -314,6 +341,10 @@ Build_Block:
     End Sub
 	
 	Private Sub mconnExec_ConnectComplete(ByVal pError As ADODB.Error, ByRef adStatus As ADODB.EventStatusEnum, ByVal pConnection As ADODB.Connection) Handles mconnExec.ConnectComplete
+		If adStatus = ADODB.EventStatusEnum.adStatusErrorsOccurred And Not pError Is Nothing Then
+			mlngConnectErrorNum = pError.Number
+			mstrConnectErrorDescription = pError.Description
+		End If
 		mblnComplete = True
 	End Sub
 	
