@@ -218,6 +218,8 @@ Public Class CData
                         If GIntegrator.FeatureSupport.UsesIntegratedDatabaseConnection Then
                             connDB = CType(GIntegrator.GetIntegratedDatabaseConnection(), ADODB.Connection)
                             blnGotIntegratedDatabaseConnection = True
+                        Else
+                            connDB = New ADODB.Connection
                         End If
                     Else
                         connDB = New ADODB.Connection
@@ -778,6 +780,8 @@ DisConnect_Error:
                         Connection.RollbackTrans()
                         intPrevSessionAppTransDepth = intPrevSessionAppTransDepth - 1
 
+                        intBF = intBF - 1
+
                         GoTo Abort_Batch
 
                     ElseIf strProgText = "#SHELL#" Then
@@ -912,6 +916,7 @@ DisConnect_Error:
                         ' apply to it. A version mismatch, raised below under Resume Next, does go
                         ' through EH.
                         If Not FeatureSupported(20) Then
+                            intBF = intBF - 1
                             GLOB.AXLentAdmin.Errors("INVALID_MB_VERSION").RaiseMe()
                         Else
 
@@ -1052,6 +1057,8 @@ EH:
                     End If
 
                     RaiseEvent Complete("Press Enter to Continue", ProcListenGUID)
+
+                    intBF = intBF - 1
 
                     If Debugging Then
                         PopError(CError.RaiseActions.eRaiseAndClear)
@@ -1317,6 +1324,8 @@ Abort_Batch:
             objData = rs.GetRows()
         End If
 
+        rs.Close()
+
         GetDataArray = objData
 
     End Function
@@ -1398,6 +1407,7 @@ Abort_Batch:
                     objValue = objRows(LBound(objRows, 1), LBound(objRows, 2))
 
                 Else
+                    rs.Close()
                     GLOB.CData.Errors("TO_MANY_RESULTS").RaiseMe(strSQL)
                 End If
             End If
