@@ -1,6 +1,8 @@
 Option Strict Off
 Option Explicit On
 
+Imports System.Text.RegularExpressions
+
 ''' <summary>
 ''' A keyed error with a severity, numbered message placeholders and optional logging before it is
 ''' raised.
@@ -67,16 +69,24 @@ Friend Class CErrorII
 				If IsArray(ErrorVariables(dwLoop1)) Then 
 					'UPGRADE_WARNING: Could not resolve the default property of object ErrorVariables(dwLoop1) . Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 					For dwLoop2 = LBound(ErrorVariables(dwLoop1)) To UBound(ErrorVariables(dwLoop1))
-						vDescription = Replace(vDescription, "%" & dwCount + 1, ErrorVariables(dwLoop1)(dwLoop2))
+						vDescription = ReplacePlaceholder(vDescription, dwCount + 1, ErrorVariables(dwLoop1)(dwLoop2))
 						dwCount = dwCount + 1
 					Next dwLoop2
 				Else
-					vDescription = Replace(vDescription, "%" & dwCount + 1, ErrorVariables(dwLoop1))
+					vDescription = ReplacePlaceholder(vDescription, dwCount + 1, ErrorVariables(dwLoop1))
 					dwCount = dwCount + 1
 				End If
 			Next dwLoop1
 		End If
 		DDescription = vDescription
+	End Function
+	
+	''' <summary>
+	''' Replaces %n only where it is not followed by another digit, so %1 does not match %10.
+	''' </summary>
+	Private Function ReplacePlaceholder(ByVal strText As String, ByVal dwNumber As Integer, ByVal strValue As String) As String
+		If String.IsNullOrEmpty(strText) Then Return Nothing
+		Return Regex.Replace(strText, "%" & dwNumber & "(?!\d)", Function(m As Match) strValue)
 	End Function
 	
 	''' <summary>
