@@ -208,10 +208,10 @@ Partial Friend Class CXLentReport
 
         Else
 
-            strSQL = strSQL & "FROM report rp" & vbNewLine
+            strSQL = strSQL & "FROM report rp" & vbNewLine & "WHERE (1 = 1) " & vbNewLine
 
             If mblnStandardReportsOnly Then
-                strSQL = strSQL & "WHERE (rp.consolidator = " & ReportTypes.eStandard & " OR rp.consolidator = " & ReportTypes.ePerspective & " OR rp.consolidator = " & ReportTypes.eTransform &
+                strSQL = strSQL & "AND (rp.consolidator = " & ReportTypes.eStandard & " OR rp.consolidator = " & ReportTypes.ePerspective & " OR rp.consolidator = " & ReportTypes.eTransform &
                             " OR rp.consolidator = " & ReportTypes.ePump & " OR rp.consolidator = " & ReportTypes.ePumpTransform &
                             " OR rp.consolidator = " & ReportTypes.eDocument & " OR rp.consolidator IS NULL) " & vbNewLine
             End If
@@ -228,17 +228,15 @@ Partial Friend Class CXLentReport
 
             If Not gblnShowHiddenReports And Not mblnOverRideHiddenFlag Then
 
-                ' The hidden-report clause continues with AND after the standard-types clause when
-                ' that clause was written, and opens the WHERE otherwise.
-                strSQL = strSQL & IIf(mblnStandardReportsOnly, "AND ", "WHERE ") & " (rp.published <> " & eReportPublishedStatus.eHiddenPStatus & ") " & vbNewLine
+                ' The hidden-report clause continues the WHERE that follows the FROM.
+                strSQL = strSQL & "AND (rp.published <> " & eReportPublishedStatus.eHiddenPStatus & ") " & vbNewLine
 
             End If
 
             If ((GSesh("PastelRepsOnly") = "True") Or (GSesh("IntegratedRepsOnly") = True)) And Not mblnOverRidePastelOnlyFlag Then
 
-                ' AND is chosen when the hidden-report clause above was written, and WHERE
-                ' otherwise.
-                strSQL = strSQL & IIf((Not gblnShowHiddenReports And Not mblnOverRideHiddenFlag), "AND ", "WHERE ") & "(rp.show_in_pastel = -1) " & vbNewLine
+                ' This clause continues the WHERE that follows the FROM.
+                strSQL = strSQL & "AND (rp.show_in_pastel = -1) " & vbNewLine
 
             End If
 
@@ -397,8 +395,12 @@ Partial Friend Class CXLentReport
                     Else
                         Kill(strOutputTemplate)
                     End If
+                Catch objEx As System.IO.FileNotFoundException
+                    ' A template that is already gone needs no deleting.
+                Catch objEx As System.IO.DirectoryNotFoundException
+                    ' Nor does one whose folder is gone.
                 Catch objEx As System.IO.IOException
-                    ' Only IOException is mapped to VB runtime error 70, which is Permission
+                    ' Any other IOException is mapped to VB runtime error 70, which is Permission
                     ' denied. Other exceptions propagate unchanged.
                     Err.Raise(70)
                 End Try
