@@ -470,9 +470,9 @@ namespace SQL_Planner.SQL_Execution
             {
                 if (fromPart is IJOIN)
                 {
-                    // The ON clause of a LEFT JOIN only narrows the joined table. The preserved
-                    // table keeps all of its rows.
-                    if (fromPart is LEFTJOIN && !fortables.Exists(t => t.TableName.ToUpper() == (fromPart as IJOIN).Table.TableName.ToUpper()))
+                    // The ON clause of a LEFT JOIN only narrows the joined table, that of a RIGHT
+                    // JOIN only the other tables. The preserved table keeps all of its rows.
+                    if ((fromPart is LEFTJOIN || fromPart is RIGHTJOIN) && (fromPart is RIGHTJOIN) == fortables.Exists(t => t.TableName.ToUpper() == (fromPart as IJOIN).Table.TableName.ToUpper()))
                     {
                         continue;
                     }
