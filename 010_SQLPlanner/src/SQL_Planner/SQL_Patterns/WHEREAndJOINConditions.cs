@@ -353,6 +353,8 @@ namespace SQL_Planner.SQL_Patterns
                                     this.IsContained = true;
                                     this.ConsumedParts.Add(tokensOrPatterns[x]);
                                     x++;
+                                    if (x >= tokensOrPatterns.Count)
+                                        break;
                                     continue;
                                 }
                                 else
@@ -369,6 +371,8 @@ namespace SQL_Planner.SQL_Patterns
                                 {
                                     this.ConsumedParts.Add(tokensOrPatterns[x]);
                                     x++;
+                                    if (x >= tokensOrPatterns.Count)
+                                        break;
                                     continue;
                                 }
 
