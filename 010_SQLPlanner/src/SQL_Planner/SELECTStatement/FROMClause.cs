@@ -99,15 +99,14 @@ namespace SQL_Planner.SELECTStatement
 
         public override string ToString()
         {
-            // Writes the whole FROM clause by stopping at the last table, so an empty list throws
-            // here.
-            return ToString(Tables[Tables.Count - 1].TableName, Tables[Tables.Count - 1].AliasName);
+            // Writes the whole FROM clause, because a null stop table matches none of the tables.
+            return ToString(null, null);
         }
 
         /// <summary>
         /// Writes the FROM clause up to and including the first table matching upToTable (and its
-        /// alias when one is given). Later tables are left out. With no match, all tables are
-        /// written.
+        /// alias when one is given). Later tables are left out. With no match, or a null
+        /// upToTable, all tables are written.
         /// </summary>
         public string ToString(string upToTable, string upToTableAlias)
         {
@@ -187,7 +186,7 @@ namespace SQL_Planner.SELECTStatement
                 // Names are compared case-insensitively. With no alias requested, the first table
                 // of that name ends the loop. Otherwise the alias must match too, and a missing
                 // table alias counts as empty.
-                if (tableName.ToUpper() == upToTable.ToUpper())
+                if (upToTable != null && tableName.ToUpper() == upToTable.ToUpper())
                 {
                     if (string.IsNullOrEmpty(upToTableAlias))
                     {
