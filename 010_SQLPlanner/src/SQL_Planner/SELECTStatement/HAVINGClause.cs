@@ -26,8 +26,9 @@ namespace SQL_Planner.SELECTStatement
         }
 
         /// <summary>
-        /// Every part is taken as a CONDITION, and both its sides are inspected. A side counts if
-        /// it is a field, or an aggregate whose argument is a field. Other operands add nothing.
+        /// Every part that is a CONDITION has both its sides inspected; other parts are skipped. A
+        /// side counts if it is a field, or an aggregate whose argument is a field. Other operands
+        /// add nothing.
         /// Duplicates by case-insensitive table and field name are kept only once.
         /// </summary>
         public List<TABLEFIELDSPECIFIER> FieldsInvolved
@@ -39,6 +40,7 @@ namespace SQL_Planner.SELECTStatement
                 foreach (ISQLPatternEater patt in _HAVINGparts)
                 {
                     CONDITION condition = patt as CONDITION;
+                    if (condition == null) continue;
                     operands = new List<object>() { condition.LHS, condition.RHS };
                     foreach (object operand in operands)
                     {
