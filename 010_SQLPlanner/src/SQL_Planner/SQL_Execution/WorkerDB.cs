@@ -348,7 +348,7 @@ namespace SQL_Planner.SQL_Execution
             {
                 foreach (string s in TableNames)
                 {
-                    string tableSQL = "INSERT INTO " + s;
+                    string tableSQL = "INSERT INTO [" + s + "]";
                     string tableSQLvalues = "";
                     string tableSQLFields = "";
 
@@ -684,7 +684,7 @@ namespace SQL_Planner.SQL_Execution
             foreach (DataRow row in dataTable.Rows)
             {
                 #region adda a row of data into the table
-                string tableSQLInsert = "INSERT INTO " + tableName + " VALUES(";
+                string tableSQLInsert = "INSERT INTO [" + tableName + "] VALUES(";
 
                 string tableSQLvalues = "";
 
@@ -1117,7 +1117,7 @@ namespace SQL_Planner.SQL_Execution
 
                 // This list is used as the INSERT column list. The name is kept from when it also
                 // listed the indexed columns.
-                IndexList = IndexList + col.ColumnName;
+                IndexList = IndexList + "[" + col.ColumnName + "]";
 
                 string fieldSQLDefinition = GetFieldSQLDefinition(col, col.ColumnName);
 
@@ -1142,7 +1142,7 @@ namespace SQL_Planner.SQL_Execution
             }
             foreach (DataRow row in dataTable.Rows)
             {
-                string sTableSQLInsert = "INSERT INTO " + tableName + "(" + IndexList + ") VALUES(";
+                string sTableSQLInsert = "INSERT INTO [" + tableName + "](" + IndexList + ") VALUES(";
 
                 string tableSQLvalues = "";
 
