@@ -384,10 +384,9 @@ namespace SQL_Planner.SQL_Execution
                                 else
                                 {
                                     DateTime dte = (DateTime)row[cRec];
-                                    // Uses the abbreviated month name and a 24-hour clock. The
-                                    // month name comes from the current culture, so the day and
-                                    // month cannot be swapped.
-                                    tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                    // Uses the invariant abbreviated month name and a 24-hour
+                                    // clock, so the day and month cannot be swapped.
+                                    tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                                 }
                             }
                             else
@@ -400,7 +399,7 @@ namespace SQL_Planner.SQL_Execution
                                 }
                                 else
                                 {
-                                    tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                                    tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                                 }
                             }
                         }
@@ -704,12 +703,12 @@ namespace SQL_Planner.SQL_Execution
                         {
                             if (_dbType == "ACCESS")
                             {
-                                tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                             }
                             else
                             {
                                 DateTime dte = (DateTime)row[cRec];
-                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                             }
                         }
                         else if (dataTable.Columns[cRec].DataType == typeof(bool))
@@ -751,7 +750,7 @@ namespace SQL_Planner.SQL_Execution
                         }
                         else
                         {
-                            tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                            tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                         }
                     }
                 }
@@ -1162,12 +1161,12 @@ namespace SQL_Planner.SQL_Execution
                         {
                             if (_dbType == "ACCESS")
                             {
-                                tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                             }
                             else
                             {
                                 DateTime dte = (DateTime)row[cRec];
-                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                             }
                         }
                         else if (dataTable.Columns[cRec].DataType == typeof(bool))
@@ -1194,7 +1193,7 @@ namespace SQL_Planner.SQL_Execution
                         }
                         else
                         {
-                            tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                            tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                         }
                     }
                 }
