@@ -234,7 +234,7 @@ namespace SQL_Planner.SQL_Execution
 				// Create insert statement and insert row of data into each table
 				foreach (string tableName in uniqueTableNames)
 				{
-					string insertStatement = "INSERT INTO " + tableName;
+					string insertStatement = "INSERT INTO [" + tableName + "]";
 					string values = "";
 					string fieldClause = "";
 
@@ -523,7 +523,7 @@ namespace SQL_Planner.SQL_Execution
 
 			foreach (System.Data.DataRow dr in dataTable.Rows)
 			{
-				string insert = "INSERT INTO " + tableName + " VALUES("; 
+				string insert = "INSERT INTO [" + tableName + "] VALUES("; 
 
 				string values = ""; 
 				for (int fieldNumber=0; fieldNumber < dataTable.Columns.Count; fieldNumber++)
