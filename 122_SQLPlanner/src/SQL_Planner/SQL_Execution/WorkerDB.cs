@@ -257,7 +257,7 @@ namespace SQL_Planner.SQL_Execution
 						{
 							if (this.DBType == "ACCESS")
 							{
-								values += "#" + dr[fieldNumber].ToString() + "#"; 
+								values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 							}
 							else
 							{
@@ -265,7 +265,7 @@ namespace SQL_Planner.SQL_Execution
 								// The month is written as a name, so the date cannot be read with
 								// day and month swapped. For example, 3 April 2020 14:05 becomes
 								// '03/Apr/2020 14:05:00'.
-								values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+								values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 							}
 						}
 						else if (dataTable.Columns[fieldNumber].DataType == typeof(string))
@@ -276,7 +276,7 @@ namespace SQL_Planner.SQL_Execution
 						}
 						else
 						{
-							values += dr[fieldNumber].ToString(); 
+							values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 						}
 					}
 
@@ -539,7 +539,7 @@ namespace SQL_Planner.SQL_Execution
 					{
 						if (this.DBType == "ACCESS")
 						{
-							values += "#" + dr[fieldNumber].ToString() + "#"; 
+							values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 						}
 						else
 						{
@@ -921,12 +921,12 @@ namespace SQL_Planner.SQL_Execution
 					{
 						if (this.DBType == "ACCESS")
 						{
-							values += "#" + dr[fieldNumber].ToString() + "#"; 
+							values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 						}
 						else
 						{
 							DateTime d = (DateTime)dr[fieldNumber]; 
-							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 						}
 					}
 					else if (dataTable.Columns[fieldNumber].DataType == typeof(bool))
@@ -946,7 +946,7 @@ namespace SQL_Planner.SQL_Execution
 					}
 					else
 					{
-						values += dr[fieldNumber].ToString(); 
+						values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 					}
 
 				}
