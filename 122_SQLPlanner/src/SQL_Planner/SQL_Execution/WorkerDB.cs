@@ -165,6 +165,8 @@ namespace SQL_Planner.SQL_Execution
 		public void CreateTablesFromDataTable(System.Data.DataTable dataTable, List<TABLEFIELDSPECIFIER> selectedFields)
 		{
 			OdbcConnection conn = new OdbcConnection(_workerADODBConnStr); 
+			try
+			{
 			conn.Open(); 
 
 			// Create a table for each unique table in selectedFields
@@ -226,6 +228,7 @@ namespace SQL_Planner.SQL_Execution
 				OdbcCommand cmd = conn.CreateCommand(); 
 				cmd.CommandText = sql; 
 				cmd.ExecuteNonQuery();
+				cmd.Dispose();
 			}
 
 			foreach (DataRow dr in dataTable.Rows)
@@ -285,8 +288,14 @@ namespace SQL_Planner.SQL_Execution
 					OdbcCommand cmd = conn.CreateCommand(); 
 					cmd.CommandText = insertStatement; 
 					cmd.ExecuteNonQuery(); 
+					cmd.Dispose();
 				}
 
+			}
+			}
+			finally
+			{
+				conn.Dispose();
 			}
 
 		}
