@@ -470,6 +470,12 @@ namespace SQL_Planner.SQL_Execution
                 // == null) are used here.
                 if (itm is IJOIN && (itm as IJOIN).JoinConditions == null)
                 {
+                    // The ON clause of a LEFT JOIN only narrows the joined table read on its own,
+                    // that of a RIGHT JOIN only the other tables. The preserved table keeps all of
+                    // its rows, and a join read in the same native query keeps its ON clause there.
+                    if ((itm is LEFTJOIN && !fortables.TrueForAll(tbl => tbl.TableName.ToUpper() == (itm as IJOIN).Table.TableName.ToUpper()))
+                        || (itm is RIGHTJOIN && fortables.Exists(tbl => tbl.TableName.ToUpper() == (itm as IJOIN).Table.TableName.ToUpper())))
+                        continue;
                     CONDITIONCONTAINER cc = (itm as IJOIN).JoinConditionContainer;
                     string s = GetConditionContainerAvailbleFilter(fortables, cc, fullSQLQuery);
                     if (s != "")
