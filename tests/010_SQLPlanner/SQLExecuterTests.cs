@@ -132,4 +132,13 @@ public class SQLExecuterTests
         var e = Assert.Throws<Exception>(() => new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 1 BETWEEN 2"));
         Assert.StartsWith("Invalid sql query near", e.Message);
     }
+
+    [Theory]
+    [InlineData("SELECT Emp.Name, Dept.DeptName FROM Emp LEFT JOIN Dept ON Emp.DeptId = Dept.DeptId AND Emp.Salary > 60")]
+    [InlineData("SELECT Emp.Name, Dept.DeptName FROM Dept RIGHT JOIN Emp ON Emp.DeptId = Dept.DeptId AND Emp.Salary > 60")]
+    public void Execute_OuterJoin_KeepsPreservedRowsThatFailTheOnCondition(string sql)
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute(sql);
+        Assert.Equal(new[] { "Ann:Sales", "Bob:Sales", "Cid:" }, dt.Rows.Cast<DataRow>().Select(r => r["Name"] + ":" + r["DeptName"]).OrderBy(n => n).ToArray());
+    }
 }
