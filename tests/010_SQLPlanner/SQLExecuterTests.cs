@@ -141,4 +141,11 @@ public class SQLExecuterTests
         var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute(sql);
         Assert.Equal(new[] { "Ann:Sales", "Bob:Sales", "Cid:" }, dt.Rows.Cast<DataRow>().Select(r => r["Name"] + ":" + r["DeptName"]).OrderBy(n => n).ToArray());
     }
+
+    [Fact]
+    public void Execute_UnionOfFilteredSelects_ReturnsRowsOfEachFilter()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 60 UNION SELECT Emp.Name FROM Emp WHERE Emp.Salary < 60");
+        Assert.Equal(new[] { "Ann", "Bob", "Cid" }, dt.Rows.Cast<DataRow>().Select(r => (string)r[0]).OrderBy(n => n).ToArray());
+    }
 }
