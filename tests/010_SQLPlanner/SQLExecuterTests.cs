@@ -148,4 +148,11 @@ public class SQLExecuterTests
         var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 60 UNION SELECT Emp.Name FROM Emp WHERE Emp.Salary < 60");
         Assert.Equal(new[] { "Ann", "Bob", "Cid" }, dt.Rows.Cast<DataRow>().Select(r => (string)r[0]).OrderBy(n => n).ToArray());
     }
+
+    [Fact]
+    public void Execute_InListWithSpaces_FiltersOnTheList()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.DeptId IN (20, 30)");
+        Assert.Equal("Cid", Assert.Single(dt.Rows.Cast<DataRow>())[0]);
+    }
 }
