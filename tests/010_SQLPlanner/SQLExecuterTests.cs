@@ -155,4 +155,14 @@ public class SQLExecuterTests
         var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.DeptId IN (20, 30)");
         Assert.Equal("Cid", Assert.Single(dt.Rows.Cast<DataRow>())[0]);
     }
+
+    [Fact]
+    public void PatternParser_BareNowInSelectList_KeepsItsAlias()
+    {
+        const string sql = "SELECT Emp.Name, NOW Stamp FROM Emp";
+        var pp = new PatternParser(sql);
+        pp.Parse(new TokenScanner2().Parse(sql));
+        Assert.Equal(2, pp.SELECT.Count);
+        Assert.Equal("Stamp", Assert.IsType<SQL_Planner.SQL_Patterns._0Arg_Functions._0ArgFunction>(pp.SELECT[1]).Alias);
+    }
 }
