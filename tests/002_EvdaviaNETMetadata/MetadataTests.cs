@@ -80,6 +80,17 @@ namespace Evdavia.NET.Metadata.Tests
         }
 
         [Fact]
+        public void EachFolderOfTheCursorListsItsOwnReports()
+        {
+            Exec("insert into groups (id, name) values (2, 'Totals')", "insert into group_detail (group_id, member_id, member_type) values (2, 20, 1)");
+            ReportFolder folder = new Metadata(repo.ConnectionString, "").GetReportFolders();
+            Assert.Equal(new[] { "Sales by customer", "All sales" }, folder.Reports.Select(r => r.Name));
+            folder.MoveNext();
+            Assert.Equal("Totals", folder.Name);
+            Assert.Equal(new[] { "All sales" }, folder.Reports.Select(r => r.Name));
+        }
+
+        [Fact]
         public void GraphicalJoinAndTenantDatabaseShapeTheSql()
         {
             Exec("update container set is_join = 3, source = '1:<:>:orders:<:>:cust:<:>:customers:<:>:id:<:>:0:<:>:0:<:>:1' where id = 1",
