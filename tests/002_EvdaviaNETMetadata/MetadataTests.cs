@@ -101,6 +101,14 @@ namespace Evdavia.NET.Metadata.Tests
             Assert.Equal("Driver=SQLite3;Database=tenant5.db", report.DataConnectionString);
         }
 
+        [Fact]
+        public void SecondJoinConditionOnTheSameTableIsDelimitedToo()
+        {
+            Exec("update container set is_join = 3, source = '1:<:>:orders:<:>:cust:<:>:customers:<:>:id:<:>:0:<:>:0:<:>:1' || char(13) || char(10) || '2:<:>:orders:<:>:region:<:>:customers:<:>:region:<:>:0:<:>:0:<:>:1' where id = 1");
+            Assert.Equal("FROM [orders]\r\nINNER JOIN [customers]\r\n  ON [orders].[cust] = [customers].[id] AND [orders].[region] = [customers].[region]",
+                new Metadata(repo.ConnectionString, "").GetReport(10).SQLStatement.FROMClause);
+        }
+
         [Theory]
         [InlineData(5, "", "", "12.5", "12.5")]
         [InlineData(200, "", "", "O'Neil", "'O''Neil'")]
