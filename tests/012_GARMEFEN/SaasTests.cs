@@ -143,5 +143,25 @@ namespace GARMEFEN.Tests
                 Assert.Throws<Exception>(() => sale.Pay("ref-2", 1, 300, CSAASPaymentMethod.PaymentMethodEnum.eCreditCard, 1, DateTime.Today, "gw"));
             }
         }
+
+        [Fact]
+        public void SettingAReportsContainerLinksTheReportToIt()
+        {
+            using (var repo = new Repository())
+            {
+                repo.Exec("insert into container (id, name, connection_info_id) values (10, 'Ledger', 1), (20, 'Cube', 2)");
+                repo.Exec("insert into report (id, name) values (5, 'Trial balance')");
+                repo.Exec("insert into report_entity (report_id, entity_id, report_entity_type_id) values (5, 10, 1)");
+                var report = new CSAASReport();
+                Assert.True(report.GetByID(5));
+                Assert.Equal(10L, report.ContainerID);
+
+                report.ContainerID = 20;
+
+                Assert.Equal(20L, report.ContainerID);
+                Assert.Equal("Cube", repo.Scalar("select name from container where id = 20"));
+                Assert.Equal("Ledger", repo.Scalar("select name from container where id = 10"));
+            }
+        }
     }
 }
