@@ -346,7 +346,7 @@ Public Class ALJournal
         For Each oJournal As ALJournal In GetListOf
             With oJournal
                 If .JournalYear = Year Then
-                    str = str & WCSVField(.JournalDate.ToString("dd/MM/yyyy")) & ","
+                    str = str & WCSVField(.JournalDate.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)) & ","
                     str = str & WCSVField(.Name) & ","
                     str = str & WCSVField(.Reference) & ","
                     str = str & WCSVField(Math.Abs(.DebitAmount - .CreditAmount).ToString()) & "," 'Amount
