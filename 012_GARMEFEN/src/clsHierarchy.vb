@@ -414,7 +414,7 @@ Public Class ALHierarchy
             End If
         Next I
         SQLJoin = "FROM  " & SQLJoin
-        SQLWHERE = SQLWHERE & " AND (h2.code IS NOT NULL) "
+        SQLWHERE = SQLWHERE & " AND (h1.hierarchy_id = " & Me.HierarchyId & ") AND (h2.code IS NOT NULL) "
         ' Result columns: 0 name, 1 id, 2 to 8 codes of h1 to h7, then a comma and 9 to 15 names
         ' of h1 to h7.
         SQL = SQL & vbNewLine & SQLSelect & "," & SQLSelectName & vbNewLine & SQLJoin & vbNewLine & SQLWHERE
