@@ -200,10 +200,10 @@ Module modAdmin
             Case OleDb.OleDbType.SmallInt : WorkValue = CShort(Value)
             Case OleDb.OleDbType.Single : WorkValue = CSng(Value)
             Case OleDb.OleDbType.TinyInt : WorkValue = CSByte(Value)
-            Case OleDb.OleDbType.UnsignedBigInt : WorkValue = CLng(Value)
-            Case OleDb.OleDbType.UnsignedInt : WorkValue = CLng(Value)
-            Case OleDb.OleDbType.UnsignedSmallInt : WorkValue = CInt(Value)
-            Case OleDb.OleDbType.UnsignedTinyInt : WorkValue = CInt(Value)
+            Case OleDb.OleDbType.UnsignedBigInt : WorkValue = CULng(Value)
+            Case OleDb.OleDbType.UnsignedInt : WorkValue = CUInt(Value)
+            Case OleDb.OleDbType.UnsignedSmallInt : WorkValue = CUShort(Value)
+            Case OleDb.OleDbType.UnsignedTinyInt : WorkValue = CByte(Value)
             Case CType(132, OleDb.OleDbType)
             Case OleDb.OleDbType.Variant : WorkValue = Value
             Case OleDb.OleDbType.VarBinary
