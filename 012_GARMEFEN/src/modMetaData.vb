@@ -54,7 +54,7 @@ Public Module modMetaData
                         .DataType = Type.GetType("System.String")
                     End With
                     ' The column is added after Fill so that each row gets an operator_desc. Rows
-                    ' with a null operator_id keep DBNull in it.
+                    ' with a null or unknown operator_id keep DBNull in it.
                     .Columns.Add(objNewColumn)
 
                     ' One COperator is reused for all rows, with Refresh and SSeek run again for
@@ -65,8 +65,7 @@ Public Module modMetaData
                         If Not IsDBNull(objRow("operator_id")) Then
                             With objOperator.CastBrowsable
                                 .Refresh()
-                                .SSeek(CLng(objRow("operator_id")))
-                                objRow("operator_desc") = .Name
+                                If .SSeek(CLng(objRow("operator_id"))) Then objRow("operator_desc") = .Name
                             End With
                         End If
                     Next
