@@ -163,5 +163,21 @@ namespace GARMEFEN.Tests
                 Assert.Equal("Ledger", repo.Scalar("select name from container where id = 10"));
             }
         }
+
+        [Fact]
+        public void ActivePackagesAreThoseOfTheCountryAsked()
+        {
+            using (var repo = new Repository())
+            {
+                Seed(repo);
+                repo.Exec("insert into saas_country (id, name) values (2, 'Namibia')");
+                repo.Exec("insert into saas_subscriptionpackage (id, name, fk_product_id, fk_country_id, fk_currency_id, b_active, is_free) values (1, 'Ledger ZA', 1, 1, 1, 1, 0), (2, 'Ledger NA', 1, 2, 1, 1, 0), (3, 'Old NA', 1, 2, 1, 0, 0)");
+
+                var names = new System.Collections.Generic.List<string>();
+                foreach (CSAASSubscriptionPackage package in CSAASSubscriptionManager.GetActiveSubscriptionPackageList(2))
+                    names.Add(package.Name);
+                Assert.Equal(new[] { "Ledger NA" }, names);
+            }
+        }
     }
 }
