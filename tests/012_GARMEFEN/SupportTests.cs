@@ -1,4 +1,5 @@
 using System;
+using System.Data.OleDb;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -166,6 +167,28 @@ namespace GARMEFEN.Tests
                 Assert.Equal(30.0, checks.TotalBalanceBS("act_per1"));
                 Assert.Equal("The fields act_per1,  failed the Balance Sheet Check", Assert.ThrowsAny<Exception>(() => checks.BalanceSheetAssertAllOkay()).Message);
                 Assert.False(new ALWorkingSetBalanceChecks(repo.ConnectionString, 0.4).TrialBalanceOkay("act_per1"));
+            }
+        }
+
+        [Fact]
+        public void ParameterValuesAreCheckedAgainstTheColumnType()
+        {
+            Assert.Equal(true, modAdmin.IsCorrectType("2024-01-31", OleDbType.DBDate));
+            Assert.Equal("20240131", modAdmin.IsCorrectType("2024-01-31", OleDbType.DBDate, true, "yyyyMMdd"));
+            Assert.Equal(true, modAdmin.IsCorrectType("1200", OleDbType.SmallInt));
+            Assert.Equal(false, modAdmin.IsCorrectType("40000", OleDbType.SmallInt));
+            Assert.Equal(false, modAdmin.IsCorrectType("300", OleDbType.UnsignedTinyInt));
+        }
+
+        [Fact]
+        public void APackageWithAUserVariableAsksForItsEntry()
+        {
+            using (var repo = new Repository())
+            {
+                var package = new ALSoftwarePackage(repo.ConnectionString) { DeriveVariable1 = "USERVAR||Year" };
+                Assert.True(package.RequiresUserVariableEntry);
+                package.DeriveVariable1 = "Year";
+                Assert.False(package.RequiresUserVariableEntry);
             }
         }
     }
