@@ -958,6 +958,7 @@ Public Class ALWorkingSet
             demo.ExecTransaction("DELETE FROM gl_ledger_transactions_fact")
         End If
 
+        demo.DisConnect()
         demo = Nothing
     End Sub
 
