@@ -491,6 +491,7 @@ Public Class ALHierarchy
         If safeIDs.Count = 0 Then Exit Sub
         SQL = "UPDATE accounthierarchy SET parent_id = " & ParentID & " WHERE id IN (" & String.Join(",", safeIDs) & ")"
         objData.ExecTransaction(SQL)
+        objData.DisConnect()
     End Sub
 
     Public Sub UnAssignAllLeaves()
@@ -500,6 +501,7 @@ Public Class ALHierarchy
         ' on ParentId = 0.
         SQL = "UPDATE accounthierarchy SET parent_id = 0 WHERE isleaf = 1 AND hierarchy_id = " & mlngHierarchyId
         objData.ExecTransaction(SQL)
+        objData.DisConnect()
     End Sub
 
     Public ReadOnly Property CountMappedLeaves As Long
