@@ -251,8 +251,11 @@ Public Class CPVSDBName
         ' Name comes from the current row, so the row to drop must be selected before calling.
         With PVSServerConn
             .Connect()
-            .DropDBName(Name)
-            .DisConnect()
+            Try
+                .DropDBName(Name)
+            Finally
+                .DisConnect()
+            End Try
         End With
     End Sub
     Public Shadows Function DeleteMsg() As MsgBoxResult Implements IDeleteOwnMessage.DeleteMsg
