@@ -211,7 +211,7 @@ Module modSecurityEnums
     Dim mvntFCDIDs As Object
     Public Function GetFCDIDs() As Object
         If Not IsArray(mvntFCDIDs) Then
-            mvntFCDIDs = GData.GetDataArray("SELECT id FROM fcl")
+            mvntFCDIDs = GData.GetDataArray("SELECT id FROM fcl ORDER BY id")
             mvntFCDIDs = Array2DTo1D(mvntFCDIDs, -1)
         End If
 
@@ -221,7 +221,7 @@ Module modSecurityEnums
     Dim mvntFCDDescs As Object
     Public Function GetFCDDescs() As Object
         If Not IsArray(mvntFCDDescs) Then
-            mvntFCDDescs = GData.GetDataArray("SELECT name FROM fcl")
+            mvntFCDDescs = GData.GetDataArray("SELECT name FROM fcl ORDER BY id")
             mvntFCDDescs = Array2DTo1D(mvntFCDDescs, -1)
         End If
 
@@ -231,7 +231,7 @@ Module modSecurityEnums
     Dim mvntOCDIDs As Object
     Public Function GetOCDIDs() As Object
         If Not IsArray(mvntOCDIDs) Then
-            mvntOCDIDs = GData.GetDataArray("SELECT id FROM acl")
+            mvntOCDIDs = GData.GetDataArray("SELECT id FROM acl ORDER BY id")
             mvntOCDIDs = Array2DTo1D(mvntOCDIDs, -1)
         End If
 
@@ -241,7 +241,7 @@ Module modSecurityEnums
     Dim mvntOCDDescs As Object
     Public Function GetOCDDescs() As Object
         If Not IsArray(mvntOCDDescs) Then
-            mvntOCDDescs = GData.GetDataArray("SELECT name FROM acl")
+            mvntOCDDescs = GData.GetDataArray("SELECT name FROM acl ORDER BY id")
             mvntOCDDescs = Array2DTo1D(mvntOCDDescs, -1)
         End If
 
