@@ -499,6 +499,7 @@ Public MustInherit Class CDataEntity
     Dim Data As New CData(mstrConnStr)
     sql = "select * from " & Me.GetSafeTableName(mstrTableName) & " where " & Me.GetSafeFieldName(ForeignKey) & " = " & Me.MasterRelation.ID
     drd = Data.GetDataReader(sql)
+    Try
     While drd.Read
       obj = Me.GetNewInstance()
       PopulateObjectFromRecord(drd, obj)
@@ -506,7 +507,10 @@ Public MustInherit Class CDataEntity
       clnCollection.Add(obj)
       Me.MasterRelation.AddChild(obj)
     End While
-    Data.Connection.Close()
+    Finally
+      drd.Close()
+      Data.Connection.Close()
+    End Try
     Data = Nothing
     Return clnCollection
   End Function
@@ -558,13 +562,17 @@ Public MustInherit Class CDataEntity
     End If
     sql &= strSearch
     drd = Data.GetDataReader(sql)
+    Try
     While drd.Read
       obj = GetNewInstance()
       PopulateObjectFromRecord(drd, obj)
       If Me.IsAuditable Then obj.KeepEntityValuesForAudit()
       clnCollection.Add(obj)
     End While
-    Data.Connection.Close()
+    Finally
+      drd.Close()
+      Data.Connection.Close()
+    End Try
     Data = Nothing
     Return clnCollection
   End Function
@@ -607,13 +615,17 @@ Public MustInherit Class CDataEntity
     End If
 
     drd = Data.GetDataReader(sql)
+    Try
     While drd.Read
       obj = GetNewInstance()
       PopulateObjectFromRecord(drd, obj)
       If Me.IsAuditable Then obj.KeepEntityValuesForAudit()
       clnCollection.Add(obj)
     End While
-    Data.Connection.Close()
+    Finally
+      drd.Close()
+      Data.Connection.Close()
+    End Try
     Data = Nothing
     Return clnCollection
   End Function
@@ -1024,11 +1036,15 @@ Public MustInherit Class CDataEntity
     Dim obj As CDataEntity
     Dim sql As String = "select * from " & Me.GetSafeTableName(mstrTableName) & " where " & Me.GetSafeFieldName(mstrIDField) & " = " & id
     drd = Data.GetDataReader(sql)
+    Try
     If drd.Read Then
       obj = GetNewInstance()
       PopulateObjectFromRecord(drd, obj, True)
     End If
-    Data.Connection.Close()
+    Finally
+      drd.Close()
+      Data.Connection.Close()
+    End Try
     Data = Nothing
     Return obj
   End Function
