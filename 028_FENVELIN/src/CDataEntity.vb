@@ -769,7 +769,7 @@ Public MustInherit Class CDataEntity
       SetRowObjectValues(mobjRecordSet)
 
       mobjRecordSet.Update()
-      Me.ID = mobjRecordSet(mstrIDProperty).Value
+      Me.ID = mobjRecordSet(mstrIDField).Value
       Me.EditState = RecordState.eUpdateable
 
       mobjRecordSet.Close()
