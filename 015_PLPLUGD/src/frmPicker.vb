@@ -651,7 +651,7 @@ Friend Class frmPicker
             Return DayNamesInternational()
         Else
             For intX = LBound(varDays) To UBound(varDays)
-                varDays(intX) = UCase(VB.Left(WeekdayName(intX + 1), 1))
+                varDays(intX) = UCase(VB.Left(WeekdayName(intX + 1, , FirstDayOfWeek.Sunday), 1))
             Next intX
 
             '// To return a dynamic array, copy the static array to the dynamic one
