@@ -1,7 +1,9 @@
 using FENVELIN.Tests;
 using System;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Windows.Forms;
 using PLPLUGD;
 using Xunit;
@@ -43,6 +45,45 @@ namespace PLPLUGD.Tests
             object picked = modPLGUI.UserSelectMultiple(ref rows, ref itemData, modPLGUI.enumSelectMode.eMultiple, "Select Function Type", null, null, ref parent,
                 0, "", new object[] { 4000, 1500 }, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", false, false, null, null, false, -1, null);
             Assert.Equal(new[] { 1, 3 }, ((object[])picked).Select(Convert.ToInt32));
+        }
+
+        [Fact]
+        public void PickerReturnsTheDefaultRowsWhenTheUserLeavesThemChecked()
+        {
+            var rows = modCommonExtensionsIII.Arrays1DToIBrowsable(new object[] { new object[] { 1, 2, 3 }, new object[] { "Read", "Write", "Delete" } }, new object[] { "id", "name" });
+            bool itemData = true;
+            Form parent = null;
+            AnswerPicker();
+            object picked = modPLGUI.UserSelectMultiple(ref rows, ref itemData, modPLGUI.enumSelectMode.eMultiple, "Select Function Type", null, null, ref parent,
+                0, "", new object[] { 4000, 1500 }, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", false, false, new object[] { 2 }, null, false, -1, null);
+            Assert.Equal(new[] { 2 }, ((object[])picked).Select(Convert.ToInt32));
+        }
+
+        [Fact]
+        public void DatePickerSelectsTheGivenDayOfJanuary()
+        {
+            using (var frm = modPLGUI.GetIxsaNixPicker(modPLGUI.enumSelectMode.ePickDate))
+            {
+                frm.Show();
+                frm.DefaultDate(new DateTime(2025, 1, 17));
+                Assert.Equal("17-January-2025", frm.calSelect.Tag);
+            }
+        }
+
+        [Fact]
+        public void DatePickerHeadsItsColumnsFromSundayWhereTheWeekStartsOnMonday()
+        {
+            var saved = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("en-GB");
+            try
+            {
+                using (var frm = modPLGUI.GetIxsaNixPicker(modPLGUI.enumSelectMode.ePickDate))
+                {
+                    frm.Show();
+                    Assert.Equal("SMTWTFS", string.Concat(Enumerable.Range(1, 7).Select(i => frm.lblDayName[(short)i].Text)));
+                }
+            }
+            finally { Thread.CurrentThread.CurrentCulture = saved; }
         }
 
         [Fact]
