@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Threading.Tasks;
 using PLLIB;
 using PLPLUGC;
 using Xunit;
@@ -31,6 +32,27 @@ public class HelperTests
         Assert.Contains("one", ex.Message);
         int zero = 0;
         Assert.False(modCommonExtensions.PushError(ref zero, ref s, ref d1, ref h, ref c));
+    }
+
+    [Fact]
+    public void FieldIsFoundInARecordsetByItsName()
+    {
+        var rs = new ADODB.Recordset();
+        rs.Fields.Append("code", ADODB.DataTypeEnum.adVarChar, 10);
+        rs.Fields.Append("name", ADODB.DataTypeEnum.adVarChar, 50);
+        object fields = rs.Fields;
+        Assert.True(modCommonExtensionsII.IsInCollectionII(ref fields, "name"));
+        Assert.False(modCommonExtensionsII.IsInCollectionII(ref fields, "colour"));
+    }
+
+    [Fact]
+    public void CsvListWhoseFirstItemStartsWithAQuotedWordIsSplit()
+    {
+        // "\"Acme\" Ltd",B as a CSV line: the first item starts with an escaped quote.
+        string list = "\"\"\"Acme\"\" Ltd\",B";
+        var split = Task.Run(() => (object[])modCommonExtensions.GetArrayListFromCSVString(list));
+        Assert.True(split.Wait(TimeSpan.FromSeconds(10)), "the split did not finish");
+        Assert.Equal(new object[] { "Acme Ltd", "B" }, split.Result);
     }
 
     [Theory]

@@ -32,4 +32,14 @@ public class WizardTests
         finally { Application.Idle -= pick; }
         Assert.Equal(new[] { "Sample1", "Sample2", "FinaliseRETINC", "MapAccountCategories", "AddNewAccounts" }, listed);
     }
+
+    [Fact]
+    public void CallWithoutArgumentsGivesItsParametersNoValues()
+    {
+        var macro = new CDescribedMacro { PersistString = "EXCELDESIGNERSIADDIN.Custom.MapAccountCategories" };
+        var browse = (PLLIB.IBrowsable)macro;
+        browse.Refresh();
+        Assert.Equal("MapAccountCategories - (MODULE: EXCELDESIGNERSIADDIN.Custom)", browse.Name);
+        Assert.Equal("", browse.RawData.Fields[2].Value as string ?? "");
+    }
 }
