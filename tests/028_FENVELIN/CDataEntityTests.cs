@@ -60,6 +60,35 @@ namespace FENVELIN.Tests
         }
 
         [Fact]
+        public void UpdateAuditsOnlyTheFieldsThatChanged()
+        {
+            using (var repo = new Repository())
+            {
+                var login = new AuditedLogin(repo.ConnectionString) { Name = "anne", Barred = true };
+                login.Save();
+                login.Name = "anna";
+                login.Save();
+                Assert.Equal("name", repo.Scalar("select group_concat(fld) from dataentityaudit where audit_action = 'U'"));
+            }
+        }
+
+        [Fact]
+        public void EntityThatClonedARowIsStillInsertedAsANewRow()
+        {
+            using (var repo = new Repository())
+            {
+                var admins = new AuditedRole(repo.ConnectionString) { Name = "Administrators", AccessMode = 2 };
+                admins.Save();
+                var users = new AuditedRole(repo.ConnectionString) { Name = "Users", AccessMode = 1 };
+                var copy = (AuditedRole)users.GetNewClonedInstance(admins.ID);
+                Assert.Equal("Administrators", copy.Name);
+                users.Save();
+                Assert.Equal(2L, Convert.ToInt64(repo.Scalar("select count(*) from role")));
+                Assert.Equal("Users", repo.Scalar("select name from role where id = " + users.ID));
+            }
+        }
+
+        [Fact]
         public void SearchArrayMatchesTextByLikeAndSkipsUnsetNumbers()
         {
             using (var repo = new Repository())

@@ -23,4 +23,26 @@ namespace FENVELIN.Tests
         public override object SetMasterRelationShip(object masterRelation) => null;
         public override void AddChild(object obj) { }
     }
+
+    // An auditable entity over the login table, with a flag held as a Boolean.
+    [ALAuditableDataEntity]
+    public class AuditedLogin : CDataEntity
+    {
+        public AuditedLogin(string connectionString) : base("accesor", "id", "Id", connectionString, true) { }
+
+        public string Name { get; set; }
+        public bool Barred { get; set; }
+
+        protected override void SetFieldPropertyMappings()
+        {
+            AddFieldPropertyMap("name", "Name", CData.SQLFormatEnum.cString);
+            AddFieldPropertyMap("barred", "Barred", CData.SQLFormatEnum.cNumeric);
+        }
+
+        protected override void SetForeignObjectExposers() { }
+        protected override void SetChildObjectExposers() { }
+        public override object GetNewInstance() => new AuditedLogin(ConnectionString);
+        public override object SetMasterRelationShip(object masterRelation) => null;
+        public override void AddChild(object obj) { }
+    }
 }
