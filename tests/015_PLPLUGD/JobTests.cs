@@ -51,6 +51,24 @@ namespace PLPLUGD.Tests
         }
 
         [Fact]
+        public void DataConnectsOnceTheDatabaseCanBeReachedAfterAFailedTry()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "repo-" + Guid.NewGuid().ToString("N"));
+            var data = new CData { ConnectionString = "Driver=SQLite3;Database=" + Path.Combine(folder, "evdavia.svd") };
+            try
+            {
+                Assert.ThrowsAny<Exception>(() => data.GetDataValue("SELECT 1"));
+                Directory.CreateDirectory(folder);
+                Assert.Equal(7L, Convert.ToInt64(data.GetDataValue("SELECT 7")));
+            }
+            finally
+            {
+                data.DisConnect();
+                if (Directory.Exists(folder)) Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
         public void SystemVariableIsReadFromTheIniFile()
         {
             string ini = Path.Combine(Path.GetTempPath(), "sysvars-" + Guid.NewGuid().ToString("N") + ".ini");
