@@ -104,7 +104,7 @@ public class ImportTests
                 // Now(), which SQLite does not have.
                 Assert.Contains("Now", Assert.ThrowsAny<Exception>(() => new BulkImportManager(ur).BulkImportNewReports()).Message);
                 Assert.Equal("Debtors", repo.Scalar("SELECT g.name FROM groups g JOIN group_detail d ON d.group_id = g.id JOIN report r ON r.id = d.member_id WHERE r.name = 'Customer list'"));
-                Assert.Equal(BulkImportManager.eBulkImportAction.eNoImportReportsExist, new BulkImportManager(ur).BulkImportNewReports());
+                Assert.Equal(BulkImportManager.eBulkImportAction.eNoNewImportReportsExist, new BulkImportManager(ur).BulkImportNewReports());
             }
             finally
             {
