@@ -828,9 +828,9 @@ namespace ValmeVex.Data.MemoryDB
                                     }
                                 }
 
-                                // The unboxing cast needs the stored value to be a double; any
-                                // other boxed numeric type throws InvalidCastException.
-                                sum += (double)colval;
+                                // Each value is converted to double, so boxed int or decimal
+                                // values are accepted.
+                                sum += Convert.ToDouble(colval);
                             }
 
                             logfinalrowvalues.Add(sum);
