@@ -148,6 +148,9 @@ namespace ValmeVex.Data.MemoryDB
                     {
                         t.DropIndex(indexKey);
                         _indexusageorderqueue.Remove(s);
+                        // Copying compacts the entries, so the index added next cannot reuse the
+                        // freed slot at the front of the order.
+                        _indexusageorderqueue = new Dictionary<string, KeyValuePair<string, string>>(_indexusageorderqueue);
                         droppedAnIndex = true;
                         // Marks the process-wide data slot to show that at least one index has
                         // been evicted.
