@@ -84,6 +84,88 @@ public class DatabaseTests
         Assert.True(warnings > 0);
     }
 
+    // A ledger whose periods and amounts are whole numbers.
+    static Database NewWholeNumberLedger()
+    {
+        var db = new Database(new FixedMemory());
+        var bal = db.AddTable("Balances", new[] { "AccountKey", "Period", "Amount" }, new[] { typeof(string), typeof(int), typeof(int) });
+        bal.AddRow(new object[] { "1", 1, 10 });
+        bal.AddRow(new object[] { "1", 2, 5 });
+        bal.AddRow(new object[] { "2", 1, 7 });
+        return db;
+    }
+
+    [Fact]
+    public void TableSumAddsWholeNumbersWithOrWithoutAFilter()
+    {
+        var bal = NewWholeNumberLedger().GetTable("Balances");
+        Assert.Equal(15.0, bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute());
+        Assert.Equal(22.0, bal.SUM("Amount").Execute());
+    }
+
+    [Fact]
+    public void WhereInTakesWholeNumberValues()
+    {
+        var rs = NewWholeNumberLedger().SELECT.COLUMN("AccountKey").COLUMN("Amount").FROM("Balances").
+            WHERE.COLUMN("Balances", "Period").IN(new object[] { 1 }).Execute();
+        Assert.Equal(new[] { "1", "2" }, rs.Rows.Select(r => (string)r.Values[0]).OrderBy(k => k));
+    }
+
+    [Fact]
+    public void GroupBySumAddsWholeNumbers()
+    {
+        var db = NewWholeNumberLedger();
+        db.AddTable("Accounts", new[] { "AccountKey", "Category" }, new[] { typeof(string), typeof(string) }).AddRow(new object[] { "1", "Assets" });
+        var rs = db.SELECT.COLUMN("Accounts", "Category").SUM("Balances", "Amount").AS("Total").
+            FROM("Balances").
+            INNERJOIN("Accounts").ON.COLUMN("Balances", "AccountKey").EQUALSTO.COLUMN("Accounts", "AccountKey").
+            WHERE.COLUMN("Balances", "AccountKey").IN(new object[] { "1", "2" }).
+            GROUPBY.COLUMN("Accounts", "Category").Execute();
+        Assert.Equal(15.0, Convert.ToDouble(rs.Rows.Single().Values[1]));
+    }
+
+    // A column named without its table after an alias still lines up with its own table.
+    [Fact]
+    public void ColumnAfterAnAliasKeepsItsTable()
+    {
+        var rs = NewLedger().SELECT.COLUMN("Accounts", "Category").AS("Cat").COLUMN("Period").COLUMN("Accounts", "Account").
+            FROM("Balances").
+            INNERJOIN("Accounts").ON.COLUMN("Balances", "AccountKey").EQUALSTO.COLUMN("Accounts", "AccountKey").
+            WHERE.COLUMN("Balances", "AccountKey").IN(new object[] { "2" }).Execute();
+        Assert.Equal(new object[] { "Assets", "1", "1100-00" }, rs.Rows.Single().Values);
+    }
+
+    // Reads above the reclaim threshold a given number of times, then falls back to nothing.
+    class ReclaimOnce : IMemoryInfo
+    {
+        public int HighReads;
+        public long GetPercentageOfMaxRamUsed() => HighReads-- > 0 ? 60 : 0;
+    }
+
+    // Memory above the reclaim threshold drops the least recently used index: one used since it
+    // was built outlives one that was not, and a newly built index counts as the latest used.
+    [Fact]
+    public void ReclaimDropsTheLeastRecentlyUsedIndex()
+    {
+        var mem = new ReclaimOnce();
+        var db = NewLedger(mem);
+        var bal = db.GetTable("Balances");
+        Func<string, bool> has = key => { try { return ((ITableInternals)bal).GetIndexByKey(key) != null; } catch (System.Collections.Generic.KeyNotFoundException) { return false; } };
+        bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute();
+        bal.SUM("Amount").WHERE().IsEqual("Period", "1").Execute();
+        bal.SUM("Amount").WHERE().IsEqual("AccountKey", "2").Execute();
+
+        mem.HighReads = 2;
+        bal.SUM("Amount").WHERE().IsEqual("Amount", "5").Execute();
+        Assert.False(has("PERIOD"));
+        Assert.True(has("ACCOUNTKEY"));
+
+        mem.HighReads = 2;
+        bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").AND().IsEqual("Period", "1").Execute();
+        Assert.False(has("ACCOUNTKEY"));
+        Assert.True(has("AMOUNT"));
+    }
+
     [Fact]
     public void TableNamesDifferingOnlyByCaseAreRefused()
     {
