@@ -71,8 +71,22 @@ public class SQLTests
         Assert.Equal("insert into request_archive select TOP 5 * from request where status IN (1, 2) ORDER BY id",
             SQL.MoveTOPNRequestsToArchive(5, new[] { 1, 2 }));
         var date = new DateTime(2020, 3, 4, 5, 6, 7);
-        Assert.Equal("delete from request WHERE StartTime < #" + date.ToString("dd/MMM/yyyy HH:mm:ss") + "#",
+        Assert.Equal("delete from request WHERE StartTime < #04/Mar/2020 05:06:07#",
             SQL.DeleteRequestsOlderThan(date));
+    }
+
+    // The date literal names the month in English whatever the user's culture.
+    [Fact]
+    public void ArchiveQueries_WriteTheSameDateLiteralUnderAnotherCulture()
+    {
+        var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("fr-FR");
+        try
+        {
+            Assert.Equal("delete from request_archive WHERE StartTime < #04/Mar/2020 05:06:07#",
+                SQL.DeleteArchivedRequestsOlderThan(new DateTime(2020, 3, 4, 5, 6, 7)));
+        }
+        finally { System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
     }
 
     [Fact]
