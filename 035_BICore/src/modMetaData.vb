@@ -1062,7 +1062,7 @@ HandleError:
         Dim strDateTime As String
 
         ' Vsn 3.0.0.0
-        strDateTime = CStr(VB6.Format(Now, "DD-MMM-YYYY hh:mm:ss"))
+        strDateTime = Now.ToString("dd-MMM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 
 
         strSQLString = "SELECT id,accesor_id FROM lseed WHERE " & vbNewLine &

@@ -919,7 +919,7 @@ ErrLabel:
       If GSesh.Item("IsSecurityOn") Then
          Dim strSQLCmd As String
          Dim lngLoginID As Integer = GSesh.Item("LoginID")
-         Dim dtmNow As String = VB6.Format(Now, "DD-MMM-YYYY hh:mm:ss")
+         Dim dtmNow As String = Now.ToString("dd-MMM-yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 
          strSQLCmd = "INSERT INTO lseed (accesor_id, run_obj_id, parent_proc_id, ws_name, ws_time)" & vbCrLf & _
                    "VALUES (" & lngLoginID & ", " & ReportID & ", " & ParentProcID & ", '" & Replace(WorkstationName, "'", "''") & "', '" & dtmNow & "')"
