@@ -50,7 +50,7 @@ namespace FENLEVIO
 				
 				double aDouble;
 
-				if(double.TryParse(fieldValueAsText, out aDouble))
+				if(double.TryParse(fieldValueAsText, System.Globalization.NumberStyles.Float | System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, out aDouble))
 				{
 					return Convert.ChangeType(Convert.ToInt64(aDouble), columnType);
 				}
