@@ -265,7 +265,8 @@ namespace Evdavia.NET.InternalObjects
            
             string sql = "SELECT accesor.id, accesor.name, accesor.pswd, accesor.type_id FROM (accesor INNER JOIN tenant_accesors ON accesor.id = tenant_accesors.accesor_id) INNER JOIN tenant ON tenant_accesors.tenant_id = tenant.id WHERE (((tenant.code)='" + (TenantCode ?? "").Replace("'", "''") + "')) ORDER BY accesor.name";
 
-            IDataReader reader = new CData(Evdavia.NET.InternalConnectivity.Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).GetDataReader(sql);
+            CData data = new CData(Evdavia.NET.InternalConnectivity.Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller)));
+            IDataReader reader = data.GetDataReader(sql);
 
             bool foundAccessor = false;
             while (reader.Read())
@@ -289,6 +290,8 @@ namespace Evdavia.NET.InternalObjects
                     }
                 }
             }
+            reader.Close();
+            data.DisConnect();
 
             if (foundAccessor == false)
             {
