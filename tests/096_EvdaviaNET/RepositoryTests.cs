@@ -56,6 +56,8 @@ namespace Evdavia.NET.Tests
         {
             Repository repo = Open();
             Assert.Equal("The connection [Nowhere] does not exist.", Assert.Throws<Exception>(() => repo.ImportReport("a.alx", "Nowhere", "Finance")).Message);
+            string gone = System.IO.Path.Combine(SampleRepository.Folder, "gone.alx");
+            Assert.Equal("The file " + gone + " does not exist", Assert.Throws<Exception>(() => repo.ImportReport(gone, "Sage DB", "Finance")).Message);
             string missing = System.IO.Path.Combine(SampleRepository.Folder, "missing.al_");
             Assert.Equal("Cannot find the file " + missing + ".", Assert.Throws<Exception>(() => new ImportFile(missing)).Message);
         }
