@@ -16,6 +16,26 @@ namespace Evdavia.NET.Tests
             }
         }
 
+        static long Count(string sql)
+        {
+            using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + Path.Combine(SampleRepository.Folder, "evdavia.svd")))
+            {
+                cn.Open();
+                using (var cmd = new OdbcCommand(sql, cn)) return Convert.ToInt64(cmd.ExecuteScalar());
+            }
+        }
+
+        // Deleting a report takes its tenant access rows with it; other reports keep theirs.
+        [Fact]
+        public void DeleteReportRemovesItsTenantAccessRows()
+        {
+            Exec("INSERT INTO tenant_access (id, tenant_id, object_id, object_type_id) VALUES (2, 2, 10, 6)");
+            Open().DeleteReport(13, false, false);
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM report WHERE id = 13"));
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM tenant_access WHERE object_id = 13"));
+            Assert.Equal(1, Count("SELECT COUNT(*) FROM tenant_access WHERE object_id = 10"));
+        }
+
         // A user is looked up under the code of the tenant they belong to (HQ), not its name.
         [Fact]
         public void CheckUserExistsFindsTheUserUnderTheTenantCode()
