@@ -116,6 +116,22 @@ public class ImportTests
         }
     }
 
+    // Cancel pressed from the keyboard (a click with no mouse-down) stops the bulk import at the
+    // next report.
+    [Fact]
+    public void BulkImportCancelFromTheKeyboardStopsAtTheNextReport()
+    {
+        var frm = new BulkImportOverview(3);
+        frm.Show();
+        try
+        {
+            Assert.True(frm.UpdateProgress(0, "First"));
+            frm.btnCancel.PerformClick();
+            Assert.False(frm.UpdateProgress(1, "Second"));
+        }
+        finally { frm.Close(); }
+    }
+
     // A PIP file keeps the repository connection and the report to run, scrambled; the PIP start
     // mode reads them back.
     [Fact]
