@@ -158,6 +158,24 @@ public class RenderTests : IDisposable
         Assert.Equal(0L, Convert.ToInt64(Exec(target, "SELECT COUNT(*) FROM sqlite_master WHERE name = 'load_log'")));
     }
 
+    // A script that stops at an error does not leave the next script on the same connection
+    // counted as nested: that one still ends with its Complete.
+    [Fact]
+    public void AScriptAfterAFailedOneStillCompletes()
+    {
+        var cn = new BICore.CData { ConnectionString = "Driver=SQLite3;Database=" + Path.Combine(_dir, "warehouse.db") };
+        bool showScripts = false;
+        int ignoreNative = 0;
+        int completed = 0;
+        cn.Complete += (message, guid) => completed++;
+
+        Assert.ThrowsAny<Exception>(() => cn.ExecConditionalTransactionBatch(new object[] { "INSERT INTO no_such_table VALUES (1)" }, false, "", false, "", false, ref showScripts, ref ignoreNative));
+        completed = 0;
+        cn.ExecConditionalTransactionBatch(new object[] { "CREATE TABLE load_log (note TEXT)" }, false, "", false, "", false, ref showScripts, ref ignoreNative);
+
+        Assert.Equal(1, completed);
+    }
+
     // An unattended run refreshes the book through the generator's refresher and publishes the
     // rendered sheets by the directives the template links them to.
     [Fact]
