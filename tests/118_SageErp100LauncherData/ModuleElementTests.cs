@@ -34,6 +34,29 @@ public class ModuleElementTests
     }
 
     [Fact]
+    public void ABadTaskOrMenuLineDropsOnlyItselfAndTheTasksUnderIt()
+    {
+        File.WriteAllLines(Path.Combine(PathingUtils.Launcher, MenuFile.Module), new[]
+        {
+            "module=Accounts Receivable;1",
+            "menu=Main",
+            "Customer Maintenance;0000100001;G",
+            "Invoice Entry;0000100002",
+            "Cash Receipts Entry;0000100003;G",
+            "menu=",
+            "Sales Journal;0000100004;G",
+            "menu=Reports",
+            "Aged Invoice Report;0000100005;G"
+        });
+
+        var module = ModuleElement.LoadElements().Single();
+
+        Assert.Equal(new[] { "Main", "Reports" }, module.Children.Select(m => m.Description));
+        Assert.Equal(new[] { "Customer Maintenance", "Cash Receipts Entry" }, module.Children[0].Children.Select(t => t.Description));
+        Assert.Equal("Aged Invoice Report", module.Children[1].Children.Single().Description);
+    }
+
+    [Fact]
     public void FileMenuThatFollowsAnOpenMenuIsListedWithItsItems()
     {
         File.WriteAllLines(Path.Combine(PathingUtils.Launcher, MenuFile.File), new[] { "menu=Reports", "Aged debtors;0000100010", "menu=Tools", "Backup;0000100020", "menu=*" });
