@@ -60,13 +60,18 @@ public class StateTests : IDisposable
     }
 
     [Fact]
-    public void Load_AMalformedFileGivesAnEmptyStateNotTheDefaults()
+    public void Load_AMalformedFileGivesTheOtherFileOrTheDefaults()
     {
         Directory.CreateDirectory(PersonalDir);
+        Directory.CreateDirectory(LauncherDir);
         File.WriteAllText(PersonalFile, "{ not json");
+        File.WriteAllText(LauncherFile, "{\"NewLauncher\":\"folder.exe\",\"BrowserEmulation\":11001}");
+        Assert.Equal("folder.exe", new State(true).NewLauncher);
+
+        File.Delete(LauncherFile);
         var state = new State(true);
-        Assert.Null(state.NewLauncher);
-        Assert.Equal(0, state.BrowserEmulation);
+        Assert.Equal(StateDefaults.NewLauncher, state.NewLauncher);
+        Assert.Equal(StateDefaults.BrowserEmulation, state.BrowserEmulation);
     }
 
     [Fact]
