@@ -41,6 +41,33 @@ public class WebConfigTests
             // A missing file is no error: nothing is loaded.
             var none = new WebConfig(file + ".missing");
             Assert.Equal(string.Empty, none.IntergationUrl("HomePage"));
+            Assert.NotEqual(string.Empty, none.IntergationUrl("SpsMerchant"));
+            Assert.NotEqual(string.Empty, none.IntergationUrl("SpsDashboard"));
+        }
+        finally
+        {
+            File.Delete(file);
+        }
+    }
+
+    [Fact]
+    public void ARepeatedIntegrationKeyKeepsTheLastValueAndTheRestOfTheFile()
+    {
+        var file = Path.GetTempFileName();
+        try
+        {
+            File.WriteAllLines(file, new[]
+            {
+                "[Integration]",
+                "HomePage=http://127.0.0.1/old",
+                "HomePage=http://127.0.0.1/home",
+                "[LaunchExternal]",
+                "http://127.0.0.1/external"
+            });
+            var config = new WebConfig(file);
+
+            Assert.Equal("http://127.0.0.1/home", config.IntergationUrl("HomePage"));
+            Assert.True(config.IsExternalLaunch("http://127.0.0.1/external/page.html"));
         }
         finally
         {
