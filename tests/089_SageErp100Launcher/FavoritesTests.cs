@@ -124,6 +124,21 @@ public class FavoritesTests : IDisposable
     }
 
     [Fact]
+    public void AReloadFromTheInterpreterListsTheModulesOfTheNewMenuFile()
+    {
+        File.WriteAllLines(Path.Combine(PathingUtils.Launcher, MenuFile.Module), new[]
+        {
+            "module=Accounts Receivable;1", "menu=Main", "Customer Maintenance;0000100001;G",
+            "module=General Ledger;2", "menu=Main", "Account Maintenance;0000200001;G"
+        });
+
+        Send(CommandMessageParams.Reload, IntPtr.Zero);
+
+        Assert.Equal(new[] { "Accounts Receivable", "General Ledger" },
+            ((NavBarGroup)Field("nbgModules")).ItemLinks.Cast<NavBarItemLink>().Select(l => l.Caption));
+    }
+
+    [Fact]
     public void ImportedTasksAndButtonsReachTheLauncher()
     {
         var ansi = Encoding.GetEncoding(1252);
