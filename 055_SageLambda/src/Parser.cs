@@ -1811,14 +1811,14 @@ namespace Sage.Lambda
 
         /// <summary>
         /// Builds a?.b as (a == null ? null : a.b), with the member's value type widened to
-        /// Nullable. When a '.' follows an earlier conditional, the earlier null test is reused so
+        /// Nullable. When a '.' follows an earlier a?.b, the earlier null test is reused so
         /// that a?.b.c short-circuits as a whole. For example, with a null, the whole chain yields
         /// null rather than reading .c.
         /// </summary>
         private Expression ParseConditionalMemberOperator(TokenStore store, ParseInfo parseInfo, Expression expression, Token token)
         {
             var test = Expression.Equal(expression, Expression.Constant(null));
-            var oldExpression = expression as ConditionalExpression;
+            var oldExpression = IsNullPropagation(expression) ? (ConditionalExpression)expression : null;
             var prevExpression = oldExpression?.IfFalse ?? expression;
             var memberExpression = ParseMemberOperator(store, parseInfo, prevExpression,
                 new Token(token.StartPos, token.TokType, token.Op, "."));
