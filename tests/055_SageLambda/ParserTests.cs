@@ -73,5 +73,52 @@ namespace Sage.Lambda.Tests
             Assert.Equal(2, parser.Run(lambda));
             Assert.Throws<ApplicationException>(() => new Parser().Run(lambda));
         }
+
+        [Theory]
+        [InlineData("int i = 0; int n = 0; do { i++; n++; if (n < 10) continue; } while (i < 3); return i;", 3)]
+        [InlineData("int s = 0; for (int i = 0; i < 4; i++) { switch (i) { case 1: continue; default: break; } s += i; } return s;", 5)]
+        public void Run_ContinueGoesToTheLoopsNextPass(string script, int expected)
+        {
+            Assert.Equal(expected, new Parser().Run(script));
+        }
+
+        [Fact]
+        public void Run_NumberLiteralsReadTheSameInAnyCulture()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            try
+            {
+                Assert.Equal(1.5, new Parser().Run("return 1.5;"));
+                Assert.Equal(2.25m, new Parser().Run("return 2.25m;"));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
+        public void Run_IndexAssignmentAndNullConditionalAccess()
+        {
+            Assert.Equal(5, new Parser().Run(@"var d = new Dictionary<string, int>(); d[""a""] = 5; return d[""a""];"));
+            Assert.Equal(7, new Parser().Run("var l = new List<int> { 7 }; return l?[0];"));
+            Assert.Equal(3, new Parser().Run(@"bool c = true; return (c ? ""abc"" : ""z"").Length;"));
+            Assert.Equal(3, new Parser().Run(@"bool c = true; return (c ? ""abc"" : ""z"")?.Length;"));
+        }
+
+        [Fact]
+        public void Run_ExcludedBranchesDefineNothing()
+        {
+            var parser = new Parser();
+            parser.Defines.Add("B");
+            Assert.Equal(0, parser.Run("int r = 0;\n#if A\n#define C\n#if B\n#define D\nr = 2;\n#endif\n#endif\n#if C\nr += 1;\n#endif\n#if D\nr += 4;\n#endif\nreturn r;"));
+        }
+
+        [Fact]
+        public void Run_FuncVariableServesAsPredicate()
+        {
+            Assert.Equal(5, new Parser().Run("() => { Func<int, bool> f = ((int x) => x > 3); var l = new List<int> { 1, 5 }; return l.Find(f); }"));
+        }
     }
 }
