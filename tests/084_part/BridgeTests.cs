@@ -12,6 +12,7 @@ public class Calc
     public string Add(string a, string b) { return "string " + a + b; }
     public string Add(double a, params int[] rest) { return "params " + (a + rest.Sum()); }
     public string Paint(ConsoleColor color, int times = 2) { return color + "x" + times; }
+    public string Scale(int a, int[] factors = null) { return a + (factors == null ? " unscaled" : " scaled"); }
     public event EventHandler Changed;
     public void Change() { Changed?.Invoke(this, EventArgs.Empty); }
 }
@@ -19,6 +20,8 @@ public class Calc
 public static class CalcExtensions
 {
     public static IEnumerable<T> Twice<T>(this IEnumerable<T> items) { return items.Concat(items); }
+    public static string Labelled<T>(this T item) { return "[" + item + "]"; }
+    public static int Total(this IEnumerable<int> items) { return items.Sum(); }
 }
 
 public class BridgeTests
@@ -47,12 +50,27 @@ public class BridgeTests
     }
 
     [Fact]
+    public void MissingArrayArgumentTakesTheDefault()
+    {
+        Assert.Equal("3 unscaled", Call(new Calc(), "Scale", 3, Missing.Value));
+    }
+
+    [Fact]
     public void GenericExtensionMethodIsFound()
     {
         var list = new List<int> { 1, 2 };
         MethodInfo method = ClrExtensions.GetExtensionMethod("twice", new object[] { list });
         Assert.Equal(new[] { 1, 2, 1, 2 }, (IEnumerable<int>)method.Invoke(null, new object[] { list }));
         Assert.Null(ClrExtensions.GetExtensionMethod("Twice", new object[] { 5 }));
+    }
+
+    [Fact]
+    public void ExtensionMethodFitsTheArgumentTypes()
+    {
+        MethodInfo labelled = ClrExtensions.GetExtensionMethod("Labelled", new object[] { 5 });
+        Assert.Equal("[5]", labelled.Invoke(null, new object[] { 5 }));
+        Assert.Null(ClrExtensions.GetExtensionMethod("Total", new object[] { new List<string> { "a" } }));
+        Assert.Equal(3, ClrExtensions.GetExtensionMethod("Total", new object[] { new List<int> { 1, 2 } }).Invoke(null, new object[] { new List<int> { 1, 2 } }));
     }
 
     [Fact]
