@@ -78,6 +78,20 @@ public class IndexTests
     }
 
     [Fact]
+    public void WrongPasswordLeavesTheFileFree()
+    {
+        string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".aes");
+        try
+        {
+            using (var stream = new AesFileStream(path, "s3cret", FileMode.Create))
+                stream.Write(new byte[] { 1, 2, 3 }, 0, 3);
+            Assert.Throws<CryptographicException>(() => new AesFileStream(path, "wrong", FileMode.Open));
+            using (new FileStream(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
+        }
+        finally { File.Delete(path); }
+    }
+
+    [Fact]
     public void MemoryIndexMergesIntoAnother()
     {
         using (var source = Index.OpenMemoryIndex())
