@@ -87,6 +87,16 @@ public class RunnerTests : IDisposable
     }
 
     [Fact]
+    public void Upload_ThatTheClientRefuses_ReportsTheClientsText()
+    {
+        var client = (IPEPClient)Interaction.CreateObject("Sage.PEP.Client.PEPClient");
+        client.SetApplicationID(_appId);
+        var runner = (IRunner)Interaction.CreateObject("Sage.Pep.Thread.Runner");
+        var ex = Assert.Throws<ApplicationException>(() => runner.Upload(client, 5000));
+        Assert.Equal("No URL was specified.", ex.Message);
+    }
+
+    [Fact]
     public void Upload_OfSomethingThatIsNoClient_IsRefused()
     {
         var (runner, _) = NewRunnerAndClient();
