@@ -45,7 +45,7 @@ namespace Sage.Pvx.File.Extensions
 
         public static void SetValue(this DataColumn column, object value)
         {
-            SetValue(column, value != null ? value.ToString() : null);
+            SetValue(column, value != null && !(value is DBNull) ? value.ToString() : null);
         }
 
         public static int Precision(this DataColumn column)
