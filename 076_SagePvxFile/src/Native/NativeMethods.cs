@@ -114,7 +114,13 @@ namespace Sage.Pvx.File.Native
 
         #region Public Methods
 
-        public static IntPtr AllocEnvironment() => NativeAllocEnv();
+        public static IntPtr AllocEnvironment()
+        {
+            lock (_lock)
+            {
+                return NativeAllocEnv();
+            }
+        }
 
         public static bool Register(IntPtr environment, string registrationKey, int registrationNumber)
         {
