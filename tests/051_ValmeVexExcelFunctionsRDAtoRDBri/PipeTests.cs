@@ -31,7 +31,25 @@ public class PipeTests
             Response response = Protocol.GetResponse(client);
             Assert.Equal(Response.ResponseTypes.FAIL, response.ResponseType);
             Assert.Equal("no such link", response.Data);
+
+            // A header that arrives in pieces is read whole.
+            frame = Protocol.MakeRequestMessage(Request.RequestTypes.GetConfigFileText, "GETCONFIGFILETEXT");
+            Task<Request> read = Task.Run(() => Protocol.GetRequest(server));
+            client.Write(frame, 0, 2);
+            client.Flush();
+            System.Threading.Thread.Sleep(200);
+            client.Write(frame, 2, frame.Length - 2);
+            Assert.True(read.Wait(5000));
+            Assert.Equal(Request.RequestTypes.GetConfigFileText, read.Result.RequestType);
+            Assert.Equal("GETCONFIGFILETEXT", read.Result.Data);
         }
+    }
+
+    [Fact]
+    public void LeadingEmptyParametersKeepTheirPlace()
+    {
+        Assert.Equal(new[] { "", "Sales", "-1" }, Request.GetParamsFromString(Request.MakeParamsString("", "Sales", "-1")));
+        Assert.Equal(new[] { "", "Layout" }, RDAToRDRequest.GetParamsFromString(RDAToRDRequest.MakeParamsString("", "Layout")));
     }
 
     [Fact]
