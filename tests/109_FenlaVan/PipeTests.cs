@@ -50,6 +50,29 @@ public class PipeTests
     }
 
     [Fact]
+    public void ResponseHeaderArrivingInPieces_IsReadWhole()
+    {
+        string name = NewPipeName();
+        using (var server = new NamedPipeServerStream(name, PipeDirection.InOut, 1, PipeTransmissionMode.Byte))
+        using (var client = new NamedPipeClientStream(name))
+        {
+            Task connected = server.WaitForConnectionAsync();
+            client.Connect(5000);
+            connected.Wait(5000);
+
+            byte[] reply = Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, "saved");
+            Task<Response> read = Task.Run(() => Protocol.GetResponse(client));
+            server.Write(reply, 0, 6);
+            server.Flush();
+            System.Threading.Thread.Sleep(200);
+            server.Write(reply, 6, reply.Length - 6);
+            Assert.True(read.Wait(5000));
+            Assert.Equal(Response.ResponseTypes.SUCCESS, read.Result.ResponseType);
+            Assert.Equal("saved", read.Result.Data);
+        }
+    }
+
+    [Fact]
     public void Client_SendsItsCommandToThePipeServer()
     {
         string name = NewPipeName();
