@@ -131,6 +131,17 @@ public class SyncTests
     }
 
     [Fact]
+    public void TimeOutSetByTheHost_ReachesTheServiceBinding()
+    {
+        var sync = new Sage.Sync.Meldevik.Implementations.Sync(Encoding.UTF8) { HTTPURL = "https://127.0.0.1/DataSync.asmx", WEBTIMEOUT = 45 };
+        var client = (System.ServiceModel.ICommunicationObject)typeof(Sage.Sync.Meldevik.Implementations.Sync)
+            .GetMethod("CreateEndpoint", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(sync, null);
+        var binding = ((Sage.Sync.Meldevik.SNCEndpoint.DataSyncSoapClient)client).Endpoint.Binding;
+        Assert.Equal(new[] { TimeSpan.FromSeconds(45), TimeSpan.FromSeconds(45) }, new[] { binding.SendTimeout, binding.ReceiveTimeout });
+        Assert.Equal(45, sync.WEBTIMEOUT);
+    }
+
+    [Fact]
     public void ComDriver_WithoutSignInAddress_RefusesBeforeAnyDialog()
     {
         var client = (ISyncClient)Interaction.CreateObject("PelvaNia.Payroll.SyncClient.SyncDriver.2");
