@@ -89,6 +89,36 @@ namespace PelvaNia.AT_AU.Util.Tests
         }
 
         [Fact]
+        public void ManagerMadeOffTheUiThreadRaisesItsEvents()
+        {
+            Directory.CreateDirectory(Path.Combine(root, "PlugIns"));
+            int completed = 0;
+            var worker = new Thread(() =>
+            {
+                using (var pm = new PluginManager(Path.Combine(root, "PlugIns")))
+                {
+                    pm.RefreshInventoryComplete += (s, e) => completed++;
+                    pm.ForceRefreshInventory();
+                }
+            });
+            worker.Start();
+            Assert.True(worker.Join(60000));
+            Assert.Equal(1, completed);
+        }
+
+        [Fact]
+        public void RemovedPluginFolderReadsAsNoUpdates()
+        {
+            Directory.CreateDirectory(Path.Combine(root, "PlugIns"));
+            using (var pm = new PluginManager(Path.Combine(root, "PlugIns")))
+            {
+                Directory.Delete(Path.Combine(root, "PlugIns"), true);
+                Assert.False(pm.IsUpdateAvailable);
+                Assert.Empty(pm.managedProducts);
+            }
+        }
+
+        [Fact]
         public void UnsignedPluginIsNotLoaded()
         {
             string file = Plugin("C", "ProdC", false);
