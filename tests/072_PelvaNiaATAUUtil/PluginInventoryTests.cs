@@ -143,12 +143,14 @@ namespace PelvaNia.AT_AU.Util.Tests
             po.AddProductOverride("ProdA", future, "Line", ManagedProductInfo.MnSState.Active, DateTime.Today.AddDays(100), "", "", "");
             po.AddProductOverride("ProdB", DateTime.Today.AddDays(-1).ToShortDateString() + "=BBB", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
             po.AddProductOverride("ProdC", "NODATE", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
+            po.AddProductOverride("ProdD", "SPRING=DDD", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
             Assert.True(po.StoreMe());
 
             var again = new ProductOverrides(true);
             Assert.Equal(future, again.GetProductOverride("proda"));
             Assert.Equal("", again.GetProductOverride("ProdB"));
             Assert.Equal("NODATE", again.GetProductOverride("ProdC"));
+            Assert.Equal("SPRING=DDD", again.GetProductOverride("ProdD"));
         }
 
         [Fact]
