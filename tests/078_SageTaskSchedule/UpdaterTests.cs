@@ -1,6 +1,8 @@
 using System;
+using System.Globalization;
 using System.IO;
 using System.Reflection;
+using System.Threading;
 using Sage.TaskSchedule;
 using Xunit;
 
@@ -24,5 +26,20 @@ public class UpdaterTests
             Assert.False((bool)verify.Invoke(null, new object[] { typeof(Updater).Assembly.Location }));
         }
         finally { File.Delete(file); }
+    }
+
+    [Fact]
+    public void CompatibilityLevelIsTheSameWithACommaDecimalSeparator()
+    {
+        MethodInfo level = typeof(TaskWrapper).GetMethod("GetTaskCompatibility", BindingFlags.NonPublic | BindingFlags.Static);
+        CultureInfo saved = Thread.CurrentThread.CurrentCulture;
+        try
+        {
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+            object point = level.Invoke(null, null);
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            Assert.Equal(point, level.Invoke(null, null));
+        }
+        finally { Thread.CurrentThread.CurrentCulture = saved; }
     }
 }
