@@ -68,6 +68,7 @@ namespace Sage.Fenrerix.Models
         /// This checks the key "LocationApiId", the key LocationApiId's setter writes.
         /// </summary>
         public bool ShouldSerializeLocationId() { return _shouldSerialize.ContainsKey("LocationApiId") && _shouldSerialize["LocationApiId"]; }
+        public bool ShouldSerializeLocationApiId() { return ShouldSerializeLocationId(); }
         public bool ShouldSerializeName() { return _shouldSerialize.ContainsKey("Name") && _shouldSerialize["Name"]; }
         public bool ShouldSerializeAddress1() { return _shouldSerialize.ContainsKey("Address1") && _shouldSerialize["Address1"]; }
         public bool ShouldSerializeAddress2() { return _shouldSerialize.ContainsKey("Address2") && _shouldSerialize["Address2"]; }
