@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -114,6 +115,27 @@ namespace Sage.Fenrerix.Tests
                 Assert.Equal(new[] { "POST /v2/quickinvoices application/json", "POST /v2/quickinvoices/q-1/files", "POST /v2/quickinvoices/q-1/files" },
                     _requests.ConvertAll(r => r.Substring(0, r.IndexOf(r.Contains("application/json") ? "; " : " multipart"))));
             }
+        }
+
+        [Fact]
+        public void Create_WithAttachedFile_SendsAmountsWithAPointUnderAnyCulture()
+        {
+            var saved = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                using (var client = new Client("u-1", "key-1"))
+                {
+                    var invoice = Invoice(Pdf("a.pdf", 10));
+                    invoice.SinglePaymentMinimumAmount = 10.75;
+                    client.QuickInvoices.Create(invoice).Wait();
+
+                    var request = Assert.Single(_requests);
+                    Assert.Matches("item_list\\]\\[Widget\\][^\\n]*\\n([^\\r\\n]+\\r\\n)*\\r\\n2\\.5\\r\\n", request);
+                    Assert.Matches("single_payment_min_amount\\][^\\n]*\\n([^\\r\\n]+\\r\\n)*\\r\\n10\\.75\\r\\n", request);
+                }
+            }
+            finally { Thread.CurrentThread.CurrentCulture = saved; }
         }
 
         [Theory]
