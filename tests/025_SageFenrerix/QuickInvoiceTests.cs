@@ -138,6 +138,27 @@ namespace Sage.Fenrerix.Tests
             finally { Thread.CurrentThread.CurrentCulture = saved; }
         }
 
+        [Fact]
+        public void Update_AfterReset_SendsOnlyTheFieldsAssignedSince()
+        {
+            using (var client = new Client("u-1", "key-1"))
+            {
+                var location = new LocationEntity { LocationApiId = "api-7", Name = "North" };
+                location.Reset();
+                location.Name = "South";
+                client.Locations.Update("l-1", location).Wait();
+
+                var invoice = new QuickInvoiceEntity { Title = "Spring", SsnLastFour = "6789" };
+                invoice.Reset();
+                invoice.Title = "Summer";
+                client.QuickInvoices.Update("q-1", invoice).Wait();
+
+                Assert.Equal(2, _requests.Count);
+                Assert.Equal("{\"location\":{\"name\":\"South\"}}", _requests[0].Substring(_requests[0].IndexOf('\n') + 1));
+                Assert.Equal("{\"quickinvoice\":{\"title\":\"Summer\"}}", _requests[1].Substring(_requests[1].IndexOf('\n') + 1));
+            }
+        }
+
         [Theory]
         [InlineData(5242881, ".pdf", typeof(ArgumentOutOfRangeException))]
         [InlineData(10, ".txt", typeof(ArgumentOutOfRangeException))]
