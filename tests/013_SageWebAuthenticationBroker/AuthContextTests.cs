@@ -15,7 +15,8 @@ namespace Sage.WebAuthenticationBroker.Tests
 {
     /// <summary>
     /// A sign-in server on loopback: /authorize redirects with a code, /token answers the token
-    /// requests after checking the PKCE verifier against the challenge it was given.
+    /// requests after checking the PKCE verifier's length and the verifier against the challenge
+    /// it was given.
     /// </summary>
     public sealed class AuthServer : IDisposable
     {
@@ -57,7 +58,9 @@ namespace Sage.WebAuthenticationBroker.Tests
                 {
                     var challenge = Convert.ToBase64String(SHA256.Create().ComputeHash(Encoding.ASCII.GetBytes(LastToken["code_verifier"] ?? "")))
                         .TrimEnd('=').Replace('+', '-').Replace('/', '_');
-                    json = LastToken["code"] == "c-1" && challenge == LastAuthorize["code_challenge"]
+                    // A verifier is 43 to 128 characters long; a server refuses any other.
+                    var verifierLength = (LastToken["code_verifier"] ?? "").Length;
+                    json = LastToken["code"] == "c-1" && challenge == LastAuthorize["code_challenge"] && verifierLength >= 43 && verifierLength <= 128
                         ? "{\"access_token\":\"a-1\",\"refresh_token\":\"r-1\",\"expires_in\":3600}" : null;
                 }
                 else
