@@ -19,6 +19,8 @@ namespace Sage.PaymentCenter.OAuth.Tests
     public class ClientTests : IDisposable
     {
         private const string Secret = "secret-1";
+        // Issued codes may hold characters that travel percent-encoded in the redirect.
+        private const string Code = "c+1/=";
         private readonly HttpListener _listener = new HttpListener();
         private readonly List<string> _refreshTokensSeen = new List<string>();
         private readonly string _oldBase = Constants.BaseUrl, _oldTokens = Constants.TokensUrl, _oldAuthorize = Constants.AuthorizeUrl;
@@ -39,7 +41,7 @@ namespace Sage.PaymentCenter.OAuth.Tests
         }
 
         /// <summary>
-        /// The sign-in page redirects with code c-1. The token service: accepts a request only when its HMAC-SHA512 signature over verb, URL,
+        /// The sign-in page redirects with the code, encoded. The token service: accepts a request only when its HMAC-SHA512 signature over verb, URL,
         /// nonce and body matches the shared secret, and the code or refresh token is one it issued.
         /// </summary>
         private void Serve()
@@ -50,7 +52,7 @@ namespace Sage.PaymentCenter.OAuth.Tests
                 try { ctx = _listener.GetContext(); } catch { return; }
                 if (ctx.Request.Url.AbsolutePath == "/authorize")
                 {
-                    ctx.Response.Redirect(ctx.Request.QueryString["redirect_uri"] + "?code=c-1&state=" + ctx.Request.QueryString["state"]);
+                    ctx.Response.Redirect(ctx.Request.QueryString["redirect_uri"] + "?code=" + Uri.EscapeDataString(Code) + "&state=" + ctx.Request.QueryString["state"]);
                     ctx.Response.Close();
                     continue;
                 }
@@ -62,7 +64,7 @@ namespace Sage.PaymentCenter.OAuth.Tests
                 var form = HttpUtility.ParseQueryString(body);
                 _refreshTokensSeen.Add(form["refresh_token"]);
                 var ok = ctx.Request.Headers["Authorization"] == expected && form["client_id"] == "client-1"
-                    && (form["grant_type"] == "refresh_token" ? form["refresh_token"] == "rt-" + _issued : form["code"] == "c-1");
+                    && (form["grant_type"] == "refresh_token" ? form["refresh_token"] == "rt-" + _issued : form["code"] == Code);
                 _issued += ok ? 1 : 0;
                 ctx.Response.StatusCode = ok ? 200 : 401;
                 var bytes = Encoding.UTF8.GetBytes($"{{\"access_token\":\"at-{_issued}\",\"refresh_token\":\"rt-{_issued}\",\"expires_in\":900}}");
