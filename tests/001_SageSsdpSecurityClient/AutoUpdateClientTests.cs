@@ -113,6 +113,28 @@ namespace Sage.Ssdp.Security.Client.Tests
         }
 
         [Fact]
+        public void StalledDownloadTimesOutAndIsCancelled()
+        {
+            var (cert, key) = MakeSigner();
+            service.File = SignedArchive(Encoding.ASCII.GetBytes("late bytes"), key);
+            service.SoapBody = OneUpdate(cert, service.File.Length);
+            service.FileDelay = 1500;
+            using (var client = NewClient())
+            {
+                client.DownloadActivityTimeout = 300;
+                ISoftwareUpdate u = Assert.Single(client.CheckForUpdates("Acct", "12.0"));
+                string message = null;
+                client.DownloadCompleted += (id, up, ok, msg) => message = ok + " " + msg;
+                client.DownloadUpdate(u);
+                Assert.Equal("False Download has timed out.", message);
+
+                // The file arrives after the timeout; the cancelled download leaves nothing behind.
+                System.Threading.Thread.Sleep(2500);
+                Assert.False(File.Exists(Path.Combine(dir, "upd.zip")));
+            }
+        }
+
+        [Fact]
         public void UnreachableServiceGivesNoUpdatesAndUnknownUpdateCannotBeVerified()
         {
             service.Dispose();

@@ -16,6 +16,8 @@ namespace Sage.Ssdp.Security.Client.Tests
         /// <summary>When set, picks the body from the request instead of SoapBody.</summary>
         public Func<string, string> Answer { get; set; }
         public byte[] File { get; set; } = new byte[0];
+        /// <summary>Milliseconds the service waits before it answers a file request.</summary>
+        public int FileDelay { get; set; }
         public string LastRequest { get; private set; }
 
         public UpdateServiceFake()
@@ -44,12 +46,17 @@ namespace Sage.Ssdp.Security.Client.Tests
                 }
                 else
                 {
+                    Thread.Sleep(FileDelay);
                     body = File;
                     ctx.Response.ContentType = "application/octet-stream";
                 }
-                ctx.Response.ContentLength64 = body.Length;
-                ctx.Response.OutputStream.Write(body, 0, body.Length);
-                ctx.Response.Close();
+                try
+                {
+                    ctx.Response.ContentLength64 = body.Length;
+                    ctx.Response.OutputStream.Write(body, 0, body.Length);
+                    ctx.Response.Close();
+                }
+                catch (Exception) { }   // the client went away
             }
         }
 
