@@ -7,10 +7,6 @@ namespace Evdavia.NET.ReportingTrees
     {
         public string MatchRuleString { get; set; }
 
-        /// <summary>
-        /// Only the text before the first " AND " and the text after it are used; any further " AND
-        /// " parts are ignored.
-        /// </summary>
         private string LHS
         {
             get { string s = Regex.Split(this.MatchRuleString, " AND ", RegexOptions.IgnoreCase)[0]; if (!string.IsNullOrEmpty(s)) { s = s.Trim(); } return s; }
@@ -21,9 +17,13 @@ namespace Evdavia.NET.ReportingTrees
         }
         public bool IsMatch(string stringToCheck)
         {
-            // Both sides must match the whole value as simple patterns, for example "1*" and "*0"
-            // both match "1200".
-            return MatchUtilities.IsSimpleMatch(stringToCheck, LHS) && MatchUtilities.IsSimpleMatch(stringToCheck, RHS);
+            // Every part must match the whole value as a simple pattern, for example "1*" and
+            // "*0" both match "1200".
+            foreach (string part in Regex.Split(this.MatchRuleString, " AND ", RegexOptions.IgnoreCase))
+            {
+                if (!MatchUtilities.IsSimpleMatch(stringToCheck, part.Trim())) { return false; }
+            }
+            return true;
         }
 
     }
