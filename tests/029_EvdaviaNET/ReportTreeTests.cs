@@ -53,6 +53,8 @@ public class ReportTreeTests
     [InlineData("4* AND 41??", "4123", true)]
     [InlineData("4* AND 41??", "4223", false)]
     [InlineData("4100 OR 4200", "4200", true)]
+    [InlineData("4100 OR 4200 OR 4300", "4300", true)]
+    [InlineData("4* AND 41?? AND *9", "4123", false)]
     [InlineData("41??", "4123", true)]
     [InlineData("41??", "4223", false)]
     public void RulesMatchAccountCodes(string rule, string account, bool match)
