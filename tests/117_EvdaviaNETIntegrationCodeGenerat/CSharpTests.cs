@@ -10,8 +10,8 @@ public class CSharpTests
         Assert.Equal("ReportManager.AddLanguage(\"en-GB\");", CSharp.SDKLanguage("en-GB"));
         Assert.Equal("ReportManager.ApplyHashMask(\"Region\", \"= 'North'\");", CSharp.SDKRowSecurity("Region", "= 'North'"));
         Assert.Equal("ReportManager.RunReport(-42);", CSharp.SDKRunReport(-42));
-        Assert.Equal("ReportManager.SetTenant('T');", CSharp.SDKSetTenant("T"));
-        Assert.Equal("ReportManager.SetSystemUser('admin');", CSharp.SDKSetSystemUser("admin"));
+        Assert.Equal("ReportManager.SetTenant(\"T\");", CSharp.SDKSetTenant("T"));
+        Assert.Equal("ReportManager.SetSystemUser(\"admin\");", CSharp.SDKSetSystemUser("admin"));
         Assert.Equal("ReportManager.Release();", CSharp.SDKRelease());
 
         string conn = CSharp.SDKSetConn("srv", "db", "sa", "pw");
