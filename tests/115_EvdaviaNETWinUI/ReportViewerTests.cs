@@ -22,5 +22,19 @@ namespace Evdavia.NET.WinUI.Tests
                 Assert.Equal("Assets", form.txtDescription.Text);
             }
         }
+
+        [Fact]
+        public void RunRunsTheReportWhoseDescriptionIsShown()
+        {
+            using (new SampleRepository())
+            using (var form = new frmReportViewer { Parent = new ReportViewer { TenantCode = "HQ" } })
+            {
+                long run = -1;
+                form.Parent.ReportSelected += id => run = id;
+                form.Show();
+                ((Button)form.Controls.Find("btnRun", true).Single()).PerformClick();
+                Assert.Equal(10, run);
+            }
+        }
     }
 }
