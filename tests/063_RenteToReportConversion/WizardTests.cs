@@ -101,4 +101,35 @@ public class WizardTests : IDisposable
             Assert.Empty(list.Items);
         }
     }
+
+    [Fact]
+    public void AFolderGoneBeforeTheSearchIsReportedAndTheSearchCanRunAgain()
+    {
+        Sql("CREATE TABLE SY_Company (CompanyCode TEXT)");
+        string gone = Path.Combine(_dir, "gone");
+        Directory.CreateDirectory(gone);
+
+        using (var form = new mainForm())
+        {
+            form.Show();
+            Click(form, "nextButton_Click");
+            Click(form, "nextButton_Click");
+            Get<TextBox>(form, "reportPathTextBox").Text = gone;
+            Directory.Delete(gone);
+            string shown = null;
+            var timer = new Timer { Interval = 200 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form open in Application.OpenForms)
+                    if (open != form) { shown = open.Text; timer.Stop(); open.Close(); break; }
+            };
+            timer.Start();
+            Click(form, "reportSearchButton_Click");
+            timer.Stop();
+
+            Assert.Equal("Error", shown);
+            Assert.True(Get<Button>(form, "reportSearchButton").Enabled);
+            Assert.Empty(Get<ListView>(form, "reportListView").Items);
+        }
+    }
 }
