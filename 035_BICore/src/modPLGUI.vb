@@ -70,6 +70,8 @@ Module modPLGUI
     ''' </summary>
     Public gobjUIConsole As Object
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub DisplayData(ByRef Data As IBrowsable, ByRef Display As Control,
                            Optional ImageIndex As String = "-1",
                            Optional ByRef FieldsAsSubItems As Object = Nothing,
@@ -116,7 +118,9 @@ Module modPLGUI
                     If IsArray(DefaultIdSelections) Then If IsIn(DefaultIdSelections, objBrowse.ID) Then IsSelection = True
                     If IsArray(DefaultDescSelections) Then If IsIn(DefaultDescSelections, objBrowse.Name) Then IsSelection = True
                     If IsSelection Then
-                        If TypeOf Display Is ListBox Then
+                        If TypeOf Display Is CheckedListBox Then
+                            CType(Display, CheckedListBox).SetItemChecked(CType(Display, CheckedListBox).Items.Count - 1, True)
+                        ElseIf TypeOf Display Is ListBox Then
                             CType(Display, ListBox).SelectedItems.Add(kvDat)
                         ElseIf TypeOf Display Is ComboBox Then
                             ' A combo holds one selection, so when several records match, the last
@@ -408,6 +412,7 @@ Module modPLGUI
 
         ' ShowDialog blocks until the user closes the picker. The results below are read from the
         ' form's controls, so Close must come after they are read.
+        Try
         objPickerForm.ShowDialog() 'This waits for a response. Always do a ShowModal as opposed to a show to avoid problems.  !
         If objPickerForm.Cancelled Then
             UserSelectMultiple = False
@@ -529,8 +534,11 @@ Module modPLGUI
             ' IsArray before indexing.
             UserSelectMultiple = objSelected
         End If
-        objPickerForm.Close()
-        objPickerForm = Nothing
+        Finally
+            objPickerForm.Close()
+            objPickerForm.Dispose()
+            objPickerForm = Nothing
+        End Try
     End Function
 
     ''' <summary>
@@ -627,7 +635,11 @@ Module modPLGUI
         ' conversion.
         Dim bitmap As New System.Drawing.Bitmap(CType(image, System.Drawing.Bitmap), New System.Drawing.Size(16, 16))
         Dim ptrToNativeIcon As IntPtr = bitmap.GetHicon
-        ImageToIcon = System.Drawing.Icon.FromHandle(ptrToNativeIcon)
+        Dim tempIcon As Icon = System.Drawing.Icon.FromHandle(ptrToNativeIcon)
+        ImageToIcon = CType(tempIcon.Clone(), Icon)
+        tempIcon.Dispose()
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(ptrToNativeIcon)
+        bitmap.Dispose()
 
     End Function
 
