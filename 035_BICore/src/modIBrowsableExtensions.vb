@@ -26,7 +26,7 @@ Module modIBrowsableExtensions
 
         retObj = New PLLIB.Cfield
 
-        If EditMethod = PLLIB.enumEditMethod.eEditMethCombo Or retObj.EditMethod = PLLIB.enumEditMethod.eEditMethLookUpBox Then
+        If EditMethod = PLLIB.enumEditMethod.eEditMethCombo Or EditMethod = PLLIB.enumEditMethod.eEditMethLookUpBox Then
 
             ' The ID and description arrays are paired by index, so both must be arrays with the
             ' same lower and upper bounds.
