@@ -9,7 +9,7 @@ Module modCommonExtensions
         Dim isCOM As Boolean = False
         IsIn = False
         ' COM objects are compared with Equals rather than the late-bound = operator.
-        If Value.GetType().Name = "__ComObject" Then isCOM = True
+        If Value IsNot Nothing AndAlso Value.GetType().Name = "__ComObject" Then isCOM = True
         If IsNothing(DataArray) Then Exit Function
         If IsDBNull(Value) Then Exit Function
 
@@ -594,7 +594,7 @@ Module modCommonExtensions
                 'change the commas to something else
                 strTemp2 = Replace(strTemp2, ",", "[----_----]")
                 'cleanups
-                If j > 1 Then strTemp = Left(strOverwrite, j - 1)
+                If j > 1 Then strTemp = Left(strOverwrite, j - 1) Else strTemp = ""
                 'final clause
                 strTemp = strTemp & strTemp2
                 ' Keeps the text after the closing quote so later fields survive.
