@@ -211,13 +211,13 @@ Module modAdmin
                 Else
                     If Not ReturnCastValue Then Err.Raise(5)
                 End If
-            Case OleDb.OleDbType.SmallInt : WorkValue = CInt(Value)
+            Case OleDb.OleDbType.SmallInt : WorkValue = CShort(Value)
             Case OleDb.OleDbType.Single : WorkValue = CSng(Value)
-            Case OleDb.OleDbType.TinyInt : WorkValue = CInt(Value)
-            Case OleDb.OleDbType.UnsignedBigInt : WorkValue = CLng(Value)
-            Case OleDb.OleDbType.UnsignedInt : WorkValue = CLng(Value)
-            Case OleDb.OleDbType.UnsignedSmallInt : WorkValue = CInt(Value)
-            Case OleDb.OleDbType.UnsignedTinyInt : WorkValue = CInt(Value)
+            Case OleDb.OleDbType.TinyInt : WorkValue = CSByte(Value)
+            Case OleDb.OleDbType.UnsignedBigInt : WorkValue = CULng(Value)
+            Case OleDb.OleDbType.UnsignedInt : WorkValue = CUInt(Value)
+            Case OleDb.OleDbType.UnsignedSmallInt : WorkValue = CUShort(Value)
+            Case OleDb.OleDbType.UnsignedTinyInt : WorkValue = CByte(Value)
             Case CType(132, OleDb.OleDbType)
             Case OleDb.OleDbType.Variant : WorkValue = Value
             Case OleDb.OleDbType.VarBinary
