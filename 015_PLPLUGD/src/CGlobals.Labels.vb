@@ -30,7 +30,7 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "A Connection describes a method and the parameters to use for establishing a connection to a supplier of data.", "D_CONNECTION")
         AppendLabel(oModule, "A Container is something which holds data and can be accessed through Data Connectivity API (specifically ODBC or OLE DB). Typical Containers ar RDBMS tables or views.", "D_CONTAINER")
 
-        AppendLabel(oModule, "A Container is something which holds data and can be accessed through Data Connectivity API (specifically ODBC or OLE DB). Typical Containers ar RDBMS tables or views.", "D_EXPR")
+        AppendLabel(oModule, "An Expression is a Data Field, SQL Expression, Excel Formula or Pass Through Variable defined on a Container for use in reports.", "D_EXPR")
         AppendLabel(oModule, "An Instance is a Report is a historical entry for a report that was run.", "D_INSTANCE")
         ' %1 is the value that was rejected and %2 the field it was entered for, each shown in
         ' brackets.
