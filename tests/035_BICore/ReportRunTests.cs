@@ -166,6 +166,16 @@ public class ReportRunTests
         }
     }
 
+    // A parameter's value list is split as CSV before each value is wrapped: a first value that
+    // starts with an escaped quote is split too, and the split ends.
+    [Fact]
+    public void ParameterListWhoseFirstValueStartsWithAQuotedWordIsSplit()
+    {
+        var split = System.Threading.Tasks.Task.Run(() => (object[])modMetaData.GetArratListOFTenantsFromString("\"\"\"Acme\"\" Ltd\",B"));
+        Assert.True(split.Wait(TimeSpan.FromSeconds(10)), "the split did not finish");
+        Assert.Equal(new object[] { "Acme Ltd", "B" }, split.Result);
+    }
+
     // -G runs the folder's reports in name order and, with abort-if-no-data, stops at the first
     // report without rows ("By region" for a region with no sales), before "Sales" runs.
     [Fact]
