@@ -148,6 +148,9 @@ namespace ValmeVex.Data.MemoryDB
                     {
                         t.DropIndex(indexKey);
                         _indexusageorderqueue.Remove(s);
+                        // Copying compacts the entries, so the index added next cannot reuse the
+                        // freed slot at the front of the order.
+                        _indexusageorderqueue = new Dictionary<string, KeyValuePair<string, string>>(_indexusageorderqueue);
                         droppedAnIndex = true;
                         // Marks the process-wide data slot to show that at least one index has
                         // been evicted.
@@ -175,6 +178,8 @@ namespace ValmeVex.Data.MemoryDB
             string key = GetUsageOrderQueueKey(tableName, indexKey);
             KeyValuePair<string, string> kvp = _indexusageorderqueue[key];
             _indexusageorderqueue.Remove(key);
+            // Copying compacts the entries, so the next Add cannot reuse the freed slot.
+            _indexusageorderqueue = new Dictionary<string, KeyValuePair<string, string>>(_indexusageorderqueue);
             _indexusageorderqueue.Add(key, kvp);
         }
         

@@ -286,12 +286,12 @@ Public Class ALHierarchy
         Get
             Dim lvl As Long
             Dim p As ALHierarchy
-            p = Me.Parent
-            While Not p Is Nothing
+            p = Me
+            While p.ParentId <> 0
                 lvl += 1
                 p = p.Parent
             End While
-            Return 1
+            Return lvl
         End Get
     End Property
 
@@ -340,7 +340,7 @@ Public Class ALHierarchy
         ' A leaf counts as badly assigned when it has a parent (h2) but its chain ends before h6.
         ' With the level at 6, a leaf with only three ancestors matches and one with five does
         ' not.
-        SQLWHERE = SQLWHERE & " AND (h2.code IS NOT NULL) "
+        SQLWHERE = SQLWHERE & " AND (h1.hierarchy_id = " & Me.HierarchyId & ") AND (h2.code IS NOT NULL) "
         SQLWHERE = SQLWHERE & " AND (h" & Me.LeafAssignEnforceLevel & ".code IS NULL )"
         SQL = SQL & vbNewLine & SQLSelect & vbNewLine & SQLJoin & vbNewLine & SQLWHERE
         dt = objData.GetDataTable(SQL)
@@ -414,7 +414,7 @@ Public Class ALHierarchy
             End If
         Next I
         SQLJoin = "FROM  " & SQLJoin
-        SQLWHERE = SQLWHERE & " AND (h2.code IS NOT NULL) "
+        SQLWHERE = SQLWHERE & " AND (h1.hierarchy_id = " & Me.HierarchyId & ") AND (h2.code IS NOT NULL) "
         ' Result columns: 0 name, 1 id, 2 to 8 codes of h1 to h7, then a comma and 9 to 15 names
         ' of h1 to h7.
         SQL = SQL & vbNewLine & SQLSelect & "," & SQLSelectName & vbNewLine & SQLJoin & vbNewLine & SQLWHERE
@@ -488,8 +488,10 @@ Public Class ALHierarchy
         For Each idPart As String In Split(ChildrenIDs, ",")
             If Long.TryParse(Trim(idPart).Trim("'"c), idValue) Then safeIDs.Add(idValue.ToString)
         Next
+        If safeIDs.Count = 0 Then Exit Sub
         SQL = "UPDATE accounthierarchy SET parent_id = " & ParentID & " WHERE id IN (" & String.Join(",", safeIDs) & ")"
         objData.ExecTransaction(SQL)
+        objData.DisConnect()
     End Sub
 
     Public Sub UnAssignAllLeaves()
@@ -499,6 +501,7 @@ Public Class ALHierarchy
         ' on ParentId = 0.
         SQL = "UPDATE accounthierarchy SET parent_id = 0 WHERE isleaf = 1 AND hierarchy_id = " & mlngHierarchyId
         objData.ExecTransaction(SQL)
+        objData.DisConnect()
     End Sub
 
     Public ReadOnly Property CountMappedLeaves As Long

@@ -30,7 +30,7 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "A Connection describes a method and the parameters to use for establishing a connection to a supplier of data.", "D_CONNECTION")
         AppendLabel(oModule, "A Container is something which holds data and can be accessed through Data Connectivity API (specifically ODBC or OLE DB). Typical Containers ar RDBMS tables or views.", "D_CONTAINER")
 
-        AppendLabel(oModule, "A Container is something which holds data and can be accessed through Data Connectivity API (specifically ODBC or OLE DB). Typical Containers ar RDBMS tables or views.", "D_EXPR")
+        AppendLabel(oModule, "An Expression is a Data Field, SQL Expression, Excel Formula or Pass Through Variable defined on a Container for use in reports.", "D_EXPR")
         AppendLabel(oModule, "An Instance is a Report is a historical entry for a report that was run.", "D_INSTANCE")
         ' %1 is the value that was rejected and %2 the field it was entered for, each shown in
         ' brackets.
@@ -258,7 +258,7 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "No item selected", "NO_ITEM_SELECTED")
         AppendLabel(oModule, "No Data Returned", "NO_DATA_RETURNED")
         AppendLabel(oModule, "No Target SQL specified", "ASRT_NO_TARGET_SQL")
-        AppendLabel(oModule, "Too few Target Fields. There are %1 fields in the Target SELECT statement and %1 source fields specified for the Data Pump.", "ASRT_TOO_FEW_TARGET_FIELDS")
+        AppendLabel(oModule, "Too few Target Fields. There are %1 fields in the Target SELECT statement and %2 source fields specified for the Data Pump.", "ASRT_TOO_FEW_TARGET_FIELDS")
         ' %1 is the number of source fields and %2 the number of fields in the target SELECT
         ' statement, in that order.
         AppendLabel(oModule, "Too few Source Fields. There are %1 source fields specified for the Data Pump and %2 fields in the Target SELECT statement.", "ASRT_TOO_FEW_SOURCE_FIELDS")
@@ -511,10 +511,10 @@ Partial Friend Class CGlobals
         AppendLabel(oModule, "Pivot Tables", "OBJ_PLURAL_PIVOT_TABLE")
         AppendLabel(oModule, "Copy of %1", "OBJ_COPY_OF")
 
-        AppendLabel(oModule, "OBJ_MESSAGES", "Messages")
-        AppendLabel(oModule, "OBJ_PROMPTS", "Prompts")
-        AppendLabel(oModule, "OBJ_LABELS", "Labels")
-        AppendLabel(oModule, "OBJ_ERRORS", "Errors")
+        AppendLabel(oModule, "Messages", "OBJ_MESSAGES")
+        AppendLabel(oModule, "Prompts", "OBJ_PROMPTS")
+        AppendLabel(oModule, "Labels", "OBJ_LABELS")
+        AppendLabel(oModule, "Errors", "OBJ_ERRORS")
         AppendLabel(oModule, "Report User Level : %1", "OBJ_REP_USER_LEVEL")
         AppendLabel(oModule, "Report Maitenance Level : %1", "OBJ_REP_MAINT_LEVEL")
 

@@ -132,4 +132,37 @@ public class SQLExecuterTests
         var e = Assert.Throws<Exception>(() => new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 1 BETWEEN 2"));
         Assert.StartsWith("Invalid sql query near", e.Message);
     }
+
+    [Theory]
+    [InlineData("SELECT Emp.Name, Dept.DeptName FROM Emp LEFT JOIN Dept ON Emp.DeptId = Dept.DeptId AND Emp.Salary > 60")]
+    [InlineData("SELECT Emp.Name, Dept.DeptName FROM Dept RIGHT JOIN Emp ON Emp.DeptId = Dept.DeptId AND Emp.Salary > 60")]
+    public void Execute_OuterJoin_KeepsPreservedRowsThatFailTheOnCondition(string sql)
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute(sql);
+        Assert.Equal(new[] { "Ann:Sales", "Bob:Sales", "Cid:" }, dt.Rows.Cast<DataRow>().Select(r => r["Name"] + ":" + r["DeptName"]).OrderBy(n => n).ToArray());
+    }
+
+    [Fact]
+    public void Execute_UnionOfFilteredSelects_ReturnsRowsOfEachFilter()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.Salary > 60 UNION SELECT Emp.Name FROM Emp WHERE Emp.Salary < 60");
+        Assert.Equal(new[] { "Ann", "Bob", "Cid" }, dt.Rows.Cast<DataRow>().Select(r => (string)r[0]).OrderBy(n => n).ToArray());
+    }
+
+    [Fact]
+    public void Execute_InListWithSpaces_FiltersOnTheList()
+    {
+        var dt = (DataTable)new SQLExecuter(MakeSource(), false).Execute("SELECT Emp.Name FROM Emp WHERE Emp.DeptId IN (20, 30)");
+        Assert.Equal("Cid", Assert.Single(dt.Rows.Cast<DataRow>())[0]);
+    }
+
+    [Fact]
+    public void PatternParser_BareNowInSelectList_KeepsItsAlias()
+    {
+        const string sql = "SELECT Emp.Name, NOW Stamp FROM Emp";
+        var pp = new PatternParser(sql);
+        pp.Parse(new TokenScanner2().Parse(sql));
+        Assert.Equal(2, pp.SELECT.Count);
+        Assert.Equal("Stamp", Assert.IsType<SQL_Planner.SQL_Patterns._0Arg_Functions._0ArgFunction>(pp.SELECT[1]).Alias);
+    }
 }

@@ -143,5 +143,41 @@ namespace GARMEFEN.Tests
                 Assert.Throws<Exception>(() => sale.Pay("ref-2", 1, 300, CSAASPaymentMethod.PaymentMethodEnum.eCreditCard, 1, DateTime.Today, "gw"));
             }
         }
+
+        [Fact]
+        public void SettingAReportsContainerLinksTheReportToIt()
+        {
+            using (var repo = new Repository())
+            {
+                repo.Exec("insert into container (id, name, connection_info_id) values (10, 'Ledger', 1), (20, 'Cube', 2)");
+                repo.Exec("insert into report (id, name) values (5, 'Trial balance')");
+                repo.Exec("insert into report_entity (report_id, entity_id, report_entity_type_id) values (5, 10, 1)");
+                var report = new CSAASReport();
+                Assert.True(report.GetByID(5));
+                Assert.Equal(10L, report.ContainerID);
+
+                report.ContainerID = 20;
+
+                Assert.Equal(20L, report.ContainerID);
+                Assert.Equal("Cube", repo.Scalar("select name from container where id = 20"));
+                Assert.Equal("Ledger", repo.Scalar("select name from container where id = 10"));
+            }
+        }
+
+        [Fact]
+        public void ActivePackagesAreThoseOfTheCountryAsked()
+        {
+            using (var repo = new Repository())
+            {
+                Seed(repo);
+                repo.Exec("insert into saas_country (id, name) values (2, 'Namibia')");
+                repo.Exec("insert into saas_subscriptionpackage (id, name, fk_product_id, fk_country_id, fk_currency_id, b_active, is_free) values (1, 'Ledger ZA', 1, 1, 1, 1, 0), (2, 'Ledger NA', 1, 2, 1, 1, 0), (3, 'Old NA', 1, 2, 1, 0, 0)");
+
+                var names = new System.Collections.Generic.List<string>();
+                foreach (CSAASSubscriptionPackage package in CSAASSubscriptionManager.GetActiveSubscriptionPackageList(2))
+                    names.Add(package.Name);
+                Assert.Equal(new[] { "Ledger NA" }, names);
+            }
+        }
     }
 }

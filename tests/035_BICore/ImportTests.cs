@@ -104,7 +104,7 @@ public class ImportTests
                 // Now(), which SQLite does not have.
                 Assert.Contains("Now", Assert.ThrowsAny<Exception>(() => new BulkImportManager(ur).BulkImportNewReports()).Message);
                 Assert.Equal("Debtors", repo.Scalar("SELECT g.name FROM groups g JOIN group_detail d ON d.group_id = g.id JOIN report r ON r.id = d.member_id WHERE r.name = 'Customer list'"));
-                Assert.Equal(BulkImportManager.eBulkImportAction.eNoImportReportsExist, new BulkImportManager(ur).BulkImportNewReports());
+                Assert.Equal(BulkImportManager.eBulkImportAction.eNoNewImportReportsExist, new BulkImportManager(ur).BulkImportNewReports());
             }
             finally
             {
@@ -114,6 +114,22 @@ public class ImportTests
                 Directory.Delete(ur, true);
             }
         }
+    }
+
+    // Cancel pressed from the keyboard (a click with no mouse-down) stops the bulk import at the
+    // next report.
+    [Fact]
+    public void BulkImportCancelFromTheKeyboardStopsAtTheNextReport()
+    {
+        var frm = new BulkImportOverview(3);
+        frm.Show();
+        try
+        {
+            Assert.True(frm.UpdateProgress(0, "First"));
+            frm.btnCancel.PerformClick();
+            Assert.False(frm.UpdateProgress(1, "Second"));
+        }
+        finally { frm.Close(); }
     }
 
     // A PIP file keeps the repository connection and the report to run, scrambled; the PIP start

@@ -89,6 +89,36 @@ namespace PelvaNia.AT_AU.Util.Tests
         }
 
         [Fact]
+        public void ManagerMadeOffTheUiThreadRaisesItsEvents()
+        {
+            Directory.CreateDirectory(Path.Combine(root, "PlugIns"));
+            int completed = 0;
+            var worker = new Thread(() =>
+            {
+                using (var pm = new PluginManager(Path.Combine(root, "PlugIns")))
+                {
+                    pm.RefreshInventoryComplete += (s, e) => completed++;
+                    pm.ForceRefreshInventory();
+                }
+            });
+            worker.Start();
+            Assert.True(worker.Join(60000));
+            Assert.Equal(1, completed);
+        }
+
+        [Fact]
+        public void RemovedPluginFolderReadsAsNoUpdates()
+        {
+            Directory.CreateDirectory(Path.Combine(root, "PlugIns"));
+            using (var pm = new PluginManager(Path.Combine(root, "PlugIns")))
+            {
+                Directory.Delete(Path.Combine(root, "PlugIns"), true);
+                Assert.False(pm.IsUpdateAvailable);
+                Assert.Empty(pm.managedProducts);
+            }
+        }
+
+        [Fact]
         public void UnsignedPluginIsNotLoaded()
         {
             string file = Plugin("C", "ProdC", false);
@@ -113,12 +143,14 @@ namespace PelvaNia.AT_AU.Util.Tests
             po.AddProductOverride("ProdA", future, "Line", ManagedProductInfo.MnSState.Active, DateTime.Today.AddDays(100), "", "", "");
             po.AddProductOverride("ProdB", DateTime.Today.AddDays(-1).ToShortDateString() + "=BBB", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
             po.AddProductOverride("ProdC", "NODATE", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
+            po.AddProductOverride("ProdD", "SPRING=DDD", "Line", ManagedProductInfo.MnSState.Active, DateTime.Today, "", "", "");
             Assert.True(po.StoreMe());
 
             var again = new ProductOverrides(true);
             Assert.Equal(future, again.GetProductOverride("proda"));
             Assert.Equal("", again.GetProductOverride("ProdB"));
             Assert.Equal("NODATE", again.GetProductOverride("ProdC"));
+            Assert.Equal("SPRING=DDD", again.GetProductOverride("ProdD"));
         }
 
         [Fact]

@@ -114,7 +114,13 @@ namespace Sage.Pvx.File.Native
 
         #region Public Methods
 
-        public static IntPtr AllocEnvironment() => NativeAllocEnv();
+        public static IntPtr AllocEnvironment()
+        {
+            lock (_lock)
+            {
+                return NativeAllocEnv();
+            }
+        }
 
         public static bool Register(IntPtr environment, string registrationKey, int registrationNumber)
         {
@@ -251,7 +257,7 @@ namespace Sage.Pvx.File.Native
             int index = 1;
 
             // DescribeFile takes the lock and clears the error code itself. The dictionary loop
-            // below runs outside the lock.
+            // below takes the lock as well.
             if (!DescribeFile(file, ref fileInfo))
             {
                 return false;
@@ -260,6 +266,7 @@ namespace Sage.Pvx.File.Native
             #region Read Index Names
 
             // Read dictionary items.
+            lock (_lock)
             while (NativeDictionary(file, index++, keyBuffer, keyBuffer.Length) > 0)
             {
                 // An entry is an "index" if it starts with the key header.

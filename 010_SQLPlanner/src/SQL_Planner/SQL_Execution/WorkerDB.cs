@@ -278,7 +278,8 @@ namespace SQL_Planner.SQL_Execution
         public void CreateTablesFromDataTable(DataTable dataTable, List<TABLEFIELDSPECIFIER> selectedFields)
         {
             System.Data.Odbc.OdbcConnection conn = new OdbcConnection(_workerADODBConnStr);
-
+            try
+            {
             conn.Open();
 
             List<string> TableNames = new List<string>();
@@ -310,7 +311,8 @@ namespace SQL_Planner.SQL_Execution
                     if (tableSQL_Fields != "")
                         tableSQL_Fields = tableSQL_Fields + ",";
 
-                    // Only string, Int16/32/64, double/float and DateTime are mapped here.
+                    // String, Int16/32/64, double/float and DateTime are mapped here. Bool, decimal
+                    // and byte use GetFieldSQLDefinition.
                     if (col.DataType == typeof(string))
                     {
                         tableSQL_Fields = tableSQL_Fields + string.Format("[{0}] TEXT({1}) NULL", selectedFields[cRec].FieldName, 255);
@@ -327,6 +329,10 @@ namespace SQL_Planner.SQL_Execution
                     {
                         tableSQL_Fields = tableSQL_Fields + string.Format("[{0}] Date NULL", selectedFields[cRec].FieldName);
                     }
+                    if (col.DataType == typeof(bool) || col.DataType == typeof(decimal) || col.DataType == typeof(byte))
+                    {
+                        tableSQL_Fields = tableSQL_Fields + GetFieldSQLDefinition(col, selectedFields[cRec].FieldName);
+                    }
                 }
 
                 tableSQL = tableSQL + tableSQL_Fields + ")";
@@ -335,13 +341,14 @@ namespace SQL_Planner.SQL_Execution
                 cmdSetDatabase.CommandText = tableSQL;
 
                 cmdSetDatabase.ExecuteNonQuery();
+                cmdSetDatabase.Dispose();
             }
             //*************insert into table***********************
             foreach (DataRow row in dataTable.Rows)
             {
                 foreach (string s in TableNames)
                 {
-                    string tableSQL = "INSERT INTO " + s;
+                    string tableSQL = "INSERT INTO [" + s + "]";
                     string tableSQLvalues = "";
                     string tableSQLFields = "";
 
@@ -371,16 +378,15 @@ namespace SQL_Planner.SQL_Execution
                                 if (_dbType == "ACCESS")
                                 {
                                     // Access date literals use # delimiters around the value's
-                                    // default ToString text.
-                                    tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                    // month-first invariant text.
+                                    tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                                 }
                                 else
                                 {
                                     DateTime dte = (DateTime)row[cRec];
-                                    // Uses the abbreviated month name and a 24-hour clock. The
-                                    // month name comes from the current culture, so the day and
-                                    // month cannot be swapped.
-                                    tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                    // Uses the invariant abbreviated month name and a 24-hour
+                                    // clock, so the day and month cannot be swapped.
+                                    tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                                 }
                             }
                             else
@@ -393,7 +399,7 @@ namespace SQL_Planner.SQL_Execution
                                 }
                                 else
                                 {
-                                    tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                                    tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                                 }
                             }
                         }
@@ -405,7 +411,13 @@ namespace SQL_Planner.SQL_Execution
                     cmdSetDatabase.CommandText = tableSQL;
 
                     cmdSetDatabase.ExecuteNonQuery();
+                    cmdSetDatabase.Dispose();
                 }
+            }
+            }
+            finally
+            {
+                conn.Dispose();
             }
         }
 
@@ -671,7 +683,7 @@ namespace SQL_Planner.SQL_Execution
             foreach (DataRow row in dataTable.Rows)
             {
                 #region adda a row of data into the table
-                string tableSQLInsert = "INSERT INTO " + tableName + " VALUES(";
+                string tableSQLInsert = "INSERT INTO [" + tableName + "] VALUES(";
 
                 string tableSQLvalues = "";
 
@@ -691,12 +703,12 @@ namespace SQL_Planner.SQL_Execution
                         {
                             if (_dbType == "ACCESS")
                             {
-                                tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                             }
                             else
                             {
                                 DateTime dte = (DateTime)row[cRec];
-                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                             }
                         }
                         else if (dataTable.Columns[cRec].DataType == typeof(bool))
@@ -738,7 +750,7 @@ namespace SQL_Planner.SQL_Execution
                         }
                         else
                         {
-                            tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                            tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                         }
                     }
                 }
@@ -1104,7 +1116,7 @@ namespace SQL_Planner.SQL_Execution
 
                 // This list is used as the INSERT column list. The name is kept from when it also
                 // listed the indexed columns.
-                IndexList = IndexList + col.ColumnName;
+                IndexList = IndexList + "[" + col.ColumnName + "]";
 
                 string fieldSQLDefinition = GetFieldSQLDefinition(col, col.ColumnName);
 
@@ -1129,7 +1141,7 @@ namespace SQL_Planner.SQL_Execution
             }
             foreach (DataRow row in dataTable.Rows)
             {
-                string sTableSQLInsert = "INSERT INTO " + tableName + "(" + IndexList + ") VALUES(";
+                string sTableSQLInsert = "INSERT INTO [" + tableName + "](" + IndexList + ") VALUES(";
 
                 string tableSQLvalues = "";
 
@@ -1149,12 +1161,12 @@ namespace SQL_Planner.SQL_Execution
                         {
                             if (_dbType == "ACCESS")
                             {
-                                tableSQLvalues = tableSQLvalues + "#" + row[cRec].ToString() + "#";
+                                tableSQLvalues = tableSQLvalues + "#" + ((DateTime)row[cRec]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#";
                             }
                             else
                             {
                                 DateTime dte = (DateTime)row[cRec];
-                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss") + "'";
+                                tableSQLvalues = tableSQLvalues + "'" + dte.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
                             }
                         }
                         else if (dataTable.Columns[cRec].DataType == typeof(bool))
@@ -1181,7 +1193,7 @@ namespace SQL_Planner.SQL_Execution
                         }
                         else
                         {
-                            tableSQLvalues = tableSQLvalues + row[cRec].ToString();
+                            tableSQLvalues = tableSQLvalues + System.Convert.ToString(row[cRec], System.Globalization.CultureInfo.InvariantCulture);
                         }
                     }
                 }
@@ -1958,9 +1970,9 @@ namespace SQL_Planner.SQL_Execution
                 rs.Fields[fname].Precision = fieldIn.Precision;
                 rs.Fields[fname].NumericScale = fieldIn.NumericScale;
                 const int isNull = 0x00000040;
-                // Clears every attribute bit except the one in isNull. The field's nullability
-                // therefore matches the source and no other flags are copied.
-                rs.Fields[fname].Attributes = fieldIn.Attributes & isNull;
+                // Clears every attribute bit except the one in isNull and the is-nullable bit. The
+                // field's nullability therefore matches the source and no other flags are copied.
+                rs.Fields[fname].Attributes = fieldIn.Attributes & (isNull | (int)ADODB.FieldAttributeEnum.adFldIsNullable);
             }
 
             return rs;

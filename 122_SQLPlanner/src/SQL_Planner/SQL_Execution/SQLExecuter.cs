@@ -470,6 +470,12 @@ namespace SQL_Planner.SQL_Execution
                 // == null) are used here.
                 if (itm is IJOIN && (itm as IJOIN).JoinConditions == null)
                 {
+                    // The ON clause of a LEFT JOIN only narrows the joined table read on its own,
+                    // that of a RIGHT JOIN only the other tables. The preserved table keeps all of
+                    // its rows, and a join read in the same native query keeps its ON clause there.
+                    if ((itm is LEFTJOIN && !fortables.TrueForAll(tbl => tbl.TableName.ToUpper() == (itm as IJOIN).Table.TableName.ToUpper()))
+                        || (itm is RIGHTJOIN && fortables.Exists(tbl => tbl.TableName.ToUpper() == (itm as IJOIN).Table.TableName.ToUpper())))
+                        continue;
                     CONDITIONCONTAINER cc = (itm as IJOIN).JoinConditionContainer;
                     string s = GetConditionContainerAvailbleFilter(fortables, cc, fullSQLQuery);
                     if (s != "")
@@ -1335,8 +1341,9 @@ namespace SQL_Planner.SQL_Execution
 
                 // From here on, Utilities renders SQL in the worker database dialect.
                 Utilities.CurrentSQLExecutionContext = Utilities.SQLExecutionContext.WorkerDB;
-                // wdb is null when ExecuteInMemory is set, so this line throws in that mode.
-                Utilities.WorkerDBType = wdb.DBType;
+                // wdb is null when ExecuteInMemory is set, so the type is only taken from an existing worker database.
+                if (wdb != null)
+                    Utilities.WorkerDBType = wdb.DBType;
 
                 // Scoot through worker db, starting at workertable
                 object result = null;
@@ -1606,6 +1613,11 @@ namespace SQL_Planner.SQL_Execution
             for (int o = 0; o < this._WHEREparts.Count; o++)
             {
                 ISQLPatternEater wherepart = this._WHEREparts[o];
+
+                if (wherepart is IBooleanOperator)
+                {
+                    wherecond += " " + wherepart.ToString();
+                }
 
                 if (wherepart.GetType() == typeof(CONDITION))
                 {

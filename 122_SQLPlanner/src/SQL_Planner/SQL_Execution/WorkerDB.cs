@@ -165,6 +165,8 @@ namespace SQL_Planner.SQL_Execution
 		public void CreateTablesFromDataTable(System.Data.DataTable dataTable, List<TABLEFIELDSPECIFIER> selectedFields)
 		{
 			OdbcConnection conn = new OdbcConnection(_workerADODBConnStr); 
+			try
+			{
 			conn.Open(); 
 
 			// Create a table for each unique table in selectedFields
@@ -202,15 +204,17 @@ namespace SQL_Planner.SQL_Execution
 					// Integer types
 					if (column.DataType.FullName == typeof(Int16).FullName 
 						|| column.DataType.FullName == typeof(Int32).FullName
-						|| column.DataType.FullName == typeof(Int64).FullName)
+						|| column.DataType.FullName == typeof(Int64).FullName
+						|| column.DataType.FullName == typeof(byte).FullName
+						|| column.DataType.FullName == typeof(bool).FullName)
 					{
 						fields += string.Format(@"[{0}] LONG NULL", selectedFields[fieldNumber].FieldName); 
 					}
 
 					// Float
-					if (column.DataType.FullName == typeof(double).FullName || column.DataType.FullName == typeof(float).FullName)
+					if (column.DataType.FullName == typeof(double).FullName || column.DataType.FullName == typeof(float).FullName || column.DataType.FullName == typeof(decimal).FullName)
 					{          
-						fields += string.Format(@"{0} Double NULL", selectedFields[fieldNumber].FieldName); 
+						fields += string.Format(@"[{0}] Double NULL", selectedFields[fieldNumber].FieldName); 
 					} 
 
 					// Date
@@ -224,6 +228,7 @@ namespace SQL_Planner.SQL_Execution
 				OdbcCommand cmd = conn.CreateCommand(); 
 				cmd.CommandText = sql; 
 				cmd.ExecuteNonQuery();
+				cmd.Dispose();
 			}
 
 			foreach (DataRow dr in dataTable.Rows)
@@ -232,7 +237,7 @@ namespace SQL_Planner.SQL_Execution
 				// Create insert statement and insert row of data into each table
 				foreach (string tableName in uniqueTableNames)
 				{
-					string insertStatement = "INSERT INTO " + tableName;
+					string insertStatement = "INSERT INTO [" + tableName + "]";
 					string values = "";
 					string fieldClause = "";
 
@@ -255,7 +260,7 @@ namespace SQL_Planner.SQL_Execution
 						{
 							if (this.DBType == "ACCESS")
 							{
-								values += "#" + dr[fieldNumber].ToString() + "#"; 
+								values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 							}
 							else
 							{
@@ -263,7 +268,7 @@ namespace SQL_Planner.SQL_Execution
 								// The month is written as a name, so the date cannot be read with
 								// day and month swapped. For example, 3 April 2020 14:05 becomes
 								// '03/Apr/2020 14:05:00'.
-								values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+								values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 							}
 						}
 						else if (dataTable.Columns[fieldNumber].DataType == typeof(string))
@@ -274,7 +279,7 @@ namespace SQL_Planner.SQL_Execution
 						}
 						else
 						{
-							values += dr[fieldNumber].ToString(); 
+							values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 						}
 					}
 
@@ -283,8 +288,14 @@ namespace SQL_Planner.SQL_Execution
 					OdbcCommand cmd = conn.CreateCommand(); 
 					cmd.CommandText = insertStatement; 
 					cmd.ExecuteNonQuery(); 
+					cmd.Dispose();
 				}
 
+			}
+			}
+			finally
+			{
+				conn.Dispose();
 			}
 
 		}
@@ -521,7 +532,7 @@ namespace SQL_Planner.SQL_Execution
 
 			foreach (System.Data.DataRow dr in dataTable.Rows)
 			{
-				string insert = "INSERT INTO " + tableName + " VALUES("; 
+				string insert = "INSERT INTO [" + tableName + "] VALUES("; 
 
 				string values = ""; 
 				for (int fieldNumber=0; fieldNumber < dataTable.Columns.Count; fieldNumber++)
@@ -537,14 +548,14 @@ namespace SQL_Planner.SQL_Execution
 					{
 						if (this.DBType == "ACCESS")
 						{
-							values += "#" + dr[fieldNumber].ToString() + "#"; 
+							values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 						}
 						else
 						{
 							DateTime d = (DateTime)dr[fieldNumber]; 
 							// The month name keeps the date unambiguous whatever the day/month
 							// order. For example, 3 April 2020 becomes '03/Apr/2020 00:00:00'.
-							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 						}
 					}
 					else if (dataTable.Columns[fieldNumber].DataType == typeof(bool))
@@ -576,7 +587,7 @@ namespace SQL_Planner.SQL_Execution
 					}
 					else
 					{
-						values += dr[fieldNumber].ToString(); 
+						values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 					}
 				}
 				insert += values + ")"; 
@@ -876,7 +887,7 @@ namespace SQL_Planner.SQL_Execution
 					fieldClause += ",";
 				if (columnNames != "")
 					columnNames += ","; 
-				columnNames += column.ColumnName; 
+				columnNames += "[" + column.ColumnName + "]"; 
 
 				// The column keeps its DataTable name unchanged, and its type comes from
 				// GetFieldSQLDefinition, which throws on unsupported types.
@@ -903,7 +914,7 @@ namespace SQL_Planner.SQL_Execution
 			{
 				// The explicit column list keeps values matched to columns by name order, not by
 				// the table's layout.
-				string insert = "INSERT INTO " + tableName + "(" + columnNames + ") VALUES("; 
+				string insert = "INSERT INTO [" + tableName + "](" + columnNames + ") VALUES("; 
 
 				string values = ""; 
 				for (int fieldNumber=0; fieldNumber < dataTable.Columns.Count; fieldNumber++)
@@ -919,12 +930,12 @@ namespace SQL_Planner.SQL_Execution
 					{
 						if (this.DBType == "ACCESS")
 						{
-							values += "#" + dr[fieldNumber].ToString() + "#"; 
+							values += "#" + ((DateTime)dr[fieldNumber]).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#"; 
 						}
 						else
 						{
 							DateTime d = (DateTime)dr[fieldNumber]; 
-							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss") + "'"; 
+							values += "'" + d.ToString("dd/MMM/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"; 
 						}
 					}
 					else if (dataTable.Columns[fieldNumber].DataType == typeof(bool))
@@ -944,7 +955,7 @@ namespace SQL_Planner.SQL_Execution
 					}
 					else
 					{
-						values += dr[fieldNumber].ToString(); 
+						values += System.Convert.ToString(dr[fieldNumber], System.Globalization.CultureInfo.InvariantCulture); 
 					}
 
 				}
