@@ -17,10 +17,6 @@ namespace PelvaNia.AT_AU.Util
         private  const string FILENAME = "SAU_InstallParms.xml";
         
         public SAU_InstallParms() { }
-        /// <summary>
-        /// The finalizer leaves the stored file in place; call DeleteMe to remove it.
-        /// </summary>
-        ~SAU_InstallParms() { }
         public SAU_InstallParms(string tcmdline, string tgoString, bool tselfupdate) 
         {
             this.cmdline = tcmdline;
