@@ -111,7 +111,7 @@ Friend Class CLogging
         'ADD LOGGING TO A REQUEST IF WE ARE RUNNING ON
         'REPORT REQUEST
         '''''''''''''''''''''''''''''''''''''''''''''''
-        If ((eLaunchMode = eRunMode.eRunReportRequest Or eLaunchMode = eRunMode.eRunReportRequestCmd) And (GSesh("RequestID") > "")) Then
+        If ((eLaunchMode = eRunMode.eRunReportRequest Or eLaunchMode = eRunMode.eRunReportRequestCmd) And IsRequestIDSet()) Then
             'MySession.Item("RequestID") is a String
             'UpdateRequestStatus expects an integer
             On Error Resume Next
