@@ -93,11 +93,12 @@ Friend Class CModule
             If Not IsArray(Substitutions) Then Substitutions = New Object() {Substitutions}
             lngStart = LBound(Substitutions)
             lngEnd = UBound(Substitutions)
-            For j = lngStart To lngEnd
-                ' The counter starts at 1 whatever the array's lower bound is. Null values become
+            For j = lngEnd To lngStart Step -1
+                ' The counter starts at 1 whatever the array's lower bound is, and higher numbers
+                ' are filled first so %1 does not match inside %10. Null values become
                 ' empty text.
+                lngSub = j - lngStart + 1
                 strMsg = Replace(strMsg, "%" & lngSub, MapNull(Substitutions(j), ""))
-                lngSub = lngSub + 1
             Next
         End If
 
