@@ -106,6 +106,7 @@ Friend Class CObjectTenant
                             End If
                         Next
                     End If
+                    SQL = .SQLStatetment
                 End With
                 rsGovernors.MoveNext()
             Loop
