@@ -36,7 +36,7 @@ Friend Class CSQLStatement
             IsUnion = InStr(1, strTest, " UNION ", vbTextCompare) > 0
 
             If IsUnion Then
-                objChildStatements = Split(sql, " UNION ", -1, vbTextCompare)
+                objChildStatements = Split(strTest, " UNION ", -1, vbTextCompare)
 
                 mobjSubUnionSQL = New Collection
                 For i = LBound(objChildStatements) To UBound(objChildStatements)
