@@ -1149,9 +1149,9 @@ CSErr:
                     .RESTUserName = CStr(MapNull(RawData.Fields("UID").Value, ""))
                     Dim Pswd As String
                     Pswd = CStr(MapNull(RawData.Fields("PWD").Value, ""))
-                    ' Decrypt strips "ENCRYPT:" if present, so both prefixed and bare stored
-                    ' values go through the cipher here.
-                    If Len(Pswd) > 0 Then
+                    ' Only values with the "ENCRYPT:" prefix go through the cipher. Bare stored
+                    ' values are used as they are.
+                    If Left(Pswd, 8) = "ENCRYPT:" Then
                         Pswd = Decrypt(Pswd)
                     End If
                     .RESTPassword = Pswd
@@ -1487,6 +1487,7 @@ CSErr:
     ''' </summary>
     Public Function Parse() As String Implements PLLIB.IParseable.Parse
         Dim tData As New CData
+        On Error Resume Next
         With tData
             If IsBICore() Then
                 If Not Me.Parent Is Nothing Then
@@ -1972,8 +1973,8 @@ ErrHandler:
             .CursorLocation = UseCursorTypeOnDataQueries()
             .IsPVSAutoConnect = IsPVSAutoConnect
 
-            ' Compares against 0, not against CONNECTION_USE_DRIVER_DEFAULT_ISOLATION_LEVEL.
-            If Me.RequestedIsolationLevel() <> 0 Then
+            ' Skips both 0 and CONNECTION_USE_DRIVER_DEFAULT_ISOLATION_LEVEL.
+            If Me.RequestedIsolationLevel() <> 0 AndAlso Me.RequiresIsolationLevelToBeSet Then
                 .IsolationLevel = Me.RequestedIsolationLevel()
             End If
 
