@@ -840,7 +840,7 @@ WHMQCL:
 					If IsDBNull(objField.Value) Then
 						strValue = "NULL"
 					Else
-						strValue = strDataTypeWrapper & objField.Value & strDataTypeWrapper
+						strValue = strDataTypeWrapper & Replace(CStr(objField.Value), "'", "''") & strDataTypeWrapper
 					End If
 					
 					strRET = strRET & "  " & strValue & "," & vbNewLine
@@ -852,7 +852,7 @@ WHMQCL:
 		
 		strRET = strRET & ")" & vbNewLine
 		
-		strRET = Replace(strRET, "'''", """'""") ' VB's replace function doesn't replace the LAST X in "XXX" so have to do this here.
+		strRET = Replace(Replace(strRET, vbNewLine & "  '''',", vbNewLine & "  ""'"","), vbNewLine & "  ''''" & vbNewLine, vbNewLine & "  ""'""" & vbNewLine) ' A value that is a single apostrophe is written in double quotes.
 		
 		GetConTypSting = strRET
 	End Function
