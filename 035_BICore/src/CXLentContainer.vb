@@ -1110,7 +1110,7 @@ Friend Class CXLentContainer
         Refresh()
 
         rstData.MoveFirst()
-        rstData.Find(" name = '" & Name & "'", , , )
+        rstData.Find(" name = '" & Replace(Name, "'", "''") & "'", , , )
 
     End Sub
 
@@ -1728,6 +1728,7 @@ Err_Look:
 
 
         GetDependantReports = rsReportName.GetString
+        rsReportName.Close()
 
     End Function
 
@@ -1774,6 +1775,7 @@ Err_Proc:
     Dim mblnJoinToolOpen As Boolean
     Public Sub JoinTool()
 
+        AssertPermissionCheck(New Object() {eSecuredActions.eDataBuildingBocks_View, eSecuredActions.eDataBuildingBocks_ModTab_CanModTab}, -1)
         'PSDEV529
         If mblnJoinToolOpen Then
 
@@ -1786,7 +1788,6 @@ Err_Proc:
 
         End If
 
-        AssertPermissionCheck(New Object() {eSecuredActions.eDataBuildingBocks_View, eSecuredActions.eDataBuildingBocks_ModTab_CanModTab}, -1)
         Dim oJoinTool As CJoinTool
 
         Dim frm As frmIxsaNixAdmin
@@ -1839,6 +1840,8 @@ Err_Proc:
 
             oJoinTool = Nothing
 
+        Else
+            mblnJoinToolOpen = False
         End If
         frm = Nothing
 
@@ -2288,7 +2291,15 @@ Err_Proc:
 
         Dim strTable As String = Replace(Replace(Replace(SourceExpr(), "[", ""), "]", ""), """", "")
 
+        On Error Resume Next
         tbl = cat.Tables(strTable)
+        If Err.Number <> 0 Then
+            Call PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext))
+            CurRs.Close()
+            On Error GoTo 0
+            Call PopError(CError.RaiseActions.eRaiseAndClear)
+        End If
+        On Error GoTo 0
 
         tblIndexes = tbl.Indexes
 
