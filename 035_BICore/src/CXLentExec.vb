@@ -421,8 +421,9 @@ CACHE_EXIT:
 						If (Me.Interative) Then
 							frmInteract.Close()
 						End If
+						Dim strErrSource As String = Err.Source
 						On Error GoTo 0
-						AppEventErrorHandler(Me.LastErrorNum, Err.Source, Me.LastError, "", "", False)
+						AppEventErrorHandler(Me.LastErrorNum, strErrSource, Me.LastError, "", "", False)
 						'UPGRADE_WARNING: Couldn't resolve default property of object GLOB.AXLentAdmin.Errors(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						GLOB.AXLentAdmin.Errors("USER_CANCELLED").RaiseMe()
 						mblnErrorsOccurred = True
@@ -536,7 +537,7 @@ CACHE_EXIT:
 				End If
 
 
-				RaiseEvent [Error](Me.LastError, Me.LastErrorNum, Me.LastDBMS, Me.LastErrorSQLState, Me.LasteNativeErr)
+				RaiseEvent [Error](Me.LastError, Me.LastErrorNum, Me.LasteSourceErr, Me.LastErrorSQLState, Me.LasteNativeErr)
 				mblnErrorsOccurred = True
 				GoTo exitProc
 			End If
@@ -743,7 +744,6 @@ exitProc:
 		Call modCommonExtensionsIII.DelaySleep(500, True, 5)
 
 		If (mblnCancelled) Then
-			RaiseEvent Cancelled()
 			Err.Raise(DUMMY_CANCEL_ERROR)
 		End If
 
@@ -768,6 +768,7 @@ exitProc:
 		SQL = Replace(SQL, vbCrLf, " ")
 		SQL = Replace(SQL, vbLf, " ")
 		SQL = Replace(SQL, vbCr, " ")
+		SQL = Replace(SQL, vbTab, " ")
 		' A single pass only halves runs of spaces. Four spaces become two, not one.
 		SQL = Replace(SQL, "  ", " ")
 		' Comment markers become spaces, so a keyword glued to a comment is still seen as a
