@@ -963,7 +963,7 @@ Friend Class CXLentExpr
         ' 'b'". A non-array argument leaves the filter unchanged.
         If IsArray(AllowedValues) Then
             For lngIdx = LBound(AllowedValues) To UBound(AllowedValues)
-                strFilter = strFilter & FilterField & " = '" & AllowedValues(lngIdx) & "'"
+                strFilter = strFilter & FilterField & " = '" & Replace(AllowedValues(lngIdx), "'", "''") & "'"
                 If UBound(AllowedValues) <> lngIdx Then
                     strFilter = strFilter & " OR "
                 End If
@@ -974,13 +974,25 @@ Friend Class CXLentExpr
                 If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
                     rstData.Filter = strFilter
                 Else
-                    rstData.Filter = rstData.Filter & " AND " & strFilter & ""
+                    rstData.Filter = DistributeFilter(rstData.Filter, FilterField, AllowedValues)
                 End If
             Else
-                rstData.Filter = rstData.Filter & " AND " & strFilter & ""
+                rstData.Filter = DistributeFilter(rstData.Filter, FilterField, AllowedValues)
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' ADO cannot AND a grouped OR list, so the existing filter is repeated inside each OR group.
+    ''' </summary>
+    Private Function DistributeFilter(ByVal ExistingFilter As String, ByVal FilterField As String, ByVal AllowedValues As Object) As String
+        Dim strResult As String = ""
+        Dim lngIdx As Integer
+        For lngIdx = LBound(AllowedValues) To UBound(AllowedValues)
+            If lngIdx <> LBound(AllowedValues) Then strResult = strResult & " OR "
+            strResult = strResult & "(" & ExistingFilter & " AND " & FilterField & " = '" & Replace(AllowedValues(lngIdx), "'", "''") & "')"
+        Next lngIdx
+        DistributeFilter = strResult
+    End Function
     Public Sub AddToFilter(ByVal Filter_Renamed As String)
         '== This sub is used to support the TreeFilter
         '== feature. It is also public to all descendants.
