@@ -85,7 +85,7 @@ Friend Class CXLentFactory
             ' running one. Later calls reuse that instance. Otherwise every call tries to attach
             ' to a running Excel first.
             If mblnNewXLInstOnFirstReference Then
-                If mblnIsFirstXLInstCall Then
+                If mblnIsFirstXLInstCall OrElse moXLApp Is Nothing Then
                     moXLApp = CreateObject(EXCEL_APP_PROGID)
                     If gblnTracing Then
                         TraceLogMsg("Excel Instance Created", "CALL ROUTINE")
@@ -372,11 +372,11 @@ L1:
                     Err.Clear()
                     'assume then that it is square brakers
                     LookupRecordset.Filter = ""
-                    On Error GoTo 0
                     LookupRecordset.Filter = "[" & Field1Name & "] <> null"
                     If Err.Number Then
                         LookupRecordset.Filter = ""
                     End If
+                    On Error GoTo 0
                 End If
             End If
             On Error GoTo 0
@@ -449,7 +449,7 @@ L1:
                 ' timer.
                 tmrResize = New Timer
                 tmrResize.Interval = 10
-                tmrResize.Tag = New Tuple(Of frmIxsaNixAdmin, Size)(oBrowser, New Size(TwipsToPixelsX(LaunchWidth), TwipsToPixelsY(LaunchHeight)))
+                tmrResize.Tag = New Tuple(Of frmIxsaNixAdmin, Size)(oBrowser, New Size(If(LaunchWidth = -1, oBrowser.Width, TwipsToPixelsX(LaunchWidth)), If(LaunchHeight = -1, oBrowser.Height, TwipsToPixelsY(LaunchHeight))))
                 AddHandler tmrResize.Tick, AddressOf tmrResize_Tick
                 tmrResize.Start()
             End If
@@ -460,8 +460,8 @@ L1:
 
     Private Sub tmrResize_Tick(ByVal sender As Object, ByVal e As EventArgs)
         ' Stopped first so the resize runs only once.
-        tmrResize.Stop()
-        With DirectCast(tmrResize.Tag, Tuple(Of frmIxsaNixAdmin, Size))
+        DirectCast(sender, Timer).Stop()
+        With DirectCast(DirectCast(sender, Timer).Tag, Tuple(Of frmIxsaNixAdmin, Size))
             .Item1.Width = .Item2.Width
             .Item1.Height = .Item2.Height
             If Not .Item1.InstantiatingForm Is Nothing Then
