@@ -1152,7 +1152,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
                 If Not oReps.NoData Then
                     oReps.MoveFirst()
                     Do While Not oReps.EOF
-                        MsgBox(oReps.ID)
+                        System.Diagnostics.Debug.WriteLine(oReps.ID)
                         moUI.msubRun(False, oReps)
                         oReps.MoveNext()
                     Loop
