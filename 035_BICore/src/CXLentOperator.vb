@@ -342,7 +342,7 @@ Friend Class CXLentOperator
         rstData.MoveFirst()
         ' The name column holds the display label, not the operator text, so a label must be
         ' passed. Any Filter left in place also limits which rows are searched.
-        rstData.Find(" name = '" & Alias_Renamed & "'")
+        rstData.Find(" name = '" & Replace(Alias_Renamed, "'", "''") & "'")
 
         SeekOp = rstData.EOF = False
     End Function
