@@ -122,7 +122,7 @@ Class CXLentPickEntry
 			End If
 			v_Buffer = GetDSNList(v_Answers)
 			v_Buffer = Array2DTo1D(v_Buffer, 2)
-			ReDim v_IDs(3, UBound(v_Buffer) + 1)
+			ReDim v_IDs(3, UBound(v_Buffer))
 			
 			For v_Next = LBound(v_Buffer) To UBound(v_Buffer)
 				v_IDs(1, v_Next) = v_Buffer(v_Next)
@@ -141,7 +141,7 @@ Class CXLentPickEntry
 				v_Answers = v_Answers
 			End If
 			v_Buffer = GetCacheDBList()
-			ReDim v_IDs(3, UBound(v_Buffer, 2) + 1)
+			ReDim v_IDs(3, UBound(v_Buffer, 2))
 			For v_Next = LBound(v_Buffer, 2) To UBound(v_Buffer, 2)
 				v_IDs(1, v_Next) = v_Buffer(1, v_Next)
 				v_IDs(2, v_Next) = v_Next
@@ -160,8 +160,8 @@ Class CXLentPickEntry
 			.Fields.Append("source", ADODB.DataTypeEnum.adVarChar, 100)
 			.Open()
 			If IsArray(v_Buffer) Then
-				For v_Next = LBound(v_Buffer) + 1 To UBound(v_Buffer)
-					.AddNew(New Object(){"id", "name", "source"}, New Object(){v_IDs(2, v_Next - 1), v_IDs(1, v_Next - 1), v_IDs(3, v_Next - 1)})
+				For v_Next = 0 To UBound(v_IDs, 2)
+					.AddNew(New Object(){"id", "name", "source"}, New Object(){v_IDs(2, v_Next), v_IDs(1, v_Next), v_IDs(3, v_Next)})
 				Next 
 				.UpdateBatch()
 				.MoveFirst()
@@ -224,7 +224,7 @@ Class CXLentPickEntry
 			' This strips the trailing ";". The header always ends in ";", so the length is
 			' never zero here.
 			v_Data = Mid(v_Data, 1, Len(v_Data) - 1)
-			MsgBox(v_Data, MsgBoxStyle.OkOnly, "", "", 0)
+			System.Diagnostics.Debug.Print(v_Data)
 			mstrPickList(Parent.ID) = v_Data
 		End With
 		v_Field = FieldFactory("catalog", "catalog", 200, 1000, PLLIB.enumEditMethod.eManualText, False, Nothing, Nothing, "")
@@ -240,6 +240,7 @@ Class CXLentPickEntry
            
 		Dim v_Selection As Object
 		v_Selection = UserSelectMultiple(DirectCast(Me, PLLIB.IBrowsable), True, enumSelectMode.eSelectMultiple, "Select", Nothing, Nothing, Nothing, 0, "", Nothing, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
+		UserSelection = v_Selection
 	End Function
 	
 	Private ReadOnly Property BOF() As Boolean Implements PLLIB.IBrowsable.BOF
