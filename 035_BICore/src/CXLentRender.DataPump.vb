@@ -124,6 +124,7 @@ Partial Friend Class CXLentRender
                 Else
                     CloneTable(.DataPumpTargetSQL, dbSourceDB.Connection(), oDataFetched.Connection())
                 End If
+                dbSourceDB.DisConnect()
             End With
         ElseIf blnIsETLScript = False And blnIsDBCloner = False Then
             With ThisReport(RepID)
@@ -205,13 +206,13 @@ Partial Friend Class CXLentRender
                     'Apply Key-to-Key MatchUp
                     If Not IsNothing(TargetUniqueKey) Then
                         For j = LBound(TargetUniqueKey) To UBound(TargetUniqueKey)
-                            ' The key value is read from the source field at the same ordinal that
+                            ' The key value is read from the source field mapped to the ordinal that
                             ' the key has in the target. Single quotes are doubled so the value
                             ' stays inside the filter literal.
                             If Not IsNothing(vKeyOrdinals(j)) Then
                                 'get the value of the target index for the source pkey from data
                                 'This needs to handle Numbers, Bools, and Strings
-                                sSQL = Replace(sSQL, "@" & CStr(j) & "@", Replace(CStr(Data.Fields(vKeyOrdinals(j)).Value), "'", "''"))
+                                sSQL = Replace(sSQL, "@" & CStr(j) & "@", Replace(CStr(Data.Fields(SourceFldIndex(vKeyOrdinals(j))).Value), "'", "''"))
                             Else
                                 GLOB.AXLentAdmin.Errors("ETL_TARGET_KEY_NOT_FOUND").RaiseMe(New Object() {TargetUniqueKey(j)})
                             End If
@@ -301,8 +302,18 @@ Partial Friend Class CXLentRender
 
         Exit Sub
 goHandler:
+        Dim nErrNum As Integer = Err.Number
+        Dim sErrDesc As String = Err.Description
+        ReleasePumpTarget(targetData, oDataFetched)
         ' Errors numbered -1 end the routine without raising DATA_PUMP_ERROR.
-        If Err.Number <> -1 Then GLOB.AXLentAdmin.Errors("DATA_PUMP_ERROR").RaiseMe(New Object() {Err.Description})
+        If nErrNum <> -1 Then GLOB.AXLentAdmin.Errors("DATA_PUMP_ERROR").RaiseMe(New Object() {sErrDesc})
+    End Sub
+    Private Sub ReleasePumpTarget(ByRef TargetData As ADODB.Recordset, ByRef DataFetched As CData)
+        On Error Resume Next
+        If TargetData IsNot Nothing Then
+            If TargetData.State = 1 Then TargetData.Close()
+        End If
+        If DataFetched IsNot Nothing Then DataFetched.DisConnect()
     End Sub
     ''' <summary>
     ''' Copies one field value. A target date or number field rejects a non-null source value that
@@ -339,7 +350,7 @@ goHandler:
 
         ' Strings are cut to the target's defined size before any trimming. For example,
         ' "ABCDEFGH" into a 5-character field becomes "ABCDE".
-        If nSourceFldType = eFieldTypeGeneral.eString Then
+        If nSourceFldType = eFieldTypeGeneral.eString And Not IsDBNull(oFldSrc.Value) Then
             If TrimStrings Then
                 oFldTarg.Value = Trim(VB.Left(CStr(oFldSrc.Value), oFldTarg.DefinedSize))
             Else
