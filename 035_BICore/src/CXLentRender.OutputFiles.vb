@@ -61,7 +61,9 @@ Partial Friend Class CXLentRender
         On Error Resume Next
 
         YieldUserControl(True)
+        On Error GoTo 0
         CancelIfNeeded()
+        On Error Resume Next
 
         Dim strMsg As String
         Dim blnDisableAlerts, blnSetDisableAlerts, blnOpenBookFull As Boolean
@@ -197,12 +199,21 @@ Partial Friend Class CXLentRender
                 ' CAB output needs makecab.exe in the update repository folder. If it is missing,
                 ' an error is raised before compression starts.
                 If DoesFileExist(WrapPath(GSesh("UpdateRepositoryPath")) & "makecab.exe") = False Then
+                    On Error GoTo 0
                     GLOB.AXLentAdmin.Errors("FILE_NOT_EXIST").RaiseMe(WrapPath(GSesh("UpdateRepositoryPath")) & "makecab.exe")
                 End If
                 If Compress(WrapPath(GSesh("UpdateRepositoryPath")) & "makecab.exe", strFileName, FileName) = True Then
                     'ok....
                 Else
                     'fail.....
+                End If
+                ' Compress raises when it fails, and under Resume Next that error would be cleared
+                ' by the next call that sets its own error handling, so it is raised here, before
+                ' the temp file is removed and the output is reported.
+                If Err.Number Then
+                    strMsg = Err.Description
+                    On Error GoTo 0
+                    GLOB.AXLentAdmin.Errors("ERROR_GENERATING_OUTPUT").RaiseMe(FileName, strMsg)
                 End If
 
             ElseIf FileFormat = eSupportedOutputFormats.eGZIP Then
@@ -336,7 +347,7 @@ ErrHand:
 
             ' The prompt asks whether to abort, so No lets the render carry on past the failed
             ' hook.
-            If MsgBox(strMsg, Style, Title, Help, lngCtx) = MsgBoxResult.No Then
+            If MsgBox(strMsg, Style, Title) = MsgBoxResult.No Then
                 Exit Sub
             Else
                 GLOB.AXLentAdmin.Errors("USER_ABORTED").RaiseMe(New Object() {GLOB.AXLentAdmin.GetLabel("HEAD_REPORT_EXECUTE")})
