@@ -134,7 +134,7 @@ Partial Friend Class CXLentRender
 					mlngChildReportTypeCursor = LBound(ChildReportTypes)
 				End If
 			End If
-			If IsArray(ChildReportIDs) Then
+			If IsArray(ChildReportTypes) Then
 				' A Null type counts as a normal report.
 				lngCurrChildRepType = MapNull(ChildReportTypes(mlngChildReportTypeCursor), CXLentGroup.enumReportTypes.eNormalReport)
 				CurrChildReportType = lngCurrChildRepType
@@ -269,7 +269,9 @@ L0:
 
         If Interactive Then frmInteract.Enabled = Yield
         ' Excel is touched only when the factory is initialised, rendering is not XML and
-        ' programmatic interaction is allowed.
+        ' programmatic interaction is allowed. Screen updating is switched on for both values:
+        ' every caller ends with a call that takes control back, and nothing else switches it on
+        ' again for the workbook left open after the render.
         If goIxsaNixFactory.Initialised And Not UseXMLRendering And mblnCanProgrammaticallyInteractWithExcel Then
             goIxsaNixFactory.Application.ScreenUpdating = True
         End If
