@@ -197,7 +197,7 @@ err_:
         ' starts with a space.
         Select Case oPF.Function
             Case -4106
-                VIPFieldRenameBackTo = "Avg of"
+                VIPFieldRenameBackTo = "Average of"
             Case -4112
                 VIPFieldRenameBackTo = "Count of"
             Case -4113
