@@ -58,7 +58,7 @@ Friend Class CXLentRenderConfig
 		mblnAbortReportIfNoData = GetSettingBoolean("AbortReportIfNoData")
 		mblnDelayForUserCancel = GetSettingBoolean("DelayForUserCancel")
 		mblnDoFormulaeRefresh = GetSettingBoolean("DoFormulaeRefresh")
-		mblnMaintainCubeConnections = GetSettingBoolean("MaintainCubeConnections", , False)
+		mblnMaintainCubeConnections = GetSettingBoolean("MaintainCubeConnections", "YES", False)
 		mblnRepairChartColorsForExcel12 = GetSettingBoolean("RepairChartColorsForExcel12")
 		
 		' This has the opposite default to the other switches. Only "YES" in any case, with
@@ -271,7 +271,8 @@ Friend Class CXLentRenderConfig
 	End Property
 	
 	''' <summary>
-	''' The value is trimmed and upper-cased, and only "NO" yields False. Anything else, including a
+	''' The value is trimmed and upper-cased, and only ExpectedOverideValue ("NO" unless given) yields
+	''' the opposite of DefaultToIfNotValue. Anything else, including a
 	''' blank or missing setting, yields DefaultToIfNotValue, which is True unless given. For
 	''' example " no " gives False, while "yes", "0" or "" give True.
 	''' </summary>
@@ -279,7 +280,7 @@ Friend Class CXLentRenderConfig
 		Dim r As Object
 		r = Trim(UCase(GAPP(SettingName, "RenderConfig")))
 		
-		GetSettingBoolean = IIf(r = "NO", False, DefaultToIfNotValue)
+		GetSettingBoolean = IIf(r = ExpectedOverideValue, Not DefaultToIfNotValue, DefaultToIfNotValue)
 		
 		
 	End Function
