@@ -433,7 +433,7 @@ Partial Friend Class CXLentReport
 
                     ' Any row left after filtering means two children clash. Otherwise the filter
                     ' is cleared so the next pass sees every row.
-                    If rs.RecordCount > 0 Then
+                    If If(CBool(GSesh("SQLCESVD")), rs2, rs).RecordCount > 0 Then
                         GLOB.AXLentAdmin.Errors("CUBE_DATA_SHEET_CONFLICT").RaiseMe()
                     Else
                         If Not GSesh("SQLCESVD") Then
