@@ -255,9 +255,9 @@ Now_Check_If_No_Output:
                 reports = GetReport(colMembers(i))
                 ' Member commands omit the shell path and connection settings so those appear only
                 ' once in the outer command. Their placeholder numbering starts after the "~~"
-                ' segments counted in the previous member's output, and a cancel in any member
+                ' segments counted in all earlier members' output, and a cancel in any member
                 ' cancels the whole command.
-                RawCMD = reports.SchedulerCommand(ReturnWithDefaults, ReturnWithDefaults, True, IIf(RawCMD > vbNullString, CountOccurences(RawCMD, "~~") + 1, 0), False, bCancel)
+                RawCMD = reports.SchedulerCommand(ReturnWithDefaults, ReturnWithDefaults, True, IIf(paramStr > vbNullString, CountOccurences(paramStr, "~~") + 1, 0), False, bCancel)
                 If bCancel Then
                     UserCancelled = True
                     Exit Function
