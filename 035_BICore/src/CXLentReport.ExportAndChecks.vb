@@ -420,7 +420,7 @@ L0:
 
     Public Sub AddToFilter(ByVal Filter_Renamed As String)
 
-        If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
+        If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
             rstData.Filter() = Filter_Renamed
         Else
             rstData.Filter() = rstData.Filter() & " AND (" & Filter_Renamed & ")"
