@@ -47,11 +47,14 @@ Partial Friend Class CXLentReport
             ' Workbooks.Add opens a new workbook based on the template, so the template file
             ' itself stays unchanged.
             oWkb = goIxsaNixFactory(True, True, False, False).Workbooks.Add(TemplateFileName)
-            ' Always saved in the macro-free .xlsx format, whatever the template's type.
-            oWkb.SaveAs(TempFileName, _
-                        FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
-            ' False discards changes, which loses nothing because the workbook was just saved.
-            oWkb.Close(False)
+            Try
+                ' Always saved in the macro-free .xlsx format, whatever the template's type.
+                oWkb.SaveAs(TempFileName, _
+                            FileFormat:=Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
+            Finally
+                ' False discards changes, which loses nothing because the workbook was just saved.
+                oWkb.Close(False)
+            End Try
             oWkb = Nothing
 
             CreateExcelFileForSIRCReport = True
