@@ -207,6 +207,7 @@ InstallErr:
             End If
         End With
         GetParameterPassThroughIndicatorArray = IndicatorArray
+        Rstrm.Close()
         Rstrm = Nothing
     End Function
     Private Function HasPassthroughParameters() As Boolean
