@@ -318,7 +318,7 @@ Partial Class CXLentReport
 
 
                             ' SET THE BOOLEAN OR FILTER AND DETERMINE THE CONSTANT USED TO CONNECT MULTIPLE FILTERS
-                            booOrFilters = .Fields("boolean_or_filter").Value
+                            booOrFilters = MapNull(.Fields("boolean_or_filter").Value, False)
 
                             ' SET FILTER-BETWEEN OPERATOR
                             If strComparator = "" Then
@@ -373,14 +373,14 @@ Partial Class CXLentReport
                             End If
 
 
-                            ' In a template operator, PARAM is replaced with the operand before <<
-                            ' and >> become the wrapper, so any << or >> inside the operand text
-                            ' becomes the wrapper too. For example, "LIKE <<%PARAM%>>" with
+                            ' In a template operator, << and >> become the wrapper before PARAM
+                            ' is replaced with the operand, so any << or >> inside the operand
+                            ' text is left alone. For example, "LIKE <<%PARAM%>>" with
                             ' wrapper ' and operand abc gives "LIKE '%abc%'".
                             If strComparator Like "*<<*PARAM*>>*" Then
-                                strComparator = Replace(strComparator, "PARAM", strOperandExpr)
                                 strComparator = Replace(strComparator, "<<", strWrapper)
                                 strComparator = Replace(strComparator, ">>", strWrapper)
+                                strComparator = Replace(strComparator, "PARAM", strOperandExpr)
 
                                 ' The operand is already inside the template, so it is cleared
                                 ' here or it would be appended a second time.
@@ -423,10 +423,10 @@ Partial Class CXLentReport
 
 
                             ' Only the first filter gets the placeholder, and it is later replaced
-                            ' with the missing opening brackets. xFirstFilt is cleared only by
-                            ' normal filters, so aggregate filters keep getting the placeholder
-                            ' until a normal filter has been seen.
-                            Label = IIf(booOrFilters, "OR ", "AND ") & IIf(xFirstFilt, "[PRE_PARENTHESIS_HERE]", "")
+                            ' with the missing opening brackets. Normal filters use xFirstFilt
+                            ' and aggregate filters use xFirstAggFilt, so each gets its own
+                            ' first placeholder.
+                            Label = IIf(booOrFilters, "OR ", "AND ") & IIf(IIf(.Fields("report_entity_type_id").Value = enumRptEntityGroups.eAggFilter, xFirstAggFilt, xFirstFilt), "[PRE_PARENTHESIS_HERE]", "")
 
 
                             If .Fields("report_entity_type_id").Value = enumRptEntityGroups.eAggFilter Then
