@@ -39,6 +39,7 @@ Partial Friend Class CXLentReport
             rsParam = GetReportExpressionData(ID, Nothing, False)
         End If
 
+        Try
         With rsParam
             ' Later checks use this filter: HasRecords, EOF and RecordCount all see only rows with
             ' entity type 4.
@@ -419,10 +420,13 @@ Partial Friend Class CXLentReport
             GetParamValues = vParams
             If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
         End With
+        Finally
+        If Not rsParam Is Nothing AndAlso rsParam.State = ADODB.ObjectStateEnum.adStateOpen Then rsParam.Close()
         rsParam = Nothing
         ' Undoes the Parent set on the connection before the references are released.
         If Not oCon Is Nothing Then UpgradeSupport.PLLIBICast_definst.CastXBrowsable(oCon).Parent = Nothing
         oRecURL = Nothing
         oCon = Nothing
+        End Try
     End Function
 End Class
