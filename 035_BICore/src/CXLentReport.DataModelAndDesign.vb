@@ -203,6 +203,8 @@ Partial Friend Class CXLentReport
                 pvarParamID = prsExprSelect.Fields("ID").Value
                 pvarFieldAlias = prsExprSelect.Fields("report_entity_name").Value
                 pvarFieldType = ""
+                pvarFilterValue = ""
+                pvarFilterOperator = ""
                 blnIsMandatory = False
                 pvarMandatoryFieldTag = ""
                 If prsExprSelect.Fields("is_raw_field").Value = 3 Then
@@ -339,7 +341,9 @@ Partial Friend Class CXLentReport
         'END IS USING TEMPLATE
         pvarTemplateFileNoPath = StripFileFromPath(pvarTemplateFile)
         If pvarTemplateFile > "" Then
-            DoesFileExist(pvarTemplateFile, True)  'Inform user
+            ' A missing template raises FILE_NOT_EXIST with the path, so the user is told and
+            ' Excel is not asked to open it.
+            If Not DoesFileExist(pvarTemplateFile, False) Then GLOB.AXLentAdmin.Errors("FILE_NOT_EXIST").RaiseMe(pvarTemplateFile)
 
             If NoPrompts = True Then
                 pblnConfirmEdit = True
