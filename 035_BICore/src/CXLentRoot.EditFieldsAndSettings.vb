@@ -207,11 +207,14 @@ Partial Public Class CXLentRoot
         End Set
     End Property
 
+    Private menumMessageBoardType As PLLIB.eMessageBoardTypes
+
     Public Property MessageBoardType() As PLLIB.eMessageBoardTypes Implements PLLIB.IMessageBoard.MessageBoardType
         Get
+            Return menumMessageBoardType
         End Get
         Set(ByVal Value As PLLIB.eMessageBoardTypes)
-            MessageBoardType = PLLIB.eMessageBoardTypes.ePermissionRequired
+            menumMessageBoardType = Value
         End Set
     End Property
 
