@@ -102,20 +102,31 @@ Partial Public Class CXLentRoot
             RawData.Update()
 
 
-        ElseIf (INIFileEdit Or ProxyEdit) Then
+        ElseIf GSesh("BrandingEnabled") = True Then
 
-            l_ID = Me.ID
+            ' Outside INI and proxy editing, the record is the brand_config row that Refresh
+            ' loads while branding is on. Only that row's own columns are written here: the
+            ' "ME." settings are applied below, and a field the row lacks is passed over.
+            Dim colRecordFields As New Collection
+            For i = 1 To Fields.Count
+                If Left(Fields(i).Name, 3) <> "ME." AndAlso modCommonExtensionsII.IsInFieldsCollection(RawData, Fields(i).Name) Then colRecordFields.Add(Fields(i))
+            Next
 
-            msub_IEditable_Update(Fields, Me, False, False, "", Nothing, True)
+            If colRecordFields.Count > 0 Then
+                l_ID = Me.ID
 
-            Refresh()
-            SSeek(l_ID)
+                msub_IEditable_Update(colRecordFields, Me, False, False, "", Nothing, True)
+
+                Refresh()
+                SSeek(l_ID)
+            End If
 
         End If
 
         ' Now apply any changes to the SolutionSessions.ini file
 
         If Fields.IsInEditsCollection("ME.PastelCompany") Then
+            vString = Fields("ME.PastelCompany").value
             If Fields("ME.PastelCompany").value <> PastelCompany Then
                 ' User has changed the company setting, so we have to update the PVSDBName
                 'accordingly.
@@ -153,7 +164,7 @@ Partial Public Class CXLentRoot
         If Fields.IsInEditsCollection("ME.PastelCompany") Then
             PastelCompany = vString
         End If
-        If Fields.IsInEditsCollection("ME.PVSDBName") Then
+        If Fields.IsInEditsCollection("ME.PVSDBName") Or Fields.IsInEditsCollection("ME.PastelCompany") Then
             PVSDBName = PVSName
         End If
 
