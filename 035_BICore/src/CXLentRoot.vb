@@ -139,7 +139,7 @@ Partial Public Class CXLentRoot
                     DerivedField = PervasiveServerName
                 ' Any name not listed here leaves DerivedField as Nothing, so callers must pass
                 ' the key exactly as written in its Case.
-                Case "PastelDDFDefault  "
+                Case "PastelDDFDefault"
                     DerivedField = PastelDDFDefault
             End Select
 
