@@ -132,7 +132,7 @@ Friend Class CXLentRptEntity
                     If IsParallelFilt Then
                         TypeKEY = "ReportEntParallelSub"
                     Else
-                        TypeKEY = IIf(RawData.Fields("Aggregator").Value > 0, "ReportEntAgg", "ReportEnt")
+                        TypeKEY = IIf(MapNull(RawData.Fields("Aggregator").Value, 0) > 0, "ReportEntAgg", "ReportEnt")
                     End If
                 Case modMetaData.enumRptEntityGroups.eParameter
                     If IsParallelFilt Then
@@ -704,11 +704,11 @@ ErrorHandler:
             'contrary to the disconnected view of the data
             AggregateFunction = Switch(
                                     MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eNone, "",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eAvg, GLL("OBJ_AGG_AVG", Nothing),
-                                    RawData.Fields("Aggregator").Value = eAggregators.eCount, GLL("OBJ_AGG_COUNT", Nothing),
-                                    RawData.Fields("Aggregator").Value = eAggregators.eMax, GLL("OBJ_AGG_MAX", Nothing),
-                                    RawData.Fields("Aggregator").Value = eAggregators.eMin, GLL("OBJ_AGG_MIN", Nothing),
-                                    RawData.Fields("Aggregator").Value = eAggregators.eSum, GLL("OBJ_AGG_SUM", Nothing)
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eAvg, GLL("OBJ_AGG_AVG", Nothing),
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eCount, GLL("OBJ_AGG_COUNT", Nothing),
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eMax, GLL("OBJ_AGG_MAX", Nothing),
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eMin, GLL("OBJ_AGG_MIN", Nothing),
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eNone) = eAggregators.eSum, GLL("OBJ_AGG_SUM", Nothing)
                                    )
         End Get
     End Property
@@ -807,7 +807,7 @@ ErrorHandler:
             If IsNothing(lvarTest) Or IsDBNull(lvarTest) Then
                 Return False
             Else
-                Return True
+                Return CBool(lvarTest)
             End If
         End Get
     End Property
@@ -912,13 +912,13 @@ ErrorHandler:
             'c) Where a field is MEASURABLE and is in a custom measure whose boolean_OR_filter <> 1, the aggregator tells you how to aggregate it
 
             MeasureFunction = Switch(
-                                    RawData.Fields("Aggregator").Value = eAggregators.eNone, "Calculated",
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eNone, "Calculated",
                                     MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eSum, "Sum",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eAvg, "Average",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eCount, "Count",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eMax, "Max",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eMin, "Min",
-                                    RawData.Fields("Aggregator").Value = eAggregators.eSum, "Sum"
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eAvg, "Average",
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eCount, "Count",
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eMax, "Max",
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eMin, "Min",
+                                    MapNull(RawData.Fields("Aggregator").Value, eAggregators.eSum) = eAggregators.eSum, "Sum"
                                    )
         End Get
     End Property
@@ -1147,8 +1147,10 @@ ErrorHandler:
             ' rstData does not carry the change made through rstUpdate, so it is reloaded and
             ' repositioned by id. That SSeek also clears the report and type filter that
             ' Refresh applied.
+            Dim lintEditedID As Integer = CInt(rstData.Fields("id").Value)
+            rstUpdate.Close()
             Me.Refresh()
-            Me.SSeek(CInt(rstData.Fields("id").Value))
+            Me.SSeek(lintEditedID)
         End If
     End Sub
 
@@ -1368,6 +1370,7 @@ ErrorHandler:
                         lobjSelectedMeasure.AddToFilter("id <> " & lvarCurrentLevels(2, lintCol))
                     Next lintCol
                 End If
+                lrstTEmp.Close()
 
                 ' lvarDims stays empty when no candidate expressions remain after filtering.
                 If Not (UpgradeSupport.PLLIBICast_definst.CastXBrowsable(lobjSelectedMeasure).BOF And UpgradeSupport.PLLIBICast_definst.CastXBrowsable(lobjSelectedMeasure).EOF) Then
