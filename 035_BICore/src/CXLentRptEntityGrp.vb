@@ -573,7 +573,7 @@ doneGetCriteria:
                                     'If NO OVERIDE OF THE STANDARD OPERATOR is required then go straight to creating expressions
                                     If (Not IsNothing(vntSelectedResults)) _
                                           Or (Not oBrws_UserOpSelect.RawData.Fields("needs_comparator").Value) Then
-                                        If lngMY_ID = modMetaData.enumRptEntityGroups.eFilter Or lngMY_ID = modMetaData.enumRptEntityGroups.eAggFilter Then
+                                        If (lngMY_ID = modMetaData.enumRptEntityGroups.eFilter Or lngMY_ID = modMetaData.enumRptEntityGroups.eAggFilter) And Not IsNothing(vntSelectedResults) Then
 
                                             ' The type check is skipped for In and Not In, whose
                                             ' value is a list, and for values that both start and
