@@ -729,7 +729,7 @@ Partial Friend Class CXLentWorkingSet
 
     Public ReadOnly Property AuditYear() As Integer
         Get
-            AuditYear = MapNull(rstData.Fields("audit_year").Value, "")
+            AuditYear = MapNull(rstData.Fields("audit_year").Value, 0)
         End Get
     End Property
 
