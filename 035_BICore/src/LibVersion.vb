@@ -92,7 +92,7 @@ Friend Class LibVersion
             FileFlags = FileFlags & "Special "
         End If
 
-        If CBool(VerBuf.dwFileFlags And 0) Then
+        If CBool(VerBuf.dwFileFlags And Not (VS_FF_DEBUG Or VS_FF_PRERELEASE Or VS_FF_PATCHED Or VS_FF_PRIVATEBUILD Or VS_FF_INFOINFERRED Or VS_FF_SPECIALBUILD)) Then
             FileFlags = FileFlags & "Unknown "
         End If
 
