@@ -7,6 +7,7 @@ Friend Class MetaDataToolBICore
 			pReport.ByPassDeleteTemplateOnDeletPrompt = (PromptForTemplateDelete = False)
 			UpgradeSupport.PLLIBICast_definst.CastXDeletable(pReport).Delete()
 			pReport = Nothing
+			DeleteReportByID = True
 		Else
 			Call GLOB.AXLentAdmin.Errors.Item("REPORT_OF_ID_DOES_NOT_EXIST").RaiseMe(New Object() {ReportID})
 		End If
