@@ -38,7 +38,7 @@ Partial Friend Class frmIxsaNixAdmin
 				oCtrl.LoadFile(New IO.MemoryStream(Encoding.UTF8.GetBytes(content)), RichTextBoxStreamType.PlainText)
 			Catch ex2 As Exception
 				' Last resort - load as UnicodePlainText
-				oCtrl.LoadFile(New IO.MemoryStream(Encoding.UTF8.GetBytes(content)), RichTextBoxStreamType.UnicodePlainText)
+				oCtrl.LoadFile(New IO.MemoryStream(Encoding.Unicode.GetBytes(content)), RichTextBoxStreamType.UnicodePlainText)
 			End Try
 		End Try
 	End Sub
@@ -450,7 +450,7 @@ EvtErr:
         If Button = System.Windows.Forms.MouseButtons.Right Then
             If Itm IsNot Nothing Then
 
-                status("STAT_BUILD_MENUS", False, False, False)
+                status(GLL("STAT_BUILD_MENU", Nothing), False, False, False)
                 ' Tag(0) is the shared browsable object and Tag(1) the row ID; SSeek moves the
                 ' object to that row before the menu is built from it.
                 O = Itm.Tag(0)
@@ -499,6 +499,7 @@ EvtErr:
                     status("", False, False, False)
 
                 End If
+                mitmDragging = Nothing
             End If
         End If
 
