@@ -258,7 +258,7 @@ Module XCast
                                         XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport)).IsDataPump, CXLentGroup.enumGroupEntities.eReport,
                                         XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport)).IsETLScript, CXLentGroup.enumGroupEntities.eReport,
                                         XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport)).IsETLPackage, CXLentGroup.enumGroupEntities.eReport,
-                                        XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport)).IsCubeDefinition, eRunMode.eOLAP,
+                                        XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport)).IsCubeDefinition, CXLentGroup.enumGroupEntities.eOLAPDef,
                                         True, CXLentGroup.enumGroupEntities.eReport))
 
             Else
@@ -494,13 +494,14 @@ Public Function CloneDataNewParent(ByRef data As ADODB.Recordset, ByVal OldParen
                     ' both needed here.
                     sSQL = "Select rptent.* from report_entity rptent WHERE rptent.report_entity_type_id = 15 AND rptent.dimension_id = " & lOldEntityID & " AND report_id = " & OldParentID & " ORDER BY rptent.level"
                     rsCubeDimLevels = CType(GData.GetUpdateableRecordset(sSQL, ""), ADODB.Recordset)
-                    rsCubeDimLevels.MoveFirst()
+                    If Not (rsCubeDimLevels.BOF And rsCubeDimLevels.EOF) Then rsCubeDimLevels.MoveFirst()
                     Do While Not rsCubeDimLevels.EOF
                         ' Each level gets dimension_id set to the new dimension and report_id set
                         ' to the new report through NewValue1/Value1FieldName.
                         CloneDataNewParent(rsCubeDimLevels, lOldEntityID, vNewParentID, "dimension_id", False, False, "", "name", NewParentID, "report_id", False, False)
                         rsCubeDimLevels.MoveNext()
                     Loop
+                    rsCubeDimLevels.Close()
                 End If
             Next
         End If
