@@ -233,6 +233,7 @@ Friend Class clsCompression
     Private Sub WriteToFile(filename As String, ByRef data() As Byte)
         Dim nFileNum As Short
         nFileNum = FreeFile()
+        If File.Exists(filename) Then File.Delete(filename)
         FileOpen(nFileNum, filename, OpenMode.Binary, OpenAccess.Write)
         FilePut(nFileNum, data)
         FileClose(nFileNum)
@@ -318,7 +319,7 @@ Friend Class clsCompression
         InLen = UBound(Bytes)
         ' Starting room for about four times the input: a 100-byte input has UBound 99, which
         ' gives Outfile(396). putc grows it past that.
-        ReDim Outfile(InLen * 4)
+        ReDim Outfile(Math.Max(InLen * 4, 0))
         OutLen = UBound(Outfile)
         Infile = CType(VB6.CopyArray(Bytes), Byte())
         LZSSdecompress()
