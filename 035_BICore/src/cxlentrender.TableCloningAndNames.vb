@@ -160,19 +160,23 @@ Partial Friend Class CXLentRender
                     If (Not (Err.Number = 0)) Then
                         strErr = Err.Description
                         On Error GoTo 0
+                        rcs.CancelUpdate()
+                        rcs.Close()
                         Call Err.Raise(vbObjectError, "", strErr)
                     Else
                         On Error GoTo 0
-                        rcs.Update()
                     End If
                 End If
                 CNT = CNT + 1
                 If Not CNT < MaxColumnsToClone Then Exit For
             Next
+            If rcs.EditMode <> ADODB.EditModeEnum.adEditNone Then rcs.Update()
 
             rstX.MoveNext()
 
         Loop
+        rcs.Close()
+        If strTmp <> "" Then RaiseEvent ETLStatus(strTmp)
         RaiseEvent ETLStatus("Loaded Table:" + Name)
 
     End Function
