@@ -149,7 +149,7 @@ L1:
                 ' The DWORD bytes come in low byte first, so they are read from last to first to
                 ' put the high byte first in the hex string.
                 For i = Len(tmpVal) To 1 Step -1 ' Convert Each Bit
-                    KeyVal = KeyVal & Hex(Asc(Mid(tmpVal, i, 1))) ' Build Value Char. By Char.
+                    KeyVal = KeyVal & VB.Right("0" & Hex(Asc(Mid(tmpVal, i, 1))), 2) ' Build Value Char. By Char.
                 Next
                 KeyVal = VB6.Format("&h" & KeyVal)
 
