@@ -324,6 +324,7 @@ ErrorHandler:
                 ElseIf eAddServer = CXLentConTyp.eConAddFlags.eMYOBODBCDriver Then
                     .Enabled = True
                 End If
+                If Not txtServer.Enabled Then .Enabled = False
                 .Tag = eAddServer
             End With
 
@@ -345,6 +346,7 @@ ErrorHandler:
                 ElseIf eAddCatalog = CXLentConTyp.eConAddFlags.eOLAPDB Then
                     .Enabled = True
                 End If
+                If Not txtCat.Enabled Then .Enabled = False
                 .Tag = eAddCatalog
             End With
 
@@ -365,6 +367,8 @@ ErrorHandler:
         lblUID.Visible = UserVisible
         txtPWD.Visible = PasswordVisible
         lblPWD.Visible = PasswordVisible
+        txtCat.Visible = CatalogVisible
+        lblCat.Visible = CatalogVisible
 
         If IsAllarixBI() Then
             chkSavePassword.Visible = False
