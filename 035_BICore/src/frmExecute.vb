@@ -100,9 +100,9 @@ Partial Friend Class frmExecute
             ' failure goes to the caller instead of the message box.
             On Error GoTo 0
 
-            ' The previous row is marked DONE once a newer step arrives, starting from the third
+            ' The previous row is marked DONE once a newer step arrives, starting from the second
             ' row; a row already marked ERR keeps its error icon.
-            If oItem.Index > 1 Then
+            If oItem.Index > 0 Then
                 If lstExplore.Items(oItem.Index - 1).ImageKey = "ERR" Then
                     'OK
                 Else
@@ -274,6 +274,7 @@ hell:
         ' reaches a closed form.
         moIxsaNixExec = Nothing
         moIxsaNixRender = Nothing
+        moCubeGen = Nothing
     End Sub
 
     Private Sub lstExplore_DoubleClick(eventSender As Object, eventArgs As System.EventArgs) Handles lstExplore.DoubleClick
@@ -762,6 +763,8 @@ hell:
 
 
     Private Sub _cmdCancel_0_Click(sender As Object, e As EventArgs) Handles _cmdCancel_0.Click
-        ExitApp(0)
+        If mblnErrorsOccurred = True Then
+            ExitApp(0)
+        End If
     End Sub
 End Class
