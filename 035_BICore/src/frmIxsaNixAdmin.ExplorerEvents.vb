@@ -15,6 +15,8 @@ Partial Friend Class frmIxsaNixAdmin
 
     Private mctrlActiveListView As System.Windows.Forms.ListView
     Private mbnKeyDownWasFirst As Boolean
+    Private mnCheckNewValue As System.Nullable(Of Boolean)
+    Private mctlExplorerPopup As System.Windows.Forms.ContextMenuStrip
 
     Private mitmLastSelected As System.Windows.Forms.ListViewItem
 
@@ -37,8 +39,10 @@ Partial Friend Class frmIxsaNixAdmin
                 Dim uFoc As ListViewItem
                 uFoc = lstExplore.FocusedItem
                 oO = GetBrowseableObjectFromTag(uFoc.Tag, False)
-            Else
+            ElseIf lstExplore.SelectedItems.Count > 0 Then
                 oO = GetBrowseableObjectFromTag(lstExplore.SelectedItems(0).Tag, False)
+            Else
+                oO = New Browsable
             End If
             status(GLL("STAT_BUILD_MENU"))
             Dim vArr As Object = Nothing
@@ -60,14 +64,16 @@ ErrorHandler:
         item = lstExplore.Items(eventArgs.Index)
 
         item.Selected = True
+        mnCheckNewValue = (eventArgs.NewValue = System.Windows.Forms.CheckState.Checked)
         lstExplore_ItemClick(item)
+        mnCheckNewValue = Nothing
 
     End Sub
 
     Private Sub lstExplore_ItemClick(ByVal Item As System.Windows.Forms.ListViewItem)
 
-        ' SelectedItems(0) is read further down, so the focused item is selected when nothing else
-        ' is. With neither, the routine exits before the flag is set.
+        ' SelectedItems(0) stands in for a missing Item further down, so the focused item is
+        ' selected when nothing else is. With neither, the routine exits before the flag is set.
         If lstExplore.SelectedItems.Count = 0 Then
             If lstExplore.FocusedItem Is Nothing Then
                 Exit Sub
@@ -103,7 +109,8 @@ ErrorHandler:
 
         status(GLL("STAT_SEEK_OBJ"))
         Dim itm As ListViewItem
-        itm = lstExplore.SelectedItems(0)
+        itm = Item
+        If itm Is Nothing Then itm = lstExplore.SelectedItems(0)
         mitmLastSelected = itm
         Dim v As Object
         v = itm.Tag
@@ -136,8 +143,13 @@ ErrorHandler:
         If TypeOf oO Is ISelectable Then
             With PLLIBICast_definst.CastXSelectable(oO)
                 ' When reached from lstExplore_ItemCheck, Checked still holds the state from
-                ' before the click, because ItemCheck fires before the new value is stored.
-                .Selected = itm.Checked
+                ' before the click, because ItemCheck fires before the new value is stored, so the
+                ' new value passed from that event is used instead.
+                If mnCheckNewValue.HasValue Then
+                    .Selected = mnCheckNewValue.Value
+                Else
+                    .Selected = itm.Checked
+                End If
             End With
         End If
 
@@ -406,7 +418,9 @@ ErrorHandler:
 
     Private Sub PopupExplorerTreeViewObjectContextMenu(ByVal position As System.Drawing.Point)
 
+        If Not mctlExplorerPopup Is Nothing Then mctlExplorerPopup.Dispose()
         Dim popup As New System.Windows.Forms.ContextMenuStrip
+        mctlExplorerPopup = popup
 
         For Each menuItem As System.Windows.Forms.ToolStripItem In Me.mnuEdit.DropDownItems
 
