@@ -181,6 +181,7 @@ LocalErr:
 		Select Case modErrorHandler.AppEventErrorHandler(iError, sSource, sError, Err.HelpFile, CStr(Err.HelpContext), False)
 			Case 4 : Resume 
 		End Select
+		mobjLinkReport = Nothing
 		
 		status("", False, False, False)
 	End Sub
@@ -201,7 +202,7 @@ LocalErr:
 			i = lstExplore.FocusedItem.Index
 			lstExplore.Items.RemoveAt(lstExplore.FocusedItem.Index)
 			' Focus moves to the row above the removed item.
-			lstExplore.FocusedItem = lstExplore.Items.Item(i - 1)
+			lstExplore.FocusedItem = lstExplore.Items.Item(Math.Max(i - 1, 0))
 			lstExplore_ItemClick(lstExplore.FocusedItem)
 		End If
 		oMoveable = Nothing
@@ -220,7 +221,8 @@ LocalErr:
 		If Not lstExplore.FocusedItem Is Nothing Then
 			' On the last row nothing happens.
 			If lstExplore.FocusedItem.Index < lstExplore.Items.Count - 1 Then
-				lstExplore.Items.Item(lstExplore.FocusedItem.Index + 1).Selected = True
+				lstExplore.FocusedItem = lstExplore.Items.Item(lstExplore.FocusedItem.Index + 1)
+				lstExplore.FocusedItem.Selected = True
 				lstExplore_ItemClick(lstExplore.FocusedItem)
 			End If
 		End If
@@ -230,7 +232,8 @@ LocalErr:
 		If Not lstExplore.FocusedItem Is Nothing Then
 			' On the first row nothing happens.
 			If lstExplore.FocusedItem.Index > 0 Then
-				lstExplore.Items.Item(lstExplore.FocusedItem.Index - 1).Selected = True
+				lstExplore.FocusedItem = lstExplore.Items.Item(lstExplore.FocusedItem.Index - 1)
+				lstExplore.FocusedItem.Selected = True
 				lstExplore_ItemClick(lstExplore.FocusedItem)
 			End If
 		End If
