@@ -42,6 +42,7 @@ Partial Friend Class frmIxsaNixAdmin
 			strSwitch = CStr(IIf(AbortBatchIfNoData, "-G", "-B"))
 		Else
 			oRun = oRep
+			moRep = oRep
 			strSwitch = "-R"
 		End If
 
@@ -73,7 +74,7 @@ Partial Friend Class frmIxsaNixAdmin
 			End If
 			If IsNumeric(vntSample(0)) Then
 				vntSample = CInt(vntSample(0))
-			ElseIf vntSample(0) = "Specify" Then
+			ElseIf vntSample(0) = GLL("SPECIFY_LABEL", Nothing) Then
 				vntSample = InputBox(GLL("SPECIFY_SAMPLE_SIZE", Nothing), GLL("HEAD_SAMPLE_SIZE", Nothing), "1000")
 				If Not IsNumeric(Trim(vntSample)) Then
 					GLOB.AXLentAdmin.Errors("SAMPLE_NOT_NUMERIC").RaiseMe()
@@ -156,6 +157,7 @@ ErrHandler:
 		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
 			Resume
 		End If
+		mdiMain.tmrRunning.Enabled = True
 		status("", False, False, False)
 	End Sub
 
