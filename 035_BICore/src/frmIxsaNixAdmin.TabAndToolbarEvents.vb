@@ -238,10 +238,11 @@ Dim lstrTabName As String
 
       If lstDisplay.item(4).Columns.Count > 0 Then
         lstDisplay.item(4).Columns(0).Text = GRR("RPTENTITY", "NAME", "Name", Nothing)
-        lstDisplay.item(4).Columns(1).Text = GRR("RPTENTITY", "COMPARISON_OPERATOR", "Comparison Operator", Nothing)
-        lstDisplay.item(4).Columns(2).Text = GRR("RPTENTITY", "COMPARATOR", "Comparator", Nothing)
-        lstDisplay.item(4).Columns(3).Text = GRR("RPTENTITY", "USE_'OR'_LOGIC", "Use Or Logic", Nothing)
-        lstDisplay.item(4).Columns(4).Text = GRR("RPTENTITY", "LOGIC_EXPRESSION", "Logic Expression", Nothing)
+        lstDisplay.item(4).Columns(1).Text = GRR("RPTENTITY", "AGGREGATE_FUNCTION", "Aggregate Function", Nothing)
+        lstDisplay.item(4).Columns(2).Text = GRR("RPTENTITY", "COMPARISON_OPERATOR", "Comparison Operator", Nothing)
+        lstDisplay.item(4).Columns(3).Text = GRR("RPTENTITY", "COMPARATOR", "Comparator", Nothing)
+        lstDisplay.item(4).Columns(4).Text = GRR("RPTENTITY", "USE_'OR'_LOGIC", "Use Or Logic", Nothing)
+        lstDisplay.item(4).Columns(5).Text = GRR("RPTENTITY", "LOGIC_EXPRESSION", "Logic Expression", Nothing)
         End If
 
         lvAutosizeControl(lstDisplay.item(4))
@@ -277,7 +278,7 @@ Dim lstrTabName As String
 
       If lstDisplay.item(5).Columns.Count > 0 Then
         lstDisplay.item(5).Columns(0).Text = GRR("RPTENTITY", "NAME", "Name", Nothing)
-        lstDisplay.item(5).Columns(1).Text = GRR("RPTENTITY", "OUTPUT_SHEET", "Output Sheet", Nothing)
+        If lstDisplay.item(5).Columns.Count > 1 Then lstDisplay.item(5).Columns(1).Text = GRR("RPTENTITY", "OUTPUT_SHEET", "Output Sheet", Nothing)
       End If
       lvAutosizeControl(lstDisplay.item(5))
 
