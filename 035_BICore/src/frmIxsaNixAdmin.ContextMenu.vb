@@ -619,6 +619,7 @@ Partial Friend Class frmIxsaNixAdmin
                 ' unlocked report can still have Design disabled when it has no output template.
                 Me.mnuDelete.Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value
                 If Not CommandBars.FindControl(, 3025, , True) Is Nothing Then CommandBars.FindControl(, 3025, , True).Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value
+                If Not CommandBars.FindControl(, 4018, , True) Is Nothing Then CommandBars.FindControl(, 4018, , True).Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value
                 tlbMain.Items("mnuDelete").Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value
                 Me.mnuProperties.Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value
                 Me.mnuLock.Enabled = Not CType(oBrowse.RawData, ADOR._Recordset).Fields("Locked").Value And _
