@@ -109,7 +109,9 @@ Partial Friend Class frmIxsaNixAdmin
 			If Len(strFilePath) > 0 Then
 				If DoesFileExist(strFilePath) Then
 					ToolTip1.SetToolTip(Me.picField.Item(intPicFld), strFilePath)
+					Dim oldImage As System.Drawing.Image = Me.picField.Item(intPicFld).Image
 					Me.picField.Item(intPicFld).Image = System.Drawing.Image.FromFile(strFilePath)
+					If oldImage IsNot Nothing Then oldImage.Dispose()
 					cmdUpdate_Click(cmdUpdate, New System.EventArgs())
 				End If
 			End If
@@ -499,6 +501,8 @@ Partial Friend Class frmIxsaNixAdmin
 							Else
 								vntResolve = Nothing
 							End If
+							rs.Close()
+							rs = Nothing
 						End With
 					End If
 
