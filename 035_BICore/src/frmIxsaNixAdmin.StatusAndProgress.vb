@@ -57,9 +57,12 @@ Partial Friend Class frmIxsaNixAdmin
                 txtEditBig.SelectionLength = 0
             End If
             'Set a very small timer to focus the new textbox
-            mFocusTimer = New Timer()
-            AddHandler mFocusTimer.Tick, AddressOf FocusTimerElapsed
+            If mFocusTimer Is Nothing Then
+                mFocusTimer = New Timer()
+                AddHandler mFocusTimer.Tick, AddressOf FocusTimerElapsed
+            End If
             mFocusTimer.Interval = 10
+            mFocusTimer.Stop()
             mFocusTimer.Start()
         End If
     End Sub
