@@ -450,7 +450,7 @@ Partial Friend Class frmIxsaNixAdmin
             On Error Resume Next
         End If
 
-        For Each F In My.Application.OpenForms
+        For Each F In New ArrayList(My.Application.OpenForms)
             ' This form and mdiMain are skipped here and closed last.
             If Not F Is Me And Not F Is mdiMain Then
                 F.Close()
@@ -625,11 +625,13 @@ TextChanged_Error:
         Dim ctrlParent As frmIxsaNixAdmin
 
         ctrlParent = TryCast(Caller, frmIxsaNixAdmin)
-        ' Only a caller that is an frmIxsaNixAdmin is refreshed, re-enabled, focused and has its
-        ' menu moved.
+        ' Any caller is re-enabled. Only a caller that is an frmIxsaNixAdmin is refreshed,
+        ' focused and has its menu moved.
+        If Not Caller Is Nothing Then
+            Caller.Enabled = True
+        End If
         If Not Caller Is Nothing AndAlso Not ctrlParent Is Nothing Then
             ctrlParent.mnuRefresh_Click(Me, New System.EventArgs())
-            Caller.Enabled = True
             ctrlParent.lstExplore.Focus()
             ctrlParent.ResetPreCloseFlagsOnClose = True
 
