@@ -69,7 +69,7 @@ RetrySeek:
 					' objLast is Nothing on the first row of each segment. After that, a change of
 					' object type ends the whole seek outside reports mode, while in reports mode
 					' that row is just skipped.
-					If TypeName(placeholder) <> TypeName(objLast) And TypeName(objLast) <> "Nothing" Then Exit Sub
+					If TypeName(placeholder) <> TypeName(objLast) And TypeName(objLast) <> "Nothing" Then mblnInObjectSeekMode = False : Exit Sub
 				Else
 					If TypeName(placeholder) <> TypeName(objLast) And TypeName(objLast) <> "Nothing" Then Continue For
 				End If
