@@ -229,6 +229,11 @@ L0:
 	Private Sub UpdateExplorerName()
 		' A new 10 ms timer defers the rename until pending events have run, so the explorer shows
 		' the name after the update.
+		If lstTimer IsNot Nothing Then
+			lstTimer.Stop()
+			RemoveHandler lstTimer.Tick, AddressOf Me.Timer_Tick
+			lstTimer.Dispose()
+		End If
 		lstTimer = New Timer()
 		lstTimer.Interval = 10
 		AddHandler lstTimer.Tick, AddressOf Me.Timer_Tick
@@ -239,6 +244,7 @@ L0:
         Dim brw As PLLIB.IBrowsable
         ' The timer is stopped first, so each scheduled rename runs only once.
         lstTimer.Stop()
+        lstTimer.Dispose()
         If lstExplore.FocusedItem IsNot Nothing Then
             brw = GetBrowseableObjectFromTag(lstExplore.FocusedItem.Tag, True)
             If lstExplore.FocusedItem IsNot Nothing Then
