@@ -238,7 +238,7 @@ Partial Friend Class frmIxsaNixAdmin
                 Else
                     ' Other editions get a localized error, which is handled by ErrorHandler like
                     ' any other failure.
-                    Err.Raise(vbObjectError, GLL("ERR_BULK_IMP_NOT_SUPPORTED", Nothing))
+                    Err.Raise(vbObjectError, Description:=GLL("ERR_BULK_IMP_NOT_SUPPORTED", Nothing))
                 End If
 
                 xRoot = Nothing
