@@ -12,6 +12,7 @@ Partial Friend Class frmIxsaNixAdmin
         'Covers catching stops Reactivating the form after start up. No new browser is invoked
         ' When launched via the Plugin the form can be called as many times as required.
         Static Handled As Boolean
+        Static RibbonBuilt As Boolean
 		Dim oSnapDetails As ISnapDetails
 		' Handled is a Static local, so it keeps its value across activations and AutoRun only
 		' fires on the first one.
@@ -41,7 +42,10 @@ Partial Friend Class frmIxsaNixAdmin
 
         Handled = True
 
-        If IsRibbonAsOpposedToOldToolbarInUse() Then
+        ' The ribbon is built once, on the first activation after Load: Load clears the bars, and
+        ' under Mono a child window can be activated before its Load has run.
+        If Not RibbonBuilt AndAlso mblnFormLoadHit AndAlso IsRibbonAsOpposedToOldToolbarInUse() Then
+            RibbonBuilt = True
 			CommandBars.AttachToWindow(Me.Handle.ToInt32)
 			LoadResources()
 			CommandBars.Icons = ImageManager.Icons
@@ -121,6 +125,7 @@ LocalError:
 	End Sub
 	Public Sub CloseLoadingCover()
         Me.Controls.Remove(gCoverPanel)
+        If gCoverPanel IsNot Nothing Then gCoverPanel.Dispose()
 	End Sub
 
 End Class
