@@ -517,8 +517,17 @@ LoadErr:
 
         Dim bmp As Bitmap = CType(image, Bitmap)
         Dim iconHandle As System.IntPtr = bmp.GetHicon()
-        Return System.Drawing.Icon.FromHandle(iconHandle)
+        Try
+            Using tmpIcon As Icon = System.Drawing.Icon.FromHandle(iconHandle)
+                Return CType(tmpIcon.Clone(), Icon)
+            End Using
+        Finally
+            ' The handle is a Windows icon handle only on Windows.
+            If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(iconHandle)
+        End Try
 
     End Function
+
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As System.IntPtr) As Boolean
 
 End Class
