@@ -132,7 +132,7 @@ StartProc:
 
     Private Function PerformPreCloseChecks()
 
-        PerformPreCloseChecks = Nothing
+        PerformPreCloseChecks = True
 
         If Parent Is Nothing Then
             Exit Function
@@ -142,8 +142,8 @@ StartProc:
 
             oParentForm = TryCast(Parent.Parent, mdiMain)
 
-            ' Gives Nothing when the form has no parent or the parent's parent is not an mdiMain.
-            PerformPreCloseChecks = oParentForm?.RunChildPreCloseChecks
+            ' Gives True when the form has no parent or the parent's parent is not an mdiMain.
+            If oParentForm IsNot Nothing Then PerformPreCloseChecks = oParentForm.RunChildPreCloseChecks
 
         End If
 
