@@ -311,9 +311,8 @@ cmdAddError:
 	
 	Private Function GetObjectGUITag() As Object
 		
-		' Both operands are evaluated because VB And does not short-circuit. The root fallback
-		' applies only when the explorer is hidden and nothing is focused.
-		If lstExplore.Visible = False And lstExplore.FocusedItem Is Nothing Then
+		' The root fallback applies whenever nothing is focused in the explorer.
+		If lstExplore.FocusedItem Is Nothing Then
 			' The fallback value is a two-element array of the root node and its ID, not a single
 			' object.
 			Return New Object() {moIxsaNixRootNode, moIxsaNixRootNode.ID}
