@@ -33,9 +33,9 @@ Friend Class frmLogin
                     For Each ctlX In Me.Controls
                         ' Moves every control up by the user name box height, converted
                         ' through twips, to close the gap left by the hidden row.
-                        ctlX.Top = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(ctlX.Top) - VB6.FromPixelsUserHeight(txtUserName.Height, 824.212, 93)))
+                        ctlX.Top = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(ctlX.Top) - VB6.PixelsToTwipsY(txtUserName.Height)))
                     Next ctlX
-                    Me.Height = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) - VB6.FromPixelsUserHeight(txtUserName.Height, 824.212, 93)))
+                    Me.Height = CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Me.Height) - VB6.PixelsToTwipsY(txtUserName.Height)))
                 Case eLoginModes.eUserLocked
                     txtUserName.ReadOnly = True
             End Select
@@ -89,8 +89,8 @@ Friend Class frmLogin
     ''' </summary>
     Public Sub CoverText(ByRef txtX As Object)
         On Error Resume Next
-        txtX.SelStart = 0
-        txtX.SelLength = Len(txtX.Text)
+        txtX.SelectionStart = 0
+        txtX.SelectionLength = Len(txtX.Text)
     End Sub
 
 End Class
