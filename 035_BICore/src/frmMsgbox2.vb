@@ -34,11 +34,11 @@ Friend Class frmMsgbox2
 
 
     Private Function GetPromptHeight(ByVal PromptText As String) As Integer
-        GetPromptHeight = TextRenderer.MeasureText(PromptText, Me.Font).Height
+        GetPromptHeight = PixelsToTwipsY(TextRenderer.MeasureText(PromptText, Me.Font).Height)
     End Function
 
     Private Function GetPromptWidth(ByVal PromptText As String) As Integer
-        GetPromptWidth = TextRenderer.MeasureText(PromptText, Me.Font).Width
+        GetPromptWidth = PixelsToTwipsX(TextRenderer.MeasureText(PromptText, Me.Font).Width)
     End Function
 
     Public Sub ShowMsgbox(ByVal Prompt As String, Optional ByVal Buttons As Msgbox2Style = Msgbox2Style.eOKOnly, Optional ByVal Title As String = "")
@@ -49,8 +49,8 @@ Friend Class frmMsgbox2
                 marrButtonResult(0) = Msgbox2Result.eOK
                 marrButtonText(0) = "OK"
 
-                ' This result stands if the form closes without a button press. Yes/No leaves
-                ' mResult unchanged.
+                ' This result stands if the form closes without a button press. Yes/No falls
+                ' back to No.
                 mResult = Msgbox2Result.eOK
             Case Msgbox2Style.eOKCancel
                 ReDim marrButtonResult(1)
@@ -68,6 +68,8 @@ Friend Class frmMsgbox2
                 marrButtonResult(1) = Msgbox2Result.eNo
                 marrButtonText(0) = GLL("HEAD_YES", Nothing)
                 marrButtonText(1) = GLL("HEAD_NO", Nothing)
+
+                mResult = Msgbox2Result.eNo
         End Select
 
 
