@@ -88,7 +88,7 @@ Friend Class frmPLErr
 	Public Sub SetHyperlinks()
         ' The URL is built from the text boxes at the moment of the call, so call this after they
         ' are filled. It replaces the label link set in Load.
-        HyperlinkControlToEvdavia(lblInfoBase, ToolTip1, "", GSesh("HTTPServer") & "/article.asp?" & "CODE=ExecErr" & "&Source=" & "SW" & "&SOL_ID=" & GSesh("SolutionID") & "&Num=" & txtErrNum.Text & "&Desc=" & txtDesc.Text & "&Src=" & txtSource.Text & "&DrvErr=" & txtNativeError.Text & "&SQLState=" & txtSQLState.Text & "&EngVer=" & AppVersion())
+        HyperlinkControlToEvdavia(lblInfoBase, ToolTip1, "", GSesh("HTTPServer") & "/article.asp?" & "CODE=ExecErr" & "&Source=" & "SW" & "&SOL_ID=" & GSesh("SolutionID") & "&Num=" & System.Uri.EscapeDataString(txtErrNum.Text) & "&Desc=" & System.Uri.EscapeDataString(txtDesc.Text) & "&Src=" & System.Uri.EscapeDataString(txtSource.Text) & "&DrvErr=" & System.Uri.EscapeDataString(txtNativeError.Text) & "&SQLState=" & System.Uri.EscapeDataString(txtSQLState.Text) & "&EngVer=" & AppVersion())
         HyperlinkControlToEvdavia(imgInfoBAse, ToolTip1, "", GSesh("UpdateServerDomain"))
 	End Sub
 	
