@@ -426,6 +426,10 @@ GetLookup_Err:
         Call status("")
         fraParam(0).BringToFront()
 
+        ' When only the values are asked for, the failure goes to the caller, which reports it.
+        If JustReturnValues Then
+            Err.Raise(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext)
+        End If
         ' A message containing the USER_CANCELLED text means the user backed out of a picker, so
         ' it is dropped without being reported.
         If InStr(UCase(Err.Description), UCase(strCancelMsg)) <= 0 Then
@@ -544,13 +548,8 @@ GetLookup_Err:
         Dim intFieldSpacing As Integer
         Dim ctl As System.Windows.Forms.Control
 
-        ' Only the direction of the change is used; each call shifts by one unit whatever the
-        ' distance.
-        If cl > newScrollValue Then
-            intDeltaFactor = -1
-        Else
-            intDeltaFactor = 1
-        End If
+        ' Each call shifts by as many units as the scroll value moved, in either direction.
+        intDeltaFactor = newScrollValue - cl
 
         ' One parameter's height in twips. Each scroll unit moves controls a fifth of it, matching
         ' the five units per parameter set in SizeToFit; e.g. a 19-pixel box and a 13-pixel label
@@ -591,10 +590,12 @@ GetLookup_Err:
         ' brought into view. Maximum - LargeChange + 1 is the highest value a user can scroll to.
         Do While (VB6.PixelsToTwipsY(txtSelect(index).Top) + VB6.PixelsToTwipsY(txtSelect(index).Height)) > VB6.PixelsToTwipsY(fraParamBoxes.Height) And scrParams.Value < ((scrParams.Maximum - scrParams.LargeChange) + 1)
             scrParams.Value = scrParams.Value + 1
+            Call scrParams_Change(scrParams.Value)
         Loop
 
         Do While VB6.PixelsToTwipsY(lblSelect(index).Top) < 0 And scrParams.Value > scrParams.Minimum
             scrParams.Value = scrParams.Value - 1
+            Call scrParams_Change(scrParams.Value)
         Loop
 
 
