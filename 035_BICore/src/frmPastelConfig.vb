@@ -26,8 +26,8 @@ Friend Class frmPastelConfig
             ' name in that case anyway.
             .Text = IIf(bChecked, GSesh.Item("PervasiveServer"), "")
             .ReadOnly = Not bChecked
-            .Enabled = False
-            .BackColor = System.Drawing.ColorTranslator.FromOle(IIf(True, System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control), System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.White)))
+            .Enabled = bChecked
+            .BackColor = System.Drawing.ColorTranslator.FromOle(IIf(Not bChecked, System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control), System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.White)))
         End With
 
         chkSave.CheckState = chkPervasiveServer.CheckState
