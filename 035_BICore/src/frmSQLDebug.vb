@@ -236,15 +236,23 @@ Friend Class frmSQLDebug
                 oData.ConnectionString = oCon.ConnectionString
 
                 ' An empty script runs nothing, but the connection is still disconnected below.
+                Dim lngBatchErr As Integer = 0
+                Dim strBatchSrc As String = "", strBatchDesc As String = ""
                 If SQL > "" Then
                     Dim arrSQL
                     ' The script is split on ">>" after comments are removed. "A >> B" becomes the
                     ' batch "A " and " B".
                     arrSQL = Split(RemoveScriptComments(SQL), ">>")
 
+                    On Error Resume Next
                     oData.ExecConditionalTransactionBatch(arrSQL, False, "Progress", False, "", False, False, 0, False)
+                    lngBatchErr = Err.Number
+                    strBatchSrc = Err.Source
+                    strBatchDesc = Err.Description
+                    On Error GoTo L1
                 End If
                 oData.DisConnect()
+                If lngBatchErr <> 0 Then Err.Raise(lngBatchErr, strBatchSrc, strBatchDesc)
                 oData = Nothing
                 stsInfo.Items("ROWS").Text = ""
                 oCon = Nothing
@@ -257,13 +265,21 @@ Friend Class frmSQLDebug
                 Dim oData As CData = New CData
                 oData.ConnectionString = oCon.ConnectionString
 
+                Dim lngBatchErr As Integer = 0
+                Dim strBatchSrc As String = "", strBatchDesc As String = ""
                 If SQL > "" Then
                     Dim arrSQL
                     arrSQL = Split(RemoveScriptComments(SQL), ">>")
 
+                    On Error Resume Next
                     oData.ExecConditionalTransactionBatch(arrSQL, False, "Progress", False, "", False, False, 0, False)
+                    lngBatchErr = Err.Number
+                    strBatchSrc = Err.Source
+                    strBatchDesc = Err.Description
+                    On Error GoTo L1
                 End If
                 oData.DisConnect()
+                If lngBatchErr <> 0 Then Err.Raise(lngBatchErr, strBatchSrc, strBatchDesc)
                 oData = Nothing
                 stsInfo.Items("ROWS").Text = ""
                 oCon = Nothing
@@ -635,7 +651,7 @@ L0:
                     Else
                         intSearchStart = mctrlEdit.SelectionStart
                     End If
-                    If intSearchStart > 0 Then
+                    If intSearchStart > 0 Or (Not bResetSelectionStarts And mctrlEdit.SelectionLength > 0) Then
                         ' InStr positions are 1-based, so SelectionStart + 1 is where the current
                         ' match begins. Adding 2 starts one character after it. For a match
                         ' selected at 10, the search resumes at 12, so the same match is not found
@@ -799,13 +815,13 @@ L0:
 
 
     Public Sub mnuToExcel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuToExcel.Click
-        ' Both menu items flip the current output mode, whichever one is clicked.
-        TogglePanes(Not mblnResultsToExcel)
+        ' Each menu item selects its own output mode.
+        TogglePanes(True)
     End Sub
 
 
     Public Sub mnuToScreen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuToScreen.Click
-        TogglePanes(Not mblnResultsToExcel)
+        TogglePanes(False)
     End Sub
 
     Private Sub oRender_Error_Renamed(ByVal Description As String, ByVal Number As Integer, ByVal Continue_Renamed As Boolean) Handles oRender.Error
