@@ -210,11 +210,11 @@ Friend Class frmTimer
 						If mstrCallBackProc = "RunReport" Then
 							'UPGRADE_ISSUE: Late bound object could not be resolved to a member. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							'UPGRADE_WARNING: Couldn't resolve default property of object arrParameters. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-							mobjCallbackObj.RunReport(arrParameters(lngIdx + 1), arrParameters(lngIdx + 2), arrParameters(lngIdx + 3), arrParameters(lngIdx + 4), arrParameters(lngIdx + 5), arrParameters(lngIdx + 6), arrParameters(lngIdx + 7), arrParameters(lngIdx + 8), arrParameters(lngIdx + 9))
+							mobjCallbackObj.RunReport(arrParameters(lngIdx), arrParameters(lngIdx + 1), arrParameters(lngIdx + 2), arrParameters(lngIdx + 3), arrParameters(lngIdx + 4), arrParameters(lngIdx + 5), arrParameters(lngIdx + 6), arrParameters(lngIdx + 7), arrParameters(lngIdx + 8), arrParameters(lngIdx + 9))
 						ElseIf mstrCallBackProc = "RunReportRequest" Then 
 							'UPGRADE_ISSUE: Late bound object could not be resolved to a member. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							'UPGRADE_WARNING: Couldn't resolve default property of object arrParameters. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-							mobjCallbackObj.RunReportRequest(arrParameters(lngIdx + 1), arrParameters(lngIdx + 2), arrParameters(lngIdx + 3), arrParameters(lngIdx + 4), arrParameters(lngIdx + 5), arrParameters(lngIdx + 6), arrParameters(lngIdx + 7), arrParameters(lngIdx + 8), arrParameters(lngIdx + 9))
+							mobjCallbackObj.RunReportRequest(arrParameters(lngIdx), arrParameters(lngIdx + 1), arrParameters(lngIdx + 2), arrParameters(lngIdx + 3), arrParameters(lngIdx + 4), arrParameters(lngIdx + 5), arrParameters(lngIdx + 6), arrParameters(lngIdx + 7), arrParameters(lngIdx + 8), arrParameters(lngIdx + 9))
 						Else
 							'UPGRADE_ISSUE: Late bound object could not be resolved to a member. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 							'UPGRADE_WARNING: Couldn't resolve default property of object arrParameters. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -248,6 +248,7 @@ ErrHandler:
 			'UPGRADE_ISSUE: Late bound object could not be resolved to a member. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			'UPGRADE_WARNING: Couldn't resolve default property of object arrParameters. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			mobjCallbackObj.RaiseRequestError(arrParameters(lngIdx), Err.Number, Err.Description)
+			Me.Close()
 		Else
 			' A return value of 4 makes Resume re-run the statement that raised the error, which
 			' may repeat the callback. Any other value falls through and closes the form.
