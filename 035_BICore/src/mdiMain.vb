@@ -231,7 +231,11 @@ ErrorHandler:
 
 
             Item.SubItems.Item(4).Text = CStr(lngHandle)
-            Item.SubItems.Add(CStr(pProcExitCode))
+            If Item.SubItems.Count > 5 Then
+                Item.SubItems.Item(5).Text = CStr(pProcExitCode)
+            Else
+                Item.SubItems.Add(CStr(pProcExitCode))
+            End If
             'If we have got a problem then close down the automation object immediately
             'and loop through invalidating the report's run status. (We need to do this else
             'objects stay in memory and if you run the report again, it appears - on the surface to have
@@ -246,9 +250,10 @@ ErrorHandler:
                 ' Items whose handle is zero or whose exit code is 0 or 1 are only recorded here.
                 ' They are removed after the loop, because removing them inside the For Each would
                 ' change the collection being enumerated.
-                vntDelIndex(UBound(vntDelIndex)) = Item.Index
+                vntDelIndex(UBound(vntDelIndex)) = Item
+                If lngHandle <> 0 Then CloseHandle(lngHandle)
             Else
-                ' Only items that stay in the list get their handle closed here. The next tick
+                ' Items that stay in the list get their handle closed here as well. The next tick
                 ' calls GetProcessHandle again.
                 CloseHandle(lngHandle)
             End If
@@ -268,10 +273,10 @@ ErrorHandler:
 
 
         If IsArray(vntDelIndex) Then
-            ' Remove from the highest index down so earlier indices stay valid
+            ' Remove each recorded item that is still in the list
             For i = UBound(vntDelIndex) To 0 Step -1
-                If Me.lstExplore.Items.Count > i Then
-                    Me.lstExplore.Items.RemoveAt(vntDelIndex(i))
+                If Me.lstExplore.Items.Contains(CType(vntDelIndex(i), System.Windows.Forms.ListViewItem)) Then
+                    Me.lstExplore.Items.Remove(CType(vntDelIndex(i), System.Windows.Forms.ListViewItem))
 
                 End If
             Next
