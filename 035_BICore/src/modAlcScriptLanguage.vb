@@ -32,7 +32,7 @@ Module modAlcScriptLanguage
         'check for the first string
         nLoc = rtb.Find(sFindString, 0, RichTextBoxFinds.NoHighlight)
 
-        While nLoc > 0
+        While nLoc >= 0
             'set the new start location
             rtb.SelectionStart = nLoc
             rtb.SelectionLength = nFindLen
@@ -64,7 +64,7 @@ Module modAlcScriptLanguage
 
         If intIndex > 0 Then
 
-            intIndex2 = InStr(Script, "*/")
+            intIndex2 = InStr(intIndex + 1, Script, "*/")
             ' The search starts one character past the opener, so the opener itself is never found
             ' again.
             intIndex3 = InStr(intIndex + 1, Script, "/*")
