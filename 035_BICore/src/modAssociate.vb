@@ -8,6 +8,7 @@ Module modAssociate
 #Region "Constant Declarations"
     Private Declare Unicode Function RegCreateKey Lib "advapi32.dll" Alias "RegCreateKeyW" (ByVal hKey As IntPtr, ByVal lpSubKey As String, ByRef phkResult As IntPtr) As Integer
     Private Declare Unicode Function RegSetValue Lib "advapi32.dll" Alias "RegSetValueW" (ByVal hKey As IntPtr, ByVal lpSubKey As String, ByVal dwType As UInteger, ByVal lpData As String, ByVal cbData As UInteger) As Integer
+    Private Declare Function RegCloseKey Lib "advapi32.dll" (ByVal hKey As IntPtr) As Integer
 
     Private Const ERROR_SUCCESS As Short = 0
     Private Const ERROR_BADDB As Short = 1
@@ -44,6 +45,7 @@ Module modAssociate
         KeyValue = strApp
         Lret = RegCreateKey(CType(HKEY_CLASSES_ROOT, IntPtr), KeyName, KeyHandle)
         Lret = RegSetValue(KeyHandle, "", REG_SZ, KeyValue, 0)
+        RegCloseKey(KeyHandle)
 
         ' The extension's default value names the application key, which is how the shell links
         ' the extension to the command set below.
@@ -51,13 +53,15 @@ Module modAssociate
         KeyValue = strApp
         Lret = RegCreateKey(CType(HKEY_CLASSES_ROOT, IntPtr), KeyName, KeyHandle)
         Lret = RegSetValue(KeyHandle, "", REG_SZ, KeyValue, 0)
+        RegCloseKey(KeyHandle)
 
         KeyName = strApp
-        ' The shell replaces %1 with the opened file's path, e.g. "C:\App\x.exe %1" for strEXE
-        ' "C:\App\x.exe".
-        KeyValue = strEXE & " %1"
+        ' The shell replaces %1 with the opened file's path, e.g. "C:\App\x.exe" "%1" for strEXE
+        ' C:\App\x.exe. Both are quoted so that paths with spaces stay whole.
+        KeyValue = """" & strEXE & """ ""%1"""
         Lret = RegCreateKey(CType(HKEY_CLASSES_ROOT, IntPtr), KeyName, KeyHandle)
         Lret = RegSetValue(KeyHandle, "shell\open\command", REG_SZ, KeyValue, MAX_PATH)
+        RegCloseKey(KeyHandle)
     End Sub
 #End Region
 
