@@ -46,6 +46,8 @@ Module modBLOB
         Dim bytData() As Byte
         Dim intOffset As Integer
         Dim movFile As System.IO.FileStream
+        Dim utfDecoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
+        Dim chrData() As Char
 
         movFile = New System.IO.FileStream(FName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
@@ -102,7 +104,9 @@ Module modBLOB
                                 intOffset = intOffset + BLOCK_SIZE
                             End If
                             ' Text fields receive the file bytes decoded as UTF-8.
-                            fld.AppendChunk(System.Text.Encoding.UTF8.GetString(bytData))
+                            ReDim chrData(utfDecoder.GetCharCount(bytData, 0, bytData.Length, intOffset = intFileSize) - 1)
+                            utfDecoder.GetChars(bytData, 0, bytData.Length, chrData, 0, intOffset = intFileSize)
+                            fld.AppendChunk(New String(chrData))
                         Loop
 
                     Else
