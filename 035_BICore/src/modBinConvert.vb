@@ -32,7 +32,7 @@ Module modBinConvert
             HexVal = Hex(value) & HexVal
         Next
         ' With bit 31 set the result is negative: "1" followed by 31 zeros gives -2147483648.
-        BinaryToLong = CInt("&H" & HexVal)
+        BinaryToLong = System.Convert.ToInt32(HexVal, 16)
     End Function
 
     ''' <summary>
