@@ -1,5 +1,7 @@
 Module modBranding
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
 #Region " - DB wrapper Routines"
 
 
@@ -82,14 +84,17 @@ Module modBranding
         ' database.
         If IsBICore() And modCommonExtensions.IsIn(New Object() {"icon_rmng"}, FieldName) Then
             PicX = GIntegrator.ReportManagerIconIDisp
+            BrandingBlobToPicture = True
         ElseIf htmPath > "" And DoesFileExist(htmPath, False) Then
             PicX = System.Drawing.Image.FromFile(htmPath)
+            BrandingBlobToPicture = True
         Else
             rs = GetBrandInfoType()
             ' A null field leaves PicX unchanged.
             If Not IsDBNull(rs.Fields(FieldName).Value) Then
                 fld = rs.Fields(FieldName)
                 BlobToPicture(fld, PicX)
+                BrandingBlobToPicture = True
             End If
         End If
 
@@ -133,7 +138,10 @@ Module modBranding
         ' The cast requires a Bitmap, so any other Image type throws InvalidCastException.
         Dim bmpSource As Bitmap = CType(imgSource, Bitmap)
         Dim hicon As IntPtr = bmpSource.GetHicon()
-        ImageToIcon = System.Drawing.Icon.FromHandle(hicon)
+        Dim tmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hicon)
+        ImageToIcon = CType(tmpIcon.Clone(), System.Drawing.Icon)
+        tmpIcon.Dispose()
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hicon)
     End Function
     Public Sub AboutEvdavia(Optional ByRef ParentForm As Object = Nothing)
         GIntegrator.ShowAboutScreen()
@@ -144,10 +152,10 @@ Module modBranding
         Dim frmX As New frmAboutIntegration
 
         frmX.StartPosition = FormStartPosition.CenterScreen
-        frmAboutIntegration.ShowDialog()
-        frmAboutIntegration.Dispose()
+        frmX.ShowDialog()
+        frmX.Dispose()
 
-        frmAboutIntegration = Nothing
+        frmX = Nothing
     End Sub
 
     ''' <summary>
