@@ -16,6 +16,7 @@ Module modCalculator
 	Private Function EvaluatePostfix(ByRef Expression As String) As Double
 		Dim i As Short
 		Dim ops As Double
+		Stack.Clear()
 		' Replace makes a single pass, so a run of three spaces still leaves two.
 		Expression = Replace(Expression, "  ", " ")
 		Dim Exprr As String
