@@ -254,7 +254,8 @@ Module modCommonResources
                         If Not intCnt > UBound(arrTranslations) Then
                             ' Translated text is trimmed because the split marker has no spaces,
                             ' so each piece keeps the spaces around the marker.
-                            arrColumns(2) = Trim(arrTranslations(intCnt))
+                            arrColumns(2) = Replace(Replace(Trim(arrTranslations(intCnt)), vbCrLf, " \n\l "), vbLf, " \n\l ")
+                            arrColumns(2) = Replace(Replace(arrColumns(2), "\,", ","), ",", "\,")
                         Else
 
                             'Fallback ';-) Translater hated something
@@ -268,7 +269,8 @@ Module modCommonResources
                         arrColumns(2) = Replace(arrColumns(2), ",", "\,")
                     Else
                         If Not intCnt > UBound(arrTranslations) Then
-                            arrColumns(2) = Trim(arrTranslations(intCnt))
+                            arrColumns(2) = Replace(Replace(Trim(arrTranslations(intCnt)), vbCrLf, " \n\l "), vbLf, " \n\l ")
+                            arrColumns(2) = Replace(Replace(arrColumns(2), "\,", ","), ",", "\,")
                         Else
 
                             'Fallback ';-) Translator hated something
