@@ -18,7 +18,7 @@ Module modCompress
 
         Dim CMDLine As String
         CMDLine =
-            ExpandEXE & " " & """" & CABFile & """ " &
+            """" & ExpandEXE & """ " & """" & CABFile & """ " &
             IIf(ExpandAllIfMultiFileCAB, "-F:* ", "") & """" & DestFile & """"
         ' Any non-empty OutputRedirectionFile appends a shell redirection; an empty one adds
         ' nothing.
@@ -27,7 +27,11 @@ Module modCompress
         'use expand.exe
         Dim ExitCode As Integer
 
-        ExitCode = ShellAndWait(CMDLine, AppWinStyle.Hide)
+        If OutputRedirectionFile > "" Then
+            ExitCode = ShellAndWait(Environ("comspec") & " /c """ & CMDLine & """", AppWinStyle.Hide)
+        Else
+            ExitCode = ShellAndWait(CMDLine, AppWinStyle.Hide)
+        End If
 
 
         Dim ExitCodeDescription As String
@@ -84,7 +88,7 @@ Module modCompress
         ' selects the CabArc syntax with the archive named before the input.
         If InStr(UCase(CompressEXE), "CABARC.EXE") Then
             CABMethod = True
-            CMDLine = """" & CompressEXE & """ N " & """" & CompressedFile & """ " & ToCompress
+            CMDLine = """" & CompressEXE & """ N " & """" & CompressedFile & """ """ & ToCompress & """"
         Else
             CMDLine = """" & CompressEXE & """ """ & ToCompress & """ """ & CompressedFile & """"
         End If
@@ -166,7 +170,7 @@ Module modCompress
 
 
         Dim strDir As String
-        Dim pos, startpos, endpos As Short
+        Dim pos, startpos, endpos As Integer
         Dim tmp As String
         Dim CabContents As Object
 
@@ -186,8 +190,7 @@ Module modCompress
         Do While pos
 
             startpos = pos + Len(CABFile & ":")
-            ' An entry runs up to the next carriage return. Positions are Short, so a listing over
-            ' 32,767 characters overflows.
+            ' An entry runs up to the next carriage return.
             endpos = InStr(pos, strDir, vbCr, vbBinaryCompare)
 
             tmp = Mid(strDir, startpos, endpos - startpos)
@@ -231,8 +234,8 @@ Module modCompress
 
         Dim fn As Integer = FreeFile()
 
-        ' Errors from CompressFile are suppressed, so this sub never reports a failed compression.
-        On Error Resume Next
+        ' Errors from CompressFile are passed on to the caller.
+        On Error GoTo 0
 
         oALCOMP.CompressFile(SrcFile, EncKey)
 
