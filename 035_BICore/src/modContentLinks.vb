@@ -246,7 +246,7 @@ Module modContentLinks
         Else
             WebsiteForumName = GetContentURL("ForumAlias", _
                                              IsAllarixBI, _
-                                             "Contact Us", _
+                                             "User Forum", _
                                              GLOB.AXLentAdmin.GetLabel("EVDAVIA_FORUM_WEB_SITE_ALIAS", Nothing))
         End If
     End Function
