@@ -235,10 +235,10 @@ Function UserSelectMYOBODBCDriver() As String
             For lngCount = LBound(vSplit) To UBound(vSplit)
 
                 ' Text before the first "=" becomes the key and text after the last "=" becomes
-                ' the item. A line without "=" maps to itself. A key that repeats makes
-                ' Collection.Add throw.
+                ' the item. A line without "=" maps to itself. Blank keys and keys that repeat
+                ' are skipped, so the first entry for a driver is kept.
                 vAlias = Split(vSplit(lngCount), "=")
-                If IsArray(vAlias) Then
+                If IsArray(vAlias) AndAlso Len(vAlias(LBound(vAlias))) > 0 AndAlso Not IsInCollection(DriverAlliasCollection, vAlias(LBound(vAlias))) Then
                     If gblnTracing Then Call TraceLogMsg("ADD ALIAS : " & vAlias(UBound(vAlias)) & " : " & vAlias(LBound(vAlias)), "REP STATUS")
                     DriverAlliasCollection.Add(vAlias(UBound(vAlias)), vAlias(LBound(vAlias)))
 
