@@ -47,6 +47,7 @@ Module modDotNetAddOns
        Dim schedulerTool As Object
 
        schedulerTool = GetSchedulerToolObject()
+       If schedulerTool Is Nothing Then Exit Sub
 
 
      With schedulerTool
@@ -59,7 +60,7 @@ Module modDotNetAddOns
        Dim objScheduler As Object
 
        objScheduler = GetSchedulerToolObject()
-       GetUserSelectScheduleDetails = objScheduler.GetUserSelectScheduleDetails
+       If Not objScheduler Is Nothing Then GetUserSelectScheduleDetails = objScheduler.GetUserSelectScheduleDetails
        objScheduler = Nothing
 
    End Function
