@@ -193,7 +193,7 @@ NextPT:
             .Add(GetEvdaviaScriptCommand("MSG", "#MSG# %1" & vbNewLine & ">>", New Object() {"Message to Display"}, "Displays a specified message on the screen", "#MSG# Test Message."))
             .Add(GetEvdaviaScriptCommand("SQL", "#SQL# %1" & vbNewLine & ">>", New Object() {"SQL Statement"}, "Executes a SQL Statement against the Database", "#SQL# UPDATE prices SET prices.special = 100 FROM prices"))
             .Add(GetEvdaviaScriptCommand("IF", "#IF# {%1}={%2} #THEN#" & vbNewLine & "  /*Command to execute here */" & vbNewLine & ">>", New Object() {"Condition1", "Condition2"}, "Executes a command if evaluation Condition returns true", "#IF# {@VAR@}={5} #THEN#"))
-            .Add(GetEvdaviaScriptCommand("THEN", "IF# {%1}={%2} #THEN#" & vbNewLine & "  /*Command to execute here */" & vbNewLine & ">>", Nothing, "Used after the conditions in an IF statement", "#IF# {@VAR@}={5} #THEN#"))
+            .Add(GetEvdaviaScriptCommand("THEN", "#IF# {%1}={%2} #THEN#" & vbNewLine & "  /*Command to execute here */" & vbNewLine & ">>", Nothing, "Used after the conditions in an IF statement", "#IF# {@VAR@}={5} #THEN#"))
             .Add(GetEvdaviaScriptCommand("GOTO", "#GOTO# LAB_%1" & vbNewLine & ">>", New Object() {"Defined Label to Go To"}, "Forces Execution to resume at a specified Label (defined using #LABEL#)", "#GOTO# LABEL_1"))
             .Add(GetEvdaviaScriptCommand("LABEL", ":LAB_%1" & vbNewLine & ">>", New Object() {"Label Name"}, "A Label to be used in conjunction with GOTO command", ":LAB_1"))
 
@@ -303,6 +303,7 @@ NextPT:
             End If
         End With
         Temp.Close()
+        Temp.Dispose()
         Temp = Nothing
     End Function
 
@@ -330,9 +331,9 @@ NextPT:
         ' An optional "{CUSTERR:text}" sets the error message. Anything before it and the tag
         ' itself are dropped from the SQL.
         x1 = InStr(strTempSQL, "{CUSTERR:")
+        x2 = InStr(x1 + 1, strTempSQL, "}")
 
-        If x1 > 0 Then
-            x2 = InStr(x1 + 1, strTempSQL, "}")
+        If x1 > 0 And x2 > 0 Then
             ' For "{CUSTERR:Missing %1}SELECT * FROM t", x1 = 1, so the text starts at 10 and the
             ' message is "Missing %1".
             strCustErr = Mid(strTempSQL, x1 + Len("{CUSTERR:"), x2 - (x1 + Len("{CUSTERR:")))
