@@ -1029,6 +1029,9 @@ L0:
 				Case F_REP_CONSOLIDATOR
 					GetFeatureOrUnsupportedValue = False
 					
+				Case F_CON_TYP_ADD_METHOD
+					GetFeatureOrUnsupportedValue = ""
+					
 				Case F_REP_RUN_ADDINS
 					GetFeatureOrUnsupportedValue = ""
 					
