@@ -149,33 +149,33 @@ Module modGUI
 
             lngIndex = .ListIndex
 
-            ' The upper bound allows an insert position equal to ListCount, which AddItem accepts
-            ' as the end of the list.
-            If (lngIndex + PositionIncr < 0 Or lngIndex + PositionIncr >= .ListCount + 1) Then
+            ' The target position must lie within the list. A downward move inserts one past it,
+            ' which AddItem accepts as the end of the list when it equals ListCount.
+            If (lngIndex + PositionIncr < 0 Or lngIndex + PositionIncr >= .ListCount) Then
                 Exit Sub
             End If
 
             'store data on selected item
             strDataTemp = .Selected(lngIndex)
-            'Insert a duplicate item after the currently selected item (the item to be moved)
-            lstX.AddItem(, lngIndex + PositionIncr)
+            'Insert a duplicate of the currently selected item (the item to be moved) at its new position
+            lstX.AddItem(, lngIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0))
             'copy multipe cols data into duplicate
             For intCounter = 0 To lstX.ColumnCount - 1
                 ' For a negative increment the new row is inserted above the original, which
                 ' pushes the original down to lngIndex + 1. Moving index 2 by -1 inserts at 1 and
                 ' then reads the original from 3. Null cells are left empty in the copy.
                 If Not IsDBNull(lstX.List(lngIndex + IIf(PositionIncr > 0, 0, 1), intCounter)) Then 'changed from lstx.list(lngindex,intcounter) 03.05.2004
-                    lstX.List(lngIndex + PositionIncr, intCounter) = lstX.List(lngIndex + IIf(PositionIncr > 0, 0, 1), intCounter)
+                    lstX.List(lngIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0), intCounter) = lstX.List(lngIndex + IIf(PositionIncr > 0, 0, 1), intCounter)
                 End If
             Next
 
             'Switch the seleced property so after the items are switched the new position is selected to preserve the highlighted bar
-            .Selected(lngIndex + PositionIncr) = strDataTemp
+            .Selected(lngIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0)) = strDataTemp
             'Finally remove the now duplicated original selected item.
             .RemoveItem(lngIndex + IIf(PositionIncr > 0, 0, 1))
             ' For a positive increment the original sat above the copy, so its removal shifts the
-            ' copy up by one. Index 2 moved by 3 is inserted at 5 and ends at 4.
-            .ListIndex = lngIndex + IIf(PositionIncr > 0, PositionIncr - 1, PositionIncr)
+            ' copy up by one. Index 2 moved by 3 is inserted at 6 and ends at 5.
+            .ListIndex = lngIndex + PositionIncr
         End With
 
     End Sub
@@ -246,7 +246,7 @@ Module modGUI
         If AliasData Is Nothing Then
             For Each FieldID In Data.Fields
                 ' The ID field is skipped here because it already has the first column.
-                If FieldID.Name <> IDFieldName Or FieldID.Name = "" Then
+                If (UCase(FieldID.Name) <> UCase(IDFieldName) Or FieldID.Name = "") And (IsIn(FieldNames, FieldID.Name) Or IsNothing(FieldNames)) Then
                     intColCount = intColCount + 1
                     ' LimitCols counts non-ID columns, and the column that brings the count up to
                     ' LimitCols is not added. With LimitCols = 3, two data columns are added and
@@ -317,7 +317,7 @@ Module modGUI
                 If DescFieldName = "" Then
                     UseText = RowCounter
                 Else
-                    If Not IDFieldName = "" Then
+                    If Not DescFieldName = "" Then
                         UseText = Trim(Data.Fields.Item(DescFieldName).Value)
                     End If
                 End If
@@ -397,11 +397,11 @@ Module modGUI
 
         Dim intCounter As Integer
 
-        For intCounter = 1 To lstX.Columns.Count
+        For intCounter = 0 To lstX.Columns.Count - 1
 
             ' This matches the column Name, which is the key set when columns are added with keys.
             If lstX.Columns.Item(intCounter).Name = SubItemName Then
-                GetSubItemIndex = intCounter - 1
+                GetSubItemIndex = intCounter
                 Exit Function
             Else
                 GetSubItemIndex = -1
@@ -414,8 +414,9 @@ Module modGUI
 
         Dim intCounter As Integer
 
-        ' This matches the visible header text. With no columns the loop does not run and 0 is
+        ' This matches the visible header text. With no columns the loop does not run and -1 is
         ' returned.
+        GetColumnHeaderIndex = -1
         For intCounter = 0 To lstX.Columns.Count - 1
 
             If lstX.Columns.Item(intCounter).Text = ColumnHeaderText Then
