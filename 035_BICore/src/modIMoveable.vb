@@ -7,7 +7,7 @@ Friend Module modIMoveable
     ''' <summary>
     ''' Returns the new parent ID for a generic move, the ActionMove result otherwise, or 0 when no
     ''' destination is chosen. ParentBackLevel 1 uses the parent and 2 uses the grandparent. Any
-    ''' other value leaves DestObj Nothing. A DestintaionObjectID of -1 means the user is asked.
+    ''' other value leaves DestObj Nothing. A DestintaionObjectID of -1 means the user is asked, unless DestObj is Nothing.
     ''' </summary>
     Public Function MoveIMoveable(ByRef ObjMove As PLLIB.IMoveable, Optional ByVal ParentBackLevel As Integer = 1, Optional ByVal DestintaionObjectID As Integer = -1) As Integer
         Dim Farr As Object
@@ -35,7 +35,9 @@ Friend Module modIMoveable
             ' -1 marks "no parent at that level" for ActionMove.
             SrcParentObjId = -1
         End If
-        If DestintaionObjectID = -1 Then
+        If DestintaionObjectID = -1 AndAlso DestObj Is Nothing Then
+            Res = -1
+        ElseIf DestintaionObjectID = -1 Then
             ' Builds a fresh object of the current parent's type, so the picker lists candidate
             ' parents of the same kind.
             DestTypName = TypeName(DestObj)
