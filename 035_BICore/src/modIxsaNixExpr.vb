@@ -92,7 +92,7 @@ Module modIxsaNixExpr
             ' the meaning of saved expressions; eSQLExpr is 0, not eRawField.
             .Fields("is_raw_field").Value = eExprTye
             .Fields("lookup_type").Value = LookupType
-            .Fields("Lookup").Value = ""
+            .Fields("Lookup").Value = LookupText
             .Update()
             If IsArray(ExprIDs) Then ReDim Preserve ExprIDs(UBound(ExprIDs) + 1) Else ReDim ExprIDs(0)
             ' The new ID is read from the recordset after Update. The function returns a
@@ -149,7 +149,11 @@ Module modIxsaNixExpr
         If ReturnArray Then
             ' With no parameters, VarList is empty, so this gives an empty array and the string
             ' branch gives "".
-            GetPassThroughVariableList = Split(VarList, "|~~~|")
+            If VarList = "" Then
+                GetPassThroughVariableList = New String() {}
+            Else
+                GetPassThroughVariableList = Split(VarList, "|~~~|")
+            End If
         Else
             GetPassThroughVariableList = Replace(VarList, "|~~~|", ", ")
         End If
