@@ -240,6 +240,9 @@ Module modIxsaNixRender
                 GLOB.AXLentAdmin.Errors("OPEN_XML_RENDERING_COMPONENT_PROBLEM").RaiseMe(New Object() {"Evdavia Open XML Rendering Components", ErrorDescription})
             End If
         Else
+            If RaiseErrorIfCant Then
+                On Error GoTo 0
+            End If
             ' Outside the IDE the caller gets the instance from GetNewAppDomainInstance, and the
             ' creating object is closed.
             If RunningInIDE() Then
