@@ -205,9 +205,9 @@ Module modIxsaNixReport
             ' A name without a folder is stored short and resolved under DefaultCubeFilePath. A
             ' name with a folder is stored with its full path.
             If Not strPath > "" Then
-                strOldTemplate = GSesh.Item("DefaultCubeFilePath") & strOldTemplateShortName
+                strOldTemplate = WrapPath(GSesh.Item("DefaultCubeFilePath")) & strOldTemplateShortName
                 strNewShortName = strNewTemplate
-                strNewTemplate = GSesh.Item("DefaultCubeFilePath") & strNewTemplate
+                strNewTemplate = WrapPath(GSesh.Item("DefaultCubeFilePath")) & strNewTemplate
                 bAbsCUB = False
             Else
                 strOldTemplate = WrapPath(strPath) & strOldTemplateShortName
