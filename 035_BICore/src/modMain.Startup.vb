@@ -466,7 +466,7 @@ Partial Module modMain
 
         ' MAKE AUTOCONNECT PASSWORD VISIBLE AS THE WAY WE DETERMINE IF THE USER GOT THE PASSWORD WRONG
         ' BUT COULD CONNECT TO THE SERVER
-        GSesh.Item("ShowAutoConnectPassword") = CBool(MapBlank(GAPP.Item("ShowAutoConnectUser", "ShowAutoConnectPassword"), 0))
+        GSesh.Item("ShowAutoConnectPassword") = CBool(MapBlank(GAPP.Item("ShowAutoConnectPassword", "Publisher"), 0))
 
         ' This must stay after 178, because the default cube folder is built from ServerPath.
         GSesh.Item("DefaultCubeFilePath") = MapBlank(GAPP.Item("DefaultCubeFilePath", "Cube"), GSesh.Item("ServerPath") & "Cubes\")
@@ -650,7 +650,7 @@ Partial Module modMain
             eLaunchMode = eRunMode.eSerialise
             SetTraceMode(strCmdLineString)
 
-        ElseIf Left(UCase(strCmdLineString), 9) = "SETPATHS" Then
+        ElseIf Left(UCase(strCmdLineString), 8) = "SETPATHS" Then
             eLaunchMode = eRunMode.eSetDefaultPaths
             SetTraceMode(strCmdLineString)
 
