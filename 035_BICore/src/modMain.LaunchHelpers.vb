@@ -18,14 +18,14 @@ Partial Module modMain
     Public Sub SetTraceMode(CommandLine As String)
         'TRACES...
         'MUCHAS (-Z ON *ADDITION* TO -D)
-        If InStr(CommandLine, " -D ") Or Left(CommandLine, 3) = "-D " Or Right(CommandLine, 3) = " -D" Then
+        If InStr(CommandLine, " -D ") Or Left(CommandLine, 3) = "-D " Or Right(CommandLine, 3) = " -D" Or CommandLine = "-D" Then
             Tracing = True
         Else
             Tracing = False
         End If
 
         ' This is checked after -D, so -Z turns tracing on even without -D.
-        If InStr(CommandLine, " -Z ") Or Left(CommandLine, 3) = "-Z " Or Right(CommandLine, 3) = " -Z" Then
+        If InStr(CommandLine, " -Z ") Or Left(CommandLine, 3) = "-Z " Or Right(CommandLine, 3) = " -Z" Or CommandLine = "-Z" Then
             GSesh("SQLDebugReadOnly") = True
             Tracing = True
         Else
@@ -33,7 +33,7 @@ Partial Module modMain
         End If
 
         'RENDER SCREENS NOMATTER WHAT...
-        If InStr(CommandLine, " -X ") Or Left(CommandLine, 3) = "-X " Or Right(CommandLine, 3) = " -X" Then
+        If InStr(CommandLine, " -X ") Or Left(CommandLine, 3) = "-X " Or Right(CommandLine, 3) = " -X" Or CommandLine = "-X" Then
             GSesh("RenderScreen") = True
         Else
             GSesh("RenderScreen") = False
@@ -94,7 +94,7 @@ Partial Module modMain
         DLLName = WrapPath(GetClientSetting("LibPath")) & DLLName
         Dim vbYesOrNo As Integer
         If gblnUnattendedExec = False Then
-            vbYesOrNo = MsgBox(ErrorMsg, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, GLOB.AXLentAdmin.GetLabel("COMPONENT_REG_PROBLEM"))
+            vbYesOrNo = MsgBox(ErrorMsg, MsgBoxStyle.YesNo + MsgBoxStyle.Critical, GLOB.AXLentAdmin.GetLabel("COMPONENT_REG_PROBLEM"))
         Else
             vbYesOrNo = 0
         End If
