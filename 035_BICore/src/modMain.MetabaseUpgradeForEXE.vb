@@ -20,9 +20,9 @@ Partial Module modMain
     ''' then the 6.6.9 line finds its match and runs RES:10670.
     ''' </summary>
     Public Sub UpgradeMetabaseForEXE()
-        ' A failing step does not stop the routine. Every later line is still evaluated, and its
-        ' version check decides whether it runs.
-        On Error Resume Next
+        ' A failing step stops the routine and its error goes to the caller. Later lines are not
+        ' evaluated, so no step runs past a failed one or on an unread version.
+        On Error GoTo 0
         ' Solutions 2 and 26 follow their own chain, which starts at 5.5.0. Every other solution
         ' starts at 5.0.0.
         If GSesh("SolutionID") = 2 Or GSesh("SolutionID") = 26 Then
