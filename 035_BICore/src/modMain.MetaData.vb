@@ -10,7 +10,7 @@ Partial Module modMain
 
 	Public Sub UpgradeConfigMetabase()
 		
-		On Error Resume Next
+		On Error GoTo 0
 		
 		' The checks run top to bottom and re-read the version each time, so if one update moves
 		' the version on, the next line applies in the same call. Keep the lines in ascending
@@ -119,12 +119,14 @@ Partial Module modMain
 					If Len(MetaDataPath) > 0 Then
 						On Error Resume Next
 						CreateMetaDataSet(MetaDataPath, SVDPath, XLTPath, Name)
-						' An already-existing set is reported and the loop prompts again. Any
+						' An already-existing set is reported and the loop prompts again, or is
+						' re-raised when no prompt is shown. Any
 						' other error is re-raised, and success leaves through CleanUp.
 						If Err.Number <> 0 Then
 							PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext)
 							If Err.Number = GLOB.AXLentAdmin.Errors.Item("METADATA_ALREADY_EXISTS").Number Then
 								On Error GoTo 0
+								If NewMetaDataPath <> "" And Not PromptPath Then PopError(CError.RaiseActions.eRaiseAndClear)
 							Else
 								On Error GoTo 0
 								PopError(CError.RaiseActions.eRaiseAndClear)
@@ -374,9 +376,11 @@ CleanUp2:
 		rsMaster = Nothing
 		Exit Sub
 CleanUp: 
-		GDATAMetaTran.Connection.RollbackTrans()
+		PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext)
+		If Not GDATAMetaTran Is Nothing Then GDATAMetaTran.Connection.RollbackTrans()
 		GDATAMetaMaster = Nothing
 		GDATAMetaTran = Nothing
+		PopError(CError.RaiseActions.eRaiseAndClear)
 		
 	End Sub
 	
