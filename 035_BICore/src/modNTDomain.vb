@@ -28,13 +28,13 @@ Module modNTDomain
         Dim intBufferLen As Integer
         Dim abytBuffer() As Byte
 
-        ' lstrlenW counts UTF-16 characters, so the byte count is double, e.g. 5 characters give
+        ' The length counts UTF-16 characters, so the byte count is double, e.g. 5 characters give
         ' 10 bytes.
-        intBufferLen = apiStrLenFromPtr(lngPtr) * 2
+        intBufferLen = Len(Marshal.PtrToStringUni(New IntPtr(lngPtr))) * 2
         ' With a zero length nothing is copied and the function returns Nothing.
         If intBufferLen > 0 Then
             ReDim abytBuffer(intBufferLen - 1)
-            sapiCopyMemory(abytBuffer(0), lngPtr, intBufferLen)
+            Marshal.Copy(New IntPtr(lngPtr), abytBuffer, 0, intBufferLen)
 
             ' Encoding.Unicode is UTF-16 little-endian, which matches the doubled byte count
             ' above.
