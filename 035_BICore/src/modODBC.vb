@@ -16,6 +16,7 @@ Module modODBC
         Dim hkODBC As RegistryKey
         Dim hkKeyStore As RegistryKey
         Dim hkDrivers As RegistryKey
+        Dim hkInst As RegistryKey
 
         Dim lngDriverNo As Integer
 
@@ -29,11 +30,11 @@ Module modODBC
         If Not hkODBC Is Nothing Then
             hkKeyStore = hkODBC.OpenSubKey("ODBC")
             If Not hkKeyStore Is Nothing Then
-                hkDrivers = hkKeyStore.OpenSubKey("ODBCINST.INI")
-                If Not hkDrivers Is Nothing Then
+                hkInst = hkKeyStore.OpenSubKey("ODBCINST.INI")
+                If Not hkInst Is Nothing Then
                     ' Each value name under HKLM\Software\ODBC\ODBCINST.INI\ODBC Drivers is a
                     ' driver name. A 32-bit process sees only the 32-bit registry view.
-                    hkDrivers = hkDrivers.OpenSubKey("ODBC Drivers")
+                    hkDrivers = hkInst.OpenSubKey("ODBC Drivers")
                     If Not hkDrivers Is Nothing Then
                         For Each Info In hkDrivers.GetValueNames()
                             colAllDrivers.Add(Info)
@@ -60,8 +61,11 @@ Module modODBC
                         hkDrivers.Close()
                     Catch
                     End Try
+                    hkInst.Close()
                 End If
+                hkKeyStore.Close()
             End If
+            hkODBC.Close()
         End If
 
     End Function
