@@ -45,7 +45,7 @@ Module modPVDB
             ' The loop does not stop on a match, so the last matching row sets both the session
             ' value and the result. Matching ignores case.
             Do While Not .EOF
-                If UCase(.RawData.Fields("DAT").Value) = UCase(PathToUNC(GSesh("PastelCompanyPath"))) Then
+                If UCase(.RawData.Fields("DAT").Value) = UCase(PathToUNC(DatFilePath)) Then
                     GSesh("PastelDatabase") = .RawData.Fields("name").Value
                     GetPVDBNameForDATPAth = .RawData.Fields("name").Value
                 End If
@@ -204,6 +204,7 @@ PROC_ERR:
                 On Error GoTo 0
             End With
         Else
+            oPVS.DisConnect()
             On Error GoTo 0
             IsPVSClientInstalled = True
         End If
