@@ -86,9 +86,10 @@ Module modParallelFilter
 
             ' Children run from last to first.
             For i = UBound(myCHildren) To LBound(myCHildren) Step -1
-                ' Every "." is replaced, e.g. "master.xls" with child 12 gives
+                ' Every "." in the file name is replaced, e.g. "master.xls" with child 12 gives
                 ' "master_subrpt12.xls". An empty master name gives an empty outfile.
-                outfile = Replace(ExternalMasterDataFile, ".", "_subrpt" & myCHildren(i) & ".")
+                Dim nameStart As Integer = Math.Max(InStrRev(ExternalMasterDataFile, "\"), InStrRev(ExternalMasterDataFile, "/"))
+                outfile = Left(ExternalMasterDataFile, nameStart) & Replace(Mid(ExternalMasterDataFile, nameStart + 1), ".", "_subrpt" & myCHildren(i) & ".")
                 overrideme = False
                 ' FilterType was read in the same order as myCHildren, so index i refers to the
                 ' same child. A null filt_type counts as False.
