@@ -363,7 +363,7 @@ Module modParameter
             strTemp = Left(strStack, intPos)
             strTemp = StrReverse(strTemp)
             ParamStackString = strTemp
-            m_strParamStack = Mid(strStack, intPos + 2)
+            m_strParamStack = Mid(strStack, intPos + 3)
             m_strParamStack = StrReverse(m_strParamStack)
         Else
             ParamStackString = ""
@@ -423,9 +423,9 @@ Module modParameter
 
                 intRMCount = intRMCount + 1
             End If
-            ' intRM is also the pop count, so each pass pops one entry more than the pass before.
+            ' intRM counts the passes, and each pass pops exactly one more entry from the stack.
             intRM = intRM + 1
-            strRM = Trim(RowMaskStackString(intRM))
+            strRM = Trim(RowMaskStackString(1))
         Loop
         If strRM > "" Then
             strRM = "(" & strRM & ")"
@@ -633,7 +633,7 @@ Module modParameter
         Dim ApplcationVars() As String
         Dim ApplcationVarsSysVar
         Dim I1 As Integer
-        If IsArray(GIntegrationSesh.GetPublicScopedList) Then
+        If Not GIntegrationSesh Is Nothing AndAlso IsArray(GIntegrationSesh.GetPublicScopedList) Then
             '*************************************************************************************************************************
             '** Substitute Application Variables stored in collection GIntegrationSesh in the ApplcationVarsSysVar appended to the Params
             '*************************************************************************************************************************
