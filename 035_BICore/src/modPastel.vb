@@ -71,12 +71,13 @@ Module modPastel
         If goShellInfo.HWND_Parent <> 0 Then
 
             ' -1 is HWND_TOPMOST, which keeps the dialog above other windows when the app is
-            ' hosted in a parent window.
-            SetWindowPos(ConfigForm.Handle.ToInt32, -1, 0, 0, 0, 0, UInteger.MaxValue)
+            ' hosted in a parent window. Flags 3 are SWP_NOSIZE Or SWP_NOMOVE.
+            SetWindowPos(ConfigForm.Handle.ToInt32, -1, 0, 0, 0, 0, 3)
 
         End If
 
         ConfigForm.ShowDialog()
+        ConfigForm.Dispose()
 
     End Sub
 
@@ -795,9 +796,9 @@ Module modPastel
                 .ShowDialog()
                 ' Check if clicked cancel and act accordingly
                 If .Cancelled Then
-                    GLOB.AXLentAdmin.Errors.Item("USER_CANCELLED").RaiseMe()
                     conn_show_dlg.Close()
                     conn_show_dlg = Nothing
+                    GLOB.AXLentAdmin.Errors.Item("USER_CANCELLED").RaiseMe()
                 Else
                     GSesh.Item("@EVOCOMMON_SERVER@") = .txtServer.Text
 
@@ -835,9 +836,9 @@ Module modPastel
                 .ShowDialog()
                 ' Check if clicked cancel and act accordingly
                 If .Cancelled Then
-                    GLOB.AXLentAdmin.Errors.Item("USER_CANCELLED").RaiseMe()
                     conn_show_dlg.Close()
                     conn_show_dlg = Nothing
+                    GLOB.AXLentAdmin.Errors.Item("USER_CANCELLED").RaiseMe()
                 Else
                     GSesh.Item("@AUTO_CONN_SERVER@") = .txtServer.Text
                     GSesh.Item("@AUTO_CONN_CATALOG@") = .txtCat.Text
@@ -981,6 +982,7 @@ Module modPastel
                 If Not gblnUnattendedExec Then
                     If Not gblnUpdatedCancelled Then
                         MsgBox("The Evolution BIC should not be used until it is upgraded.", vbExclamation + optnsDetailStyle, "Outdated Repository", "", 0)
+                        gblnUpdatedCancelled = True
                     Else
                         gblnUpdatedCancelled = True
                     End If
