@@ -182,7 +182,7 @@ Module modRequest
         SQL = SQL & CStr(DeliveryMethod) & ","
         SQL = SQL & "'" & CStr(Now) & "'"
         SQL = SQL & ")"
-        MsgBox(SQL, MsgBoxStyle.OkOnly, "", "", 0)
+        If gblnTracing Then TraceLogMsg(SQL, "CALL ROUTINE")
 
         GData.ExecTransaction(SQL)
     End Sub
@@ -395,8 +395,6 @@ Module modRequest
                         For iCount = 1 To UBound(XMLUNIONEnsemble)
                             FileToOpen = Replace(NewFile, ".", "_subrpt" & XMLUNIONEnsemble(iCount) & ".")
                             If bEncryption Then
-
-                                objBlowfish.DecryptFile(FileToOpen, Replace(FileToOpen, ".lz", ".xml"), True, DecryptKey)
 
                                 If DoesFileExist(FileToOpen, False) Then
                                     objBlowfish.DecryptFile(FileToOpen, Replace(FileToOpen, ".lz", ".xml"), True, DecryptKey)
