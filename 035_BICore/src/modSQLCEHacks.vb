@@ -37,6 +37,7 @@ Module modSQLCEHacks
 
         ' The search always starts from the first row. If no row matches, both branches leave the
         ' cursor at EOF.
+        If rst.BOF And rst.EOF Then Exit Sub
         rst.MoveFirst()
         If GData.IsConnectionForSQLCE() = False Then
             ' Value is appended as is, e.g. "ID" and 5 give " ID = 5".
