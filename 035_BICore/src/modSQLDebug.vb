@@ -32,6 +32,7 @@ Module modSQLDebug
 		DebugSQL = SQL
 		' Close only after SQL and Cancelled have been read from the form.
 		frmSQLDebug1.Close()
+		frmSQLDebug1.Dispose()
 		frmSQLDebug1 = Nothing
 	End Function
 End Module
