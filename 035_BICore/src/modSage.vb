@@ -43,9 +43,9 @@ Module modSage
                 .ShowDialog()
                 '------------------------------------------------------------------------------------
                 If .Cancelled Then
-                    GLOB.AXLentAdmin.Errors("USER_CANCELLED").RaiseMe()
                     oConForm.Close()
                     oConForm = Nothing
+                    GLOB.AXLentAdmin.Errors("USER_CANCELLED").RaiseMe()
                 Else
                     If bUseServer = True Then
                         GSesh.Item("@AUTO_CONN_SERVER@") = .txtServer.Text
