@@ -1088,7 +1088,7 @@ ErrLabel:
    End Sub
    Public Function CreateTenantAccesor(ByVal TenantID As String, _
                                        ByVal AccesorId As String)
-      Dim SQLstmnt As String = "INSERT INTO tenant_accesor (tenant_id, accesor_id) " _
+      Dim SQLstmnt As String = "INSERT INTO tenant_accesors (tenant_id, accesor_id) " _
        & "VALUES (" & TenantID & "," & AccesorId & ")"
       GData.GetDataRecordset(SQLstmnt)
    End Function
