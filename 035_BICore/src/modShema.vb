@@ -330,7 +330,7 @@ Dim Result As ADODB.Recordset, rs As ADODB.Recordset, res As String, i As Intege
                         ' A false condition returns no rows but still exposes the column list. AND
                         ' is used when the expression already has a WHERE. MaxRecords 1 is also
                         ' passed.
-                        res = "SELECT * FROM " & strComment & " " & IIf(bIsWhere, "AND", "WHERE") & " 1 = 0"
+                        res = "SELECT * FROM " & asTables(i) & " " & IIf(bIsWhere, "AND", "WHERE") & " 1 = 0"
                         rs = OpenWithMaximumFacilities(res, Connection, 1)
                         For Each objField In rs.Fields
                             idx = idx + 1
@@ -746,10 +746,17 @@ Private Function StripOutAlias(TableExpression As String) As Object
         intRes_S = 1
     End If
     intRes_E = InStr(intRes_S + 1, TableExpression, strIndE)
+    ' A quoted name followed by "." is a schema: "[dbo].[Fred] AS Jackson" is read as "[Fred] AS
+    ' Jackson".
+    While strIndS > "" And intRes_E > 0 And Mid(TableExpression, intRes_E + 1, 1) = "."
+        TableExpression = Mid(TableExpression, intRes_E + 2)
+        intRes_S = InStr(TableExpression, strIndS)
+        intRes_E = InStr(intRes_S + 1, TableExpression, strIndE)
+    End While
     ' Example: "[Fred] AS Jackson" gives "Jackson". With no alias, "[Fred]" ends at its closing
     ' bracket and the table name "Fred" is returned instead.
     If intRes_S > 0 And intRes_E > 0 And intRes_E <> Len(TableExpression) Then
-        TableExpression = Mid(TableExpression, intRes_E + 1)
+        TableExpression = Mid(TableExpression, intRes_E)
         TableExpression = Replace(TableExpression, " AS ", " ", , , vbTextCompare)
     End If
     TableExpression = Replace(TableExpression, strIndS, "")
@@ -787,10 +794,14 @@ Private Function StripOutTable(TableExpression As String) As Object
         intRes_S = 1
     End If
     intRes_E = InStr(intRes_S + 1, TableExpression, strIndE)
+    While strIndS > "" And intRes_E > 0 And Mid(TableExpression, intRes_E + 1, 1) = "."
+        intRes_S = intRes_E + 2
+        intRes_E = InStr(intRes_S + 1, TableExpression, strIndE)
+    End While
     ' Example: "[Fred] AS Jackson" is cut after "]" to give "Fred", and unquoted "Fred J" gives
     ' "Fred". For unquoted names every space is removed.
-    If intRes_S > 0 And intRes_E > 0 And intRes_E <> Len(TableExpression) Then
-        TableExpression = Left(TableExpression, intRes_E)
+    If intRes_S > 0 And intRes_E > 0 Then
+        TableExpression = Mid(TableExpression, intRes_S, intRes_E - intRes_S + 1)
     End If
     TableExpression = Replace(TableExpression, strIndS, "")
     TableExpression = Replace(TableExpression, strIndE, "")
