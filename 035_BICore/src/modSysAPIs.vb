@@ -164,7 +164,7 @@ Module modSysAPIs
 		Call GetSystemTime(ST)
 		' Seconds since midnight UTC with the milliseconds joined as the fraction text, then
 		' converted: 10:02:05.347 gives 36125.347. Drops to near zero at midnight UTC.
-		dc = 3600 * ST.wHour + 60 * ST.wMinute + ST.wSecond & "." & Left(ST.wMilliseconds, 3)
+		dc = 3600 * ST.wHour + 60 * ST.wMinute + ST.wSecond & "." & VB6.Format(ST.wMilliseconds, "000")
 		NowToMilliSecond = dc
 	End Function
 
