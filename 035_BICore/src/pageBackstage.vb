@@ -88,10 +88,10 @@ Partial Friend Class pageBackstage
 
     ''' <summary>
     ''' Moves this form's parent window, not the form, to x 0 and y TitleBarHeight, with the form's
-    ''' size converted from pixels to twips.
+    ''' size in pixels.
     ''' </summary>
     Sub MoveFileTabUp()
-        Call MoveWindow(GetParent(Me.Handle.ToInt32), 0, TitleBarHeight, VB6.PixelsToTwipsX(Me.Width), VB6.PixelsToTwipsY(Me.Height), True)
+        Call MoveWindow(GetParent(Me.Handle.ToInt32), 0, TitleBarHeight, Me.Width, Me.Height, True)
     End Sub
 
 End Class
