@@ -49,16 +49,20 @@ Friend Class CASPQuery
 		request.Method = "GET"
 
 		Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-		Dim responseStream As Stream = response.GetResponseStream()
+		Try
+			Dim responseStream As Stream = response.GetResponseStream()
 
-		Dim responseStreamReader As New StreamReader(responseStream)
-		Dim sUTF8 As String = responseStreamReader.ReadToEnd()
-		responseStreamReader.Close()
+			Dim responseStreamReader As New StreamReader(responseStream)
+			Dim sUTF8 As String = responseStreamReader.ReadToEnd()
+			responseStreamReader.Close()
 
-		responseStream.Close()
-		response.Close()
+			responseStream.Close()
+			response.Close()
 
-		Return sUTF8
+			Return sUTF8
+		Finally
+			response.Close()
+		End Try
 	End Function
 
 	Public Function HttpGetFile(ByVal url As String) As Byte()
