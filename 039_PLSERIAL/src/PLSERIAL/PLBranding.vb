@@ -54,6 +54,10 @@ Public Class PLBranding
         End If
         rstData = Nothing
     End Sub
+    Protected Overrides Sub Finalize()
+        Call Class_Terminate()
+        MyBase.Finalize()
+    End Sub
 
     Private ReadOnly Property BOF() As Boolean Implements PLLIB.IBrowsable.BOF
         Get
