@@ -693,9 +693,11 @@ Public Class PLDownloadReps
 
         ' If there is an error then raise it.
         If Microsoft.VisualBasic.Left(System.Text.Encoding.Unicode.GetString(_arrData), 7) = "[ERROR]" Then
+            Kill(_tempFile)
             GLOB.AXLentAdmin.Errors("HTTP_SERVER_ERROR").RaiseMe(New Object() {_arrData})
         ElseIf Microsoft.VisualBasic.Left(System.Text.Encoding.Unicode.GetString(_arrData), 6) = "[MSG]:" Then
             ' Every "[MSG]:" in the text is removed, not only the leading one.
+            Kill(_tempFile)
             GLOB.AXLentAdmin.Errors("HTTP_SERVER_MSG").RaiseMe(New Object() {Replace(System.Text.Encoding.Unicode.GetString(_arrData), "[MSG]:", "")})
 
         End If
