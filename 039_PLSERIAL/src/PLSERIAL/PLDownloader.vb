@@ -179,6 +179,7 @@ Public Class PLDownloader
         'recordset containing the supplied ID
         'RETURNS: True if row is found, false if not
         rstData.Filter = FilterGroupEnum.adFilterNone
+        If rstData.BOF And rstData.EOF Then Return False
         rstData.MoveFirst()
         ' Find searches forward from the current row, so the filter is cleared and the cursor
         ' moved to the first row to make the search cover every record. Ending at EOF means the ID
