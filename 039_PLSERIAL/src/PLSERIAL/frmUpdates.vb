@@ -73,7 +73,7 @@ Friend Class frmUpdates
 			Else
 				tmpItem.ImageKey = UCase(VB.Right(FileName, 4))
 			End If
-			If Err.Number Then
+			If Err.Number <> 0 OrElse tmpItem.ImageList Is Nothing OrElse Not tmpItem.ImageList.Images.ContainsKey(tmpItem.ImageKey) Then
 				tmpItem.ImageKey = "Missing"
 			End If
 			tmpItem.Checked = ShouldDownload(CurrVersion, UpdateVersion, CurrBinSize, UpdateBinSize)
