@@ -78,7 +78,7 @@ Module modBinConvert
 			Next j
 			long_value_hex = Hex(byte_value) & long_value_hex
 		Next i
-		Return CInt("&H" & long_value_hex)
+		Return System.Convert.ToInt32(long_value_hex, 16)
 	End Function
 	
 	Public Function BitSumString(ByVal String1 As String, ByVal String2 As String) As String
