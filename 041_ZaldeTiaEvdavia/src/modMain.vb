@@ -228,8 +228,8 @@ Module modMain
     End Function
 
     ''' <summary>
-    ''' All five zone values are rewritten every time, and only Internet differs between the two
-    ''' modes. Errors such as lacking write access to HKLM go to standard error and are not
+    ''' All five zone values are rewritten every time, and only Internet and UntrustedSites differ
+    ''' between the two modes. Errors such as lacking write access to HKLM go to standard error and are not
     ''' rethrown.
     ''' </summary>
     Private Sub SetTrustLevel(trustAll As Boolean)
@@ -248,11 +248,12 @@ Module modMain
             myKey.SetValue("LocalIntranet", "Enabled")
             If trustAll Then
                 myKey.SetValue("Internet", "Enabled")
+                myKey.SetValue("UntrustedSites", "Enabled")
             Else
                 myKey.SetValue("Internet", "AuthenticodeRequired")
+                myKey.SetValue("UntrustedSites", "Disabled")
             End If
             myKey.SetValue("TrustedSites", "Enabled")
-            myKey.SetValue("UntrustedSites", "Enabled")
 
             myKey.Close()
 
