@@ -6,7 +6,8 @@ Imports System.IO
 ''' </summary>
 Public Class CCompression
     ''' <summary>
-    ''' Default output is the source folder plus the base name and ".zip". Example:
+    ''' Default output is the source folder plus the base name and ".zip", or the full source
+    ''' name plus ".zip" when that would be the source itself. Example:
     ''' "C:\Data\report.txt" gives "C:\Data\report.zip".
     ''' </summary>
     Public Shared Function CompressFile(ByVal FullPath As String, Optional ByVal NewFullPath As String = "", Optional ByVal ConfirmOverwrite As Boolean = False) As String
@@ -17,6 +18,7 @@ Public Class CCompression
                 Dim strBase As String = BaseFileNameFromFileName(FileNameFromFullPath(FullPath))
 
                 NewFullPath = strFolder & strBase & ".zip"
+                If String.Equals(NewFullPath, FullPath, StringComparison.OrdinalIgnoreCase) Then NewFullPath = FullPath & ".zip"
             End If
 
             ' Without confirmation, an existing archive is deleted outright.
