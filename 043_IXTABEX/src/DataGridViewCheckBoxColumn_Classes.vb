@@ -32,9 +32,13 @@ Public Class CheckBoxCell : Inherits DataGridViewCheckBoxCell
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         Dim initCheck As CheckBoxEditingControl = DataGridView.EditingControl()
-        ' The cell value is converted to Boolean here. An empty string or DBNull cannot be
-        ' converted.
-        initCheck.Checked = Me.Value
+        ' The cell value is converted to Boolean here. An empty string is taken as unchecked;
+        ' DBNull cannot be converted.
+        If "".Equals(Me.Value) Then
+            initCheck.Checked = False
+        Else
+            initCheck.Checked = Me.Value
+        End If
         ' Centres the check mark to match the cell alignment set in New.
         initCheck.CheckAlign = System.Drawing.ContentAlignment.MiddleCenter
     End Sub
