@@ -24,7 +24,7 @@ Public Class TextboxAutoColumn : Inherits DataGridViewColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            If (Not value Is Nothing) AndAlso Not value.GetType().IsAssignableFrom(GetType(TextboxAutoCell)) Then
+            If (Not value Is Nothing) AndAlso Not GetType(TextboxAutoCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a TextboxAutoCell")
             End If
             MyBase.CellTemplate = value
@@ -49,8 +49,8 @@ Public Class TextboxAutoCell : Inherits DataGridViewTextBoxCell
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         Dim inittextauto As TextboxAutoEditingControl = DataGridView.EditingControl()
-        ' The value is converted to String implicitly. Nothing gives empty text.
-        inittextauto.Text = Me.Value
+        ' The value is converted to String. Nothing and a database null give empty text.
+        inittextauto.Text = If(IsDBNull(Me.Value), String.Empty, CStr(Me.Value))
         ' Suggest shows a list of matches without filling in the text. CustomSource makes the
         ' column's collection the only source.
         inittextauto.AutoCompleteMode = AutoCompleteMode.Suggest
