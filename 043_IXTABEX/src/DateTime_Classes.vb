@@ -55,9 +55,13 @@ Public Class DateTimeCell : Inherits DataGridViewTextBoxCell
         Dim DateTimeEditingControl As DateTimeEditingControl = DataGridView.EditingControl
         DateTimeEditingControl.CustomFormat = gStrCustomFormat
 
-        ' The cell value must convert to a Date inside the picker's MinDate to MaxDate range,
-        ' otherwise this assignment throws.
-        DateTimeEditingControl.Value = CDate(Me.Value)
+        ' An empty cell value starts at the current date and time. Any other value must convert
+        ' to a Date inside the picker's MinDate to MaxDate range, otherwise this assignment throws.
+        If String.IsNullOrEmpty(Convert.ToString(Me.Value)) Then
+            DateTimeEditingControl.Value = DateTime.Now
+        Else
+            DateTimeEditingControl.Value = CDate(Me.Value)
+        End If
     End Sub
 
     Public Overrides ReadOnly Property EditType() As Type
@@ -97,8 +101,13 @@ Public Class TimeCell : Inherits DataGridViewTextBoxCell
         ' Spin buttons replace the calendar drop-down, because a time-only cell has no date to
         ' pick.
         DateTimeEditingControl.ShowUpDown = True
-        ' The same rule applies here: the value must convert to a Date within the picker's range.
-        DateTimeEditingControl.Value = CDate(Me.Value)
+        ' The same rule applies here: an empty value starts at the current date and time, and any
+        ' other value must convert to a Date within the picker's range.
+        If String.IsNullOrEmpty(Convert.ToString(Me.Value)) Then
+            DateTimeEditingControl.Value = DateTime.Now
+        Else
+            DateTimeEditingControl.Value = CDate(Me.Value)
+        End If
     End Sub
 
     Public Overrides ReadOnly Property EditType() As Type
