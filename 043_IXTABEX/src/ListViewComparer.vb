@@ -46,7 +46,7 @@ Public Class ListViewComparer
             ' Values compare as numbers only when both sides are numeric, so "9" comes before
             ' "10". A mixed pair falls through to the date test and then to text.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                result = Val(string_x).CompareTo(Val(string_y))
+                result = CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 ' Date parsing follows the current culture.
                 result = DateTime.Parse(string_x).CompareTo(DateTime.Parse(string_y))
@@ -57,7 +57,7 @@ Public Class ListViewComparer
             ' Descending swaps the operands, giving the reverse of the ascending order for each of
             ' the three kinds of comparison.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                result = Val(string_y).CompareTo(Val(string_x))
+                result = CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 result = DateTime.Parse(string_y).CompareTo(DateTime.Parse(string_x))
             Else
