@@ -252,7 +252,7 @@ Public Class UcDataGrid
                                       CStr(glstColumns.Item(iCol)(0)),
                                       CallType.Get)))
             Next
-            thisDataGridView.Rows.Add(AddValues.ToArray)
+            thisDataGridView.Rows(thisDataGridView.Rows.Add(AddValues.ToArray)).Tag = gEntity
             ' The percentage is based on the row just added. For 3 rows it reports 33, 67 and 100.
             ' With no rows nothing is reported, but DataRenderComplete is still raised.
             RaiseEvent DataRenderProgress(CLng(Math.Round(100 * ((i + 1) / RowTotal))))
@@ -445,6 +445,12 @@ Public Class UcDataGrid
     ''' Sorting moves rows, so the highlight is applied again to whichever row is now current.
     ''' </summary>
     Private Sub thisDataGridView_Sorted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles thisDataGridView.Sorted
+        ' The backing list is put in the new row order so that grid row i still matches garrRows(i).
+        Dim arrSorted As New ArrayList
+        For Each SortedRow As DataGridViewRow In thisDataGridView.Rows
+            arrSorted.Add(SortedRow.Tag)
+        Next
+        garrRows = arrSorted
         If gBlnHighlightRow Then
             thisDataGridView.CurrentRow.DefaultCellStyle = gSelectedStyle
         End If
@@ -460,7 +466,7 @@ Public Class UcDataGrid
     ''' </summary>
     Private Sub AssignDefaults(ByRef objEntity As CDataEntity)
         Dim strDefaults() As String = GetDefaultRowArray()
-        For i As Integer = 0 To strDefaults.GetUpperBound(0) - 1
+        For i As Integer = 0 To strDefaults.GetUpperBound(0)
             CallByName(objEntity, glstColumns(i)(0), CallType.Set, strDefaults(i))
         Next
     End Sub
@@ -495,7 +501,7 @@ Public Class UcDataGrid
     Private Sub DoAddRow(ByRef DataObject As CDataEntity)
         'Add the row to the datagrid and to the underlying arraylist
         garrRows.Add(DataObject)
-        thisDataGridView.Rows.Add(GetDefaultRowArray())
+        thisDataGridView.Rows(thisDataGridView.Rows.Add(GetDefaultRowArray())).Tag = DataObject
         'Assign the default values to the object
         AssignDefaults(DataObject)
         ' In AtSaveMethodCall mode the new entity is not saved until SaveGrid is called.
@@ -505,6 +511,7 @@ Public Class UcDataGrid
 
     End Sub
     Private Sub DoDeleteRow()
+        If thisDataGridView.CurrentRow Is Nothing Then Exit Sub
         Dim RowId As Integer = thisDataGridView.CurrentRow.Index
         Dim ColumnId As Integer = thisDataGridView.CurrentCell.ColumnIndex
         If thisDataGridView.SelectedCells.Count > 0 Then
@@ -633,7 +640,7 @@ Public Class UcDataGrid
             ' Button2 makes No the default answer.
             intAnswer = CInt(MessageBox.Show(MessageText, MessageHeader, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2))
         End If
-        If Silent = False And intAnswer = DialogResult.Yes Then
+        If Silent = True Or intAnswer = DialogResult.Yes Then
             DoDeleteRow()
         End If
     End Sub
@@ -680,9 +687,10 @@ Public Class UcDataGrid
         Return arrKeys
     End Function
     Public Sub DeleteRecord(ByVal RowId As Integer)
-        If RowId >= thisDataGridView.RowCount - 1 Then Exit Sub
+        If RowId >= thisDataGridView.RowCount Then Exit Sub
         Dim datObject As CDataEntity = CType(garrRows.Item(RowId), CDataEntity)
         datObject.DeleteCurrent()
+        garrRows.RemoveAt(RowId)
         thisDataGridView.Rows.RemoveAt(RowId)
     End Sub
     ''' <summary>
