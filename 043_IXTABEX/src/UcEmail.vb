@@ -21,6 +21,7 @@ Public Class UcEmail
     Private gIntAutoCompleteOption As ContactAutoCompleteOptions
     Private gACColEmailAddresses As AutoCompleteStringCollection
     Private gStrImagesFolder As String
+    Private gBlnAutoCompleteReloadPending As Boolean
 #End Region
 
 #Region "Event Handlers"
@@ -86,8 +87,9 @@ Public Class UcEmail
         ' Reading Outlook contacts needs oApp, so the contact load is started only after the
         ' Outlook worker has finished.
         If Me.AutoCompleteOption = ContactAutoCompleteOptions.OutlookContacts Then
-            Me.BackgroundWorkerAutocomplete.RunWorkerAsync()
+            StartAutocompleteLoad()
         End If
+        If Not IsNothing(oMsg) Then AddAttachmentBatch()
         btnSend.Enabled = True
         btnSend.Text = "Send"
     End Sub
@@ -96,7 +98,22 @@ Public Class UcEmail
         LoadContactCollection()
     End Sub
 
+    Private Sub StartAutocompleteLoad()
+        If BackgroundWorkerAutocomplete.IsBusy Then
+            gBlnAutoCompleteReloadPending = True
+        Else
+            BackgroundWorkerAutocomplete.RunWorkerAsync()
+        End If
+    End Sub
+
     Private Sub BackgroundWorkerAutocomplete_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerAutocomplete.RunWorkerCompleted
+        If gBlnAutoCompleteReloadPending Then
+            gBlnAutoCompleteReloadPending = False
+            If Not (Me.AutoCompleteOption = ContactAutoCompleteOptions.OutlookContacts AndAlso BackgroundWorkerOutlook.IsBusy) Then
+                BackgroundWorkerAutocomplete.RunWorkerAsync()
+                Return
+            End If
+        End If
         If Me.AutoCompleteOption = ContactAutoCompleteOptions.None Then
             'do nothing
         Else
@@ -166,7 +183,9 @@ Public Class UcEmail
             lstAttachment.Add(CompressFile)
             lstAttachment.Add(blnBatch)
             lstAttachment.Add(NewFullPath)
-            Attachments.Add(lstAttachment)
+            SyncLock Attachments
+                Attachments.Add(lstAttachment)
+            End SyncLock
 
             If blnBatch = False Then
                 AddAttachmentToMailItem(lstAttachment)
@@ -179,13 +198,19 @@ Public Class UcEmail
 
     Public Sub AddAttachmentBatch()
         Dim count As Integer
-        For count = 0 To Attachments.Count - 1
-            ' Only entries still flagged as pending are attached, and the flag is cleared straight
-            ' after, so a second call does not attach the same file twice.
-            If Attachments(count)(3) = True Then
-                AddAttachmentToMailItem(Attachments(count))
-                Attachments(count)(3) = False
-            End If
+        Dim lstPending As New List(Of ArrayList)
+        SyncLock Attachments
+            For count = 0 To Attachments.Count - 1
+                ' Only entries still flagged as pending are attached, and the flag is cleared when
+                ' they are taken, so a second call does not attach the same file twice.
+                If Attachments(count)(3) = True Then
+                    lstPending.Add(Attachments(count))
+                    Attachments(count)(3) = False
+                End If
+            Next
+        End SyncLock
+        For Each lstEntry As ArrayList In lstPending
+            AddAttachmentToMailItem(lstEntry)
         Next
     End Sub
 #End Region
@@ -294,12 +319,12 @@ Public Class UcEmail
                 ' While the Outlook worker is still running, the load is left to its
                 ' RunWorkerCompleted handler, which starts it once oApp exists.
                 If BackgroundWorkerOutlook.IsBusy = False Then
-                    BackgroundWorkerAutocomplete.RunWorkerAsync()
+                    StartAutocompleteLoad()
                 End If
             Else
                 ' For the non-Outlook options the worker only creates an empty suggestion
                 ' collection.
-                BackgroundWorkerAutocomplete.RunWorkerAsync()
+                StartAutocompleteLoad()
             End If
         End Set
     End Property
@@ -381,7 +406,7 @@ Public Class UcEmail
                         strAccumulate = strAccumulate & "<span style=""font-weight:" & IIf(pBold, "bold", "normal") & "; font-style:" & IIf(pItalics, "italic", "normal") & "; color:" & pColor & ";"">"
                         bFontOpen = True
                     End If
-                    strAccumulate = strAccumulate & Box.SelectedText
+                    strAccumulate = strAccumulate & Box.SelectedText.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                     bBold = pBold
                     bItalics = pItalics
                     strcolor = pColor
@@ -507,7 +532,7 @@ Public Class UcEmail
             ' "(" at index 5, Mid starts at character 7.
             Value = Mid(Value, p + 2)
             p = Value.IndexOf(")")
-            Value = Mid(Value, 1, p)
+            If p >= 0 Then Value = Mid(Value, 1, p)
         End If
         Return Value
     End Function
