@@ -55,6 +55,7 @@ Module modDSN
                     End If
                 End If
             Loop
+            SQLFreeEnv(hEnv)
         End If
 
         DSNListMatching = vDSNList
@@ -96,11 +97,14 @@ HandleErr:
         If values.ShowDialog() = DialogResult.OK AndAlso values.lvwDSN.SelectedItems.Count > 0 Then
             UserSelectDSN = values.lvwDSN.SelectedItems(0).Text
         End If
+        values.Dispose()
     End Function
 
     Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As Integer, ByVal fDirection As Integer, ByVal szDSN As String, ByVal cbDSNMax As Integer, ByRef pcbDSN As Integer, ByVal szDescription As String, ByVal cbDescriptionMax As Integer, ByRef pcbDescription As Integer) As Integer
 
     Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As Integer) As Integer
+
+    Private Declare Function SQLFreeEnv Lib "ODBC32.DLL" (ByVal env As Integer) As Integer
 
     Private Declare Function GetSystemDirectoryA Lib "kernel32" (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
 
