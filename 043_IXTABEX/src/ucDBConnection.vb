@@ -66,7 +66,7 @@ Public Class ucDBConnection
 
     Public Property ServerCaption() As String
         Get
-            ServerCaption = Me.lblServer.Text
+            ServerCaption = mstrServerAlias
         End Get
         Set(ByVal Value As String)
             ' The alias is kept so that a later ServerAddMethod change can give it to the
@@ -108,11 +108,12 @@ Public Class ucDBConnection
             Else
                 Me.CatalogSelectControlStub.Caption = Value
             End If
+            RedrawControls()
         End Set
     End Property
     Public Property UserAlias() As String
         Get
-            UserAlias = Me.lblUID.Text
+            UserAlias = If(Me.ctlUserName Is Nothing, "N/A", Me.ctlUserName.Caption)
         End Get
         Set(ByVal Value As String)
             If Value.ToUpper = "N/A" Then
@@ -236,13 +237,14 @@ Public Class ucDBConnection
     End Property
     Public Property PVSDBName() As String
         Get
-            Return mstrPVSDBName
+            Return txtPervasiveDBName.Text
         End Get
         Set(ByVal Value As String)
             ' An empty name hides the Pervasive label and box, and any other text shows them. A
             ' Nothing value throws on Length.
             lblPVSDBName.Visible = (Value.Length > 0)
             txtPervasiveDBName.Visible = (Value.Length > 0)
+            txtPervasiveDBName.Text = Value
             mstrPVSDBName = Value
         End Set
     End Property
