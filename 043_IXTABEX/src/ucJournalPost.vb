@@ -85,7 +85,9 @@ Public Class ucJournalPost
 
     Public Property DebitAmount() As Double
         Get
-            Return txtDebitAmount.Text
+            Dim dblAmount As Double
+            Double.TryParse(txtDebitAmount.Text, dblAmount)
+            Return dblAmount
         End Get
         Set(ByVal value As Double)
             ' Assigning here raises TextChanged, so the credit box is set to 0.
@@ -95,7 +97,9 @@ Public Class ucJournalPost
 
     Public Property CreditAmount() As Double
         Get
-            Return txtCreditAmount.Text
+            Dim dblAmount As Double
+            Double.TryParse(txtCreditAmount.Text, dblAmount)
+            Return dblAmount
         End Get
         Set(ByVal value As Double)
             txtCreditAmount.Text = value
