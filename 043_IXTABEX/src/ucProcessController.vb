@@ -78,7 +78,10 @@ Public Class ucProcessController
         End If
 
         mobjProcess = Process.Start(mstrLaunchCommand, mstrArguments)
-        mobjProcess.EnableRaisingEvents = True
+        If Not mobjProcess Is Nothing Then
+            mobjProcess.SynchronizingObject = Me
+            mobjProcess.EnableRaisingEvents = True
+        End If
 
         Control.CheckForIllegalCrossThreadCalls = False
         Control.CheckForIllegalCrossThreadCalls = False
@@ -120,6 +123,7 @@ Public Class ucProcessController
     Public WriteOnly Property ShowSharedGUISpace() As Boolean
         Set(ByVal value As Boolean)
             If value Then
+                SplitContainer1.Panel2.Show()
             Else
                 SplitContainer1.Panel2.Hide()
             End If
