@@ -60,6 +60,7 @@ Module modCommonDialog
             GetFileName = mstrSavedOpenFileName
 
         End If
+        oDialog.Dispose()
         oDialog = Nothing
 
     End Function
@@ -80,7 +81,7 @@ Module modCommonDialog
 
             On Error Resume Next
 
-            If InitialDir <> "" Then .SelectedPath = InitialDir
+            If mstrSavedUserSelectPath <> "" Then .SelectedPath = mstrSavedUserSelectPath
             If DialogTitle <> "" Then .Description = DialogTitle
             .ShowNewFolderButton = ShowNewFolderButton
 
@@ -98,6 +99,7 @@ Module modCommonDialog
         End If
 
 
+        oDialog.Dispose()
         oDialog = Nothing
 
     End Function
