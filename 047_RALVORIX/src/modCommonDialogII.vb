@@ -80,6 +80,7 @@ Module modCommonDialogII
             ' The shell writes at most MAX_PATH characters into this buffer.
             spath = New System.Text.StringBuilder(MAX_PATH)
             lgReturned = SHGetPathFromIDList(lpIDList, spath)
+            CoTaskMemFree(New IntPtr(lpIDList))
             myReturnPath = spath.ToString
             If MapToUNC Then
                 myReturnPath = PathToUNC(myReturnPath)
@@ -107,8 +108,10 @@ Module modCommonDialogII
             End With
             ' Computers have no file-system path, so the name is read from pszDisplayName rather
             ' than from the ID list.
-            If SHBrowseForFolder(myBrowseInfo) <> IntPtr.Zero Then
+            Dim pidlSelected As IntPtr = SHBrowseForFolder(myBrowseInfo)
+            If pidlSelected <> IntPtr.Zero Then
                 GetBrowseNetworkWorkstation = myBrowseInfo.pszDisplayName
+                CoTaskMemFree(pidlSelected)
             End If
             ' free the memory the shell used to create the selectpath.
             CoTaskMemFree(PIDRoot)
@@ -153,8 +156,8 @@ Module modCommonDialogII
             If DialogTitle <> "" Then
                 .Title = DialogTitle
             End If
-            If InitialDir <> "" Then
-                .InitialDirectory = InitialDir
+            If gstrLastDir <> "" Then
+                .InitialDirectory = gstrLastDir
             End If
 
             'set defaults to or last chances
@@ -173,7 +176,7 @@ Module modCommonDialogII
                         If MapToUNC Then
                             gstrLastFileName = PathToUNC(gstrLastFileName)
                         End If
-                        gstrLastDir = .InitialDirectory
+                        gstrLastDir = IO.Path.GetDirectoryName(.FileName)
                         x = gstrLastFileName
                     Else
                         x = Nothing
