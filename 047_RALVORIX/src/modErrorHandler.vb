@@ -51,8 +51,6 @@ Module modErrorHandler
             ElseIf gobjClassReference.IsSecurityError(lngNumber) Then
                 MsgBox(strDescription, vbInformation, "Access Denied")
                 AppEventErrorHandler = vbCancel
-                MsgBox(strDescription, vbExclamation, "Script Execution Error")
-                AppEventErrorHandler = vbCancel
             ElseIf gobjClassReference.IsSQLExecError(lngNumber) Then
                 MsgBox(strDescription, vbInformation, "SQL Execution Error")
                 AppEventErrorHandler = vbCancel
@@ -89,6 +87,7 @@ Module modErrorHandler
                         "Description : [" & strDescription & "]" & vbCrLf & _
                         "Source : [" & strSource & "]" & vbCrLf
 
+            strTitle = Application.ProductName
             AppEventErrorHandler = MsgBox(strMessage, vbOKOnly + vbExclamation, strTitle & " : An Unexpected Error Occurred")
 
             AppEventErrorHandler = vbCancel
