@@ -21,6 +21,9 @@ Public Class ucALSelectDSN
     Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" _
     (ByRef env As Integer) As Short
 
+    Private Declare Function SQLFreeEnv Lib "ODBC32.DLL" _
+    (ByVal env As Integer) As Short
+
     Private Declare Function GetSystemDirectoryA Lib "kernel32" _
     (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
 
@@ -50,8 +53,12 @@ Public Class ucALSelectDSN
             For count = 1 To UBound(myDSNList, 2)
                 myPickFromList.ListView1.Items.Add(CStr(myDSNList(2, count)))
             Next
-            ' Shown modeless, so SelectData returns immediately.
-            myPickFromList.Show()
+            ' Shown modally; the selected entry, if any, becomes the control's text.
+            myPickFromList.ShowDialog()
+            If myPickFromList.ListView1.SelectedItems.Count > 0 Then
+                Me.TextBox1.Text = myPickFromList.ListView1.SelectedItems(0).Text
+            End If
+            myPickFromList.Dispose()
         Else
             MsgBox("Unable to read DSN list", MsgBoxStyle.Exclamation)
         End If
@@ -129,6 +136,7 @@ Public Class ucALSelectDSN
                     aDSNList(3, UBound(aDSNList, 2)) = Source_desc
                 End If
             Loop
+            SQLFreeEnv(env)
         End If
 
         ' Overwrites the counter above with the array. Nothing is returned if no data source
