@@ -10,10 +10,11 @@ Public Class ucALSelectDate
 #Region "Inherited Methods"
     Public Overrides Sub SelectData()
         Dim myPickADate As New frmPickDate
-        myPickADate.ShowDialog()
-        ' The calendar date is taken however the dialog was closed. The format gives a two-digit
-        ' day, the abbreviated month name from the current culture, and a four-digit year.
-        MyBase.TextBox1.Text = myPickADate.MonthCalendar1.SelectionStart.ToString("dd MMM yyyy")
+        If myPickADate.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            ' The calendar date is taken only when the dialog is accepted. The format gives a two-digit
+            ' day, the abbreviated month name from the current culture, and a four-digit year.
+            MyBase.TextBox1.Text = myPickADate.MonthCalendar1.SelectionStart.ToString("dd MMM yyyy")
+        End If
         ' The calendar must be read before Dispose.
         If myPickADate IsNot Nothing Then
             myPickADate.Dispose()

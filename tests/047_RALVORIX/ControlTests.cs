@@ -119,8 +119,11 @@ namespace RALVORIX.Tests
                 var dlg = Application.OpenForms.OfType<frmPickDate>().FirstOrDefault();
                 if (dlg == null) return;
                 timer.Stop();
-                dlg.MonthCalendar1.SetDate(new DateTime(2024, 3, 1));
-                dlg.Close();
+                var day = new DateTime(2024, 3, 1);
+                dlg.MonthCalendar1.SetDate(day);
+                // A click on a day raises DateSelected, which closes the calendar.
+                typeof(MonthCalendar).GetMethod("OnDateSelected", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(dlg.MonthCalendar1, new object[] { new DateRangeEventArgs(day, day) });
             };
             timer.Start();
             picker.SelectData();
