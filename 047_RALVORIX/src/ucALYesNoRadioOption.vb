@@ -49,7 +49,7 @@ Public Class ucALYesNoRadioOption
             mradYes.Checked = CBool(Value)
             ' Setting both buttons makes No appear checked when Value is False, instead of leaving
             ' neither button selected.
-            mradNo.Checked = Not Value
+            mradNo.Checked = Not CBool(Value)
             MyValue = Value.ToString
         End Set
     End Property
