@@ -245,7 +245,9 @@ Public Class ucDataEntityEditor
                     Dim drpTmp As ComboBox = ctrl
                     ' Writes the selected item's ValueMember ("ID") into the foreign key property,
                     ' not the item itself.
-                    CallByName(DataEntity, ctrl.Tag, CallType.Let, CallByName(drpTmp.SelectedItem, drpTmp.ValueMember, CallType.Get))
+                    If Not drpTmp.SelectedItem Is Nothing Then
+                        CallByName(DataEntity, ctrl.Tag, CallType.Let, CallByName(drpTmp.SelectedItem, drpTmp.ValueMember, CallType.Get))
+                    End If
                 ElseIf TypeOf ctrl Is TextBox Then
                     CallByName(DataEntity, ctrl.Tag, CallType.Let, ctrl.Text)
                 End If
@@ -260,14 +262,16 @@ Public Class ucDataEntityEditor
             DataEntity.MasterRelation.AddChild(DataEntity)
         End If
 
-        sender.Parent.Close()
-        sender.Parent.Dispose()
+        Dim frmSave As Form = FindForm()
+        frmSave.Close()
+        frmSave.Dispose()
 
     End Sub
 
     Public Sub CancelButtonHandler(ByVal sender As Object, ByVal e As EventArgs)
-        sender.Parent.Close()
-        sender.Parent.Dispose()
+        Dim frmCancel As Form = FindForm()
+        frmCancel.Close()
+        frmCancel.Dispose()
     End Sub
 
     Public Sub ListViewAddChildHandler(ByVal sender As Object, ByVal e As EventArgs)
