@@ -128,7 +128,7 @@ Public Class ucExplorer
 
     Public Sub tvwExploreRefresh()
         ' A node must be selected; with none, this throws, and nothing here catches it.
-        Call ShowAIEntityTreeNode(Me.tvwExplore, New CTreeObjIdentifier(tvwExplore.SelectedNode.Tag), True, Me.tvwExplore.SelectedNode, "")
+        Call ShowAIEntityTreeNode(Me.tvwExplore, New CTreeObjIdentifier(tvwExplore.SelectedNode.Tag), True, Me.tvwExplore.SelectedNode, ConnectionString)
     End Sub
     Private Sub CustomMethod_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
@@ -151,7 +151,7 @@ Public Class ucExplorer
                 Else
                     ' One host form is reused for every background run, and each run adds another
                     ' thread control to it.
-                    If mfrmThreadHost Is Nothing Then
+                    If mfrmThreadHost Is Nothing OrElse mfrmThreadHost.IsDisposed Then
                         mfrmThreadHost = New Form
                     End If
                     mfrmThreadHost.Controls.Add(mucThread)
