@@ -37,6 +37,9 @@ Public Class ucProperties
         Me.SuspendLayout()
 
         ' This also removes the designer's btnSave; the Save button built below takes its place.
+        Do While Me.Controls.Count > 0
+            Me.Controls(0).Dispose()
+        Loop
         Me.Controls.Clear()
         mclnControls = Nothing
 
@@ -73,6 +76,7 @@ Public Class ucProperties
                             oTxt.MyValue = mobjEdit.ValueField(ofld.PropertyName)
                         Case Else
                             oTxt = New TextBox
+                            oTxt.Text = Convert.ToString(mobjEdit.ValueField(ofld.PropertyName))
                     End Select
 
                     oLbl = New Label
