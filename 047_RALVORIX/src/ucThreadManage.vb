@@ -1,11 +1,12 @@
 Imports System.ComponentModel
+Imports System.Collections.Generic
 
 Public Class ucThreadManage
 
     Public Event ErrorOccurred(ByVal Err As String, ByRef NodeThread As TreeNode)
 
     Private mobjParent As Control 'Parent form
-    Private mstrError As String
+    Private ReadOnly mobjErrors As New Dictionary(Of Object, String) 'Error message per worker
 
     ''' <summary>
     ''' e.Argument must be an Object array: index 0 the IACustomMethods target, 2 the ExecMethod
@@ -16,7 +17,7 @@ Public Class ucThreadManage
         Dim parms() As Object
 
         parms = CType(e.Argument, Object())
-        mstrError = ""
+        Dim strError As String = ""
 
         Dim mobjISender As ALLIB.IACustomMethods
 
@@ -30,9 +31,12 @@ Public Class ucThreadManage
         Catch ex As Exception
             ' The message is kept and the node still returned, so completion reports the failure
             ' in the tree rather than through e.Error.
-            mstrError = ex.Message
+            strError = ex.Message
         Finally
             e.Result = parms(3)
+            SyncLock mobjErrors
+                mobjErrors(sender) = strError
+            End SyncLock
         End Try
 
 
@@ -45,13 +49,18 @@ Public Class ucThreadManage
 
         mobjThreadNode = CType(e.Result, TreeNode)
 
+        Dim strError As String = Nothing
+        SyncLock mobjErrors
+            If mobjErrors.TryGetValue(sender, strError) Then mobjErrors.Remove(sender)
+        End SyncLock
+
         ' An empty message means the job succeeded.
-        If mstrError.Length = 0 Then
+        If String.IsNullOrEmpty(strError) Then
             mobjNewNode = mobjThreadNode.Nodes.Add("Completed")
             mobjThreadNode.Expand()
             mobjNewNode.ImageKey = "Success"
         Else
-            mobjNewNode = mobjThreadNode.Nodes.Add(mstrError)
+            mobjNewNode = mobjThreadNode.Nodes.Add(strError)
             mobjThreadNode.Expand()
             mobjNewNode.ImageKey = "Fail"
         End If
