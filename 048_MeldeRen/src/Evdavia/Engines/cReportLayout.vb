@@ -582,6 +582,8 @@ Namespace Evdavia.Engines
                             calcCol.Calculation = Calculation
                             If Percentage = True Then
                                 calcCol.CustomDefaultNumberFormat = "0.00%"
+                            Else
+                                calcCol.CustomDefaultNumberFormat = ""
                             End If
                             calcCol.IsVariance = Variance
                             gObjCS.Save()
@@ -636,6 +638,8 @@ Namespace Evdavia.Engines
                             calcRow.Calculation = Calculation
                             If Percentage = True Then
                                 calcRow.CustomDefaultNumberFormat = "0.00%"
+                            Else
+                                calcRow.CustomDefaultNumberFormat = ""
                             End If
                             gObjGS.Save()
                             Exit For
@@ -697,6 +701,7 @@ Namespace Evdavia.Engines
             CustomColumns.Clear()
             For Each calcCol As CalcColumn In gObjCS.CalcColumns
                 If String.IsNullOrEmpty(calcCol.Name) = False Then
+                    blnIsPercentage = False
                     If calcCol.CustomDefaultNumberFormat IsNot Nothing Then
                         ' Percentage is detected by an exact match on "0.00%". Any other format
                         ' counts as not a percentage.
@@ -767,7 +772,7 @@ Namespace Evdavia.Engines
                     DataRows(intI).SwitchSign = dataRw.SwitchSign
                     Exit For
                 End If
-                intI = intI + 1
+                If String.IsNullOrEmpty(dataRw.ID) = False Then intI = intI + 1
             Next dataRw
         End Sub
         ''' <summary>
@@ -785,8 +790,9 @@ Namespace Evdavia.Engines
                 Dim blnIsPercentage As Boolean = False
                 CustomRows.Clear()
                 For Each calcRw As CalcGroup In gObjGS.CalcGroups
-                    ' A null format keeps the previous value of blnIsPercentage. A non-null format
+                    ' A null format means not a percentage. A non-null format
                     ' sets it by an exact match on "0.00%".
+                    blnIsPercentage = False
                     If calcRw.CustomDefaultNumberFormat IsNot Nothing Then
                         blnIsPercentage = (calcRw.CustomDefaultNumberFormat = "0.00%")
                     End If
