@@ -706,8 +706,8 @@ Namespace Evdavia.Engines
                 Dim Row As XLBI.RowSetRowBase = Nothing
 
                 For i As Integer = 0 To RowSet.Rows.Count - 1
-                    Row = RowSet.Rows(i)
-                    If Row.ID = Id Then
+                    If RowSet.Rows(i).ID = Id Then
+                        Row = RowSet.Rows(i)
                         Exit For
                     End If
                 Next
@@ -941,6 +941,7 @@ Namespace Evdavia.Engines
             CustomColumns.Clear()
             For Each oCalCol As XLBI.CalcColumn In gObjCS.CalcColumns
                 If (String.IsNullOrEmpty(oCalCol.Name) = False) Then
+                    Percentage = False
                     If Not oCalCol.CustomDefaultNumberFormat Is Nothing Then Percentage = (oCalCol.CustomDefaultNumberFormat = "0.00%")
                     CustomColumns.Add(New cReportLayoutItemDataMetro(oCalCol.Name, Trim(oCalCol.DesignDisplayName), "CalcItem", oCalCol.Calculation, False, Percentage, oCalCol.IsVariance, "", ""))
                 End If
@@ -1038,15 +1039,15 @@ Namespace Evdavia.Engines
                         If CType(objRow, XLBI.RowSetDataRow).Text = Name Then
                             ' Toggle sign
                             CType(objRow, XLBI.RowSetDataRow).SwitchSign = Not CType(objRow, XLBI.RowSetDataRow).SwitchSign
-                            ' i counts only the data rows before the match, because calc rows do
-                            ' not advance it. DataRows(i) must therefore hold the same data rows
-                            ' in the same order as the rowset.
+                            ' i counts only the data rows before the match, because calc rows and
+                            ' data rows with blank text do not advance it. DataRows(i) must therefore
+                            ' hold the same data rows in the same order as LoadRowSet adds them.
                             objRowset.SaveToWorkbook(gObjWB)
                             ' Now change the group set to reflect this change
                             DataRows(i).SwitchSign = CType(objRow, XLBI.RowSetDataRow).SwitchSign
                             Exit Sub
                         End If
-                        i += 1
+                        If (String.IsNullOrEmpty(Trim(CType(objRow, XLBI.RowSetDataRow).Text)) = False) Then i += 1
                     End If
                 Next
             End If
@@ -1066,6 +1067,7 @@ Namespace Evdavia.Engines
                 Dim Percentage As Boolean = False
                 CustomRows.Clear()
                 For Each oCalCol As XLBI.CalcGroup In gObjGS.CalcGroups
+                    Percentage = False
                     If Not oCalCol.CustomDefaultNumberFormat Is Nothing Then Percentage = (oCalCol.CustomDefaultNumberFormat = "0.00%")
                     If (String.IsNullOrEmpty(oCalCol.ID) = False) Then
                         CustomRows.Add(New cReportLayoutItemDataMetro(oCalCol.ID, Trim(oCalCol.Name), "CalcItem", oCalCol.Calculation, False, Percentage, False, "", ""))
