@@ -83,6 +83,7 @@ Namespace Evdavia.Engines
                     gWiaMain = New WhatIFAnalyzer(appobject.ActiveSheet)
 
                 Catch ex As Exception
+                    gWiaMain = Nothing
                 End Try
 
                 ' Order matters: LoadColumnData walks both Groups and ColumnHeaders, so both must
@@ -107,6 +108,7 @@ Namespace Evdavia.Engines
                 GC.WaitForFullGCComplete()
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Init What IF Error")
+                If gWiaMain Is Nothing Then BlnReturn = False
             End Try
 
             Return BlnReturn
