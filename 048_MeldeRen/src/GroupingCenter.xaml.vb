@@ -36,11 +36,16 @@ Public Class GroupingCenter
 
                         Dim ButtonText As String = RemoveNumericAndMonthText(strTag)
 
-                        Dim btnTmp As GroupingComplexButton = CreateGroupingComplexButton(ButtonText)
+                        Dim bExists As Boolean = False
+                        For Each objTmp As Object In Me.wpButtons.Children
+                            If TypeOf objTmp Is GroupingComplexButton AndAlso CType(objTmp, GroupingComplexButton).ButtonText = ButtonText Then bExists = True
+                        Next
 
-                        ' One button is added per matching entry, and buttons with equal text are
-                        ' not merged.
-                        Me.wpButtons.Children.Add(btnTmp)
+                        ' One button is added per group; entries with equal button text share it.
+                        If Not bExists Then
+                            Dim btnTmp As GroupingComplexButton = CreateGroupingComplexButton(ButtonText)
+                            Me.wpButtons.Children.Add(btnTmp)
+                        End If
 
                     End If
                 End If
