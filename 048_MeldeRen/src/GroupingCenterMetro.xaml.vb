@@ -32,6 +32,7 @@ Public Class GroupingCenterMetro
     Private Sub InitYears(ByRef LstControl As ListBox, Optional ByVal BasicOnly As Boolean = False)
         'function looks through list box to find all items labled yearly, then cretes buttons for them
         If Not BasicOnly Then
+            Dim AddedNames As New List(Of String)
             For Each Child As Object In LstControl.Items
                 'Use container object to get to inner objects to get the button
                 Dim thisToggle As System.Windows.Controls.Primitives.ToggleButton = GetToggleButton(LstControl, Child)
@@ -40,11 +41,13 @@ Public Class GroupingCenterMetro
                     Dim thistwo As String = ToggleButtonExtra.GetContentTwo(thisToggle)
                     ' AndAlso means IsGroupItem12 only sees values of at least two characters.
                     If thistwo.Length > 1 AndAlso IsGroupItem12(thistwo) Then
-                        ' There is no de-duplication. Items whose stripped text is equal each add
-                        ' their own button.
+                        ' Items whose stripped text is equal share one button.
                         Dim thisContentNoNums = RemoveNumericAndMonthText(thisContent)
-                        Dim GroupingComplexButtonMetro = CreateGroupingComplexButton(thisContentNoNums)
-                        wpButtonsYears.Children.Add(GroupingComplexButtonMetro)
+                        If Not AddedNames.Contains(thisContentNoNums) Then
+                            AddedNames.Add(thisContentNoNums)
+                            Dim GroupingComplexButtonMetro = CreateGroupingComplexButton(thisContentNoNums)
+                            wpButtonsYears.Children.Add(GroupingComplexButtonMetro)
+                        End If
                     End If
                 End If
             Next
@@ -103,6 +106,7 @@ Public Class GroupingCenterMetro
     Private Sub InitQuarters(ByRef LstControl As ListBox, Optional ByVal BasicOnly As Boolean = False)
         'function looks through list box to find all items labled with quarters, then cretes buttons for them
         If Not BasicOnly Then
+            Dim AddedNames As New List(Of String)
             For Each Child As Object In LstControl.Items
                 'Use container object to get to inner objects to get the button
                 Dim thisToggle As System.Windows.Controls.Primitives.ToggleButton = GetToggleButton(LstControl, Child)
@@ -111,8 +115,11 @@ Public Class GroupingCenterMetro
                     Dim thistwo As String = ToggleButtonExtra.GetContentTwo(thisToggle)
                     If thistwo.Length > 1 AndAlso IsGroupItem12(thistwo) Then
                         Dim thisContentNoNums = RemoveNumericAndMonthText(thisContent)
-                        Dim GroupingQuartersButtonMetro = CreateGroupingQuartersButton(thisContentNoNums)
-                        wpButtonsQuarters.Children.Add(GroupingQuartersButtonMetro)
+                        If Not AddedNames.Contains(thisContentNoNums) Then
+                            AddedNames.Add(thisContentNoNums)
+                            Dim GroupingQuartersButtonMetro = CreateGroupingQuartersButton(thisContentNoNums)
+                            wpButtonsQuarters.Children.Add(GroupingQuartersButtonMetro)
+                        End If
                     End If
                 End If
             Next
