@@ -54,7 +54,8 @@ Partial Class InputSelectMultiple
     End Sub
 
     Private Sub lstInput_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        Dim lstItem As ListBoxItem = Me.lstInput.SelectedItem
+        Dim lstItem As ListBoxItem = TryCast(Me.lstInput.SelectedItem, ListBoxItem)
+        If lstItem Is Nothing Then Return
         Dim chk As CheckBox = lstItem.FindName("chkItem")
         If lstItem.IsSelected Then
             chk.IsChecked = True
