@@ -144,6 +144,7 @@ Partial Public Class PropertySetter
             End If
             ' This changes the caller's collection itself, because only the reference was stored.
             ' The ValuesChanged event hands back that same instance.
+            If FilterValues Is Nothing Then FilterValues = New Collection(Of String)
             FilterValues.Add(NewValue)
             lstValues.Items.Add(NewValue)
             RaiseEvent ValuesChanged(FilterValues)
