@@ -5,6 +5,8 @@ Partial Public Class QuestionControlMetro
 	Public Event YesClick()
 	Public Event NoClick()
 
+	Private customCaptions As Boolean
+
 	Public Sub New()
 		InitializeComponent()
 	End Sub
@@ -21,6 +23,7 @@ Partial Public Class QuestionControlMetro
 		tbHeader.Text = Header
 		btnMessageOk.Content = YesButtonText
 		btnMessageCancel.Content = NoButtonText
+		customCaptions = YesButtonText <> "Yes" OrElse NoButtonText <> "No"
 	End Sub
 
 	Private Sub RunAnimation(ByVal Animation As String)
@@ -44,9 +47,11 @@ Partial Public Class QuestionControlMetro
 	End Sub
 
 	Private Sub UserControl_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
-		' Loaded can fire again whenever the control re-enters the visual tree, and each time it
-		' replaces captions set earlier by AskQuestion with the translated defaults.
-		btnMessageOk.Content = GetResValue("YES_QUESTIONCONTROL", "Yes")
-		btnMessageCancel.Content = GetResValue("NO_QUESTIONCONTROL", "No")
+		' Loaded can fire again whenever the control re-enters the visual tree; captions set
+		' earlier by AskQuestion with custom texts are kept, otherwise the translated defaults apply.
+		If Not customCaptions Then
+			btnMessageOk.Content = GetResValue("YES_QUESTIONCONTROL", "Yes")
+			btnMessageCancel.Content = GetResValue("NO_QUESTIONCONTROL", "No")
+		End If
 	End Sub
 End Class
