@@ -43,6 +43,7 @@ Friend Class RDACommsIPCServer
 
   Private Shared Sub ListenForRequest()
     Try
+      Do
       _npserver.WaitForConnection()
       _npserver.WaitForPipeDrain()
 
@@ -100,14 +101,18 @@ Friend Class RDACommsIPCServer
         message = Protocol.MakeResponseMessage(Response.ResponseTypes.Error, ex.Message())
       End Try
 
-      _npserver.Write(message, 0, message.Length)
+      Try
+        _npserver.Write(message, 0, message.Length)
 
-      _npserver.WaitForPipeDrain()
+        _npserver.WaitForPipeDrain()
+      Catch ex As System.IO.IOException
+        ' The client closed the pipe before reading the reply.
+      End Try
       ' Disconnect frees the single instance so WaitForConnection can accept the next client.
       _npserver.Disconnect()
 
       'Wait for the next request
-      ListenForRequest()
+      Loop
     Catch e As ThreadAbortException
       'Server stopped
     End Try
