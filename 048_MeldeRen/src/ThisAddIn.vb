@@ -470,8 +470,9 @@ Public Class ThisAddIn
                         ' True.
                         Me.ThemeLoaded = True
                         ''Load the theme into an object to get the name of the Launch Button image.
+                        Dim fsFileStream As FileStream = Nothing
                         Try
-                            Dim fsFileStream As New FileStream(ThemePath, FileMode.Open, FileAccess.Read)
+                            fsFileStream = New FileStream(ThemePath, FileMode.Open, FileAccess.Read)
                             Dim resobjDictionary As Dictionary(Of String, String) = ReadThemeValues(fsFileStream)
                             Dim strLaunchButtonName As String = GetThemeValue(resobjDictionary, "LaunchButtonImageFileName")
                             Globals.Ribbons.SIRibbon.btnLaunchWizard.Image = My.Resources.icons8_start_32_dark
@@ -526,6 +527,7 @@ Public Class ThisAddIn
                             fsFileStream = Nothing
 
                         Catch ex As Exception
+                            If fsFileStream IsNot Nothing Then fsFileStream.Close()
 
                         End Try
 
@@ -1183,18 +1185,18 @@ Public Class ThisAddIn
                     End If
 
                     'If the user wants to save the workbook at this point, then okay.. 
-                    If Globals.ThisAddIn.Application.ActiveWorkbook.Saved = False Then
+                    If wb.Saved = False Then
                         ' With DisplayAlerts off, no prompt appears and the close goes ahead with
                         ' the workbook's Saved flag unchanged.
                         If Globals.ThisAddIn.Application.DisplayAlerts Then
 
-                            Select Case System.Windows.Forms.MessageBox.Show(String.Format(modResource.GetResValue("EVDAVIAWIZARD_THISADDIN_APPWORKBOOKBEFORECLOSE_SAVE_CHANGES", "Do you want to save the changes you made to '{0}'?"), Convert.ToString(Globals.ThisAddIn.Application.ActiveWorkbook.Name)), modResource.GetResValue("EVDAVIAWIZARD_THISADDIN_APPWORKBOOKBEFORECLOSE_SAVE_CHANGES_HEADR", "Microsoft Office Excel"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Warning)
+                            Select Case System.Windows.Forms.MessageBox.Show(String.Format(modResource.GetResValue("EVDAVIAWIZARD_THISADDIN_APPWORKBOOKBEFORECLOSE_SAVE_CHANGES", "Do you want to save the changes you made to '{0}'?"), Convert.ToString(wb.Name)), modResource.GetResValue("EVDAVIAWIZARD_THISADDIN_APPWORKBOOKBEFORECLOSE_SAVE_CHANGES_HEADR", "Microsoft Office Excel"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Warning)
                                 Case DialogResult.Yes
                                     ' blnSaveAttempted and blnResultFailure together tell whether
                                     ' an exception came from inside Save. Both stay False for the
                                     ' No and Cancel answers.
                                     blnSaveAttempted = True
-                                    Globals.ThisAddIn.Application.ActiveWorkbook.Save()
+                                    wb.Save()
                                     blnResultFailure = True
                                 Case DialogResult.Cancel
                                     ' Setting Cancel keeps the workbook open. blnProcessitto then
@@ -1205,7 +1207,7 @@ Public Class ThisAddIn
                                 Case DialogResult.No
                                     ' Marking the workbook as saved stops Excel from asking about
                                     ' saving a second time after this prompt has been answered No.
-                                    Globals.ThisAddIn.Application.ActiveWorkbook.Saved = True
+                                    wb.Saved = True
                             End Select
 
                         End If
