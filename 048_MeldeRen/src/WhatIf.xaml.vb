@@ -39,6 +39,7 @@ Partial Public Class WhatIf
 
         'INTRO MEEEEEEEE!!!!
         Dim sb As Storyboard = CType(Me.Resources("IntroMe"), Storyboard)
+        RemoveHandler sb.Completed, AddressOf IntroMe_Completed
         AddHandler sb.Completed, AddressOf IntroMe_Completed
         sb.Begin(Me)
 
@@ -73,6 +74,7 @@ Partial Public Class WhatIf
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
 
         Dim sb As Storyboard = CType(Me.Resources("OutroMe"), Storyboard)
+        RemoveHandler sb.Completed, AddressOf OutroMe_Completed
         AddHandler sb.Completed, AddressOf OutroMe_Completed
         sb.Begin(Me)
 
