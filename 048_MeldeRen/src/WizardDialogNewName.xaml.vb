@@ -205,11 +205,11 @@ Partial Public Class WizardDialogNewNameMetro
     End Function
 
     ''' <summary>
-    ''' The box text goes out untrimmed behind a fixed prefix, while validation checked the trimmed
-    ''' text.
+    ''' The box text goes out trimmed behind a fixed prefix, matching the trimmed text that
+    ''' validation checked.
     ''' </summary>
     Private Function GetName() As String
-        Return "╚╚╚" & Me.txtSheetName.Text
+        Return "╚╚╚" & Me.txtSheetName.Text.Trim
     End Function
 
     Private Sub txtSheetName_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles txtSheetName.KeyDown
