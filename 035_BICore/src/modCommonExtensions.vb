@@ -219,9 +219,12 @@ Module modCommonExtensions
         ' FreeFile hands out a file number not in use.
         hand = FreeFile()
         FileOpen(hand, strFile, OpenMode.Input)
-        ' LOF gives the file length, so the whole file is read in one call.
-        strOut = InputString(hand, LOF(hand))
-        FileClose(hand)
+        Try
+            ' LOF gives the file length, so the whole file is read in one call.
+            strOut = InputString(hand, LOF(hand))
+        Finally
+            FileClose(hand)
+        End Try
 
         GetFileAsString = strOut
 
