@@ -615,9 +615,10 @@ Module modPLGUI
                             g.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighQuality
                             g.DrawImage(bmp, 0, 0, 16, 16)
                         End Using
+                        bmp.Dispose()
                         bmp = bmp2
                     End If
-                    imgList.Images.Add(O.TypeKEY, IconImage)
+                    imgList.Images.Add(O.TypeKEY, bmp)
                 End If
             End If
             Item.ImageKey = O.TypeKEY
