@@ -71,7 +71,7 @@ namespace BISignOn.Tests
 
         static string WaitForLaunch()
         {
-            for (int i = 0; i < 50 && !File.Exists(Launched); i++) Thread.Sleep(100);
+            for (int i = 0; i < 50 && (!File.Exists(Launched) || new FileInfo(Launched).Length == 0); i++) Thread.Sleep(100);
             return File.Exists(Launched) ? File.ReadAllText(Launched) : "";
         }
 
