@@ -7,11 +7,13 @@ Module modGUI
 
     ''' <summary>
     ''' ucThread is Static, so every call adds its node to the same control and returns that same
-    ''' instance. Each call still gets its own BackgroundWorker.
+    ''' instance until it is disposed. Each call still gets its own BackgroundWorker.
     ''' </summary>
     Public Function LaunchOnThread(ByRef CodeObject As Object, ByVal ProcName As String, ByVal Param As String) As ucThreadManage
         Dim objWorker As New BackgroundWorker()
         Static ucThread As New ucThreadManage
+        ' Closing the window that held the control disposes it; a new one takes its place.
+        If ucThread.IsDisposed Then ucThread = New ucThreadManage
         With ucThread
             .Dock = DockStyle.Fill
             Dim objNode As TreeNode = .tvwThreads.Nodes.Add(Param)
