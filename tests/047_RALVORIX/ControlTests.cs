@@ -26,6 +26,13 @@ namespace ALTest
         public Array MethodDescList => new[] { "Refresh the item", "Archive the item" };
         public void ExecMethod(string MethodName) { lock (Calls) Calls.Add(MethodName + ":" + UniqueIdentifier); }
     }
+
+    // "ALTest.Store.<n>" lists one Item named after the connection string it was read with.
+    public class Store : ALLIB.ALInheritableBase
+    {
+        public override string Name => "Store " + UniqueIdentifier;
+        public override IEnumerable Children => new[] { new Item { UniqueIdentifier = ConnectionString } };
+    }
 }
 
 namespace RALVORIX.Tests
@@ -84,6 +91,22 @@ namespace RALVORIX.Tests
                 Assert.Equal("Completed", job.Nodes[0].Text);
                 Assert.True(jobs.Visible);
                 Assert.Contains("Archive:2", ALTest.Item.Calls);
+            }
+        }
+
+        [Fact]
+        public void ExplorerRefreshReadsWithTheConnectionString()
+        {
+            using (var form = new Form())
+            {
+                var explorer = new ucExplorer { ConnectionString = "repo1" };
+                form.Controls.Add(explorer);
+                form.Show();
+                explorer.AddRootNode("ALTest.Store.1");
+                var tree = explorer.tvwExplore;
+                tree.SelectedNode = tree.Nodes[0];
+                explorer.tvwExploreRefresh();
+                Assert.Equal("Item repo1", tree.Nodes[0].Nodes[0].Text);
             }
         }
 
