@@ -111,6 +111,39 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
+        public void BackgroundMethodWindowComesBackAfterItWasClosed()
+        {
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+            using (var form = new Form())
+            {
+                var explorer = new ucExplorer { ExecMethodsAsynchronously = true };
+                form.Controls.Add(explorer);
+                form.Show();
+                explorer.AddRootNode("ALTest.Folder.1");
+                var tree = explorer.tvwExplore;
+                tree.SelectedNode = tree.Nodes[0];
+                explorer.tvwExploreRefresh();
+                tree.SelectedNode = tree.Nodes[0].Nodes[0];
+                var archive = explorer.mnuCustomMethods.Items[1];
+                Func<Form> host = () => Application.OpenForms.OfType<Form>().SingleOrDefault(f => f.Controls.OfType<ucThreadManage>().Any());
+
+                archive.PerformClick();
+                host().Close();
+                archive.PerformClick();
+                var again = host();
+                Assert.NotNull(again);
+                try
+                {
+                    Assert.True(again.Visible);
+                    var job = again.Controls.OfType<ucThreadManage>().Single().Tree.Nodes.Cast<TreeNode>().Last();
+                    for (int i = 0; i < 200 && job.Nodes.Count == 0; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(10); }
+                    Assert.Equal("Completed", job.Nodes[0].Text);
+                }
+                finally { again.Close(); }
+            }
+        }
+
+        [Fact]
         public void UnknownEntityClassIsNotCreated()
         {
             Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
