@@ -33,6 +33,14 @@ namespace ALTest
         public override string Name => "Store " + UniqueIdentifier;
         public override IEnumerable Children => new[] { new Item { UniqueIdentifier = ConnectionString } };
     }
+
+    public class Broken : ALLIB.ALInheritableBase, ALLIB.IACustomMethods
+    {
+        public override string Name => "Broken";
+        public Array MethodCallList => new[] { "Archive" };
+        public Array MethodDescList => new[] { "Archive the item" };
+        public void ExecMethod(string MethodName) { throw new InvalidOperationException("Archive failed"); }
+    }
 }
 
 namespace RALVORIX.Tests
@@ -141,6 +149,24 @@ namespace RALVORIX.Tests
                 }
                 finally { again.Close(); }
             }
+        }
+
+        [Fact]
+        public void EachBackgroundJobReportsItsOwnOutcome()
+        {
+            var jobs = new ucThreadManage();
+            var failing = jobs.Tree.Nodes.Add("Archive");
+            var passing = jobs.Tree.Nodes.Add("Archive");
+            object worker1 = new object(), worker2 = new object();
+            var work1 = new System.ComponentModel.DoWorkEventArgs(new object[] { new ALTest.Broken(), "ExecMethod", "Archive", failing });
+            var work2 = new System.ComponentModel.DoWorkEventArgs(new object[] { new ALTest.Item { UniqueIdentifier = "7" }, "ExecMethod", "Archive", passing });
+            // The second job runs before the first one's completion is handled.
+            jobs.BackgroundWorker_DoWork(worker1, work1);
+            jobs.BackgroundWorker_DoWork(worker2, work2);
+            jobs.BackgroundWorker_RunWorkerCompleted(worker1, new System.ComponentModel.RunWorkerCompletedEventArgs(work1.Result, null, false));
+            jobs.BackgroundWorker_RunWorkerCompleted(worker2, new System.ComponentModel.RunWorkerCompletedEventArgs(work2.Result, null, false));
+            Assert.Equal("Archive failed", failing.Nodes[0].Text);
+            Assert.Equal("Completed", passing.Nodes[0].Text);
         }
 
         [Fact]
