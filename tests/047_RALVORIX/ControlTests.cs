@@ -170,6 +170,14 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
+        public void YesNoOptionTakesOneAsYes()
+        {
+            var option = new ucALYesNoRadioOption("Active");
+            option.Value = 1;
+            Assert.Equal(true, option.Value);
+        }
+
+        [Fact]
         public void UnknownEntityClassIsNotCreated()
         {
             Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
