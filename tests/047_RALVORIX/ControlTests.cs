@@ -178,6 +178,19 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
+        public void EntityEditorCancelClosesItsWindow()
+        {
+            var form = new Form();
+            var editor = new ucDataEntityEditor();
+            var cancel = new Button();
+            editor.Controls.Add(cancel);
+            form.Controls.Add(editor);
+            form.Show();
+            editor.CancelButtonHandler(cancel, EventArgs.Empty);
+            Assert.True(form.IsDisposed);
+        }
+
+        [Fact]
         public void UnknownEntityClassIsNotCreated()
         {
             Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
