@@ -41,6 +41,16 @@ namespace ALTest
         public Array MethodDescList => new[] { "Archive the item" };
         public void ExecMethod(string MethodName) { throw new InvalidOperationException("Archive failed"); }
     }
+
+    // A record with one plain text field, edited in the properties panel.
+    public class Region : ALLIB.ALInheritableBase, ALLIB.IAEditable
+    {
+        public override string Name => "Region";
+        public FENVELIN.CFieldPropertyMap[] EditFields => new FENVELIN.CFieldPropertyMap[] {
+            new FENVELIN.CFieldPropertyMapExtended("region_name", "RegionName", FENVELIN.FieldTypeEnum.eString) };
+        public object ValueField(string PropertyName) => "North";
+        public void Update(FENVELIN.CFieldPropertyMap[] Fields) { }
+    }
 }
 
 namespace RALVORIX.Tests
@@ -188,6 +198,22 @@ namespace RALVORIX.Tests
             form.Show();
             editor.CancelButtonHandler(cancel, EventArgs.Empty);
             Assert.True(form.IsDisposed);
+        }
+
+        [Fact]
+        public void PropertiesShowTheStoredTextAndDropTheOldEditors()
+        {
+            using (var form = new Form())
+            {
+                var panel = new ucProperties();
+                form.Controls.Add(panel);
+                form.Show();
+                panel.EditObject = new ALTest.Region();
+                var first = panel.Controls.OfType<TextBox>().Single();
+                Assert.Equal("North", first.Text);
+                panel.EditObject = new ALTest.Region();
+                Assert.True(first.IsDisposed);
+            }
         }
 
         [Fact]
