@@ -217,6 +217,25 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
+        public void DatePickerCancelKeepsThePreviousDate()
+        {
+            var picker = new ucALSelectDate("From Date");
+            picker.MyValue = "15 Jan 2020";
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var dlg = Application.OpenForms.OfType<frmPickDate>().FirstOrDefault();
+                if (dlg == null) return;
+                timer.Stop();
+                dlg.MonthCalendar1.SetDate(new DateTime(2024, 3, 1));
+                dlg.Close();
+            };
+            timer.Start();
+            picker.SelectData();
+            Assert.Equal("15 Jan 2020", picker.MyValue);
+        }
+
+        [Fact]
         public void UnknownEntityClassIsNotCreated()
         {
             Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
