@@ -73,6 +73,7 @@ Module modCommonDialogII
 			' MAX_PATH (260) characters is the size SHGetPathFromIDList writes into.
 			buff = New System.Text.StringBuilder(MAX_PATH)
 			SHGetPathFromIDList(lRet, buff)
+			CoTaskMemFree(New IntPtr(lRet))
 
 			sPath = buff.ToString()
 
@@ -122,6 +123,7 @@ Module modCommonDialogII
 				' With BIF_BROWSEFORCOMPUTER the chosen computer name is read from
 				' pszDisplayName, not from a path.
 				GetBrowseNetworkWorkstation = tBrowseInfo.pszDisplayName
+				CoTaskMemFree(bResults)
 
 			End If
 
@@ -166,8 +168,8 @@ Module modCommonDialogII
                If DefaultExt <> "" Then .DefaultExt = DefaultExt
                'Check DialogTitle param and use it if it was specified
                If DialogTitle <> "" Then .Title = DialogTitle
-               'Check InitialDir param and use it if it was specified
-               If InitialDir <> "" Then .InitialDirectory = InitialDir
+               'Start in the given folder, else in the folder of the last chosen file
+               If gsInitialDir <> "" Then .InitialDirectory = gsInitialDir
                'Automatically fill-in the name of the file from the
                'Global variable gsDefaultFileName.
                .FileName = gsDefaultFileName
@@ -189,7 +191,7 @@ Module modCommonDialogII
                            gsDefaultFileName = .FileName
                            ' The UNC form is both returned and remembered for the next call.
                            If MapToUNC Then gsDefaultFileName = PathToUNC(gsDefaultFileName)
-                           gsInitialDir = .InitialDirectory
+                           gsInitialDir = IO.Path.GetDirectoryName(.FileName)
                            'If user clicks ok, then return the files name
                            GetFileName = gsDefaultFileName
                        Else
