@@ -8,6 +8,7 @@ Public Class CDSN
 
    Private Declare Function SQLDataSources Lib "ODBC32.DLL" (ByVal henv As IntPtr, ByVal fDirection As Short, ByVal szDSN As String, ByVal cbDSNMax As Short, ByRef pcbDSN As Short, ByVal szDescription As String, ByVal cbDescriptionMax As Short, ByRef pcbDescription As Short) As Short
    Private Declare Function SQLAllocEnv Lib "ODBC32.DLL" (ByRef env As IntPtr) As Short
+   Private Declare Function SQLFreeEnv Lib "ODBC32.DLL" (ByVal env As IntPtr) As Short
    Private Declare Function GetSystemDirectoryA Lib "kernel32" (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
 
    Const SQL_SUCCESS As Integer = 0
@@ -82,6 +83,7 @@ Public Class CDSN
          End If
 
       Loop
+      SQLFreeEnv(hEnv)
 
       DSNListMatching = vReturn
    End Function
