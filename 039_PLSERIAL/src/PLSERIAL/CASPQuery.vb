@@ -71,21 +71,25 @@ Friend Class CASPQuery
 		request.Method = "GET"
 
 		Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-		Dim responseStream As Stream = response.GetResponseStream()
+		Try
+			Dim responseStream As Stream = response.GetResponseStream()
 
-		' Sized from Content-Length, so the server must send that header. If the stream ends
-		' early, the remaining bytes stay zero.
-		Dim buffer(response.ContentLength - 1) As Byte
-		Dim pos As Integer = 0
-		Dim len As Integer = 0
-		Do
-			len = responseStream.Read(buffer, pos, buffer.Length - pos)
-			pos += len
-		Loop While (len > 0 AndAlso pos < buffer.Length)
-		responseStream.Close()
-		response.Close()
+			' Sized from Content-Length, so the server must send that header. If the stream ends
+			' early, the remaining bytes stay zero.
+			Dim buffer(response.ContentLength - 1) As Byte
+			Dim pos As Integer = 0
+			Dim len As Integer = 0
+			Do
+				len = responseStream.Read(buffer, pos, buffer.Length - pos)
+				pos += len
+			Loop While (len > 0 AndAlso pos < buffer.Length)
+			responseStream.Close()
+			response.Close()
 
-		Return buffer
+			Return buffer
+		Finally
+			response.Close()
+		End Try
 	End Function
 
 	Public Function HttpPost(ByVal url As String, ByVal postData As String) As String
@@ -103,14 +107,18 @@ Friend Class CASPQuery
 			requestStream.Write(postBytes, 0, postBytes.Length)
 		End Using
 		Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-		Dim responseStream As Stream = response.GetResponseStream()
-		Dim responseStreamReader As New StreamReader(responseStream)
-		Dim result As String = responseStreamReader.ReadToEnd()
-		responseStreamReader.Close()
-		responseStream.Close()
-		response.Close()
+		Try
+			Dim responseStream As Stream = response.GetResponseStream()
+			Dim responseStreamReader As New StreamReader(responseStream)
+			Dim result As String = responseStreamReader.ReadToEnd()
+			responseStreamReader.Close()
+			responseStream.Close()
+			response.Close()
 
-		Return result
+			Return result
+		Finally
+			response.Close()
+		End Try
 	End Function
 	
 	Public Function Query(ByVal ASPPage As String, ByVal QueryString As String, Optional ByVal PostString As String = "", Optional ByVal ScrambleResults As Boolean = True, Optional ByVal ReturnRawResult As Boolean = False, Optional ByVal DebugMode As Boolean = False, Optional ByRef FetchMode As DataTypeConstants = Nothing) As Object
