@@ -189,8 +189,9 @@ Public Class PLDownloadReps
     Private Function IBrowsable_SSeek(ByVal ID As Integer) As Boolean Implements IBrowsable.SSeek
         ' The filter is cleared so Find can reach rows outside the parent's pack. It stays cleared
         ' until the next Refresh. Find searches from the current row, so MoveFirst makes it cover
-        ' the whole set, and MoveFirst raises if there are no rows.
+        ' the whole set. With no rows at all the ID is not found.
         rstData.Filter = FilterGroupEnum.adFilterNone
+        If rstData.BOF And rstData.EOF Then Return False
         rstData.MoveFirst()
         rstData.Find(" ID = " & ID)
         IBrowsable_SSeek = Not rstData.EOF
