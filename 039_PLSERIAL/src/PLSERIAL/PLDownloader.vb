@@ -122,6 +122,10 @@ Public Class PLDownloader
         End If
         rstData = Nothing
     End Sub
+    Protected Overrides Sub Finalize()
+        Class_Terminate_Renamed()
+        MyBase.Finalize()
+    End Sub
     Private Sub IBrowsable_MoveFirst() Implements IBrowsable.MoveFirst
         rstData.MoveFirst()
     End Sub
