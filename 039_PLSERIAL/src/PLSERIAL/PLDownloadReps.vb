@@ -524,6 +524,10 @@ Public Class PLDownloadReps
     Private Sub Class_Terminate()
         Call Class_Terminate_Renamed()
     End Sub
+    Protected Overrides Sub Finalize()
+        Call Class_Terminate()
+        MyBase.Finalize()
+    End Sub
 
     Private Property ISignalUI_UI() As Object Implements ISignalUI.UI
         Get
