@@ -14,9 +14,8 @@ Public Class CheckBoxColumn : Inherits DataGridViewColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Accepts a CheckBoxCell or one of its base types. A type derived from CheckBoxCell is
-            ' refused.
-            If (Not value Is Nothing) AndAlso Not value.GetType().IsAssignableFrom(GetType(CheckBoxCell)) Then
+            ' Accepts a CheckBoxCell or a type derived from it.
+            If (Not value Is Nothing) AndAlso Not GetType(CheckBoxCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a CheckBoxCell")
             End If
             MyBase.CellTemplate = value
