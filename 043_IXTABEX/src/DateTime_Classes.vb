@@ -33,8 +33,8 @@ Public Class DateTimeColumn : Inherits DataGridViewColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Accepts a template whose type is DateTimeCell, TimeCell or a base type of either.
-            If (Not value Is Nothing) AndAlso (Not value.GetType().IsAssignableFrom(GetType(DateTimeCell)) And Not value.GetType().IsAssignableFrom(GetType(TimeCell))) Then
+            ' Accepts a template whose type is DateTimeCell, TimeCell or a type derived from either.
+            If (Not value Is Nothing) AndAlso (Not GetType(DateTimeCell).IsAssignableFrom(value.GetType()) And Not GetType(TimeCell).IsAssignableFrom(value.GetType())) Then
                 Throw New InvalidCastException("Must be a DateTimeCell or a TimeCell")
             End If
             MyBase.CellTemplate = value
