@@ -26,9 +26,8 @@ Public Class ComboBoxColumn : Inherits DataGridViewColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Accepts a cell whose type is ComboBoxCell or one of its base types. A type derived
-            ' from ComboBoxCell is refused.
-            If (Not value Is Nothing) AndAlso Not value.GetType().IsAssignableFrom(GetType(ComboBoxCell)) Then
+            ' Accepts a cell whose type is ComboBoxCell or a type derived from it.
+            If (Not value Is Nothing) AndAlso Not GetType(ComboBoxCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a ComboBoxCell")
             End If
             MyBase.CellTemplate = value
