@@ -17,7 +17,7 @@ Friend Class AccSetDetailColumn
         End Get
         Set(ByVal value As DataGridViewCell)
             ' Nothing is passed through to the base unchecked.
-            If value IsNot Nothing AndAlso Not value.GetType().IsAssignableFrom(GetType(AccSetDetailCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(AccSetDetailCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a AccSetDetailCell")
             End If
             MyBase.CellTemplate = value
