@@ -31,9 +31,9 @@ Public Class CheckBoxCell : Inherits DataGridViewCheckBoxCell
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         Dim initCheck As CheckBoxEditingControl = DataGridView.EditingControl()
-        ' The cell value is converted to Boolean here. An empty string is taken as unchecked;
-        ' DBNull cannot be converted.
-        If "".Equals(Me.Value) Then
+        ' The cell value is converted to Boolean here. An empty string or a database null is
+        ' taken as unchecked.
+        If "".Equals(Me.Value) OrElse IsDBNull(Me.Value) Then
             initCheck.Checked = False
         Else
             initCheck.Checked = Me.Value
