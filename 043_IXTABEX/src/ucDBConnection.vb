@@ -91,7 +91,7 @@ Public Class ucDBConnection
     End Property
     Public Property CatalogCaption() As String
         Get
-            CatalogCaption = Me.lblCat.Text
+            CatalogCaption = mstrCatalogAlias
         End Get
         Set(ByVal Value As String)
             ' The alias is kept so that a later CatalogAddMethod change can give it to the
@@ -129,7 +129,7 @@ Public Class ucDBConnection
     End Property
     Public Property PasswordAlias() As String
         Get
-            PasswordAlias = Me.lblPWD.Text
+            PasswordAlias = If(Me.ctlPassword Is Nothing, "N/A", Me.ctlPassword.Caption)
         End Get
         Set(ByVal Value As String)
             If Value.ToUpper = "N/A" Then
