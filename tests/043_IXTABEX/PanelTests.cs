@@ -51,5 +51,21 @@ namespace IXTABEX.Tests
             }
             finally { File.Delete(src); File.Delete(zip); }
         }
+
+        [Fact]
+        public void CompressFileKeepsAZipSource()
+        {
+            string src = Path.Combine(Path.GetTempPath(), "rep_" + Guid.NewGuid().ToString("N") + ".zip");
+            File.WriteAllText(src, "already packed");
+            string zip = null;
+            try
+            {
+                zip = CCompression.CompressFile(src);
+                Assert.Equal("already packed", File.ReadAllText(src));
+                using (var z = Ionic.Zip.ZipFile.Read(zip))
+                    Assert.Equal(Path.GetFileName(src), z.Entries.Single().FileName);
+            }
+            finally { File.Delete(src); if (zip != null) File.Delete(zip); }
+        }
     }
 }
