@@ -41,8 +41,9 @@ namespace IXTABEX.Tests
             }
         }
 
-        [Fact]
-        public void DataGridShowsRowsAndSavesEdits()
+        // Two holidays in a new database, shown in a grid that saves when asked; the body runs while
+        // the grid is shown and gets the database's connection string.
+        static void WithHolidayGrid(Action<UcDataGrid, string> body)
         {
             string db = Path.Combine(Path.GetTempPath(), "grid_" + Guid.NewGuid().ToString("N") + ".db");
             string conn = "Driver=SQLite3;Database=" + db;
@@ -61,24 +62,51 @@ namespace IXTABEX.Tests
                     grid.AddColumn("Name", "", 180, "", UcDataGrid.ColumnDataType.ValTypeString, false);
                     grid.AddColumn("Month", "Month", 100, "1", UcDataGrid.ColumnDataType.ValTypeInteger, false);
                     grid.RenderGrid();
-                    Assert.Equal(2, grid.RowCount);
-                    Assert.Equal(new[] { "New Year", "Christmas" }, new[] { grid.GetCellValue(0, 0), grid.GetCellValue(1, 0) });
-
-                    grid.SetCellValue(1, 1, "11.6");   // an integer column rounds what is typed
-                    Assert.Equal("12", grid.GetCellValue(1, 1));
-                    grid.SetCellValue(0, 0, "New Year's Day");
-                    grid.AddRow();
-                    grid.SetCellValue(2, 0, "Easter");
-                    grid.SetCellValue(2, 1, "April");  // not a number: falls back to 0
-                    Assert.Equal("0", grid.GetCellValue(2, 1));
-                    Assert.Equal(0L, Convert.ToInt64(Scalar(conn, "select count(*) from holiday where name = 'Easter'")));
-                    grid.SaveGrid();
+                    body(grid, conn);
                 }
+            }
+            finally { File.Delete(db); }
+        }
+
+        [Fact]
+        public void DataGridShowsRowsAndSavesEdits()
+        {
+            WithHolidayGrid((grid, conn) =>
+            {
+                Assert.Equal(2, grid.RowCount);
+                Assert.Equal(new[] { "New Year", "Christmas" }, new[] { grid.GetCellValue(0, 0), grid.GetCellValue(1, 0) });
+
+                grid.SetCellValue(1, 1, "11.6");   // an integer column rounds what is typed
+                Assert.Equal("12", grid.GetCellValue(1, 1));
+                grid.SetCellValue(0, 0, "New Year's Day");
+                grid.AddRow();
+                grid.SetCellValue(2, 0, "Easter");
+                grid.SetCellValue(2, 1, "April");  // not a number: falls back to 0
+                Assert.Equal("0", grid.GetCellValue(2, 1));
+                Assert.Equal(0L, Convert.ToInt64(Scalar(conn, "select count(*) from holiday where name = 'Easter'")));
+                grid.SaveGrid();
                 Assert.Equal("New Year's Day", Scalar(conn, "select name from holiday where month = 1"));
                 Assert.Equal(0L, Convert.ToInt64(Scalar(conn, "select month from holiday where name = 'Easter'")));
                 Assert.Equal(3L, Convert.ToInt64(Scalar(conn, "select count(*) from holiday")));
-            }
-            finally { File.Delete(db); }
+            });
+        }
+
+        [Fact]
+        public void DataGridKeepsEachRowWithItsEntityAfterSortAndDelete()
+        {
+            WithHolidayGrid((grid, conn) =>
+            {
+                // The user sorts by name, as a click on the column header does.
+                var view = grid.Controls.OfType<DataGridView>().Single();
+                view.Sort(view.Columns[0], System.ComponentModel.ListSortDirection.Ascending);
+                Assert.Equal("Christmas", grid.GetCellValue(0, 0));
+                grid.SetCellValue(0, 1, "11");
+                grid.DeleteRecord(1);
+                Assert.Equal(1, grid.RowCount);
+                grid.SaveGrid();
+                Assert.Equal(1L, Convert.ToInt64(Scalar(conn, "select count(*) from holiday")));
+                Assert.Equal(11L, Convert.ToInt64(Scalar(conn, "select month from holiday where id = 2 and name = 'Christmas'")));
+            });
         }
 
         [Fact]
