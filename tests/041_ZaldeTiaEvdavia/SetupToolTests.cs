@@ -78,4 +78,12 @@ public class SetupToolTests : IDisposable
         Assert.Equal("AuthenticodeRequired", Value(prompting, "Internet"));
         Assert.Equal("Enabled", Value(prompting, "LocalIntranet"));
     }
+
+    [Fact]
+    public void TrustResetDisablesUntrustedSites()
+    {
+        const string prompting = @"SOFTWARE\MICROSOFT\.NETFramework\Security\TrustManager\PromptingLevel";
+        Run("-TRUSTRESET");
+        Assert.Equal(new[] { "AuthenticodeRequired", "Enabled", "Disabled" }, new[] { "Internet", "TrustedSites", "UntrustedSites" }.Select(zone => Value(prompting, zone)));
+    }
 }
