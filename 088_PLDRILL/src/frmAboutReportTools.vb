@@ -184,7 +184,7 @@ SysInfoErr:
                 ' significant byte first before being parsed as &h.
                 For i = Len(tmpVal) To 1 Step -1                  ' Convert Each Bit
                     KeyVal = KeyVal + _
-                      Hex(Asc(Mid(tmpVal, i, 1)))    ' Build Value Char. By Char.
+                      Strings.Right("0" & Hex(Asc(Mid(tmpVal, i, 1))), 2)    ' Build Value Char. By Char.
                 Next
                 KeyVal = VB6.Format("&h" + KeyVal)                ' Convert Double Word To String
         End Select
