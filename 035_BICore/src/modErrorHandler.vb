@@ -203,8 +203,8 @@ Module modErrorHandler
                                      "&Source=SW" & _
                                      "&SOL_ID=" & GSesh("SolutionID") & _
                                      "&Num=" & lngNumber & _
-                                     "&Desc=" & strDescription & _
-                                     "&Src=" & strSource & _
+                                     "&Desc=" & System.Uri.EscapeDataString(strDescription & "") & _
+                                     "&Src=" & System.Uri.EscapeDataString(strSource & "") & _
                                      "&DrvErr=" & "" & _
                                      "&SQLState=" & "" & _
                                      "&EngVer=" & AppVersion() & _
