@@ -551,11 +551,11 @@ Module modGUI
         End If
     End Function
     Public Sub CoverText(ByRef txtX As Object)
-        ' Controls without SelStart or SelLength are ignored. Selecting all the text lets the next
-        ' keystroke replace it.
+        ' Controls without SelectionStart or SelectionLength are ignored. Selecting all the text
+        ' lets the next keystroke replace it.
         On Error Resume Next
-        txtX.SelStart = 0
-        txtX.SelLength = Len(txtX.Text)
+        txtX.SelectionStart = 0
+        txtX.SelectionLength = Len(txtX.Text)
     End Sub
     Public Function CommonEventErrorHandler(ByRef lngNumber As Integer, ByRef strSource As String, ByRef strDescription As String, ByRef strHelpFile As String, ByRef strHelpContext As String, Optional ByVal AttemptToLogError As Boolean = True) As Integer
         ' __________________________________________________________________________________

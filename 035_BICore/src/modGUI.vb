@@ -592,8 +592,8 @@ Module modGUI
 
         On Error Resume Next
 
-        txtX.SelStart = 0
-        txtX.SelLength = Len(txtX.Text)
+        txtX.SelectionStart = 0
+        txtX.SelectionLength = Len(txtX.Text)
 
     End Sub
     Public Function CommonEventErrorHandler(ByRef lngNumber As Integer, ByRef strSource As String, ByRef strDescription As String, ByRef strHelpFile As String, ByRef strHelpContext As String, Optional ByVal AttemptToLogError As Boolean = True) As Integer
