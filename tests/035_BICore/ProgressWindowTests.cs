@@ -1,3 +1,5 @@
+using System.Linq;
+using System.Windows.Forms;
 using BICore;
 using Xunit;
 
@@ -18,6 +20,27 @@ public class ProgressWindowTests
             Assert.EndsWith("/Images/marquee_progress_bar.gif", form.BelraTorGIF1.Filename);
             Assert.Single(form.lstExplore.Columns);
             form.Close();
+        }
+    }
+
+    // An attended query shows a row for each step; a row is marked done once the next step
+    // arrives, the first row too.
+    [Fact]
+    public void EachStepIsMarkedDoneOnceTheNextArrives()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            modMain.GSesh.set_Item("ShowExecTimings", 0);
+            modMain.GSesh.set_Item("ProfileExec", 0);
+            modIxsaNixAdmin.gblnUnattendedExec = false;
+            var exec = new CXLentExec { Interative = true };
+            string[] keys = null;
+            exec.Complete += () => keys = Application.OpenForms.OfType<frmExecute>().Last().lstExplore.Items.Cast<ListViewItem>().Select(i => i.ImageKey).ToArray();
+            int max = -1;
+            PLLIB.IBrowsable report = null;
+            exec.Exec(repo.ConnectionString, "SELECT 1", false, -1, ref max, ref report);
+            Assert.True(keys.Length > 2);
+            Assert.All(keys.Take(keys.Length - 1), k => Assert.Equal("DONE", k));
         }
     }
 }
