@@ -127,6 +127,25 @@ INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id
         }
     }
 
+    // Next moves the explorer one row down on each press, Previous one row up.
+    [Fact]
+    public void NextAndPreviousStepThroughTheRows()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            var frm = Open(repo, false);
+            ExpandAll(frm, 2);
+
+            Click(frm, "Finance");
+            frm.mnuMoveNext_Click(null, EventArgs.Empty);
+            frm.mnuMoveNext_Click(null, EventArgs.Empty);
+            Assert.Equal("Sales", frm.lstExplore.FocusedItem.Text);
+            frm.mnuMovePrevious_Click(null, EventArgs.Empty);
+            Assert.Equal("Monthly Ledger", frm.lstExplore.FocusedItem.Text);
+            frm.Dispose();
+        }
+    }
+
     // Lock sets the report's locked flag through the property editor's save, and the row then
     // takes the locked report icon; unlock clears it. The password prompts (unlock password and
     // its confirmation, then the password to unlock) are answered alike.
