@@ -388,7 +388,9 @@ ErrorHandler:
 
     Private Sub PopupMenu(ByVal menu As System.Windows.Forms.ToolStripMenuItem, ByVal position As System.Drawing.Point)
 
+        If Not mctlExplorerPopup Is Nothing Then mctlExplorerPopup.Dispose()
         Dim popup As New System.Windows.Forms.ContextMenuStrip
+        mctlExplorerPopup = popup
 
         For Each menuItem As System.Windows.Forms.ToolStripItem In Me.mnuEdit.DropDownItems
 
