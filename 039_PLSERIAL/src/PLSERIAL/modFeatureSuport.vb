@@ -1056,6 +1056,8 @@ ErrTag:
                 GetFeatureOrUnsupportedValue = ""
             Case 4 ' "consolidator"
                 GetFeatureOrUnsupportedValue = False
+            Case 5 ' "add_flags"
+                GetFeatureOrUnsupportedValue = ""
             Case 6 ' "run_addins"
                 GetFeatureOrUnsupportedValue = ""
             Case 7 ' "filt_type"
