@@ -836,8 +836,6 @@ FNF:
                 ' The defaults below are the values callers get when the column is missing, and
                 ' their types vary by feature: "" for text, False for flags, and 0 or -1 for
                 ' numbers. Changing a default's type can break callers that convert the result.
-                ' F_CON_TYP_ADD_METHOD has no case here, so when that feature is missing the call
-                ' goes to Case Else and raises an error.
                 Case F_REP_OUTPUT_GENERATE
                     Return "" '          1
                 Case F_REP_CLOSE_AFTER_RUN
@@ -846,6 +844,8 @@ FNF:
                     Return "" '          3
                 Case F_REP_CONSOLIDATOR
                     Return False '       4
+                Case F_CON_TYP_ADD_METHOD
+                    Return "" '          5
                 Case F_REP_RUN_ADDINS
                     Return "" '          6
                 Case F_REPENT_FILT_TYPE
@@ -947,7 +947,7 @@ FNF:
                 Case F_REST_BASED_UQE
                     Return False
                 Case Else
-                    ' Reached for any ID without a default above, including unknown IDs and ID 5.
+                    ' Reached for any ID without a default above, such as unknown IDs.
                     ' FeatureSupported has already returned False for those, so the error is
                     ' raised instead of returning a value.
                     Err.Raise(vbObjectError, _
