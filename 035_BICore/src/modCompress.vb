@@ -220,9 +220,12 @@ Module modCompress
         StreamNum = FreeFile()
 
         FileOpen(StreamNum, strFile, OpenMode.Input)
-        ' The whole file is read in one call, using LOF as the length.
-        GetFileAsString = InputString(StreamNum, LOF(StreamNum))
-        FileClose(StreamNum)
+        Try
+            ' The whole file is read in one call, using LOF as the length.
+            GetFileAsString = InputString(StreamNum, LOF(StreamNum))
+        Finally
+            FileClose(StreamNum)
+        End Try
         Exit Function
     End Function
 
