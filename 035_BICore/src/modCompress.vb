@@ -143,14 +143,15 @@ Module modCompress
         Dim CMDLine As String
         Dim TempFile As String
         TempFile = CreateTempFile("alc")
-        CMDLine = ExpandEXE & " -D " & """" & CABFile & """ > """ & TempFile & """"
+        CMDLine = """" & ExpandEXE & """ -D " & """" & CABFile & """ > """ & TempFile & """"
 
         Dim ExitCode As Integer
         Dim ExitCodeDescription As String
 
         ' The command goes through the command interpreter because the > redirection into TempFile
-        ' is a shell feature.
-        ExitCode = ShellAndWait(Environ("comspec") & " /c " & CMDLine, AppWinStyle.Hide)
+        ' is a shell feature. The whole command is quoted once more, as the interpreter strips the
+        ' outer pair.
+        ExitCode = ShellAndWait(Environ("comspec") & " /c """ & CMDLine & """", AppWinStyle.Hide)
 
         Select Case ExitCode
             Case 1
