@@ -13,7 +13,7 @@ Module modCompress
 
         Call modCommonExtensionsIII.DoesFileExist(ExpandEXE, True)
         ' Each path is quoted so that names with spaces stay single arguments.
-        strCommand = ExpandEXE & " """ & CABFile & """ """ & DestFile & """"
+        strCommand = """" & ExpandEXE & """ """ & CABFile & """ """ & DestFile & """"
 
         ' -F:* makes the tool extract every file, which is needed when the cabinet holds more than
         ' one.
@@ -25,7 +25,11 @@ Module modCompress
             strCommand = strCommand & " > """ & OutputRedirectionFile & """"
         End If
 
-        lngErrorLevel = ShellAndWait(strCommand, vbHide)
+        If OutputRedirectionFile > "" Then
+            lngErrorLevel = ShellAndWait(Environ("comspec") & " /c """ & strCommand & """", vbHide)
+        Else
+            lngErrorLevel = ShellAndWait(strCommand, vbHide)
+        End If
 
         Select Case lngErrorLevel
             Case 1
