@@ -397,6 +397,7 @@ Module modGUI
 
         Dim intCounter As Integer
 
+        GetSubItemIndex = -1
         For intCounter = 0 To lstX.Columns.Count - 1
 
             ' This matches the column Name, which is the key set when columns are added with keys.
