@@ -121,17 +121,18 @@ Module modGUI
 
         With lstX
             CurIndex = .ListIndex
-            ' A target equal to ListCount is allowed, which inserts after the last entry. Anything
-            ' below 0 or above ListCount leaves the list unchanged.
+            ' The target must lie within the list. Anything below 0 or at ListCount or above
+            ' leaves the list unchanged.
             If CurIndex + PositionIncr < 0 _
-             Or CurIndex + PositionIncr >= .ListCount + 1 Then
+             Or CurIndex + PositionIncr >= .ListCount Then
                 'out of range
             Else
                 ' This holds the selected state of the current entry so it can be given to the new
                 ' entry before the original is removed.
                 PreservedIndex = .Selected(CurIndex)
-                'insert a temporary entry at the new position
-                lstX.AddItem(, CurIndex + PositionIncr)
+                'insert a temporary entry at the new position; moving down inserts one past it,
+                'since the original above it is removed afterwards
+                lstX.AddItem(, CurIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0))
                 'shift the column values, from the old to the new
                 For x = 0 To lstX.ColumnCount - 1
                     ' Moving up inserts the new entry before the original, which pushes the
@@ -139,15 +140,15 @@ Module modGUI
                     ' Moving down leaves it at CurIndex. Null cells keep the new entry's default
                     ' value.
                     If Not IsDBNull(lstX.List(CurIndex + IIf(PositionIncr > 0, 0, 1), x)) Then
-                        lstX.List(CurIndex + PositionIncr, x) = lstX.List(CurIndex + IIf(PositionIncr > 0, 0, 1), x)
+                        lstX.List(CurIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0), x) = lstX.List(CurIndex + IIf(PositionIncr > 0, 0, 1), x)
                     End If
                 Next
-                .Selected(CurIndex + PositionIncr) = PreservedIndex
+                .Selected(CurIndex + PositionIncr + IIf(PositionIncr > 0, 1, 0)) = PreservedIndex
                 'remove the original entry
                 .RemoveItem(CurIndex + IIf(PositionIncr > 0, 0, 1))
-                ' Removing the original shifts everything after it up by one. Moving down
-                ' therefore selects one less than CurIndex + PositionIncr.
-                .ListIndex = CurIndex + IIf(PositionIncr > 0, PositionIncr - 1, PositionIncr)
+                ' Removing the original shifts everything after it up by one, so the moved entry
+                ' ends at CurIndex + PositionIncr either way.
+                .ListIndex = CurIndex + PositionIncr
             End If
         End With
     End Sub
@@ -228,9 +229,9 @@ Module modGUI
         objColumn.Tag = "Numeric"
         If AliasData Is Nothing Then
             For Each x In Data.Fields
-                ' The key field gets no data column because it is already the first column. This
-                ' comparison is case-sensitive, while the row loop below ignores case.
-                If x.Name <> IDFieldName Or x.Name = "" Then ' Skip
+                ' The key field gets no data column because it is already the first column. Key
+                ' and field names are matched as in the row loop below, so each header has its value.
+                If (UCase(x.Name) <> UCase(IDFieldName) Or x.Name = "") And (modCommonExtensions.IsIn(FieldNames, x.Name) Or IsNothing(FieldNames)) Then ' Skip
                     colCount = colCount + 1
                     ' colCount is counted before the test, so LimitCols = 3 adds two data columns,
                     ' then sets MaxColsExceded at the third field and stops adding headers.
@@ -299,7 +300,7 @@ Module modGUI
                 If DescFieldName = "" Then
                     strDesc = lngRowCount
                 Else
-                    If Not IDFieldName = "" Then
+                    If Not DescFieldName = "" Then
                         strDesc = Trim(Data.Fields(DescFieldName).Value)
                     End If
                 End If
@@ -367,13 +368,12 @@ Module modGUI
         Dim x As Integer
 
         GetSubItemIndex = -1
-        ' Column 0 is the item text and is never matched. Names are the column keys set by
-        ' Columns.Add(key, text).
-        For x = 1 To lstX.Columns.Count - 1
+        ' Names are the column keys set by Columns.Add(key, text).
+        For x = 0 To lstX.Columns.Count - 1
             If lstX.Columns.Item(x).Name = SubItemName Then
-                ' The result is one less than the column index, so a match at column 3 returns 2.
-                ' No match returns -1.
-                GetSubItemIndex = x - 1
+                ' The result is the column index, which is also the sub item's index. No match
+                ' returns -1.
+                GetSubItemIndex = x
                 Exit For
             Else
                 GetSubItemIndex = -1
@@ -387,7 +387,8 @@ Module modGUI
         ' *********************************************************************************
         Dim x As Integer
 
-        ' A miss returns -1, but with no columns the loop never runs and 0 is returned.
+        ' A miss, or a list view with no columns, returns -1.
+        GetColumnHeaderIndex = -1
         For x = 0 To lstX.Columns.Count - 1
             If lstX.Columns.Item(x).Text = ColumnHeaderText Then
                 GetColumnHeaderIndex = x
