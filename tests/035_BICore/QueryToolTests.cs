@@ -109,6 +109,26 @@ public class QueryToolTests
         }
     }
 
+    // Picking the output that is already chosen keeps it: the results stay in the grid.
+    [Fact]
+    public void PickingTheChosenOutputAgainKeepsIt()
+    {
+        using (Start())
+        {
+            bool grid = false, screen = false, excel = true;
+            Query("SELECT name FROM company", q =>
+            {
+                q.mnuToScreen_Click(null, EventArgs.Empty);
+                grid = q.lstDisplayData.Visible;
+                screen = q.mnuToScreen.Checked;
+                excel = q.mnuToExcel.Checked;
+            });
+            Assert.True(grid);
+            Assert.True(screen);
+            Assert.False(excel);
+        }
+    }
+
     // The script wizard: the chosen command's parameter boxes fill its syntax.
     [Fact]
     public void ScriptWizardFillsTheChosenCommandsParameters()
