@@ -156,6 +156,7 @@ public class QueryToolTests
     [InlineData("#SQL# DELETE FROM t /* old */>>#END#", "#SQL# DELETE FROM t >>#END#", null)]
     [InlineData("#SQL# x /* open", null, "Missing close Comment */")]
     [InlineData("a /* one\r\n/* two */ b", null, "opened on line 1")]
+    [InlineData("a */ b /* c */ d", "a */ b  d", null)]
     public void ScriptCommentsAreRemovedAndUnclosedOnesRefused(string script, string left, string error)
     {
         if (error == null) Assert.Equal(left, modAlcScriptLanguage.RemoveScriptComments(script));
