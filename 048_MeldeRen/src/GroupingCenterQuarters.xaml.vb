@@ -44,8 +44,11 @@ Partial Public Class GroupingCenterQuarters
                     If (sContentTwo.Length > 1) AndAlso IsGroupItem12(sContentTwo) Then
                         ' Split the Item Content to avoid same Name Error
                         sBasic = RemoveNumericAndMonthText(SAText)
-                        oQuartersButton = CreateGroupingQuartersButton(sBasic)
-                        wpButtons.Children.Add(oQuartersButton)
+                        ' Entries of one group share one button.
+                        If Not wpButtons.Children.OfType(Of GroupingQuartersButton)().Any(Function(b) b.ButtonText = sBasic) Then
+                            oQuartersButton = CreateGroupingQuartersButton(sBasic)
+                            wpButtons.Children.Add(oQuartersButton)
+                        End If
                     End If
                 End If
             Next
