@@ -186,71 +186,76 @@ Class IPCServer
     End Sub
 
     ''' <summary>
-    ''' Each pass serves one request: wait, read, dispatch, reply, disconnect, then call itself to
+    ''' Each pass serves one request: wait, read, dispatch, reply, disconnect, then loop back to
     ''' wait for the next client.
     ''' </summary>
     Private Shared Sub ListenForRequest()
-        Call _npserver.WaitForConnection()
-        Call _npserver.WaitForPipeDrain()
-        ' The request is read as a byte stream because the client sends its length ahead of the
-        ' text.
-        _npserver.ReadMode = PipeTransmissionMode.Byte
-        Dim responseMsg As Byte() = New Byte(-1) {}
-        Try
-            'we are reading a string but we do not know its length. so make the client send the byte size of the upcoming string.
-            Dim req As Request = RDAtoRDBridge.Protocol.GetRequest(_npserver)
-            Select Case req.RequestType
-                Case RDAtoRDBridge.Request.RequestTypes.ExecuteXMLQuery
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ExecuteIMDBXMLQueryRequestAndGetSerializedResultSet(req.Data))
-                Case RDAtoRDBridge.Request.RequestTypes.ShowTaskPane
-                    ' Work that touches the workbook or the task pane goes through
-                    ' ThisAddIn.Invoke/Invoke2, not straight from this pipe thread.
-                    ThisAddIn.Invoke(New MethodInvoker(AddressOf ShowRDATaskPane))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.GetConfigFileText
-                    ' The config file is read on the pipe thread, and resource ID templates are
-                    ' replaced with localized text before sending.
-                    Dim ConfigXML As String = IO.File.ReadAllText(ThisAddIn.CurrentWorkbookRDAConfigFilePath)
-                    ConfigXML = IntegratedStringResourceTable.ReplaceTemplateStringResourceID(ConfigXML)
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ConfigXML)
-                Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForLink
-                    Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForLink), req.Data))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
-                Case RDAtoRDBridge.Request.RequestTypes.GetMaxSizeInBytesForAllAccountsLink
-                    Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetMaxSizeInBytesForAllAccountsLink), " "))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
-                Case RDAtoRDBridge.Request.RequestTypes.StartRDAddInDataLoad
-                    ThisAddIn.Invoke(New MethodInvoker(AddressOf StartRDAddInDataLoad))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.TurnOnAutoDataLoad
-                    ThisAddIn.AutoLoadData = True
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.TurnOffAutoDataLoad
-                    ThisAddIn.AutoLoadData = False
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForAttribute
-                    Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForAttribute), req.Data))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
-                Case RDAtoRDBridge.Request.RequestTypes.UpdateLayoutsList
-                    ' The client gets OK before the layouts are fetched, so errors raised while
-                    ' updating the list never reach this client.
-                    Dim clt As New Thread(AddressOf BeginUpdateListOfLayouts)
-                    clt.SetApartmentState(ApartmentState.STA)
-                    clt.Start()
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case RDAtoRDBridge.Request.RequestTypes.AddNewAccounts
-                    ThisAddIn.Invoke(New MethodInvoker(AddressOf AddNewAccounts))
-                    responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
-                Case Else
-                    Throw New Exception("Unhandled IPC request type " & req.RequestType.ToString())
-            End Select
-        Catch ex As Exception
-            responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.FAIL, ex.Message)
-        End Try
-        _npserver.Write(responseMsg, 0, responseMsg.Length)
-        Call _npserver.WaitForPipeDrain()
-        _npserver.Disconnect()
-        ListenForRequest()
+        Do
+            Call _npserver.WaitForConnection()
+            Call _npserver.WaitForPipeDrain()
+            ' The request is read as a byte stream because the client sends its length ahead of the
+            ' text.
+            _npserver.ReadMode = PipeTransmissionMode.Byte
+            Dim responseMsg As Byte() = New Byte(-1) {}
+            Try
+                'we are reading a string but we do not know its length. so make the client send the byte size of the upcoming string.
+                Dim req As Request = RDAtoRDBridge.Protocol.GetRequest(_npserver)
+                Select Case req.RequestType
+                    Case RDAtoRDBridge.Request.RequestTypes.ExecuteXMLQuery
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ExecuteIMDBXMLQueryRequestAndGetSerializedResultSet(req.Data))
+                    Case RDAtoRDBridge.Request.RequestTypes.ShowTaskPane
+                        ' Work that touches the workbook or the task pane goes through
+                        ' ThisAddIn.Invoke/Invoke2, not straight from this pipe thread.
+                        ThisAddIn.Invoke(New MethodInvoker(AddressOf ShowRDATaskPane))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case RDAtoRDBridge.Request.RequestTypes.GetConfigFileText
+                        ' The config file is read on the pipe thread, and resource ID templates are
+                        ' replaced with localized text before sending.
+                        Dim ConfigXML As String = IO.File.ReadAllText(ThisAddIn.CurrentWorkbookRDAConfigFilePath)
+                        ConfigXML = IntegratedStringResourceTable.ReplaceTemplateStringResourceID(ConfigXML)
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, ConfigXML)
+                    Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForLink
+                        Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForLink), req.Data))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
+                    Case RDAtoRDBridge.Request.RequestTypes.GetMaxSizeInBytesForAllAccountsLink
+                        Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetMaxSizeInBytesForAllAccountsLink), " "))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
+                    Case RDAtoRDBridge.Request.RequestTypes.StartRDAddInDataLoad
+                        ThisAddIn.Invoke(New MethodInvoker(AddressOf StartRDAddInDataLoad))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case RDAtoRDBridge.Request.RequestTypes.TurnOnAutoDataLoad
+                        ThisAddIn.AutoLoadData = True
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case RDAtoRDBridge.Request.RequestTypes.TurnOffAutoDataLoad
+                        ThisAddIn.AutoLoadData = False
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case RDAtoRDBridge.Request.RequestTypes.GetAccountsForAttribute
+                        Dim res As String = CStr(ThisAddIn.Invoke2(New Del2(AddressOf GetAccountsForAttribute), req.Data))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, res)
+                    Case RDAtoRDBridge.Request.RequestTypes.UpdateLayoutsList
+                        ' The client gets OK before the layouts are fetched, so errors raised while
+                        ' updating the list never reach this client.
+                        Dim clt As New Thread(AddressOf BeginUpdateListOfLayouts)
+                        clt.SetApartmentState(ApartmentState.STA)
+                        clt.Start()
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case RDAtoRDBridge.Request.RequestTypes.AddNewAccounts
+                        ThisAddIn.Invoke(New MethodInvoker(AddressOf AddNewAccounts))
+                        responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.SUCCESS, " ")
+                    Case Else
+                        Throw New Exception("Unhandled IPC request type " & req.RequestType.ToString())
+                End Select
+            Catch ex As Exception
+                responseMsg = RDAtoRDBridge.Protocol.MakeResponseMessage(Response.ResponseTypes.FAIL, ex.Message)
+            End Try
+            Try
+                _npserver.Write(responseMsg, 0, responseMsg.Length)
+                Call _npserver.WaitForPipeDrain()
+            Catch ex As System.IO.IOException
+                ' The client closed the pipe before reading the reply.
+            End Try
+            _npserver.Disconnect()
+        Loop
     End Sub
 
     Private Shared Sub BeginUpdateListOfLayouts()
