@@ -451,7 +451,7 @@ Now_Check_If_No_Output:
             Next i
             ' A new filter is set as is, but an existing filter is kept and narrowed with AND. A
             ' non-array AllowedValues leaves the filter untouched.
-            If rstData.Filter = FilterGroupEnum.adFilterNone Then
+            If CStr(rstData.Filter) = CStr(FilterGroupEnum.adFilterNone) Then
                 rstData.Filter = filter
             Else
                 rstData.Filter = rstData.Filter & " AND (" & filter & ")"
