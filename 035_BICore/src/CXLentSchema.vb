@@ -483,7 +483,7 @@ Friend Class CXLentSchema
 
         ' The first filter is set as given. Later ones are ANDed: "A = 1" plus "B = 2" gives
         ' "A = 1 AND (B = 2)".
-        If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
+        If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
             rstData.Filter = Filter_Renamed
         Else
             rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
