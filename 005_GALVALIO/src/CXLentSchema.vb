@@ -502,7 +502,7 @@ Friend Class CXLentSchema
 
       ' With no filter present, the new one is used as given. Otherwise it is ANDed in
       ' parentheses, so A = 1 plus B = 2 gives A = 1 AND (B = 2).
-      If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
+      If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
          rstData.Filter = Filter_Renamed
 
       Else
