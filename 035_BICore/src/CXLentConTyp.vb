@@ -887,7 +887,7 @@ WHMQCL:
 	Public Sub AddToFilter(ByVal Filter_Renamed As String)
 		' The new condition is ANDed and bracketed after the existing filter. For example, "a=1"
 		' followed by "b=2" gives "a=1 AND (b=2)".
-		If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
+		If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
 			rstData.Filter = Filter_Renamed
 		Else
 			rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
