@@ -2054,7 +2054,7 @@ ErrHandler:
     ''' The first filter is set as is. Later ones are ANDed on in parentheses.
     ''' </summary>
     Public Sub AddToFilter(ByVal Filter_Renamed As String)
-        If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
+        If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
             rstData.Filter = Filter_Renamed
         Else
             ' UPGRADE_WARNING: Couldn't resolve default property of object rstData.Filter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
