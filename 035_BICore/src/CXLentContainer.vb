@@ -1367,7 +1367,7 @@ Friend Class CXLentContainer
 
             Next Index
 
-            If rstData.Filter = FilterGroupEnum.adFilterNone Then
+            If CStr(rstData.Filter) = CStr(FilterGroupEnum.adFilterNone) Then
 
                 rstData.Filter = strNewFilter
             Else
