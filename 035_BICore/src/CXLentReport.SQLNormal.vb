@@ -138,7 +138,7 @@ Partial Class CXLentReport
                         lngDupFieldCount += 1
 
                         'is this an aggregator, or a dupview?
-                        If .Fields("Aggregator").Value > 0 Then
+                        If MapNull(.Fields("Aggregator").Value, 0) > 0 Then
                             ' OK, we have an aggregator
                             ' get an instance of the aggregator object
                             If objLookupData.SSeek(.Fields("Aggregator").Value) Then
@@ -471,7 +471,7 @@ Partial Class CXLentReport
 
                             ' SELECT CLAUSES
                             ' IS THIS AN AGG FILTER
-                            If .Fields("Aggregator").Value > 0 Then
+                            If MapNull(.Fields("Aggregator").Value, 0) > 0 Then
                                 HavingStr = HavingStr & Label & vbNewLine
                             Else ' IS A WHERE FILTER, THEN
                                 FiltersStr = FiltersStr & Label & vbNewLine
