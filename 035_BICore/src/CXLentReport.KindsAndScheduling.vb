@@ -161,7 +161,7 @@ HandleErrs:
         Dim postfix As String
         ' A positive aggregator wraps the expression as Code(expression) using the lookup code. An
         ' id not found in the lookup raises an error naming the entity and the report.
-        If rstFields.Fields("Aggregator").Value > 0 Then
+        If MapNull(rstFields.Fields("Aggregator").Value, 0) > 0 Then
             If lkupAggregates.SSeek(rstFields.Fields("Aggregator").Value) Then
                 prefix = lkupAggregates.Code & "("
                 postfix = ")"
