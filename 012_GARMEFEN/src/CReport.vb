@@ -970,9 +970,9 @@ Friend Class CReport
                         End If
 
                         If strTmpFilt Like ("*<<*PARAM*>>*") Then
-                            strTmpFilt = Replace(strTmpFilt, "PARAM", strParamSource)
                             strTmpFilt = Replace(strTmpFilt, "<<", sWrapper)
                             strTmpFilt = Replace(strTmpFilt, ">>", sWrapper)
+                            strTmpFilt = Replace(strTmpFilt, "PARAM", strParamSource)
                             strParamSource = ""
                         Else
                             Select Case lngOpId
