@@ -844,7 +844,7 @@ Friend Class CReport
                 If ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eDisplay Then
 
                     'Add aggregate functions
-                    If ovwTmp.Item(i).Item("Aggregator") > 0 Then
+                    If MapNull(ovwTmp.Item(i).Item("Aggregator"), 0) > 0 Then
                         'Search the lookup object
                         If loResLookups.SSeek(ovwTmp.Item(i).Item("Aggregator")) Then
                             lngAggFieldCount = lngAggFieldCount + 1
@@ -1033,7 +1033,7 @@ Friend Class CReport
                             End If
                         End If
 
-                        If ovwTmp.Item(i).Item("Aggregator") > 0 Then
+                        If MapNull(ovwTmp.Item(i).Item("Aggregator"), 0) > 0 Then
                             'The filter is an Aggregated Filter
                             strWhereAgg = strWhereAgg & strFilt & vbNewLine
                         Else
@@ -1414,7 +1414,7 @@ Friend Class CReport
         lLookups = GetLookupDataObject(eSupportedLookupObjects.eAggregates)
 
         'Return the source string
-        If drFields.Item("Aggregator") > 0 Then
+        If MapNull(drFields.Item("Aggregator"), 0) > 0 Then
             'Search the lookup object
             If lLookups.SSeek(drFields.Item("Aggregator")) Then
                 'substitute delimiters
