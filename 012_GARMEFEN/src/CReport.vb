@@ -916,7 +916,7 @@ Friend Class CReport
                         ls.SSeek(lngOpId)
                         strFilt = ls.Name
                         strTmpFilt = ls.raw_data("tech_op")
-                        xlTmp = ovwTmp.Item(i).Item("boolean_or_filter")
+                        xlTmp = MapNull(ovwTmp.Item(i).Item("boolean_or_filter"), False)
 
                         If strTmpFilt = "" Then
                             strTmpFilt = strFilt
