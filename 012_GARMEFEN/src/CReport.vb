@@ -785,6 +785,7 @@ Friend Class CReport
         Dim llOverallLeftBracketAgg As Long
         Dim llOverallRightBracketAgg As Long
         Dim fltPLBreak As Boolean
+        Dim fltAggPLBreak As Boolean
         Dim fltSLBreak As Boolean
         Dim fltIsColToCol As Boolean
         Dim lngAggFieldCount As Long
@@ -833,6 +834,7 @@ Friend Class CReport
             llNextRightBracket = 0
 
             fltPLBreak = True
+            fltAggPLBreak = True
             fltSLBreak = True
 
             lngAggFilterCount = 0
@@ -1002,11 +1004,14 @@ Friend Class CReport
                         End If
 
                         strFilt = IIf(xlTmp, "OR ", "AND ") & _
-                            IIf(fltPLBreak, "[PRE_PARENTHESIS_HERE]", "")
+                            IIf(IIf(ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eAggFilter, fltAggPLBreak, fltPLBreak), "[PRE_PARENTHESIS_HERE]", "")
 
                         'When the first filter string has been populated, set break flag to false
+                        'Normal and aggregated filters each have their own first filter
                         If Not ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eAggFilter Then
                             fltPLBreak = False      'Reset pre-logic-break
+                        Else
+                            fltAggPLBreak = False
                         End If
 
                         'PRE + SUF logic break
