@@ -123,6 +123,26 @@ public class ReportRunTests
         }
     }
 
+    // A filter added to a report is stored without an aggregator or an OR flag, as are its
+    // columns: those nulls read as none and AND, and the filter narrows the rows (a sale
+    // without a region is left out by "is not null").
+    [Fact]
+    public void FilterStoredWithoutAggregatorOrOrFlagNarrowsTheRows()
+    {
+        using (var repo = Start())
+        {
+            using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + repo.Scalar("SELECT catalog FROM connection_info WHERE id = 3")))
+            {
+                cn.Open();
+                new OdbcCommand("INSERT INTO sales VALUES (NULL, 7)", cn).ExecuteNonQuery();
+            }
+            repo.Scalar("INSERT INTO report (id, name, distinct_rows, consolidator, published, top_rows) VALUES (10, 'With region', 0, 0, 0, 0)");
+            foreach (var (id, entity, type, op) in new[] { (21, 4, 1, "NULL"), (22, 5, 2, "NULL"), (23, 6, 2, "NULL"), (24, 5, 3, "15") })
+                repo.Scalar($"INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id, operator_id, aggregator) VALUES ({id}, 'Region', 10, {entity}, {type}, {id}, {op}, NULL)");
+            Assert.Equal("North:10 South:20 North:5", Rows(Run(10)));
+        }
+    }
+
     // An unattended run writes each step of the query's progress to the unattended log.
     [Fact]
     public void UnattendedRunLogsItsProgress()
