@@ -248,6 +248,25 @@ public class ReportRunTests
         }
     }
 
+    // A request's compressed result written where a longer file already is replaces that file,
+    // so it reads back whole; an empty compressed text reads back empty.
+    [Fact]
+    public void CompressedFileReplacesALongerOneAndReadsBackWhole()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), "lz-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(dir);
+        string xml = Path.Combine(dir, "r.xml"), packed = Path.Combine(dir, "r.lz"), back = Path.Combine(dir, "back.xml");
+        File.WriteAllText(xml, "<rows><row region=\"North\" amount=\"10\"/><row region=\"South\" amount=\"20\"/></rows>");
+        File.WriteAllBytes(packed, new byte[4096]);
+        File.WriteAllBytes(back, new byte[4096]);
+        var lz = new clsCompression();
+        lz.CompactFile(xml, packed);
+        lz.UnCompactFile(packed, back);
+        Assert.Equal(File.ReadAllText(xml), File.ReadAllText(back));
+        Assert.Equal("", lz.UncompactString(""));
+        Directory.Delete(dir, true);
+    }
+
     // Only a waiting or shelled request runs, and only one that exists.
     [Theory]
     [InlineData(11, 2, "REQUEST_STATUS_NOT_SHELLED")]
