@@ -188,6 +188,26 @@ public class QueryToolTests
         }
     }
 
+    // The table list narrowed twice, as the cube dimension list is narrowed once per dimension
+    // already in the report, keeps both conditions.
+    [Fact]
+    public void SchemaListNarrowedTwiceKeepsBothConditions()
+    {
+        using (var repo = Start())
+        {
+            var s = new CXLentSchema { ConnectionString = repo.ConnectionString, SchemaType = CXLentSchema.eSchemaType.eContainer };
+            var b = (PLLIB.IBrowsable)s;
+            b.Refresh();
+            s.AddToFilter("TABLE_NAME <> 'company'");
+            s.AddToFilter("TABLE_NAME <> 'connection_info'");
+            var names = new System.Collections.Generic.List<string>();
+            for (b.MoveFirst(); !b.EOF; b.MoveNext()) names.Add(b.Name);
+            Assert.DoesNotContain("company", names);
+            Assert.DoesNotContain("connection_info", names);
+            Assert.Contains("report", names);
+        }
+    }
+
     // DSNs come from the ODBC driver manager; the driver list is read from the Windows registry,
     // which has no ODBC keys here, so choosing a driver is refused with its message.
     [Fact]
