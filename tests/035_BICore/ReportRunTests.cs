@@ -143,6 +143,24 @@ public class ReportRunTests
         }
     }
 
+    // A union of four reports with a parameter each numbers the parameters across all earlier
+    // members, so each value of a scheduled run goes to its own member (as the report manager
+    // schedules it).
+    [Fact]
+    public void UnionOfFourReportsGivesEachMemberItsOwnParameter()
+    {
+        using (var repo = Start())
+        {
+            modIxsaNixAdmin.eLaunchMode = modIxsaNixAdmin.eRunMode.eClient;
+            repo.Scalar("INSERT INTO report (id, name, distinct_rows, consolidator, published, top_rows) VALUES (12, 'Regions', 0, 3, 0, 0)");
+            foreach (var id in new[] { 31, 32, 33, 34 })
+                repo.Scalar($"INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id) VALUES ({id}, 'By region', 12, 8, 9, {id})");
+            string each = "{PARAM:Region}{/PARAM:Region}[_]{0}[_]Region";
+            Assert.Equal(string.Join("~~", new[] { "North", "South", "East", "West" }.Select(v => each.Replace("{0}", v))),
+                modIxsaNixReport.GetReport(12).GetParamString(new object[] { "North", "South", "East", "West" }));
+        }
+    }
+
     // An unattended run writes each step of the query's progress to the unattended log.
     [Fact]
     public void UnattendedRunLogsItsProgress()
