@@ -26,7 +26,9 @@ Module modIBrowsableExtensions
 
         retObj = New PLLIB.Cfield
 
-        If EditMethod = PLLIB.enumEditMethod.eEditMethCombo Or EditMethod = PLLIB.enumEditMethod.eEditMethLookUpBox Then
+        ' A lookup-box field may come without arrays, as its values are fetched from the source
+        ' when it opens; arrays given to it are checked like a combo's.
+        If EditMethod = PLLIB.enumEditMethod.eEditMethCombo Or (EditMethod = PLLIB.enumEditMethod.eEditMethLookUpBox And (IsArray(ComboIDArray) Or IsArray(ComboDescArray))) Then
 
             ' The ID and description arrays are paired by index, so both must be arrays with the
             ' same lower and upper bounds.
