@@ -298,4 +298,20 @@ public class ReportRunTests
             Assert.Equal((long)status, Convert.ToInt64(repo.Scalar("SELECT status FROM request WHERE id = 11")));
         }
     }
+
+    // A filter on an expression that allows lookups offers its value through the lookup box,
+    // which fetches the values from the source when it opens: the field comes without a list.
+    [Fact]
+    public void FilterOnALookupExpressionOffersTheLookupBox()
+    {
+        using (var repo = Start())
+        {
+            repo.Scalar("UPDATE expression SET use_dropdown = 1 WHERE id = 5");
+            var filter = new CXLentRptEntity();
+            ((PLLIB.IBrowsable)filter).Refresh();
+            Assert.True(((PLLIB.IBrowsable)filter).SSeek(7));
+            var field = (PLLIB.Cfield)((PLLIB.IEditable)filter).EditFields["comparator"];
+            Assert.Equal(PLLIB.enumEditMethod.eEditMethLookUpBox, field.EditMethod);
+        }
+    }
 }
