@@ -389,11 +389,11 @@ Module modRequest
                             objClAlcomp.DeCompressFile(NewFile, DecryptKey)
                         End If
                     Else
-                        ' Replace puts the child suffix before every dot in the path. The path
-                        ' must therefore contain only the extension dot, or the folder names
-                        ' change too.
+                        ' Replace puts the child suffix before every dot in the file name; the
+                        ' folder part is kept as it is.
+                        Dim nameStart As Integer = Math.Max(InStrRev(NewFile, "\"), InStrRev(NewFile, "/"))
                         For iCount = 1 To UBound(XMLUNIONEnsemble)
-                            FileToOpen = Replace(NewFile, ".", "_subrpt" & XMLUNIONEnsemble(iCount) & ".")
+                            FileToOpen = Left(NewFile, nameStart) & Replace(Mid(NewFile, nameStart + 1), ".", "_subrpt" & XMLUNIONEnsemble(iCount) & ".")
                             If bEncryption Then
 
                                 If DoesFileExist(FileToOpen, False) Then
