@@ -103,7 +103,7 @@ Module modErrorHandler
                 ElseIf lngNumber = GLOB.AXLentAdmin.Errors("TIMEBOMB_PERMISSION_ERROR").Number Then
                     MsgBox(strDescription, MsgBoxStyle.Information, gstrMessageBoxCaption) : AppEventErrorHandler = 2
                 ElseIf lngNumber = GLOB.AXLentAdmin.Errors("COM_INTEROP_BRIDGE_LOAD_ERROR").Number Then
-                    If MsgBox("A file has become unregistered. Would you like to attempt to re-register it now?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "Repair") = vbYes Then
+                    If MsgBox("A file has become unregistered. Would you like to attempt to re-register it now?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical, "Repair") = vbYes Then
 
                         LaunchRegisterAssemblies()
                     End If
