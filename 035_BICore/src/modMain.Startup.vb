@@ -2611,7 +2611,7 @@ ErrTrap:
                     If InStr(UCase(Command()), "SNAPIN PLUPDATE.MASTER") > 0 Then
                         AttemptDLLRegistration(CStr(GLOB.AXLentAdmin.Errors("PLUPDATE_NOT_REGISTERED").DDescription(Nothing)), "PLUPDATE.DLL")
                     Else
-                        If MsgBox("Error: " & ErrorStack(ErrorStack.Count).Description & vbNewLine & "Number: " & ErrorStack(ErrorStack.Count).Number & vbNewLine & GLOB.AXLentAdmin.GetLabel("MISSING_OR_OUTDATE_LIBS"), MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, "Evdavia") = MsgBoxResult.Yes Then
+                        If MsgBox("Error: " & ErrorStack(ErrorStack.Count).Description & vbNewLine & "Number: " & ErrorStack(ErrorStack.Count).Number & vbNewLine & GLOB.AXLentAdmin.GetLabel("MISSING_OR_OUTDATE_LIBS"), MsgBoxStyle.YesNo + MsgBoxStyle.Critical, "Evdavia") = MsgBoxResult.Yes Then
                             CheckClientLibs()
                         End If
                     End If
