@@ -231,4 +231,22 @@ public class QueryToolTests
             finally { Environment.SetEnvironmentVariable("ODBCINI", old); File.Delete(ini); }
         }
     }
+
+    // A container's source written with its schema and an alias lists the table's columns under
+    // the alias the query uses.
+    [Fact]
+    public void ColumnsOfASchemaQualifiedTableComeUnderItsAlias()
+    {
+        using (var repo = Start())
+        {
+            var cn = new ADODB.Connection();
+            cn.Open(repo.ConnectionString);
+            var fields = modShema.GetFieldsII(ref cn, "[main].[company] AS c", CXLentContainer.eContainerTypes.eTable, 0);
+            var names = new System.Collections.Generic.List<string>();
+            for (fields.MoveFirst(); !fields.EOF; fields.MoveNext()) names.Add((string)fields.Fields["FQD_COLUMN_SOURCE"].Value);
+            Assert.Contains("[c].[name]", names);
+            Assert.All(names, n => Assert.StartsWith("[c].", n));
+            cn.Close();
+        }
+    }
 }
