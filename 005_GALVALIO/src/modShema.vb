@@ -303,7 +303,7 @@ Module modShema
                   End While
                Else
                   ' The "1 = 0" condition returns no rows, so only the column metadata is fetched.
-                  SQLSelect = "SELECT * FROM " & SourceTable & " " & IIf(HasWhereClause, "AND", "WHERE") & " 1 = 0"
+                  SQLSelect = "SELECT * FROM " & FROM_Renamed(Loop2) & " " & IIf(HasWhereClause, "AND", "WHERE") & " 1 = 0"
 
                   If Not SRs Is Nothing AndAlso SRs.State = ObjectStateEnum.adStateOpen Then
                      SRs.Close()
@@ -750,6 +750,12 @@ Module modShema
       ' for unquoted text it finds the first space after the first character. For "[Geo : Country]
       ' AS [B]" the closing bracket is at 15, and for "Orders O" the space is at 7.
       Stringend1 = InStr(CInt(Right1) + 1, TableExpression, Escape2)
+      ' A quoted name followed by "." is a schema: "[dbo].[Orders] AS [O]" is read as "[Orders] AS [O]".
+      While Escape1 > "" And Stringend1 > 0 And Mid(TableExpression, Stringend1 + 1, 1) = "."
+         TableExpression = Mid(TableExpression, Stringend1 + 2)
+         Right1 = CStr(InStr(TableExpression, Escape1))
+         Stringend1 = InStr(CInt(Right1) + 1, TableExpression, Escape2)
+      End While
       If Right1 > 0 And Stringend1 > 0 Then
          If Stringend1 = Len(TableExpression) Then
             ' This must be because the entity is within square brackets - as is NOT POSSIBLE for an
@@ -759,7 +765,7 @@ Module modShema
          Else
             ' We're dealing with an Alias - it is ket by whitespace, and confined
 
-            TableExpression = Mid(TableExpression, Stringend1 + 1)
+            TableExpression = Mid(TableExpression, Stringend1)
             TableExpression = Replace(TableExpression, " AS ", " ", 1, -1, vbTextCompare)
          End If
       End If
@@ -801,7 +807,12 @@ Module modShema
       ' gives "[Geo : Country]" from "[Geo : Country] AS [B]" and "Orders " from "Orders O",
       ' before the quotes or spaces are stripped.
       Stringend1 = InStr(CInt(Right1) + 1, TableExpression, Escape2)
-
+      ' A quoted name followed by "." is a schema: "[dbo].[Orders] AS [O]" is read as "[Orders] AS [O]".
+      While Escape1 > "" And Stringend1 > 0 And Mid(TableExpression, Stringend1 + 1, 1) = "."
+         TableExpression = Mid(TableExpression, Stringend1 + 2)
+         Right1 = CStr(InStr(TableExpression, Escape1))
+         Stringend1 = InStr(CInt(Right1) + 1, TableExpression, Escape2)
+      End While
 
       If Right1 > 0 And Stringend1 > 0 Then
          If Stringend1 = Len(TableExpression) Then
