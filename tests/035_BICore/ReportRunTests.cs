@@ -204,6 +204,28 @@ public class ReportRunTests
         }
     }
 
+    // Each report takes its own parameters off the end of the stack and leaves the ones before
+    // them whole for the next report.
+    [Fact]
+    public void ParametersComeOffTheStackWhole()
+    {
+        modParameter.ParamStackString(0, "{PARAM:Year}{/PARAM:Year}|_|2024|_|Year~~{PARAM:Region}{/PARAM:Region}|_|North|_|Region");
+        Assert.Equal("{PARAM:Region}{/PARAM:Region}|_|North|_|Region", modParameter.ParamStackString(1));
+        Assert.Equal("{PARAM:Year}{/PARAM:Year}|_|2024|_|Year", modParameter.ParamStackString(1));
+    }
+
+    // Every row mask pushed for the report's table restricts its rows.
+    [Fact]
+    public void EveryRowMaskOnTheTableRestrictsTheRows()
+    {
+        using (Start())
+        {
+            modParameter.RowMaskStackString(0, "{ROWMASK:sales.region}region = 'North'~~{ROWMASK:sales.amount}amount > 1~~{ROWMASK:sales.amount}amount < 8");
+            try { Assert.Equal("North:5", Rows(Run(7))); }
+            finally { modParameter.RowMaskStackString(3); }
+        }
+    }
+
     // A parameter's value list is split as CSV before each value is wrapped: a first value that
     // starts with an escaped quote is split too, and the split ends.
     [Fact]
