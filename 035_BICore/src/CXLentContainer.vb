@@ -973,7 +973,7 @@ Friend Class CXLentContainer
                             .RESTAPIFilePath = XCast.CastXCon(Me.MyConnection).Catalog
                             .RESTUserName = MapNull(PLLIBICast_definst.CastXBrowsable(Me.MyConnection).RawData.Fields("UID").Value, "")
                             strPsWD = MapNull(PLLIBICast_definst.CastXBrowsable(Me.MyConnection).RawData.Fields("PWD").Value, "")
-                            If Len(strPsWD) > 0 Then
+                            If Left(strPsWD, 8) = "ENCRYPT:" Then
                                 strPsWD = Decrypt(strPsWD)
                             End If
                             .RESTPassword = strPsWD
