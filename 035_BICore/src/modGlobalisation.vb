@@ -26,10 +26,9 @@ Friend Module modGlobalisation
         Dim strText As String = GResourceManager(ObjectTypeID, ID, MissingDefault)
         If Not IsNothing(Substitutions) Then
             If Not IsArray(Substitutions) Then Substitutions = New Object() {Substitutions}
-            Dim lngSub As Integer = 1
-            For Each vntValue As Object In Substitutions
-                strText = Replace(strText, "%" & lngSub, MapNull(vntValue, ""))
-                lngSub = lngSub + 1
+            ' Higher numbers are filled first so %1 does not match inside %10.
+            For lngSub As Integer = UBound(Substitutions) - LBound(Substitutions) + 1 To 1 Step -1
+                strText = Replace(strText, "%" & lngSub, MapNull(Substitutions(LBound(Substitutions) + lngSub - 1), ""))
             Next
         End If
         Return strText
