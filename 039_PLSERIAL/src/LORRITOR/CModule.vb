@@ -54,9 +54,10 @@ Class CModule
         SubCtr = 1
         If Not IsNothing(Substitutions) Then
             If Not IsArray(Substitutions) Then Substitutions = New Object() {Substitutions}
-            For Ctr = LBound(Substitutions) To UBound(Substitutions)
+            'higher numbers first, so %1 does not match inside %10
+            For Ctr = UBound(Substitutions) To LBound(Substitutions) Step -1
+                SubCtr = Ctr - LBound(Substitutions) + 1
                 TheString = Replace(TheString, "%" & SubCtr, MapNull(Substitutions(Ctr), ""))
-                SubCtr = SubCtr + 1
             Next
         End If
         StringSubstitutions = TheString
