@@ -461,7 +461,7 @@ Friend Class CXLentSchema
         If IsArray(AllowedValues) Then
             ' For example, FilterField "Type" with {"A","B"} gives "Type = 'A' OR Type = 'B'".
             For idx = LBound(AllowedValues) To UBound(AllowedValues)
-                strAdd = strAdd & FilterField & " = '" & AllowedValues(idx) & "'"
+                strAdd = strAdd & FilterField & " = '" & Replace(AllowedValues(idx), "'", "''") & "'"
                 If UBound(AllowedValues) <> idx Then
                     strAdd = strAdd & " OR "
                 End If
