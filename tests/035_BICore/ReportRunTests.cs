@@ -270,6 +270,24 @@ public class ReportRunTests
         }
     }
 
+    // The select-only check reads tabs as spaces: a query laid out with tabs runs, and a
+    // data-changing statement laid out with tabs is refused before it reaches the database.
+    [Fact]
+    public void TabsInTheSqlAreReadAsSpacesByTheSelectOnlyCheck()
+    {
+        using (Start())
+        {
+            string cn = modCoreHelpers.GetConnectionString(3);
+            int max = -1; PLLIB.IBrowsable rep = null;
+            var exec = new CXLentExec();
+            object rs = exec.Exec(cn, "SELECT\tregion,\tamount\tFROM\tsales", false, -1, ref max, ref rep);
+            Assert.False(exec.ErrorsOccurred, exec.LastError);
+            Assert.Equal("North:10 South:20 North:5", Rows((ADODB.Recordset)rs));
+            exec.Exec(cn, "SELECT region FROM sales;\tDELETE\tFROM\tsales", false, -1, ref max, ref rep);
+            Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors["DESTRUCTIVE_SQL"]).Number, exec.LastErrorNum);
+        }
+    }
+
     // -RQ runs a waiting request of the queue: its parameter string feeds the report, and the
     // row records the outcome; a report without rows ends the request as failed before render.
     [Theory]
