@@ -785,6 +785,7 @@ Friend Class CReport
         Dim llOverallLeftBracketAgg As Long
         Dim llOverallRightBracketAgg As Long
         Dim fltPLBreak As Boolean
+        Dim fltAggPLBreak As Boolean
         Dim fltSLBreak As Boolean
         Dim fltIsColToCol As Boolean
         Dim lngAggFieldCount As Long
@@ -833,6 +834,7 @@ Friend Class CReport
             llNextRightBracket = 0
 
             fltPLBreak = True
+            fltAggPLBreak = True
             fltSLBreak = True
 
             lngAggFilterCount = 0
@@ -844,7 +846,7 @@ Friend Class CReport
                 If ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eDisplay Then
 
                     'Add aggregate functions
-                    If ovwTmp.Item(i).Item("Aggregator") > 0 Then
+                    If MapNull(ovwTmp.Item(i).Item("Aggregator"), 0) > 0 Then
                         'Search the lookup object
                         If loResLookups.SSeek(ovwTmp.Item(i).Item("Aggregator")) Then
                             lngAggFieldCount = lngAggFieldCount + 1
@@ -916,7 +918,7 @@ Friend Class CReport
                         ls.SSeek(lngOpId)
                         strFilt = ls.Name
                         strTmpFilt = ls.raw_data("tech_op")
-                        xlTmp = ovwTmp.Item(i).Item("boolean_or_filter")
+                        xlTmp = MapNull(ovwTmp.Item(i).Item("boolean_or_filter"), False)
 
                         If strTmpFilt = "" Then
                             strTmpFilt = strFilt
@@ -970,9 +972,9 @@ Friend Class CReport
                         End If
 
                         If strTmpFilt Like ("*<<*PARAM*>>*") Then
-                            strTmpFilt = Replace(strTmpFilt, "PARAM", strParamSource)
                             strTmpFilt = Replace(strTmpFilt, "<<", sWrapper)
                             strTmpFilt = Replace(strTmpFilt, ">>", sWrapper)
+                            strTmpFilt = Replace(strTmpFilt, "PARAM", strParamSource)
                             strParamSource = ""
                         Else
                             Select Case lngOpId
@@ -1002,11 +1004,14 @@ Friend Class CReport
                         End If
 
                         strFilt = IIf(xlTmp, "OR ", "AND ") & _
-                            IIf(fltPLBreak, "[PRE_PARENTHESIS_HERE]", "")
+                            IIf(IIf(ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eAggFilter, fltAggPLBreak, fltPLBreak), "[PRE_PARENTHESIS_HERE]", "")
 
                         'When the first filter string has been populated, set break flag to false
+                        'Normal and aggregated filters each have their own first filter
                         If Not ovwTmp.Item(i).Item("report_entity_type_id") = eRptEntityGroups.eAggFilter Then
                             fltPLBreak = False      'Reset pre-logic-break
+                        Else
+                            fltAggPLBreak = False
                         End If
 
                         'PRE + SUF logic break
@@ -1033,7 +1038,7 @@ Friend Class CReport
                             End If
                         End If
 
-                        If ovwTmp.Item(i).Item("Aggregator") > 0 Then
+                        If MapNull(ovwTmp.Item(i).Item("Aggregator"), 0) > 0 Then
                             'The filter is an Aggregated Filter
                             strWhereAgg = strWhereAgg & strFilt & vbNewLine
                         Else
@@ -1414,7 +1419,7 @@ Friend Class CReport
         lLookups = GetLookupDataObject(eSupportedLookupObjects.eAggregates)
 
         'Return the source string
-        If drFields.Item("Aggregator") > 0 Then
+        If MapNull(drFields.Item("Aggregator"), 0) > 0 Then
             'Search the lookup object
             If lLookups.SSeek(drFields.Item("Aggregator")) Then
                 'substitute delimiters

@@ -161,7 +161,7 @@ HandleErrs:
         Dim postfix As String
         ' A positive aggregator wraps the expression as Code(expression) using the lookup code. An
         ' id not found in the lookup raises an error naming the entity and the report.
-        If rstFields.Fields("Aggregator").Value > 0 Then
+        If MapNull(rstFields.Fields("Aggregator").Value, 0) > 0 Then
             If lkupAggregates.SSeek(rstFields.Fields("Aggregator").Value) Then
                 prefix = lkupAggregates.Code & "("
                 postfix = ")"
@@ -255,9 +255,9 @@ Now_Check_If_No_Output:
                 reports = GetReport(colMembers(i))
                 ' Member commands omit the shell path and connection settings so those appear only
                 ' once in the outer command. Their placeholder numbering starts after the "~~"
-                ' segments counted in the previous member's output, and a cancel in any member
+                ' segments counted in all earlier members' output, and a cancel in any member
                 ' cancels the whole command.
-                RawCMD = reports.SchedulerCommand(ReturnWithDefaults, ReturnWithDefaults, True, IIf(RawCMD > vbNullString, CountOccurences(RawCMD, "~~") + 1, 0), False, bCancel)
+                RawCMD = reports.SchedulerCommand(ReturnWithDefaults, ReturnWithDefaults, True, IIf(paramStr > vbNullString, CountOccurences(paramStr, "~~") + 1, 0), False, bCancel)
                 If bCancel Then
                     UserCancelled = True
                     Exit Function
@@ -451,7 +451,7 @@ Now_Check_If_No_Output:
             Next i
             ' A new filter is set as is, but an existing filter is kept and narrowed with AND. A
             ' non-array AllowedValues leaves the filter untouched.
-            If rstData.Filter = FilterGroupEnum.adFilterNone Then
+            If CStr(rstData.Filter) = CStr(FilterGroupEnum.adFilterNone) Then
                 rstData.Filter = filter
             Else
                 rstData.Filter = rstData.Filter & " AND (" & filter & ")"

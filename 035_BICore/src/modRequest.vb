@@ -182,7 +182,7 @@ Module modRequest
         SQL = SQL & CStr(DeliveryMethod) & ","
         SQL = SQL & "'" & CStr(Now) & "'"
         SQL = SQL & ")"
-        MsgBox(SQL, MsgBoxStyle.OkOnly, "", "", 0)
+        If gblnTracing Then TraceLogMsg(SQL, "CALL ROUTINE")
 
         GData.ExecTransaction(SQL)
     End Sub
@@ -389,14 +389,12 @@ Module modRequest
                             objClAlcomp.DeCompressFile(NewFile, DecryptKey)
                         End If
                     Else
-                        ' Replace puts the child suffix before every dot in the path. The path
-                        ' must therefore contain only the extension dot, or the folder names
-                        ' change too.
+                        ' Replace puts the child suffix before every dot in the file name; the
+                        ' folder part is kept as it is.
+                        Dim nameStart As Integer = Math.Max(InStrRev(NewFile, "\"), InStrRev(NewFile, "/"))
                         For iCount = 1 To UBound(XMLUNIONEnsemble)
-                            FileToOpen = Replace(NewFile, ".", "_subrpt" & XMLUNIONEnsemble(iCount) & ".")
+                            FileToOpen = Left(NewFile, nameStart) & Replace(Mid(NewFile, nameStart + 1), ".", "_subrpt" & XMLUNIONEnsemble(iCount) & ".")
                             If bEncryption Then
-
-                                objBlowfish.DecryptFile(FileToOpen, Replace(FileToOpen, ".lz", ".xml"), True, DecryptKey)
 
                                 If DoesFileExist(FileToOpen, False) Then
                                     objBlowfish.DecryptFile(FileToOpen, Replace(FileToOpen, ".lz", ".xml"), True, DecryptKey)

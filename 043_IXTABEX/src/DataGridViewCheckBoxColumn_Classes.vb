@@ -14,9 +14,8 @@ Public Class CheckBoxColumn : Inherits DataGridViewColumn
             Return MyBase.CellTemplate
         End Get
         Set(ByVal value As DataGridViewCell)
-            ' Accepts a CheckBoxCell or one of its base types. A type derived from CheckBoxCell is
-            ' refused.
-            If (Not value Is Nothing) AndAlso Not value.GetType().IsAssignableFrom(GetType(CheckBoxCell)) Then
+            ' Accepts a CheckBoxCell or a type derived from it.
+            If (Not value Is Nothing) AndAlso Not GetType(CheckBoxCell).IsAssignableFrom(value.GetType()) Then
                 Throw New InvalidCastException("Must be a CheckBoxCell")
             End If
             MyBase.CellTemplate = value
@@ -32,9 +31,13 @@ Public Class CheckBoxCell : Inherits DataGridViewCheckBoxCell
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
         Dim initCheck As CheckBoxEditingControl = DataGridView.EditingControl()
-        ' The cell value is converted to Boolean here. An empty string or DBNull cannot be
-        ' converted.
-        initCheck.Checked = Me.Value
+        ' The cell value is converted to Boolean here. An empty string or a database null is
+        ' taken as unchecked.
+        If "".Equals(Me.Value) OrElse IsDBNull(Me.Value) Then
+            initCheck.Checked = False
+        Else
+            initCheck.Checked = Me.Value
+        End If
         ' Centres the check mark to match the cell alignment set in New.
         initCheck.CheckAlign = System.Drawing.ContentAlignment.MiddleCenter
     End Sub

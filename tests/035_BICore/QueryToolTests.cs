@@ -109,6 +109,26 @@ public class QueryToolTests
         }
     }
 
+    // Picking the output that is already chosen keeps it: the results stay in the grid.
+    [Fact]
+    public void PickingTheChosenOutputAgainKeepsIt()
+    {
+        using (Start())
+        {
+            bool grid = false, screen = false, excel = true;
+            Query("SELECT name FROM company", q =>
+            {
+                q.mnuToScreen_Click(null, EventArgs.Empty);
+                grid = q.lstDisplayData.Visible;
+                screen = q.mnuToScreen.Checked;
+                excel = q.mnuToExcel.Checked;
+            });
+            Assert.True(grid);
+            Assert.True(screen);
+            Assert.False(excel);
+        }
+    }
+
     // The script wizard: the chosen command's parameter boxes fill its syntax.
     [Fact]
     public void ScriptWizardFillsTheChosenCommandsParameters()
@@ -136,6 +156,7 @@ public class QueryToolTests
     [InlineData("#SQL# DELETE FROM t /* old */>>#END#", "#SQL# DELETE FROM t >>#END#", null)]
     [InlineData("#SQL# x /* open", null, "Missing close Comment */")]
     [InlineData("a /* one\r\n/* two */ b", null, "opened on line 1")]
+    [InlineData("a */ b /* c */ d", "a */ b  d", null)]
     public void ScriptCommentsAreRemovedAndUnclosedOnesRefused(string script, string left, string error)
     {
         if (error == null) Assert.Equal(left, modAlcScriptLanguage.RemoveScriptComments(script));
@@ -167,6 +188,26 @@ public class QueryToolTests
         }
     }
 
+    // The table list narrowed twice, as the cube dimension list is narrowed once per dimension
+    // already in the report, keeps both conditions.
+    [Fact]
+    public void SchemaListNarrowedTwiceKeepsBothConditions()
+    {
+        using (var repo = Start())
+        {
+            var s = new CXLentSchema { ConnectionString = repo.ConnectionString, SchemaType = CXLentSchema.eSchemaType.eContainer };
+            var b = (PLLIB.IBrowsable)s;
+            b.Refresh();
+            s.AddToFilter("TABLE_NAME <> 'company'");
+            s.AddToFilter("TABLE_NAME <> 'connection_info'");
+            var names = new System.Collections.Generic.List<string>();
+            for (b.MoveFirst(); !b.EOF; b.MoveNext()) names.Add(b.Name);
+            Assert.DoesNotContain("company", names);
+            Assert.DoesNotContain("connection_info", names);
+            Assert.Contains("report", names);
+        }
+    }
+
     // DSNs come from the ODBC driver manager; the driver list is read from the Windows registry,
     // which has no ODBC keys here, so choosing a driver is refused with its message.
     [Fact]
@@ -188,6 +229,24 @@ public class QueryToolTests
                 Assert.Contains("SQLite3", Assert.ThrowsAny<Exception>(() => modDSN.UserSelectODBCDriver(false, "SQLite3", 6000, 4000, ref parent, ref aliases)).Message);
             }
             finally { Environment.SetEnvironmentVariable("ODBCINI", old); File.Delete(ini); }
+        }
+    }
+
+    // A container's source written with its schema and an alias lists the table's columns under
+    // the alias the query uses.
+    [Fact]
+    public void ColumnsOfASchemaQualifiedTableComeUnderItsAlias()
+    {
+        using (var repo = Start())
+        {
+            var cn = new ADODB.Connection();
+            cn.Open(repo.ConnectionString);
+            var fields = modShema.GetFieldsII(ref cn, "[main].[company] AS c", CXLentContainer.eContainerTypes.eTable, 0);
+            var names = new System.Collections.Generic.List<string>();
+            for (fields.MoveFirst(); !fields.EOF; fields.MoveNext()) names.Add((string)fields.Fields["FQD_COLUMN_SOURCE"].Value);
+            Assert.Contains("[c].[name]", names);
+            Assert.All(names, n => Assert.StartsWith("[c].", n));
+            cn.Close();
         }
     }
 }

@@ -123,6 +123,44 @@ public class ReportRunTests
         }
     }
 
+    // A filter added to a report is stored without an aggregator or an OR flag, as are its
+    // columns: those nulls read as none and AND, and the filter narrows the rows (a sale
+    // without a region is left out by "is not null").
+    [Fact]
+    public void FilterStoredWithoutAggregatorOrOrFlagNarrowsTheRows()
+    {
+        using (var repo = Start())
+        {
+            using (var cn = new OdbcConnection("Driver=SQLite3;Database=" + repo.Scalar("SELECT catalog FROM connection_info WHERE id = 3")))
+            {
+                cn.Open();
+                new OdbcCommand("INSERT INTO sales VALUES (NULL, 7)", cn).ExecuteNonQuery();
+            }
+            repo.Scalar("INSERT INTO report (id, name, distinct_rows, consolidator, published, top_rows) VALUES (10, 'With region', 0, 0, 0, 0)");
+            foreach (var (id, entity, type, op) in new[] { (21, 4, 1, "NULL"), (22, 5, 2, "NULL"), (23, 6, 2, "NULL"), (24, 5, 3, "15") })
+                repo.Scalar($"INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id, operator_id, aggregator) VALUES ({id}, 'Region', 10, {entity}, {type}, {id}, {op}, NULL)");
+            Assert.Equal("North:10 South:20 North:5", Rows(Run(10)));
+        }
+    }
+
+    // A union of four reports with a parameter each numbers the parameters across all earlier
+    // members, so each value of a scheduled run goes to its own member (as the report manager
+    // schedules it).
+    [Fact]
+    public void UnionOfFourReportsGivesEachMemberItsOwnParameter()
+    {
+        using (var repo = Start())
+        {
+            modIxsaNixAdmin.eLaunchMode = modIxsaNixAdmin.eRunMode.eClient;
+            repo.Scalar("INSERT INTO report (id, name, distinct_rows, consolidator, published, top_rows) VALUES (12, 'Regions', 0, 3, 0, 0)");
+            foreach (var id in new[] { 31, 32, 33, 34 })
+                repo.Scalar($"INSERT INTO report_entity (id, name, report_id, entity_id, report_entity_type_id, sequence_id) VALUES ({id}, 'By region', 12, 8, 9, {id})");
+            string each = "{PARAM:Region}{/PARAM:Region}[_]{0}[_]Region";
+            Assert.Equal(string.Join("~~", new[] { "North", "South", "East", "West" }.Select(v => each.Replace("{0}", v))),
+                modIxsaNixReport.GetReport(12).GetParamString(new object[] { "North", "South", "East", "West" }));
+        }
+    }
+
     // An unattended run writes each step of the query's progress to the unattended log.
     [Fact]
     public void UnattendedRunLogsItsProgress()
@@ -163,6 +201,28 @@ public class ReportRunTests
                 Assert.Null(Run(8));
             }
             finally { answer.Dispose(); }
+        }
+    }
+
+    // Each report takes its own parameters off the end of the stack and leaves the ones before
+    // them whole for the next report.
+    [Fact]
+    public void ParametersComeOffTheStackWhole()
+    {
+        modParameter.ParamStackString(0, "{PARAM:Year}{/PARAM:Year}|_|2024|_|Year~~{PARAM:Region}{/PARAM:Region}|_|North|_|Region");
+        Assert.Equal("{PARAM:Region}{/PARAM:Region}|_|North|_|Region", modParameter.ParamStackString(1));
+        Assert.Equal("{PARAM:Year}{/PARAM:Year}|_|2024|_|Year", modParameter.ParamStackString(1));
+    }
+
+    // Every row mask pushed for the report's table restricts its rows.
+    [Fact]
+    public void EveryRowMaskOnTheTableRestrictsTheRows()
+    {
+        using (Start())
+        {
+            modParameter.RowMaskStackString(0, "{ROWMASK:sales.region}region = 'North'~~{ROWMASK:sales.amount}amount > 1~~{ROWMASK:sales.amount}amount < 8");
+            try { Assert.Equal("North:5", Rows(Run(7))); }
+            finally { modParameter.RowMaskStackString(3); }
         }
     }
 
@@ -210,6 +270,24 @@ public class ReportRunTests
         }
     }
 
+    // The select-only check reads tabs as spaces: a query laid out with tabs runs, and a
+    // data-changing statement laid out with tabs is refused before it reaches the database.
+    [Fact]
+    public void TabsInTheSqlAreReadAsSpacesByTheSelectOnlyCheck()
+    {
+        using (Start())
+        {
+            string cn = modCoreHelpers.GetConnectionString(3);
+            int max = -1; PLLIB.IBrowsable rep = null;
+            var exec = new CXLentExec();
+            object rs = exec.Exec(cn, "SELECT\tregion,\tamount\tFROM\tsales", false, -1, ref max, ref rep);
+            Assert.False(exec.ErrorsOccurred, exec.LastError);
+            Assert.Equal("North:10 South:20 North:5", Rows((ADODB.Recordset)rs));
+            exec.Exec(cn, "SELECT region FROM sales;\tDELETE\tFROM\tsales", false, -1, ref max, ref rep);
+            Assert.Equal(((CErrorII)modIxsaNixAdmin.GLOB.AXLentAdmin.Errors["DESTRUCTIVE_SQL"]).Number, exec.LastErrorNum);
+        }
+    }
+
     // -RQ runs a waiting request of the queue: its parameter string feeds the report, and the
     // row records the outcome; a report without rows ends the request as failed before render.
     [Theory]
@@ -228,6 +306,25 @@ public class ReportRunTests
         }
     }
 
+    // A request's compressed result written where a longer file already is replaces that file,
+    // so it reads back whole; an empty compressed text reads back empty.
+    [Fact]
+    public void CompressedFileReplacesALongerOneAndReadsBackWhole()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), "lz-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(dir);
+        string xml = Path.Combine(dir, "r.xml"), packed = Path.Combine(dir, "r.lz"), back = Path.Combine(dir, "back.xml");
+        File.WriteAllText(xml, "<rows><row region=\"North\" amount=\"10\"/><row region=\"South\" amount=\"20\"/></rows>");
+        File.WriteAllBytes(packed, new byte[4096]);
+        File.WriteAllBytes(back, new byte[4096]);
+        var lz = new clsCompression();
+        lz.CompactFile(xml, packed);
+        lz.UnCompactFile(packed, back);
+        Assert.Equal(File.ReadAllText(xml), File.ReadAllText(back));
+        Assert.Equal("", lz.UncompactString(""));
+        Directory.Delete(dir, true);
+    }
+
     // Only a waiting or shelled request runs, and only one that exists.
     [Theory]
     [InlineData(11, 2, "REQUEST_STATUS_NOT_SHELLED")]
@@ -239,6 +336,22 @@ public class ReportRunTests
             repo.Scalar("INSERT INTO request (id, name, reportid, parameterstring, status) VALUES (11, 'Done', 7, '', " + status + ")");
             CoreStart.Raises(key, () => modRequest.RunReportRequest(id, Path.GetTempPath()));
             Assert.Equal((long)status, Convert.ToInt64(repo.Scalar("SELECT status FROM request WHERE id = 11")));
+        }
+    }
+
+    // A filter on an expression that allows lookups offers its value through the lookup box,
+    // which fetches the values from the source when it opens: the field comes without a list.
+    [Fact]
+    public void FilterOnALookupExpressionOffersTheLookupBox()
+    {
+        using (var repo = Start())
+        {
+            repo.Scalar("UPDATE expression SET use_dropdown = 1 WHERE id = 5");
+            var filter = new CXLentRptEntity();
+            ((PLLIB.IBrowsable)filter).Refresh();
+            Assert.True(((PLLIB.IBrowsable)filter).SSeek(7));
+            var field = (PLLIB.Cfield)((PLLIB.IEditable)filter).EditFields["comparator"];
+            Assert.Equal(PLLIB.enumEditMethod.eEditMethLookUpBox, field.EditMethod);
         }
     }
 }

@@ -26,6 +26,31 @@ namespace ALTest
         public Array MethodDescList => new[] { "Refresh the item", "Archive the item" };
         public void ExecMethod(string MethodName) { lock (Calls) Calls.Add(MethodName + ":" + UniqueIdentifier); }
     }
+
+    // "ALTest.Store.<n>" lists one Item named after the connection string it was read with.
+    public class Store : ALLIB.ALInheritableBase
+    {
+        public override string Name => "Store " + UniqueIdentifier;
+        public override IEnumerable Children => new[] { new Item { UniqueIdentifier = ConnectionString } };
+    }
+
+    public class Broken : ALLIB.ALInheritableBase, ALLIB.IACustomMethods
+    {
+        public override string Name => "Broken";
+        public Array MethodCallList => new[] { "Archive" };
+        public Array MethodDescList => new[] { "Archive the item" };
+        public void ExecMethod(string MethodName) { throw new InvalidOperationException("Archive failed"); }
+    }
+
+    // A record with one plain text field, edited in the properties panel.
+    public class Region : ALLIB.ALInheritableBase, ALLIB.IAEditable
+    {
+        public override string Name => "Region";
+        public FENVELIN.CFieldPropertyMap[] EditFields => new FENVELIN.CFieldPropertyMap[] {
+            new FENVELIN.CFieldPropertyMapExtended("region_name", "RegionName", FENVELIN.FieldTypeEnum.eString) };
+        public object ValueField(string PropertyName) => "North";
+        public void Update(FENVELIN.CFieldPropertyMap[] Fields) { }
+    }
 }
 
 namespace RALVORIX.Tests
@@ -88,6 +113,129 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
+        public void ExplorerRefreshReadsWithTheConnectionString()
+        {
+            using (var form = new Form())
+            {
+                var explorer = new ucExplorer { ConnectionString = "repo1" };
+                form.Controls.Add(explorer);
+                form.Show();
+                explorer.AddRootNode("ALTest.Store.1");
+                var tree = explorer.tvwExplore;
+                tree.SelectedNode = tree.Nodes[0];
+                explorer.tvwExploreRefresh();
+                Assert.Equal("Item repo1", tree.Nodes[0].Nodes[0].Text);
+            }
+        }
+
+        [Fact]
+        public void BackgroundMethodWindowComesBackAfterItWasClosed()
+        {
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+            using (var form = new Form())
+            {
+                var explorer = new ucExplorer { ExecMethodsAsynchronously = true };
+                form.Controls.Add(explorer);
+                form.Show();
+                explorer.AddRootNode("ALTest.Folder.1");
+                var tree = explorer.tvwExplore;
+                tree.SelectedNode = tree.Nodes[0];
+                explorer.tvwExploreRefresh();
+                tree.SelectedNode = tree.Nodes[0].Nodes[0];
+                var archive = explorer.mnuCustomMethods.Items[1];
+                Func<Form> host = () => Application.OpenForms.OfType<Form>().SingleOrDefault(f => f.Controls.OfType<ucThreadManage>().Any());
+
+                archive.PerformClick();
+                host().Close();
+                archive.PerformClick();
+                var again = host();
+                Assert.NotNull(again);
+                try
+                {
+                    Assert.True(again.Visible);
+                    var job = again.Controls.OfType<ucThreadManage>().Single().Tree.Nodes.Cast<TreeNode>().Last();
+                    for (int i = 0; i < 200 && job.Nodes.Count == 0; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(10); }
+                    Assert.Equal("Completed", job.Nodes[0].Text);
+                }
+                finally { again.Close(); }
+            }
+        }
+
+        [Fact]
+        public void EachBackgroundJobReportsItsOwnOutcome()
+        {
+            var jobs = new ucThreadManage();
+            var failing = jobs.Tree.Nodes.Add("Archive");
+            var passing = jobs.Tree.Nodes.Add("Archive");
+            object worker1 = new object(), worker2 = new object();
+            var work1 = new System.ComponentModel.DoWorkEventArgs(new object[] { new ALTest.Broken(), "ExecMethod", "Archive", failing });
+            var work2 = new System.ComponentModel.DoWorkEventArgs(new object[] { new ALTest.Item { UniqueIdentifier = "7" }, "ExecMethod", "Archive", passing });
+            // The second job runs before the first one's completion is handled.
+            jobs.BackgroundWorker_DoWork(worker1, work1);
+            jobs.BackgroundWorker_DoWork(worker2, work2);
+            jobs.BackgroundWorker_RunWorkerCompleted(worker1, new System.ComponentModel.RunWorkerCompletedEventArgs(work1.Result, null, false));
+            jobs.BackgroundWorker_RunWorkerCompleted(worker2, new System.ComponentModel.RunWorkerCompletedEventArgs(work2.Result, null, false));
+            Assert.Equal("Archive failed", failing.Nodes[0].Text);
+            Assert.Equal("Completed", passing.Nodes[0].Text);
+        }
+
+        [Fact]
+        public void YesNoOptionTakesOneAsYes()
+        {
+            var option = new ucALYesNoRadioOption("Active");
+            option.Value = 1;
+            Assert.Equal(true, option.Value);
+        }
+
+        [Fact]
+        public void EntityEditorCancelClosesItsWindow()
+        {
+            var form = new Form();
+            var editor = new ucDataEntityEditor();
+            var cancel = new Button();
+            editor.Controls.Add(cancel);
+            form.Controls.Add(editor);
+            form.Show();
+            editor.CancelButtonHandler(cancel, EventArgs.Empty);
+            Assert.True(form.IsDisposed);
+        }
+
+        [Fact]
+        public void PropertiesShowTheStoredTextAndDropTheOldEditors()
+        {
+            using (var form = new Form())
+            {
+                var panel = new ucProperties();
+                form.Controls.Add(panel);
+                form.Show();
+                panel.EditObject = new ALTest.Region();
+                var first = panel.Controls.OfType<TextBox>().Single();
+                Assert.Equal("North", first.Text);
+                panel.EditObject = new ALTest.Region();
+                Assert.True(first.IsDisposed);
+            }
+        }
+
+        [Fact]
+        public void DatePickerCancelKeepsThePreviousDate()
+        {
+            var picker = new ucALSelectDate("From Date");
+            picker.MyValue = "15 Jan 2020";
+            var timer = new Timer { Interval = 100 };
+            timer.Tick += (s, e) =>
+            {
+                var dlg = Application.OpenForms.OfType<frmPickDate>().FirstOrDefault();
+                if (dlg == null) return;
+                timer.Stop();
+                dlg.MonthCalendar1.SetDate(new DateTime(2024, 3, 1));
+                dlg.Close();
+            };
+            timer.Start();
+            picker.SelectData();
+            Assert.Equal("15 Jan 2020", picker.MyValue);
+        }
+
+        [Fact]
         public void UnknownEntityClassIsNotCreated()
         {
             Assert.ThrowsAny<Exception>(() => modNETEntityInterface.GetAEntityObject("ALTest.Nothing", "1", ""));
@@ -119,8 +267,11 @@ namespace RALVORIX.Tests
                 var dlg = Application.OpenForms.OfType<frmPickDate>().FirstOrDefault();
                 if (dlg == null) return;
                 timer.Stop();
-                dlg.MonthCalendar1.SetDate(new DateTime(2024, 3, 1));
-                dlg.Close();
+                var day = new DateTime(2024, 3, 1);
+                dlg.MonthCalendar1.SetDate(day);
+                // A click on a day raises DateSelected, which closes the calendar.
+                typeof(MonthCalendar).GetMethod("OnDateSelected", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(dlg.MonthCalendar1, new object[] { new DateRangeEventArgs(day, day) });
             };
             timer.Start();
             picker.SelectData();

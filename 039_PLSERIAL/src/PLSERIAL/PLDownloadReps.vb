@@ -189,8 +189,9 @@ Public Class PLDownloadReps
     Private Function IBrowsable_SSeek(ByVal ID As Integer) As Boolean Implements IBrowsable.SSeek
         ' The filter is cleared so Find can reach rows outside the parent's pack. It stays cleared
         ' until the next Refresh. Find searches from the current row, so MoveFirst makes it cover
-        ' the whole set, and MoveFirst raises if there are no rows.
+        ' the whole set. With no rows at all the ID is not found.
         rstData.Filter = FilterGroupEnum.adFilterNone
+        If rstData.BOF And rstData.EOF Then Return False
         rstData.MoveFirst()
         rstData.Find(" ID = " & ID)
         IBrowsable_SSeek = Not rstData.EOF
@@ -523,6 +524,10 @@ Public Class PLDownloadReps
     Private Sub Class_Terminate()
         Call Class_Terminate_Renamed()
     End Sub
+    Protected Overrides Sub Finalize()
+        Call Class_Terminate()
+        MyBase.Finalize()
+    End Sub
 
     Private Property ISignalUI_UI() As Object Implements ISignalUI.UI
         Get
@@ -693,9 +698,11 @@ Public Class PLDownloadReps
 
         ' If there is an error then raise it.
         If Microsoft.VisualBasic.Left(System.Text.Encoding.Unicode.GetString(_arrData), 7) = "[ERROR]" Then
+            Kill(_tempFile)
             GLOB.AXLentAdmin.Errors("HTTP_SERVER_ERROR").RaiseMe(New Object() {_arrData})
         ElseIf Microsoft.VisualBasic.Left(System.Text.Encoding.Unicode.GetString(_arrData), 6) = "[MSG]:" Then
             ' Every "[MSG]:" in the text is removed, not only the leading one.
+            Kill(_tempFile)
             GLOB.AXLentAdmin.Errors("HTTP_SERVER_MSG").RaiseMe(New Object() {Replace(System.Text.Encoding.Unicode.GetString(_arrData), "[MSG]:", "")})
 
         End If

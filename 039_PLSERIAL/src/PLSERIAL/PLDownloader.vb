@@ -122,6 +122,10 @@ Public Class PLDownloader
         End If
         rstData = Nothing
     End Sub
+    Protected Overrides Sub Finalize()
+        Class_Terminate_Renamed()
+        MyBase.Finalize()
+    End Sub
     Private Sub IBrowsable_MoveFirst() Implements IBrowsable.MoveFirst
         rstData.MoveFirst()
     End Sub
@@ -179,6 +183,7 @@ Public Class PLDownloader
         'recordset containing the supplied ID
         'RETURNS: True if row is found, false if not
         rstData.Filter = FilterGroupEnum.adFilterNone
+        If rstData.BOF And rstData.EOF Then Return False
         rstData.MoveFirst()
         ' Find searches forward from the current row, so the filter is cleared and the cursor
         ' moved to the first row to make the search cover every record. Ending at EOF means the ID
