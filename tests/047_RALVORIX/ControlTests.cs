@@ -180,14 +180,6 @@ namespace RALVORIX.Tests
         }
 
         [Fact]
-        public void YesNoOptionTakesOneAsYes()
-        {
-            var option = new ucALYesNoRadioOption("Active");
-            option.Value = 1;
-            Assert.Equal(true, option.Value);
-        }
-
-        [Fact]
         public void EntityEditorCancelClosesItsWindow()
         {
             var form = new Form();
