@@ -57,9 +57,9 @@ Public Class WizardFormulaBuilder
                 modCommon.RemoveDefaultThemeFromDictionary(Resources)
                 mcMain.RemoveDefaultTheme()
             End If
-            ' The seed is the current second plus the current minute, so it ranges from 0 to 118.
+            ' The generator uses the default time-dependent seed.
             ' This generator supplies the suffixes for tile names and for the ids of new formulas.
-            gRndRandom = New Random(DateAndTime.TimeOfDay.Second + DateAndTime.TimeOfDay.Minute)
+            gRndRandom = New Random()
         Catch ex As Exception
             modCommon.AppErrorHandler(ex.Message, "FormulaBuilderNew")
         End Try
@@ -626,10 +626,17 @@ Public Class WizardFormulaBuilder
         If e.Key = System.Windows.Input.Key.Return Then btnAddValue_Click(btnAddValue, New RoutedEventArgs)
     End Sub
 
+    Private Sub txtValue_PreviewTextInput(sender As Object, e As TextCompositionEventArgs) Handles txtValue.PreviewTextInput
+        ' A digit key can type a symbol, depending on Shift and the keyboard layout, so the typed
+        ' text is checked too.
+        If Not (e.Text.Length = 1 AndAlso (Char.IsDigit(e.Text(0)) OrElse e.Text = "." OrElse e.Text = ",")) Then e.Handled = True
+    End Sub
+
     Private Sub btnAddValue_Click(sender As Object, e As RoutedEventArgs) Handles btnAddValue.Click
         Dim Value As String
 
         Value = txtValue.Text
+        If String.IsNullOrEmpty(Value) Then Exit Sub
         Dim Toggle As New ToggleButton
         Toggle.Content = Value
         ' A typed number becomes a function tile whose label and formula text are the same string.
