@@ -640,7 +640,7 @@ Public Class WizardFormulaBuilderMetro
     mcMain.IsHitTestVisible = True
     mcMain.Tag = "Message"
 
-    Dim lDAOpacity As New DoubleAnimation(100, CType(TimeSpan.FromSeconds(1), Duration))
+    Dim lDAOpacity As New DoubleAnimation(1, CType(TimeSpan.FromSeconds(1), Duration))
 
     mcMain.BeginAnimation(Panel.OpacityProperty, lDAOpacity)
 
@@ -652,7 +652,7 @@ Public Class WizardFormulaBuilderMetro
     mcMain.IsHitTestVisible = True
     mcMain.Tag = "Input"
 
-    Dim lDAOpacity As New DoubleAnimation(100, CType(TimeSpan.FromSeconds(1), Duration))
+    Dim lDAOpacity As New DoubleAnimation(1, CType(TimeSpan.FromSeconds(1), Duration))
 
     mcMain.BeginAnimation(Panel.OpacityProperty, lDAOpacity)
 
