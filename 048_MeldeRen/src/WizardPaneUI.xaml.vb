@@ -11,6 +11,7 @@ Public Class WizardPaneUI
     Private textBlockBaseValue As String = GetResValue("YOUR_LAYOUT_GENERATING_WIZARDPANEUI", "Your Layout is Generating")
     Private textBlockAnimateInterval As Double = 0.5
     Private gDTTextAnimator As System.Windows.Threading.DispatcherTimer
+    Private introCompletedHandler As EventHandler = AddressOf IntroPane_Completed
 
     Public Sub New()
         ' This call is required by the designer.
@@ -103,7 +104,8 @@ Public Class WizardPaneUI
     Private Sub RunIntroPane()
         Dim storyboard As System.Windows.Media.Animation.Storyboard = CType(Me.Resources("IntroPane"), System.Windows.Media.Animation.Storyboard)
 
-        AddHandler storyboard.Completed, AddressOf IntroPane_Completed
+        RemoveHandler storyboard.Completed, introCompletedHandler
+        AddHandler storyboard.Completed, introCompletedHandler
         storyboard.Begin(Me)
 
     End Sub
