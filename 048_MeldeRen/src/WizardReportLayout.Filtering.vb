@@ -527,7 +527,7 @@ Partial Public Class WizardReportLayout
     Private Sub UpdateGridButton(ByRef List As ListBox, PanelName As String, PanelHeader As String)
         For Each consumer As Object In List.Items
             Dim tb As ToggleButton = GetToggleButton(consumer, List)
-            If CType(tb.Content, String).ToLower = PanelHeader.ToLower Then
+            If tb IsNot Nothing AndAlso CType(tb.Content, String).ToLower = PanelHeader.ToLower Then
                 tb.Tag = PanelName
                 tb.IsChecked = True
             End If
@@ -540,7 +540,7 @@ Partial Public Class WizardReportLayout
     Private Sub btnSelectReportingTree_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnSelectReportingTree.Click
         Try
             If btnSelectReportingTree.Tag = Nothing Then
-                Dim frmDlg = New frmInputSelect(GetTrees(GetReportingTreesPath),
+                Using frmDlg = New frmInputSelect(GetTrees(GetReportingTreesPath),
                                                 GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
 
                 frmDlg.ShowDialog()
@@ -555,6 +555,7 @@ Partial Public Class WizardReportLayout
                     btnSelectReportingTree.Content = GetResValue("CLEAR_PROPERTYSETTER", "Clear")
                     btnSelectReportingTree.Tag = "X"
                 End If
+                End Using
             Else
                 ReportingTreeField = ""
 
@@ -578,7 +579,7 @@ Partial Public Class WizardReportLayout
     Function GetTrees(treePath As String) As String()
         Dim MGR As ReportTreeManager = New ReportTreeManager(treePath)
         Dim iCount As Integer = MGR.TreeList().Count
-        Dim asTrees(iCount) As String
+        Dim asTrees(iCount - 1) As String
 
         For index = 0 To iCount - 1
             Dim treefield As String = MGR.TreeList()(index)
@@ -713,7 +714,7 @@ Partial Public Class WizardReportLayout
         Dim sControlType As String = CType(Panel.Tag, String)
 
         If sPanelName.Contains("ddPanelSp___Spacer") Then   'This is wehre we delete the spacer controls in the grid
-            ddcHost.RemovePanel(sPanelName)
+            ddcvHostRows.RemovePanel(sPanelName)
         Else
             For Each consumer As Object In GetListBox(sControlType).Items
                 Dim tb As ToggleButton = GetToggleButton(consumer, sControlType)
