@@ -16,6 +16,7 @@ Partial Public Class WizardReportLayout
     ''' cleared afterwards.
     ''' </summary>
     Private gBlnLoadingLayout As Boolean = False
+    Private Shared gRndSpacer As New Random
 
     Private thkColumnPanelMargin As New Thickness(2)
     Private thkRowPanelMargin As New Thickness(2)
@@ -372,7 +373,7 @@ Partial Public Class WizardReportLayout
         'Set the depth of the shadow being cast.
         myDropShadowEffect.ShadowDepth = 4
 
-        Dim r As New Random
+        Dim r As Random = gRndSpacer
         Dim ddpNew As New Blacklight.Wpf.Controls.DragDockPanel
         ' A random suffix gives repeated spacers different names, since the spacer text plays no
         ' part in the name.
@@ -403,7 +404,7 @@ Partial Public Class WizardReportLayout
 
     Private Sub AddSpacerPanelNew(ByRef Host As UIElement, ByVal Tag As String, ByVal Text As String)
 
-        Dim r As New Random
+        Dim r As Random = gRndSpacer
         Dim f As Object = rootParent.Resources("ReportLayoutSelectionStandardForeground")
         If TypeOf Host Is dragPanelCanvas Then
             ' Spacers always get the spacer background and no extra content, whatever the Tag.
