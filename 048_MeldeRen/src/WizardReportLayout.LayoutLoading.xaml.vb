@@ -232,10 +232,10 @@ Partial Public Class WizardReportLayout
             Else
                 If mBlnSpacer Then
                 Else
-                    ' When switching off, LeftColumn panels keep their current style, because only
-                    ' DataColumn and RowGroup are reset.
+                    ' When switching off, DataColumn, LeftColumn and RowGroup panels are reset to
+                    ' their base styles.
                     Select Case CStr(aPanel.Tag)
-                        Case "DataColumn"
+                        Case "DataColumn", "LeftColumn"
                             aPanel.Style = DirectCast(Me.Resources.Item("DragDockPanelStyleColumnsCollapsed"), Style)
                         Case "RowGroup"
                             aPanel.Style = DirectCast(Me.Resources.Item("DragDockPanelStyleColumnsCollapsedRows"), Style)
