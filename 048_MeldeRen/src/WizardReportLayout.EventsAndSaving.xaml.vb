@@ -396,6 +396,8 @@ Partial Public Class WizardReportLayout
                 End If
             End If
         Catch ex As Exception
+            Me.Cursor = System.Windows.Input.Cursors.Arrow
+            DoSaveLayout = False
             AppErrorHandler(ex.Message, "DoSaveLayout1")
         End Try
 
@@ -416,10 +418,14 @@ Partial Public Class WizardReportLayout
                     If Not Me.DataSource.SaveLayout(Silent) Then DoSaveLayout = False
 
                     xlApp = Nothing
+                Else
+                    DoSaveLayout = False
                 End If
 
                 Me.Cursor = System.Windows.Input.Cursors.Arrow
             Catch ex As Exception
+                Me.Cursor = System.Windows.Input.Cursors.Arrow
+                DoSaveLayout = False
                 AppErrorHandler(ex.Message, "DoSaveLayout2")
             Finally
                 ' This drops the Excel reference and forces a full collection with finalizers.
