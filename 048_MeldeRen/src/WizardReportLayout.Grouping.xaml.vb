@@ -59,8 +59,10 @@ Partial Public Class WizardReportLayout
 
         If Custom Then
             btnQuartersCustom.Tag = "X"
+            btnQuartersCustom.IsChecked = True
         Else
             btnQuarters.Tag = "X"
+            btnQuarters.IsChecked = True
         End If
 
         AnimateBorderGroupingQ(True, Custom)
