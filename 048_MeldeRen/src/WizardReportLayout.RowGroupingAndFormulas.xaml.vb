@@ -499,11 +499,12 @@ Partial Public Class WizardReportLayout
 
     End Sub
     ''' <summary>
-    ''' Removing the held Top animation lets Canvas.Top fall back to its base value, so the next
-    ''' Canvas.GetTop in AnimateFormulaBuilder reads the original top and not the end of the slide.
+    ''' The slide's end value becomes the base value of Canvas.Top before the held Top animation
+    ''' is removed, so the builder stays where the slide ended.
     ''' </summary>
     Private Sub daDecreaseTop_Completed(ByVal sender As Object, ByVal e As EventArgs)
 
+        Canvas.SetTop(borderFormulaBuilder, Canvas.GetTop(borderFormulaBuilder))
         borderFormulaBuilder.BeginAnimation(Canvas.TopProperty, Nothing)
 
     End Sub
