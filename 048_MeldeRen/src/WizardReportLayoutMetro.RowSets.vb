@@ -363,6 +363,7 @@ Partial Public Class WizardReportLayoutMetro
             frm.ShowDialog()
             If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
                 Dim strRSname = frm.InputValue
+                If String.IsNullOrEmpty(strRSname) Then Exit Sub
                 Dim mgr As New RowSetManager(Globals.ThisAddIn.Application.ActiveWorkbook)
                 'Make sure it doesn't already exists
                 If mgr.DoesRowSetExist(strRSname) Then
@@ -465,6 +466,7 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub manageRSRename_Click(sender As Object, e As EventArgs)
         Try
             Dim mngr As ucManageRowSets = DirectCast(Me.gridRowSets.Children(0), ucManageRowSets)
+            If mngr.SelectedRowSet Is Nothing Then Exit Sub
             Dim frm As frmInputStringMetro = New frmInputStringMetro(GetResValue("EVDAVIAWIZARD_ENTER_NEWROWSETNAME", "Enter New Row Set Name"), mngr.SelectedRowSet.Name)
             frm.ShowDialog()
             If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
