@@ -18,6 +18,7 @@ Partial Public Class WizardReportLayoutMetro
     ''' </summary>
     Private gBlnLoadingLayout As Boolean = False
     Private gBlnLoadingTabControl As Boolean = False
+    Private Shared gRndSpacer As New Random()
 
     Private thkColumnPanelMargin As New Thickness(2)
     Private thkRowPanelMargin As New Thickness(2)
@@ -404,7 +405,7 @@ Partial Public Class WizardReportLayoutMetro
         newEffect.Opacity = 0.8
         newEffect.ShadowDepth = 4
 
-        Dim R As New Random()
+        Dim R As Random = gRndSpacer
 
         Dim ddp As New DragDockPanel
         ' Spacers share no column name, so a random number is appended to keep each spacer's Name
@@ -440,7 +441,7 @@ Partial Public Class WizardReportLayoutMetro
                                ByVal Text As String)
 
         ' Add new panel
-        Dim R As New Random()
+        Dim R As Random = gRndSpacer
         Dim backColor As Brush
         Dim borderColor As Brush
         Dim foreColor As Brush
