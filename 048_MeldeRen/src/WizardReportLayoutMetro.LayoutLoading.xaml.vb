@@ -187,7 +187,7 @@ Partial Public Class WizardReportLayoutMetro
             Else
                 If blnNameContains = False Then
                     Select Case CStr(panel.Tag)
-                        Case "DataColumn"
+                        Case "DataColumn", "LeftColumn"
                             panel.Style = Me.Resources("DragDockPanelStyleColumnsCollapsed")
                         Case "RowGroup"
                             panel.Style = Me.Resources("DragDockPanelStyleColumnsCollapsedRows")
@@ -574,7 +574,7 @@ Partial Public Class WizardReportLayoutMetro
                 tcRowColumns.UpdateLayout()
                 tcRowColumns.SelectedIndex = 0
             End If
-            gBlnLoadingTabControl = True
+            gBlnLoadingTabControl = False
             lstDataItemsText.UpdateLayout()
 
             ' clear children and sync the drag dock panel canvas to the report layout
