@@ -106,6 +106,7 @@ Partial Public Class WizardReportLayoutMetro
             End If
         Catch ex As Exception
             AppErrorHandler(ex.Message, "DoSaveLayout1")
+            blnRet = False
         End Try
         If blnRet = True Then
             Dim oExcelApplication As Object = Nothing
@@ -119,10 +120,13 @@ Partial Public Class WizardReportLayoutMetro
                 If oExcelApplication IsNot Nothing Then
                     If Me.DataSource.SaveLayout(Silent) = False Then blnRet = False
                     oExcelApplication = Nothing
+                Else
+                    blnRet = False
                 End If
                 Mouse.SetCursor(Cursors.Arrow)
             Catch ex As Exception
                 AppErrorHandler(ex.Message, "DoSaveLayout2")
+                blnRet = False
             Finally
                 oExcelApplication = Nothing
                 ' Forces a collection and waits for finalizers, so the dropped reference to the
