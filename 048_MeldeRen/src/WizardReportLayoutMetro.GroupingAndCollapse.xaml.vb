@@ -340,9 +340,9 @@ Partial Public Class WizardReportLayoutMetro
             'Grand Totals means no group markers are in play and everything is grouped together
             'We want to avoid the grand total columns
             Dim strLastCharacterCheck As String = cDataColumn.Name
-            ' Names must be at least two characters long, or Substring throws. A name ending in
+            ' Names shorter than two characters cannot end in "12". A name ending in
             ' "12" loses those two characters, so "Sales12" gives the marker "Sales".
-            If strLastCharacterCheck.Substring(strLastCharacterCheck.Length - 2).Contains("12") Then
+            If strLastCharacterCheck.EndsWith("12", System.StringComparison.Ordinal) Then
                 Dim strThePreMarker As String = strLastCharacterCheck.Substring(0, strLastCharacterCheck.Length - 2)
                 gLstGroupMarkers.Add(strThePreMarker)
             Else
