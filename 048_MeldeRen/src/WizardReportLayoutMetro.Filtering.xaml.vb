@@ -360,9 +360,10 @@ Partial Public Class WizardReportLayoutMetro
             ' programmatically.
             gBlnRemovingFilter = True
             LoadMeasureColumnsFilter()
-            gBlnRemovingFilter = False
         Catch ex As Exception
             AppErrorHandler(ex.Message)
+        Finally
+            gBlnRemovingFilter = False
         End Try
     End Sub
     Private Sub LoadMeasureColumnsFilter()
@@ -429,7 +430,7 @@ Partial Public Class WizardReportLayoutMetro
             ' Button content and panel header are compared case-insensitively, so "Sales" and
             ' "SALES" match. Every matching button is checked and tagged with the panel name, not
             ' only the first one.
-            If CStr(MyToggleButton.Content).ToLower = PanelHeader.ToLower Then
+            If Not IsNothing(MyToggleButton) AndAlso CStr(MyToggleButton.Content).ToLower = PanelHeader.ToLower Then
                 MyToggleButton.Tag = PanelName
                 MyToggleButton.IsChecked = True
             End If
@@ -441,15 +442,16 @@ Partial Public Class WizardReportLayoutMetro
             ' Tag Nothing means no tree is attached. The button toggles between Select and Clear,
             ' and cancelling the dialog leaves everything unchanged.
             If btnSelectReportingTree.Tag = Nothing Then    'no RT selected
-                Dim MyForm = New frmInputSelect(GetTreeNamesList, GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
-                MyForm.ShowDialog()
-                If MyForm.DialogResult = Forms.DialogResult.OK Then
-                    ReportingTreeField = MyForm.InputValue
-                    tbReportingTreeDesc.Text = ReportingTreeField
-                    tbReportingTreeDesc.ToolTip = ReportingTreeField
-                    btnSelectReportingTree.Content = GetResValue("CLEAR_PROPERTYSETTER", "Clear")
-                    btnSelectReportingTree.Tag = "X"
-                End If
+                Using MyForm = New frmInputSelect(GetTreeNamesList, GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
+                    MyForm.ShowDialog()
+                    If MyForm.DialogResult = Forms.DialogResult.OK Then
+                        ReportingTreeField = MyForm.InputValue
+                        tbReportingTreeDesc.Text = ReportingTreeField
+                        tbReportingTreeDesc.ToolTip = ReportingTreeField
+                        btnSelectReportingTree.Content = GetResValue("CLEAR_PROPERTYSETTER", "Clear")
+                        btnSelectReportingTree.Tag = "X"
+                    End If
+                End Using
             Else
                 ' Clearing resets the field to "" and restores the "(none)" text and the Select
                 ' caption.
@@ -482,8 +484,8 @@ Partial Public Class WizardReportLayoutMetro
             Dim MyToggleButton As Primitives.ToggleButton
             For Each item In GetListBox(PanelTag).Items
                 MyToggleButton = GetToggleButton(item, PanelTag)
-                ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                 If Not IsNothing(MyToggleButton) Then
+                    ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                     Dim Name As String = CStr(MyToggleButton.Tag)
                     ' The panel's RawData is matched against the button's second content. Only the
                     ' first match is unchecked and passed to ClickToggleButton.
@@ -543,8 +545,8 @@ Partial Public Class WizardReportLayoutMetro
             Dim MyToggleButton As Primitives.ToggleButton
             For Each item In GetListBox(PanelTag).Items
                 MyToggleButton = GetToggleButton(item, PanelTag)
-                ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                 If Not IsNothing(MyToggleButton) Then
+                    ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                     Dim Name As String = CStr(MyToggleButton.Tag)
                     If PanelText = ContentTwo Then
                         MyToggleButton.IsChecked = False
@@ -569,14 +571,14 @@ Partial Public Class WizardReportLayoutMetro
         Dim PanelText As String = Panel.RawData
         Dim PanelTag As String = Panel.Tag
         If PanelName.Contains("ddPanelSp___Spacer") Then
-            ddcHost.RemovePanel(PanelName)
+            ddcvHostRows.RemovePanel(PanelName)
         Else
             Dim ContentTwo As String
             Dim MyToggleButton As Primitives.ToggleButton
             For Each item In GetListBox(PanelTag).Items
                 MyToggleButton = GetToggleButton(item, PanelTag)
-                ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                 If Not IsNothing(MyToggleButton) Then
+                    ContentTwo = ToggleButtonExtra.GetContentTwo(MyToggleButton)
                     Dim Name As String = CStr(MyToggleButton.Tag)
                     If PanelText = ContentTwo Then
                         MyToggleButton.IsChecked = False
