@@ -402,11 +402,13 @@ Partial Public Class WizardReportLayoutMetro
             borderFormulaBuilder.Tag = dblOwnRestTop
 
             AddHandler daOwnTop.Completed, AddressOf daDecreaseTop_Completed
+            borderFormulaBuilder.BeginAnimation(Canvas.TopProperty, daOwnTop)
 
         Else
 
             daOwnHeight = New DoubleAnimation(0, TimeSpan.FromSeconds(dblDuration))
             Dim daOwnTop As New DoubleAnimation(CDbl(borderFormulaBuilder.Tag), TimeSpan.FromSeconds(dblDuration))
+            borderFormulaBuilder.BeginAnimation(Canvas.TopProperty, daOwnTop)
             borderFormulaBuilder.Tag = Nothing
 
         End If
@@ -419,8 +421,9 @@ Partial Public Class WizardReportLayoutMetro
 
     Private Sub daDecreaseTop_Completed(sender As Object, e As EventArgs)
 
-        ' Passing Nothing removes the Top animation, so the property falls back to its local
-        ' value.
+        ' The slide's end value becomes the local value before the Top animation is removed, so
+        ' the builder stays where the slide ended.
+        Canvas.SetTop(borderFormulaBuilder, Canvas.GetTop(borderFormulaBuilder))
         borderFormulaBuilder.BeginAnimation(Canvas.TopProperty, Nothing)
 
     End Sub
