@@ -514,7 +514,11 @@ Public Class dragPanelCanvasVert
             dp.MetroMode = False
             dp.Width = 115
             dp.Height = 24
-            dp.BorderBrush = New SolidColorBrush(Colors.Gray)
+            If BorderBrush Is Nothing Then
+                dp.BorderBrush = New SolidColorBrush(Colors.Gray)
+            Else
+                dp.BorderBrush = BorderBrush
+            End If
         End If
         dp.ToolTip = Tooltip
         dp.Tag = Tag
