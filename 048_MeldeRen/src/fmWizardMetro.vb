@@ -205,7 +205,10 @@ Public Class fmWizardMetro
 
     Private Sub tTopMost_Tick(sender As Object, e As System.EventArgs)
         ' Stops this timer so it fires only once.
-        CType(sender, Timer).Enabled = False
+        Dim tFired As Timer = CType(sender, Timer)
+        tFired.Enabled = False
+        RemoveHandler tFired.Tick, AddressOf tTopMost_Tick
+        tFired.Dispose()
         Me.TopMost = False
         sender = Nothing
     End Sub
