@@ -82,8 +82,8 @@ Public Class frmDirectivesSelect
                     _DistributionDirectives += objListbox.Name & ";"
                 End If
             Next
-            _DistributionDirectives = _DistributionDirectives.Trim()
-            _DistributionDirectives = _DistributionDirectives.Remove(_DistributionDirectives.Length - 1, 1)
+            _DistributionDirectives = If(_DistributionDirectives, "").Trim()
+            If _DistributionDirectives.EndsWith(";") Then _DistributionDirectives = _DistributionDirectives.Remove(_DistributionDirectives.Length - 1, 1)
         End If
 
         DialogResult = DialogResult.OK
