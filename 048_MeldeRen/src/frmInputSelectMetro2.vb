@@ -98,14 +98,20 @@ Public Class frmInputSelectMetro2
     Private Sub dataGrid1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         ' An out-of-range index, including -1, leaves the grid without a preselected row.
         If _selectedindex >= 0 AndAlso _selectedindex < inputString.dataGrid1.Items.Count Then
+            ' Scrolling first makes the grid generate a container for a row outside the visible area.
+            inputString.dataGrid1.ScrollIntoView(inputString.dataGrid1.Items(_selectedindex))
+            inputString.dataGrid1.UpdateLayout()
             Dim selectionRow = CType(inputString.dataGrid1.ItemContainerGenerator.ContainerFromIndex(_selectedindex), System.Windows.Controls.DataGridRow)
             ' ContainerFromIndex returns Nothing for a row that has no container yet; that row is
             ' then not preselected.
             If selectionRow IsNot Nothing Then
                 ' Row 0 is cleared first so that only the requested row ends up selected.
                 If _selectedindex > 0 Then
-                    CType(inputString.dataGrid1.ItemContainerGenerator.ContainerFromIndex(0), System.Windows.Controls.DataGridRow).IsSelected = False
-                    CType(inputString.dataGrid1.ItemContainerGenerator.ContainerFromIndex(0), System.Windows.Controls.DataGridRow).UpdateLayout()
+                    Dim firstRow = CType(inputString.dataGrid1.ItemContainerGenerator.ContainerFromIndex(0), System.Windows.Controls.DataGridRow)
+                    If firstRow IsNot Nothing Then
+                        firstRow.IsSelected = False
+                        firstRow.UpdateLayout()
+                    End If
                     inputString.dataGrid1.ScrollIntoView(inputString.dataGrid1.Items(_selectedindex))
 
                 End If
