@@ -186,6 +186,8 @@ Public Class frmManageDistributionDirectives
 
             namedDir = ucManageDistDirectives.SelectedDirective
 
+            If namedDir Is Nothing Then Exit Sub
+
             Dim InputValue As New frmInputString(GetResValue("NEW_INTR_NAME_FRMMANAGEDISTRIBUTIONDIRECTIVES_UCRENAME_CLICK", "Enter new instruction name"), namedDir.Name)
             InputValue.ShowDialog()
 
