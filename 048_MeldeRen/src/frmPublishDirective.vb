@@ -285,7 +285,8 @@ Public Class frmPublishDirective
             rangeSel.ReleaseForm()
             rangeSel.Dispose()
             rangeSel = Nothing
-            Me.ShowDialog()
+            Me.Visible = True
+            Me.Invoke(New ShowFormThreadSafe(AddressOf ShowForm))
 
         Catch ex As Exception
             Call AppErrorHandler(ex.Message)
