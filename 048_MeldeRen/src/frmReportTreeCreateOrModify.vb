@@ -145,12 +145,14 @@ Public Class frmReportTreeCreateOrModify
             Return mblnOnlyAllowSelect
         End Get
         Set(ByVal value As Boolean)
-            ' This forces edit-existing mode, so OK then always requires a pick from the list.
+            ' When True, this forces edit-existing mode, so OK then always requires a pick from the list.
             mblnOnlyAllowSelect = value
-            radCreateNew.Visible = False
-            radEditExisting.Visible = True
-            radEditExisting.Checked = True
-            cboReportTrees.Visible = True
+            radCreateNew.Visible = Not value
+            If value Then
+                radEditExisting.Visible = True
+                radEditExisting.Checked = True
+                cboReportTrees.Visible = True
+            End If
         End Set
     End Property
 
