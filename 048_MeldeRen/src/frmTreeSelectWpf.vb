@@ -101,7 +101,7 @@ Public Class frmTreeSelectWPF
         End If
 
         Dim ExistingItems() As String
-        ExistingItems = _existingItems
+        ExistingItems = If(_existingItems, New String() {})
 
         Me.Text = GetResValue("CHOOSE_OPTION_FRMTREESELECTWPF", "Choose Option")
 
@@ -148,7 +148,7 @@ Public Class frmTreeSelectWPF
            reportingTreeSelect.cboReportTrees.Items.Count > 0 Then
             ' Preselecting the first entry means OK passes its check whenever the list is not
             ' empty.
-            reportingTreeSelect.cboReportTrees.SelectedIndex = 0
+            If reportingTreeSelect.cboReportTrees.SelectedIndex < 0 Then reportingTreeSelect.cboReportTrees.SelectedIndex = 0
             reportingTreeSelect.cboReportTrees.Focus()
         End If
     End Sub
