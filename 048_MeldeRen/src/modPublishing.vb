@@ -398,7 +398,7 @@ Public Module modPublishing
                         While thrPublish.IsAlive
                             Application.DoEvents()
                         End While
-                        If (System.AppDomain.CurrentDomain.GetData("ExecuteReportCancelled") = True) Then
+                        If (System.AppDomain.CurrentDomain.GetData("PublishingCancelled") = True) Then
                             Exit For
                         End If
                     End If
