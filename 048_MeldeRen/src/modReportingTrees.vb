@@ -21,7 +21,11 @@ Module modReportingTrees
             If String.IsNullOrEmpty(Globals.ThisAddIn.WorkbookName) Then
                 xlBook = xlApp.ActiveWorkbook
             Else
-                xlBook = xlApp.Workbooks.Item(StripPathFromFileName(Globals.ThisAddIn.WorkbookName))
+                Try
+                    xlBook = xlApp.Workbooks.Item(StripPathFromFileName(Globals.ThisAddIn.WorkbookName))
+                Catch ex As System.Runtime.InteropServices.COMException
+                    xlBook = Nothing
+                End Try
             End If
 
 
@@ -98,26 +102,28 @@ Module modReportingTrees
         frmRepTree.Dispose()
         If result = DialogResult.OK Then
 
-            Dim dlg = New frmSelectReportTreeItems(selectedTree)
-            dlg.ShowDialog()
-            If dlg.DialogResult = DialogResult.OK Then
+            Using dlg = New frmSelectReportTreeItems(selectedTree)
+                dlg.ShowDialog()
+                If dlg.DialogResult = DialogResult.OK Then
 
-                Return dlg.UserSelections
-            End If
+                    Return dlg.UserSelections
+                End If
+            End Using
             Return Nothing
         End If
         Return Nothing
     End Function
     Public Function GetUserSelectedReportTreeItems(ByVal Treename As String) As System.Collections.ArrayList
 
-        Dim frmSelRepTree = New frmSelectReportingTrees(Treename)
+        Using frmSelRepTree = New frmSelectReportingTrees(Treename)
 
-        Dim result As System.Windows.Forms.DialogResult = frmSelRepTree.ShowDialog()
+            Dim result As System.Windows.Forms.DialogResult = frmSelRepTree.ShowDialog()
 
-        If result = Windows.Forms.DialogResult.OK Then
+            If result = Windows.Forms.DialogResult.OK Then
 
-            Return frmSelRepTree.UserSelections
-        End If
+                Return frmSelRepTree.UserSelections
+            End If
+        End Using
         Return Nothing
     End Function
 
@@ -127,11 +133,12 @@ Module modReportingTrees
     Public Function GetUserSelectedReportTreeUnit(ByVal TreenameOnly As String) As Global.Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity
         Dim reportTree = GetReportingTreeManager.GetExistingReportingTree(TreenameOnly)
 
-        Dim dlg = New frmSelectReportingTreeUnit(reportTree)
-        dlg.ShowDialog()
-        If dlg.DialogResult = DialogResult.OK Then
-            Return dlg.SelectedReportTreeUnit
-        End If
+        Using dlg = New frmSelectReportingTreeUnit(reportTree)
+            dlg.ShowDialog()
+            If dlg.DialogResult = DialogResult.OK Then
+                Return dlg.SelectedReportTreeUnit
+            End If
+        End Using
         Return Nothing
     End Function
 
