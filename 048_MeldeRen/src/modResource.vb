@@ -126,6 +126,7 @@ Module modResource
                             ' Designer.dat is absent, Skin entries are added to whatever was
                             ' loaded before.
                             _resourceList.Clear()
+                            ret = True
                             For row As Integer = LBound(ResDes, 1) To UBound(ResDes, 1)
                                 Dim r As New ResourceItem
                                 ' Columns 0, 1 and 2 map to Type, Key and Value, and any further
@@ -148,6 +149,7 @@ Module modResource
                     If System.IO.File.Exists(Path & "Skin.dat") Then
                         Dim ResSkin As Object = GetResourceStrings(Path & "Skin.dat")
                         If IsArray(ResSkin) Then
+                            ret = True
                             For row As Integer = LBound(ResSkin, 1) To UBound(ResSkin, 1)
                                 Dim r As New ResourceItem
                                 For col As Integer = LBound(ResSkin, 2) To UBound(ResSkin, 2)
