@@ -9,6 +9,7 @@ Public Class DiskIcon
     Private Const LabelShowHideTime As Double = 0.5
     Private Const LabelDisplayTime As Double = 1.5
     Private dtCloser As System.Windows.Threading.DispatcherTimer
+    Private gBlnWidening As Boolean
     Private gBlnShowTooltip As Boolean
 
 
@@ -31,8 +32,8 @@ Public Class DiskIcon
     Private Sub DiskIcon_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseDown
         If gBlnShowTooltip Then
             ' The "ON" tag is set only when the widening finishes and is cleared when the fade
-            ' starts, so the guard covers just the 1.5 s display period.
-            If IsNothing(dtCloser) OrElse Not dtCloser.Tag = "ON" Then
+            ' starts; together with the widening flag the guard covers the widening and display periods.
+            If Not gBlnWidening AndAlso (IsNothing(dtCloser) OrElse Not dtCloser.Tag = "ON") Then
                 'if dtCloser is Nothing or if dtCloser is not already on, then
                 Dim pos As System.Windows.Point = System.Windows.Input.Mouse.GetPosition(Me)
                 'create a Label
@@ -65,12 +66,14 @@ Public Class DiskIcon
                 'Note that these double values are all constants.
                 Dim da As New System.Windows.Media.Animation.DoubleAnimation(LabelWidth, TimeSpan.FromSeconds(LabelShowHideTime))
                 AddHandler da.Completed, AddressOf LabelShown
+                gBlnWidening = True
                 'attach the animation to this element
                 l.BeginAnimation(System.Windows.Controls.Label.WidthProperty, da)
             End If
         End If
     End Sub
     Private Sub LabelShown()
+        gBlnWidening = False
         'the label has been displayed and we are now starting a Timer
         'It will kill the Label after LabelDisplayTime seconds
         dtCloser = New System.Windows.Threading.DispatcherTimer
