@@ -164,6 +164,8 @@ Public Class WorkbookPublisher
         Dim isEntireWorkBook As Boolean = False
         Dim isXlsxOrXlsm As Boolean = True
         Dim customXmlParts As New List(Of String)
+        Dim fromWorkbook As Object = Nothing
+        Dim tempFile As String = Nothing
 
         Try
 
@@ -216,7 +218,7 @@ Public Class WorkbookPublisher
 
             ' Sheets.Copy with no target opens a new workbook holding the copies and makes it
             ' active, so this refers to that copy, not to toWorkbook.
-            Dim fromWorkbook As Object = oSheet.Application.ActiveWorkBook
+            fromWorkbook = oSheet.Application.ActiveWorkBook
 
             If ChangeFormulaeToValues Then
                 For Each fromSheet In fromWorkbook.Sheets
@@ -225,10 +227,10 @@ Public Class WorkbookPublisher
             End If
 
             'Save the output in a temp location
-            Dim tempFile As String = System.IO.Path.GetTempPath & Guid.NewGuid.ToString & ".xls"
+            tempFile = System.IO.Path.GetTempPath & Guid.NewGuid.ToString & If(isXlsxOrXlsm, ".xlsx", ".xls")
 
             ' Alerts are off so SaveAs does not stop on a prompt. They are set back after the
-            ' final Save.
+            ' final Save, and in the Finally block when a step fails.
             toWorkbook.Application.DisplayAlerts = False
 
             fromWorkbook.SaveAs(FileName:=tempFile, fileFormat:=fileFormat)
@@ -259,6 +261,7 @@ Public Class WorkbookPublisher
             'Do the magic
             fromWorkbook.Saved = True
             fromWorkbook.Close(SaveChanges:=False)
+            fromWorkbook = Nothing
 
             Dim ms As New MemoryStream(System.IO.File.ReadAllBytes(tempFile))
 
@@ -269,8 +272,18 @@ Public Class WorkbookPublisher
             Return ms.ToArray
 
         Catch e As Exception
+            Try
+                If fromWorkbook IsNot Nothing Then
+                    fromWorkbook.Saved = True
+                    fromWorkbook.Close(SaveChanges:=False)
+                End If
+                If tempFile IsNot Nothing AndAlso System.IO.File.Exists(tempFile) Then System.IO.File.Delete(tempFile)
+            Catch ex As Exception
+                'Intentionally left blank
+            End Try
             Throw e
         Finally
+            oSheet.Application.DisplayAlerts = displayAlerts
             oSheet.Application.Calculation = originalCalculationModeSetting
         End Try
 
