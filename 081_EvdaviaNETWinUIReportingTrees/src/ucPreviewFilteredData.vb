@@ -51,9 +51,9 @@ Public Class ucPreviewFilteredData
         grdPreview.Rows.Clear()
         grdPreview.Columns.Clear()
 
-        grdPreview.Columns.Add(_info.ColumnToSimpleFilterForValue, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_ACCOUNTNUMBER", "Company"))
-        grdPreview.Columns.Add(_info.ColumnToApplyMatchRuleTo, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_ACCOUNTDESC", "Account Number"))
-        grdPreview.Columns.Add(_info.ColumnToDescribeAccount, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "Account Description"))
+        grdPreview.Columns.Add(_info.ColumnToSimpleFilterForValue, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "Company"))
+        grdPreview.Columns.Add(_info.ColumnToApplyMatchRuleTo, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_ACCOUNTNUMBER", "Account Number"))
+        grdPreview.Columns.Add(_info.ColumnToDescribeAccount, modLangResource.GetResValue("WINUIREPTREE_PREVIEW_ACCOUNTDESC", "Account Description"))
 
         If Not Entity Is Nothing Then
             ' This changes the caller's entity, and the value stays set after the search.
@@ -144,7 +144,7 @@ Public Class ucPreviewFilteredData
                         ' only a starting value.
                         column.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                         column.Resizable = DataGridViewTriState.True
-                    Case modLangResource.GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "CompanyName")
+                    Case modLangResource.GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "Company")
                         column.Width = totalWidth * 0.32
                     Case Else
                         column.Width = columnWidth
