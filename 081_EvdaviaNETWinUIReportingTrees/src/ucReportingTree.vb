@@ -369,7 +369,7 @@ Public Class ucReportingTree
                 Next
             End If
 
-            LoadTree(tvReportingTree, _rootEntity)
+            LoadTree(tvReportingTree, _rootEntity, mblnCheckBoxes)
 
             ' Rows(0) holds the root's first child, since the root has no row.
             If dgdEntities.Rows.Count > 0 Then
@@ -418,7 +418,7 @@ Public Class ucReportingTree
             Dim childNode As TreeNode = Nothing
             For Each e As ITreeEntity In Entity.Children
 
-                If e.ID = "" Then
+                If e.ID = "" AndAlso System.Diagnostics.Debugger.IsAttached Then
                     System.Diagnostics.Debugger.Break()
                 End If
 
@@ -861,6 +861,17 @@ Public Class ucReportingTree
             RaiseEvent TreeEntitySelected(thisEntity)
 
             Dim thisID = thisEntity.ID
+            Dim oldParent As ReportTreeEntity = thisEntity.Parent
+            If Not oldParent Is Nothing AndAlso Not thisEntity.Children Is Nothing Then
+                Dim kids As New List(Of ReportTreeEntity)
+                For Each kid As ReportTreeEntity In thisEntity.Children
+                    kids.Add(kid)
+                Next
+                For Each kid In kids
+                    kid.ClearParent()
+                    oldParent.AddChild(kid)
+                Next
+            End If
             thisEntity.ClearParent()
             thisEntity = Nothing
             Dim nods() As TreeNode = tvReportingTree.Nodes.Find(thisID, True)
@@ -1294,6 +1305,9 @@ Public Class ucReportingTree
                                 textData = currentCell.Value.ToString()
                             End If
 
+                            If currentCell.ContextMenuStrip IsNot Nothing Then
+                                currentCell.ContextMenuStrip.Dispose()
+                            End If
                             currentCell.ContextMenuStrip = New ContextMenuStrip()
                             _ContextMenuItems = getToolStripItemCollection(currentCell.ContextMenuStrip, textData, currentCell.RowIndex, currentCell.ColumnIndex)
                             currentCell.ContextMenuStrip.Items.AddRange(_ContextMenuItems)
