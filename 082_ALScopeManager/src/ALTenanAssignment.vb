@@ -48,8 +48,13 @@ Friend Class ALTenanAssignment
 
    Public Sub AssignObjectToTenant(ByVal TenantId As Long, ByVal ObjectId As Long, ByVal ObjectTypeId As eMetaDataObjectType)
       Dim ratnaac As GARMEFEN.ALTenantAccess
+      Dim rblnAssigned As Boolean = False
 
-      If CountTenantsForObject() = 0 Then
+      ' Only this tenant's row for the given object counts.
+      For Each raRow As Object In GetTenantsForObject(ObjectId, ObjectTypeId)
+         If CLng(raRow(0)) = TenantId Then rblnAssigned = True
+      Next
+      If Not rblnAssigned Then
          ratnaac = GetNewInstance
          ratnaac.TenantId = TenantId
          ratnaac.ObjectId = ObjectId
