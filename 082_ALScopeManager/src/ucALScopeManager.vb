@@ -120,6 +120,7 @@ Public Class ucALScopeManager
 
    Private Sub tvwObjects_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwObjects.NodeMouseClick
       Try
+         tvwObjects.SelectedNode = e.Node
          HandleNodeClick(e.Node)
       Catch ex As Exception
          HandleError(ex)
