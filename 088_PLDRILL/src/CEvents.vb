@@ -363,6 +363,7 @@ Public Class CEvents
         frm = New frmDriller
         frm.BICoreMode = IsBICorerenderedBook(oBook)
 
+        If sDefs <> "" Then
         For i = LBound(arrNames, 1) To UBound(arrNames, 1)
             On Error Resume Next
             If DoesNameExist(arrNames(i), oBook, False) Then
@@ -379,6 +380,7 @@ Public Class CEvents
                 End With
             End If
         Next
+        End If
 
         If sDefs = "" Then
             frm.AddFirstMode = True
@@ -551,10 +553,10 @@ Public Class CEvents
 
 
     ''' <summary>
-    ''' There is no error handler here. A failure in CreateObject or ShowFAGenerator leaves this
-    ''' Click event unhandled.
+    ''' A failure in CreateObject or ShowFAGenerator is reported to the user in a message.
     ''' </summary>
     Private Sub oBtnMngmntPackTools_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles oBtnMngmntPackTools.Click
+        On Error GoTo errhand
     
         If Ctrl.Application.ActiveWorkBook Is Nothing Then
             MsgBox("The Report Tools Add-in requires an open Workbook. Please open a Workbook and try again.", MsgBoxStyle.Information, "Report Tools Add-in")
@@ -570,6 +572,10 @@ Public Class CEvents
         pp = CreateObject("PLPLUGE.CEvdaviaFA")
         pp.ShowFAGenerator(oBook)
         pp = Nothing
+        Exit Sub
+
+        errhand:
+            MsgBox("An error occurred. The error was: - " & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
     End Sub
 
 
