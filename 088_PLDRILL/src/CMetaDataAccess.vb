@@ -31,6 +31,7 @@ Class CMetaDataAccess
         Else
             GetDataValue = Nothing
         End If
+        Recordset.Close()
     End Function
 
     ''' <summary>
