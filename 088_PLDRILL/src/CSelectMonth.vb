@@ -12,6 +12,6 @@ Public Class CSelectMonth
     ''' </summary>
     Public Function GetMonthSelection(ByRef TheBook As Object) As String
         ' 20060503 ... Using LateBinding for the Excel object ...
-        TheBook.ranges("Months")
+        Return TheBook.ranges("Months").Value
     End Function
 End Class
