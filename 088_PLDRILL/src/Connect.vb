@@ -106,6 +106,13 @@ Public Class Connect
                 ' cbcCustom must be set on this path too, because OnBeginShutdown deletes whatever
                 ' it refers to.
                 cbcCustom = CType(oHostApp.CommandBars(1).Controls(strMenuCaption), CommandBarPopup)
+                oControls = cbcCustom.Controls
+                oEvents.oBtnDrill = CType(oControls(GRES.BTNDRILLDOWN), CommandBarButton)
+                oEvents.oBtnHideZeros = CType(oControls(GRES.BTNHIDEZEROROWS), CommandBarButton)
+                oEvents.oBtnQuickPivot = CType(oControls(GRES.BTNQUICKPIVOT), CommandBarButton)
+                oEvents.oBtnFormatPivot = CType(oControls(GRES.BTNFORMATPIVOT), CommandBarButton)
+                oEvents.oBtnAddAccounts = CType(oControls(GRES.BTNADDACCOUNTS), CommandBarButton)
+                oEvents.oBtnAbout = CType(oControls(GRES.BTNABOUTREPORTTOOLS), CommandBarButton)
             End If
         End If
         Exit Sub
