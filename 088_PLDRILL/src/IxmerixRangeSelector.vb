@@ -162,6 +162,7 @@ Partial Public Class IxmerixRangeSelector
 ' Any failure leaves Tag and Text as last set, shows the message, and skips the explicit Changed
 ' event.
 ErrorHandler:
+        mblnBypassExcelSelectEvent = False
         MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Report Tools Add-in")
     End Sub
 
@@ -183,5 +184,9 @@ ErrorHandler:
 
         cmdActive.Left = 0
         txtRange.Left = cmdActive.Width
+    End Sub
+
+    Private Sub IxmerixRangeSelector_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        moBook = Nothing
     End Sub
 End Class
