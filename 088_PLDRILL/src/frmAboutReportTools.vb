@@ -147,7 +147,7 @@ SysInfoErr:
         '----------------------------------------------------’
         ' Open RegKey Under KeyRoot {HKEY_LOCAL_MACHINE...}
         '----------------------------------------------------’
-        rc = RegOpenKeyEx(KeyRoot, KeyName, 0, KEY_ALL_ACCESS, hKey) '::OpenRegKey
+        rc = RegOpenKeyEx(KeyRoot, KeyName, 0, KEY_QUERY_VALUE, hKey) '::OpenRegKey
 
         If (rc <> ERROR_SUCCESS) Then GoTo GetKeyError          ' Handle Error...
 
