@@ -79,7 +79,7 @@ Err_Renamed:
                 ElseIf Strings.Right(strDrillDown, Len("||" & strName)) = "||" & strName Then
                     strDrillDown = Strings.Left(strDrillDown, Len(strDrillDown) - Len(strName & "||"))
                 End If
-                If strName > "" Then strDrillDown = Replace(strDrillDown, strName, "")
+                If strName > "" And strDrillDown = strName Then strDrillDown = ""
                 If strDrillDown > "" Then
                     TheBook.Names._Default("EVDAVIA_DRILL_SET").Value = strDrillDown
                 Else
@@ -208,6 +208,25 @@ Err_Renamed:
     ' Globals for sorting the Drill Down List or the Params List
     Private m_intSortCol As Integer
 
+    Private Class DrillColumnSorter
+        Implements System.Collections.IComparer
+        Private ReadOnly _col As Integer
+        Private ReadOnly _order As System.Windows.Forms.SortOrder
+        Public Sub New(ByVal col As Integer, ByVal order As System.Windows.Forms.SortOrder)
+            _col = col
+            _order = order
+        End Sub
+        Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+            Dim a As System.Windows.Forms.ListViewItem = CType(x, System.Windows.Forms.ListViewItem)
+            Dim b As System.Windows.Forms.ListViewItem = CType(y, System.Windows.Forms.ListViewItem)
+            Dim sa As String = If(_col < a.SubItems.Count, a.SubItems(_col).Text, "")
+            Dim sb As String = If(_col < b.SubItems.Count, b.SubItems(_col).Text, "")
+            Dim r As Integer = String.Compare(sa, sb, System.StringComparison.CurrentCultureIgnoreCase)
+            If _order = System.Windows.Forms.SortOrder.Descending Then r = -r
+            Return r
+        End Function
+    End Class
+
     Private Sub lstDrill_ColumnClick(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ColumnClickEventArgs) Handles lstDrill.ColumnClick
 
         Dim objHead As System.Windows.Forms.ColumnHeader
@@ -229,6 +248,7 @@ Err_Renamed:
             End If
 
             m_intSortCol = objHead.Index
+            .ListViewItemSorter = New DrillColumnSorter(objHead.Index, .Sorting)
 
         End With
 
@@ -264,12 +284,12 @@ Err_Renamed:
         On Error GoTo Err_Renamed
 
         Dim sTag As String
-        If lstDrill.SelectedItems.Count > 0 Then
+        If Item IsNot Nothing Then
 
-            If lstDrill.SelectedItems.Item(0).Tag <> "" Then
+            If Item.Tag <> "" Then
 
-                sTag = lstDrill.SelectedItems.Item(0).SubItems(2).Text
-                strSheetName = lstDrill.SelectedItems.Item(0).SubItems(3).Text
+                sTag = Item.SubItems(2).Text
+                strSheetName = Item.SubItems(3).Text
                 'create a new list item object
                 If UCase(strSheetName) = "ACTIVESHEET" Or strSheetName = "" Then
                     objSheet = TheBook.ActiveSheet
@@ -293,6 +313,7 @@ Err_Renamed:
                     For i = LBound(Arr) To UBound(Arr)
                         ' need to check if this is a string range !!!!
                         On Error Resume Next
+                        strValue = ""
                         If Not IsNumeric(Arr(i)) Then varTmp = GetNamedRangeValue(Arr(i), objSheet, TheBook, intCurrSelectedRow)
                         If Not IsNumeric(Arr(i)) Then
                             strValue = CStr(GetNamedRangeValue(Arr(i), objSheet, TheBook, intCurrSelectedRow))
@@ -370,12 +391,12 @@ Err_Renamed:
                 itmHit = lstDrill.Items.Add(frmC.DrillCode, "", "")
                 itmHit.Tag = frmC.DrillDefinition
                 Call DrillItemDisplay(itmHit, frmC.DrillDefinition, frmC.DrillCode)
-            End If
 
-            If DoesNameExist("EVDAVIA_DRILL_SET", TheBook, False) = True Then
-                TheBook.Names._Default("EVDAVIA_DRILL_SET").Value = NamedRangeToString(TheBook.Names._Default("EVDAVIA_DRILL_SET").Value) & "||" & frmC.DrillCode
-            Else
-                TheBook.Names.Add("EVDAVIA_DRILL_SET", frmC.DrillCode)
+                If DoesNameExist("EVDAVIA_DRILL_SET", TheBook, False) = True Then
+                    TheBook.Names._Default("EVDAVIA_DRILL_SET").Value = NamedRangeToString(TheBook.Names._Default("EVDAVIA_DRILL_SET").Value) & "||" & frmC.DrillCode
+                Else
+                    TheBook.Names.Add("EVDAVIA_DRILL_SET", frmC.DrillCode)
+                End If
             End If
 
         End If
