@@ -574,7 +574,7 @@ NextItem:
 
         On Error GoTo LocalError
 
-        lstMissingAccts.Sort()
+        lstMissingAccts.ListViewItemSorter = New ListViewColumnSorter(objColumn.Index, lstMissingAccts)
 
 
         If lngLastSort = objColumn.Index Then
@@ -605,7 +605,7 @@ LocalError:
 
     End Sub
 
-    Private Sub moBook_BeforeClose(ByRef Cancel As Boolean)
+    Private Sub moBook_BeforeClose(ByRef Cancel As Boolean) Handles moBook.BeforeClose
         moBook = Nothing
         Me.Close()
     End Sub
@@ -620,6 +620,7 @@ LocalError:
         Dim strAcctDesc As String = ""
         Dim strAcctCatCode As String = ""
         Dim strAcctCatDesc As String = ""
+        Dim intOff As Short = If(mlngTypeCol > 0, 0, 1)
 
         On Error GoTo LocalError
 
@@ -646,7 +647,7 @@ LocalError:
 
 
                 'Filter List
-                If UCase(strType) Like UCase(Replace(txtFilterAcc.Item(0).Text, "%", "*") & "*") And (txtFilterAcc.UBound < 2 OrElse UCase(strAcctDesc) Like UCase(Replace(txtFilterAcc.Item(2).Text, "%", "*") & "*")) And (txtFilterAcc.UBound < 3 OrElse UCase(strAcctCatCode) Like UCase(Replace(txtFilterAcc.Item(3).Text, "%", "*") & "*")) And (txtFilterAcc.UBound < 4 OrElse UCase(strAcctCatDesc) Like UCase(Replace(txtFilterAcc.Item(4).Text, "%", "*") & "*")) Then
+                If UCase(strType) Like UCase(Replace(txtFilterAcc.Item(0).Text, "%", "*") & "*") And (txtFilterAcc.UBound < 2 - intOff OrElse UCase(strAcctDesc) Like UCase(Replace(txtFilterAcc.Item(CShort(2 - intOff)).Text, "%", "*") & "*")) And (txtFilterAcc.UBound < 3 - intOff OrElse UCase(strAcctCatCode) Like UCase(Replace(txtFilterAcc.Item(CShort(3 - intOff)).Text, "%", "*") & "*")) And (txtFilterAcc.UBound < 4 - intOff OrElse UCase(strAcctCatDesc) Like UCase(Replace(txtFilterAcc.Item(CShort(4 - intOff)).Text, "%", "*") & "*")) Then
                     If mvntToAdd(0, lngMissingRow) Is Nothing Then
                         GoTo NextAccount
                     Else
@@ -742,6 +743,7 @@ LocalError:
         Dim lngFirstCol As Integer
         Dim lngLastCol As Integer
         Dim lngAcctRow As Integer
+        Dim strSheetRef As String
 
         strFromSheet = ParentObject.SourceAccSheet
 
@@ -777,10 +779,12 @@ LocalError:
                     For lngCell = lngFirstCol To lngLastCol
                         strFormula = objToSheet.Cells(lngPasteRow, lngCell).Formula
 
+                        strSheetRef = strFromSheet & "!"
+                        If InStr(strFormula, "'" & strFromSheet & "'!") > 0 Then strSheetRef = "'" & strFromSheet & "'!"
                         lngStartPos = 1
-                        While InStr(lngStartPos, strFormula, strFromSheet & "!") > 0
+                        While InStr(lngStartPos, strFormula, strSheetRef) > 0
                             'Search for Cell Number from "strCellSaveBackSheet!"
-                            lngStartPos = InStr(lngStartPos, strFormula, strFromSheet & "!") + Len(strFromSheet & "!")
+                            lngStartPos = InStr(lngStartPos, strFormula, strSheetRef) + Len(strSheetRef)
                             While Not IsNumeric(Mid(strFormula, lngStartPos, 1)) And lngStartPos <= Len(strFormula)
                                 lngStartPos = lngStartPos + 1
                             End While
@@ -824,7 +828,7 @@ LocalError:
                 'reset Active Selection
                 On Error Resume Next
                 mblnBypassExcelSelectEvent = True
-                objToSheet.Range("$" & CStr(lngPasteRow) & ":$" & CStr(lngPasteRow + lngInsertTotal - 1)).Select()
+                objToSheet.Range("$" & CStr(lngPasteRow - lngInsertTotal) & ":$" & CStr(lngPasteRow - 1)).Select()
                 mblnBypassExcelSelectEvent = False
             End If
         End If
@@ -837,4 +841,24 @@ LocalError:
             mblnFirstActivateComplete = True
         End If
     End Sub
+
+    Private Class ListViewColumnSorter
+        Implements System.Collections.IComparer
+        Private mlngColumn As Integer
+        Private mobjList As System.Windows.Forms.ListView
+        Public Sub New(ByVal lngColumn As Integer, ByVal objList As System.Windows.Forms.ListView)
+            mlngColumn = lngColumn
+            mobjList = objList
+        End Sub
+        Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+            Dim objX As System.Windows.Forms.ListViewItem = CType(x, System.Windows.Forms.ListViewItem)
+            Dim objY As System.Windows.Forms.ListViewItem = CType(y, System.Windows.Forms.ListViewItem)
+            Dim strX As String = ""
+            Dim strY As String = ""
+            If mlngColumn < objX.SubItems.Count Then strX = objX.SubItems(mlngColumn).Text
+            If mlngColumn < objY.SubItems.Count Then strY = objY.SubItems(mlngColumn).Text
+            Compare = String.Compare(strX, strY, True)
+            If mobjList.Sorting = System.Windows.Forms.SortOrder.Descending Then Compare = -Compare
+        End Function
+    End Class
 End Class
