@@ -23,7 +23,7 @@ Module modAddAccounts
         Else
             UserInput = TargetSheetStartRow
         End If
-        UsedRangeRows = (CInt(oSSheet.UsedRange.Rows.Count))
+        UsedRangeRows = (CInt(oSSheet.UsedRange.Row + oSSheet.UsedRange.Rows.Count - 1))
 
         tSheetCol = modGeneral.GetCollArray(oTSheet, TargetCol, RangeColTarget, 1, OnlyHandleNumerics)
 
