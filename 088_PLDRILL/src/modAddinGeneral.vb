@@ -60,8 +60,8 @@ Module modAddinGeneral
                 ElseIf sname Like "SV_AUTO_CONN*" Or sname Like "SV_EVOCOMMON*" Or
                                 sname Like "SV_WORKINGSET*" Then
 
-                    ' SV_WORKINGSET and SV_WORKINGSET_ETL also land here and overwrite the
-                    ' variables set above with their own text.
+                    ' SV_WORKINGSET and SV_WORKINGSET_ETL also land here, but do not overwrite
+                    ' the variables set above when a working set was read.
                     sname = Replace(sname, "SV_", "")
                     sname = "@" & sname & "@"
 
@@ -84,7 +84,9 @@ Module modAddinGeneral
                     rSetA = Mid(rSetA, 3)
                     rSetA = Left(rSetA, Len(rSetA) - 1)
                 End If
-                oApp.SessionVariable(sname) = rSetA
+                If Not (wSet > "" And (oname.Name = "SV_WORKINGSET" Or oname.Name = "SV_WORKINGSET_ETL")) Then
+                    oApp.SessionVariable(sname) = rSetA
+                End If
 
             End If
 
