@@ -41,7 +41,7 @@ Module modEvdaviaLayouts
             End If
             ' Only addresses that carry a sheet prefix are read as R1C1. A bare "R5C3" goes to the
             ' A1 branch.
-            If InStr(strDestRange, "!R") <> 0 Then
+            If InStr(strDestRange, "!") <> 0 AndAlso Mid(strDestRange, InStr(strDestRange, "!") + 1) Like "R#*C#*" AndAlso Not Mid(strDestRange, InStr(strDestRange, "!") + 1) Like "*[!0-9RC]*" Then
                 strDestRange = Mid(strDestRange, InStr(strDestRange, "!") + 1)
                 ' Example: "Data!R5C3" becomes "R5C3", so the row is the text between R and C (5)
                 ' and the column is the text after C (3). Text that is not a number raises a
