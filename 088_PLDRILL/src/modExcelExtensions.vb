@@ -255,7 +255,7 @@ rnf = nt - 1
 If IsArray(a) Then
 ReDim Preserve a(UBound(a) + 1)
 Else
-ReDim a(1)
+ReDim a(0)
 End If
 End If
 InList = True
@@ -911,9 +911,7 @@ Private lPrevCalcMode As Integer
 ''' </summary>
 Public Sub SetExcelNonInteractive(ByRef App As Object, ByVal Release As Boolean, ByVal CalcsOnly As Boolean)
 If bNonInteractiveState = False Then
-If Not CalcsOnly Then
 lPrevScreenUpdateMode = App.ScreenUpdating
-End If
 lPrevCalcMode = App.Calculation
 bNonInteractiveState = True
 End If
@@ -1052,7 +1050,7 @@ Dim oRect As RECT
 If GetWindowRect(APPLICATION_HWND, oRect) Then
 Dim offScreenWidth As Integer = oRect.Right - oRect.Left
 Dim offScreenHeight As Integer = oRect.Bottom - oRect.Top
-form.Left = (offScreenWidth / 2) - oRect.Left - (form.Width / 2)
+form.Left = (offScreenWidth / 2) - (form.Width / 2)
 form.Top = (offScreenHeight / 2) - (form.Height / 2)
 End If
 End If
@@ -1064,7 +1062,7 @@ Dim oRect As RECT
 If GetWindowRect(APPLICATION_HWND, oRect) Then
 Dim offScreenWidth As Integer = oRect.Right - oRect.Left
 Dim offScreenHeight As Integer = oRect.Bottom - oRect.Top
-form.Left = (offScreenWidth / 2) - oRect.Left - (form.Width / 2)
+form.Left = (offScreenWidth / 2) - (form.Width / 2)
 form.Top = (offScreenHeight / 2) - (form.Height / 2)
 End If
 End Sub
