@@ -40,7 +40,7 @@ Module modOffiiceRegAddin
 	''' </summary>
 	Public Sub RegisterOfficeAddin(ByRef sTargetApp As String)
 		Dim regKey As String = "Software\Microsoft\Office\" + sTargetApp + "\Addins\" + PROGID
-		Dim sampleKey As RegistryKey = My.Computer.Registry.LocalMachine.CreateSubKey(regKey, True)
+		Using sampleKey As RegistryKey = My.Computer.Registry.LocalMachine.CreateSubKey(regKey, True)
 
 		If sampleKey IsNot Nothing Then
 			'Set values if keys were "just created"
@@ -54,6 +54,7 @@ Module modOffiiceRegAddin
 			'Make sure everything is updated
 			sampleKey.Flush()
 		End If
+		End Using
 
 	End Sub
 
