@@ -3,11 +3,11 @@ Module modResourcesPLDRILL
     ''Current dat resource file for language resource files (strings)
     Public gstrLangResourceFile As String
 
-    Private Declare Function LoadLibrary Lib "KERNEL32" Alias "LoadLibraryA" (ByVal strFilePath As String) As Integer
+    Private Declare Function LoadLibrary Lib "KERNEL32" Alias "LoadLibraryA" (ByVal strFilePath As String) As IntPtr
 
-    Private Declare Function FreeLibrary Lib "KERNEL32" (ByVal hLib As Integer) As Integer
+    Private Declare Function FreeLibrary Lib "KERNEL32" (ByVal hLib As IntPtr) As Integer
 
-    Private Declare Function LoadString Lib "USER32" Alias "LoadStringA" (ByVal hLib As Integer, ByVal ResourceID As Integer, ByVal lpBuffer As String, ByVal nBufferSize As Integer) As Integer
+    Private Declare Function LoadString Lib "USER32" Alias "LoadStringA" (ByVal hLib As IntPtr, ByVal ResourceID As Integer, ByVal lpBuffer As String, ByVal nBufferSize As Integer) As Integer
 
     Private Enum eXLLangCodeIDs
         Arabic = &H3C6 '966
@@ -81,11 +81,11 @@ Module modResourcesPLDRILL
 
         Dim sBuffer As String
         Dim lLen As Integer
-        Dim lHwnd As Integer
+        Dim lHwnd As IntPtr
 
         lHwnd = LoadLibrary(DLLFile & Chr(0))
 
-        If lHwnd Then
+        If lHwnd <> IntPtr.Zero Then
             sBuffer = New String(Chr(0), 256)
             lLen = LoadString(lHwnd, ResourceID, sBuffer, Len(sBuffer))
 
