@@ -38,6 +38,7 @@ Friend Class frmQuickPivot
     ''' False until Load finishes. Selection and check box handlers exit early while it is False.
     ''' </summary>
     Private mblnFormLoaded As Boolean
+    Private mblnBuilt As Boolean
     ''' <summary>
     ''' Defaults to eQuickPivot from the constructor. Callers set it before Build and before showing
     ''' the form, since it picks the tab, the lists filled and the action of OK.
@@ -61,6 +62,7 @@ Friend Class frmQuickPivot
     ''' </summary>
     Public Sub Build(ByRef oBook As Microsoft.Office.Interop.Excel.Workbook)
         moBook = oBook
+        mblnBuilt = True
         Dim oSht As Microsoft.Office.Interop.Excel.Worksheet
         Dim oRange As Microsoft.Office.Interop.Excel.Range
         Dim lngCount As Integer
@@ -85,7 +87,7 @@ Friend Class frmQuickPivot
             txtPivotTarget.Text = oSht.Name & "!" & oRange.Address
             oSht = Nothing
             oRange = Nothing
-            If cboSourceSheet.Items.Count > 0 Then
+            If Not blnFound And cboSourceSheet.Items.Count > 0 Then
                 cboSourceSheet.SelectedIndex = 0
             End If
         ElseIf Mode = ePivotMode.eFormatPivot Then
@@ -644,7 +646,9 @@ ErrHand:
 
     Private Sub picRowColor_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles picRowColor.Click
         Dim Index As Short = picRowColor.GetIndex(eventSender)
-        cdlgColorColor.ShowDialog()
+        If cdlgColorColor.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+            Exit Sub
+        End If
         ' The round trip through ToOle and FromOle leaves the swatch holding the plain RGB value
         ' that is later saved and passed to Excel.
         picRowColor.Item(Index).BackColor = System.Drawing.ColorTranslator.FromOle(System.Drawing.ColorTranslator.ToOle(cdlgColorColor.Color))
@@ -822,7 +826,7 @@ ErrHand:
     ''' setting the target suggest a pivot name.
     ''' </summary>
     Private Sub frmQuickPivot_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        If Not mblnFormLoaded Then Exit Sub
+        If Not mblnFormLoaded Or mblnBuilt Then Exit Sub
         Build(moBook)
     End Sub
 End Class
