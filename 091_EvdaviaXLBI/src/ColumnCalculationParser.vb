@@ -6,6 +6,7 @@ Public Class ColumnCalculationParser
     Private mobjExpressionParser As ExpressionParser
     Private mlstColumnsAllowed As List(Of ColumnBase)
     Private mColumnPropertyUsedInCalc As ColumnPropertyUsedInCalc
+    Private mlstCalcsInProgress As New List(Of String)
 
     ''' <summary>
     ''' Returns the static columns a formula depends on, expanding calculated columns inside it
@@ -23,7 +24,15 @@ Public Class ColumnCalculationParser
             ElseIf TypeOf (objColumn) Is Evdavia.XLBI.CalcColumn Then
                 ' The nested formula is resolved by this same parser, so it must refer to columns
                 ' by the same property and within the same allowed list.
-                DataColumns.AddRange(GetAllDataColumnsForCalc(DirectCast(objColumn, Evdavia.XLBI.CalcColumn).Calculation))
+                Dim strNestedCalc As String = DirectCast(objColumn, Evdavia.XLBI.CalcColumn).Calculation
+                If Not mlstCalcsInProgress.Contains(strNestedCalc) Then
+                    mlstCalcsInProgress.Add(strNestedCalc)
+                    Try
+                        DataColumns.AddRange(GetAllDataColumnsForCalc(strNestedCalc))
+                    Finally
+                        mlstCalcsInProgress.Remove(strNestedCalc)
+                    End Try
+                End If
             End If
         Next
 
