@@ -84,6 +84,9 @@ Public Class ColumnSet
             LoadFromFile(mstrColSetXMLFile)
         End If
 
+        'The sheet name given here is the one this column set reads its data from; none given keeps the first worksheet
+        If dataSheetName <> "" Then Me.mstrDataSheetName = dataSheetName
+
         If Me.DataSourceType = DataSourceTypes.worksheet Then
             'Get all the columns in the apprpriate source (worksheet?) and add those into COLX fields if we don't have those fields defined
             For Each col As RawColumn In Me.RawColumns
@@ -356,7 +359,7 @@ Public Class ColumnSet
 
         ' This runs whether or not a stored part was found, and after LoadFromString, so both
         ' the stored sourcesheet and the sheet name given to the constructor are replaced by
-        ' the first worksheet's name. Only a later LoadFromFile can set it again.
+        ' the first worksheet's name. The workbook constructor sets the given name again afterwards.
         Me.mstrDataSheetName = workbook.Worksheets(1).Name
     End Sub
 
