@@ -85,7 +85,7 @@ Public Class ParameterSet
     Friend Function ReplaceParameterVariablesWithValues(text As String) As String
         Dim xModifiedText As String = text
         For Each xParameter In Parameters
-            xModifiedText = xModifiedText.Replace("@@PARAMETERVALUE:" & xParameter.Name & "@@", If(xParameter.Values.Count = 0, "", xParameter.Values(0)))
+            xModifiedText = xModifiedText.Replace("@@PARAMETERVALUE:" & xParameter.Name & "@@", If(xParameter.Values.Count = 0, "", System.Security.SecurityElement.Escape(CStr(xParameter.Values(0)))))
         Next
         Return xModifiedText
     End Function
