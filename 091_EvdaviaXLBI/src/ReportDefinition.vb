@@ -550,8 +550,11 @@ Imports System.IO
     Public Sub SaveToFile(ByVal definitionFile As String)
         Dim mSerialize As New XmlSerializer(GetType(ReportDefinition))
         Dim objStream As New StreamWriter(definitionFile)
-        mSerialize.Serialize(objStream, Me)
-        objStream.Close()
+        Try
+            mSerialize.Serialize(objStream, Me)
+        Finally
+            objStream.Close()
+        End Try
     End Sub
 
     ''' <summary>
