@@ -15,6 +15,7 @@ Public Class ReportVariable
 
     Private mstrName As String
     Private mstrDescription As String
+    Private mstrLongDescription As String
     Private mstrCalc As String
     Private mScope As VariableScope
 
@@ -68,15 +69,15 @@ Public Class ReportVariable
     End Property
 
     ''' <summary>
-    ''' This shares its field with Description, so setting either one overwrites the other.
+    ''' This is stored separately from Description.
     ''' </summary>
     <XmlAttribute("longdescription")> _
     Public Property LongDescription() As String
         Get
-            Return mstrDescription
+            Return mstrLongDescription
         End Get
         Set(ByVal Value As String)
-            mstrDescription = Value
+            mstrLongDescription = Value
         End Set
     End Property
 
