@@ -64,7 +64,9 @@ Public Class RowGroupSet
                 ' An in-memory source only gets this notice group; lstDistinctValues stays empty,
                 ' so the loop below adds nothing.
                 Dim aDG As New DataGroup With {.ID = "INFO", .Name = "Please use RowSet from now on - RowGroupSet is being phased out", .Type = "data"}
-                mlstDataGroups.Add(aDG)
+                If Not mlstDataGroups.Exists(Function(grp) grp.ID = aDG.ID) Then
+                    mlstDataGroups.Add(aDG)
+                End If
 
             Else
                 lstDistinctValues = modExcelUtilities.GetDistinctRangeColumn1Values(theBook, dataSheetName, GroupByColumn, 1L)
