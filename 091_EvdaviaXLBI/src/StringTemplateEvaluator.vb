@@ -24,7 +24,7 @@ Public Class StringTemplateEvaluator
         For Each tmpVariable As ReportVariable In variableList
             If InStr(evaluatedString, "{" & tmpVariable.Name & "}", CompareMethod.Text) > 0 Then
                 Dim tmpEvaluatedValue As String = VariableEvaluator.Evaluate(workbook, sourceSheetName, tmpVariable, variableList)
-                evaluatedString = Replace(evaluatedString, "{" & tmpVariable.Name & "}", tmpEvaluatedValue)
+                evaluatedString = Replace(evaluatedString, "{" & tmpVariable.Name & "}", tmpEvaluatedValue, 1, -1, CompareMethod.Text)
             End If
         Next
 
