@@ -172,6 +172,11 @@ Public Class StringTokenizer
 
             Next
 
+            If (blnContinuedStringIdentified) Then
+                mstrExpressionTokenized = mstrExpressionTokenized & strCurrentToken
+                blnContinuedStringIdentified = False
+            End If
+
         Loop
 
 
