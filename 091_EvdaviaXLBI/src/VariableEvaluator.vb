@@ -131,9 +131,10 @@ Public Class VariableEvaluator
         'This will change everything unless we reverse it
         variableList.Reverse()
         For Each objCurrentVariableTopLevel As Variable In variableList
+            objCurrentVariableTopLevel.FinalCalc = objCurrentVariableTopLevel.CalcAsExcelFormula
             For Each objCurrentVariableLowerLevel As Variable In variableList
                 If objCurrentVariableLowerLevel.Name <> objCurrentVariableTopLevel.Name Then
-                    objCurrentVariableTopLevel.FinalCalc = Replace(objCurrentVariableTopLevel.CalcAsExcelFormula, objCurrentVariableLowerLevel.Name, objCurrentVariableLowerLevel.CalcAsExcelFormula)
+                    objCurrentVariableTopLevel.FinalCalc = Replace(objCurrentVariableTopLevel.FinalCalc, objCurrentVariableLowerLevel.Name, objCurrentVariableLowerLevel.CalcAsExcelFormula)
                 End If
             Next
         Next
@@ -146,11 +147,13 @@ Public Class VariableEvaluator
             strFinalFormula = Replace(strFinalFormula, objCurrentVariable.Name, objCurrentVariable.FinalCalc)
         Next
 
-        ' Both prefixes become the sheet reference. Example: "$$SOURCE.A:A" with sheet Data gives
-        ' "Data!A:A".
-        strFinalFormula = Replace(strFinalFormula, "$$SOURCE.", sourceSheetName & "!")
+        ' Both prefixes become the sheet reference, quoted only where Excel needs it. Example:
+        ' "$$SOURCE.A:A" with sheet Data gives "Data!A:A", with sheet "My Data" "'My Data'!A:A".
+        Dim strSheetRef As String = sourceSheetName
+        If strSheetRef Like "*[!A-Za-z0-9_.]*" OrElse strSheetRef Like "#*" Then strSheetRef = "'" & Replace(strSheetRef, "'", "''") & "'"
+        strFinalFormula = Replace(strFinalFormula, "$$SOURCE.", strSheetRef & "!")
 
-        strFinalFormula = Replace(strFinalFormula, "$$SOURCECURRENTROW.", sourceSheetName & "!")
+        strFinalFormula = Replace(strFinalFormula, "$$SOURCECURRENTROW.", strSheetRef & "!")
 
 
         'Cleanup just in case list passed in again

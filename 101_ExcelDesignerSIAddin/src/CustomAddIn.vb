@@ -382,8 +382,8 @@ Partial Public Class Custom
                             'Find the correct column name that the variables column refers to
                             If objMod.UPDATEColumnName.ToUpper = objColumn.Name.ToUpper Then
                                 ' Variable names are replaced with their Excel formula text before
-                                ' the sheet qualifier is stripped. Only the unquoted "SheetName!"
-                                ' form is removed.
+                                ' the sheet qualifier is stripped, quoted ("'Sheet Name'!") or
+                                ' not ("SheetName!").
                                 Dim strSETValue As String = objMod.SETValue
 
                                 'Replace variables defined in the variable tag
@@ -400,7 +400,7 @@ Partial Public Class Custom
                                 oRowRange = InputSheet.Range(objColumn.Name)
 
                                 'Remove the sheet name from the formula
-                                strSETValue = strSETValue.Replace(InputSheet.Name & "!", "")
+                                strSETValue = strSETValue.Replace("'" & Replace(InputSheet.Name, "'", "''") & "'!", "").Replace(InputSheet.Name & "!", "")
 
                                 ' ModifyCells formulas go to row lngRETINCRow + 1, which is the
                                 ' original flagged row after the copy was inserted above it. The

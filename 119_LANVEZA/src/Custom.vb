@@ -287,7 +287,7 @@ Partial Public Class Custom
                                     End If
                                 Next
                                 Dim xlsRange = xlsRprtSheet.Range(dc.Name)
-                                setValue = setValue.Replace(xlsRprtSheet.Name & "!", "") 'setValue contains formula generated from VariableEvaluator.GetVariableExcelFormula() can be with defined name format i.e. Sheet1!A1, all reference replaced with "" to form A1 only.
+                                setValue = setValue.Replace("'" & Replace(xlsRprtSheet.Name, "'", "''") & "'!", "").Replace(xlsRprtSheet.Name & "!", "") 'setValue contains formula generated from VariableEvaluator.GetVariableExcelFormula() can be with defined name format i.e. Sheet1!A1, all reference replaced with "" to form A1 only.
 
                                 ' Writes to lastRowIndex + 1, which is the R row the insert pushed
                                 ' down.
