@@ -16,12 +16,14 @@ Public Module modExcelUtilities
 					If Raiserror Then
 						' Turn off Resume Next first, or the raised error would be swallowed.
 						On Error GoTo 0
-						Err.Raise(Err.Number, "DALBENO", String.Format(LangResource.GetResValue("DALBENO_MODEXCELUTILITIES_DOESSHEETEXIST_WORKSHEET_NOT_EXIST", "The worksheet [{0}] that was specified does not exist."), SheetName))
+						Err.Raise(9, "DALBENO", String.Format(LangResource.GetResValue("DALBENO_MODEXCELUTILITIES_DOESSHEETEXIST_WORKSHEET_NOT_EXIST", "The worksheet [{0}] that was specified does not exist."), SheetName))
 					Else
 					End If
 				Case Else
+					Dim errNumber As Integer = Err.Number
+					Dim errDescription As String = Err.Description
 					On Error GoTo 0
-					Err.Raise(Err.Number, , Err.Description)
+					Err.Raise(errNumber, , errDescription)
 			End Select
 		Else
 			DoesSheetExist = True
@@ -30,12 +32,11 @@ Public Module modExcelUtilities
 	End Function
 
 	''' <summary>
-	''' Works through the selection, so the sheet's selection changes.
+	''' Deletes the row directly, so the sheet need not be active or visible.
 	''' </summary>
 	Public Sub RemoveRow(ByRef TheBook As Object, ByVal SheetName As String, ByVal RowNumber As Long)
 
-		TheBook.Worksheets(SheetName).Rows(RowNumber & ":" & RowNumber).Select()
-		TheBook.Application.Selection.Delete(Shift:=xlUp)
+		TheBook.Worksheets(SheetName).Rows(RowNumber & ":" & RowNumber).Delete(Shift:=xlUp)
 
 	End Sub
 
@@ -65,7 +66,7 @@ Public Module modExcelUtilities
 			' text.
 			LocateCol = -1
 			FirstCol = .UsedRange.Column
-			LastCol = .UsedRange.End(xlLastCell).Column
+			LastCol = .UsedRange.Column + .UsedRange.Columns.Count - 1
 			For c = FirstCol To LastCol
 				If .Cells(1, c).Value = Title Then
 					LocateCol = c
