@@ -24,7 +24,7 @@ Public Module modXLBI
                     If xPart.DocumentElement.Attributes(x).BaseName.ToString.ToUpper = "ID" Then
                         If xPart.DocumentElement.Attributes(x).Text.ToString.ToUpper = id.ToUpper Then
                             oStorageNode = xPart
-                            Exit For
+                            Return oStorageNode
                         End If
                     End If
                 Next
