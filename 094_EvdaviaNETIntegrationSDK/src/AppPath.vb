@@ -27,9 +27,7 @@ Public Module AppPath
     Public Function getExecutingPathII(ByRef objInteg As Integrator) As String
         Dim sPath As String
 
-        MsgBox(objInteg.GetType.Assembly.CodeBase)
-        sPath = System.Reflection.Assembly.GetExecutingAssembly().CodeBase.ToString()
-        MsgBox(sPath)
+        sPath = getExecutingPath()
         Return sPath
 
     End Function
