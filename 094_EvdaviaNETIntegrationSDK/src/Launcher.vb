@@ -421,9 +421,12 @@ Public Class Launcher
 
     Public Function LaunchSecurityManager(ByVal BypassSecurityAdmiPassword As Boolean, AllowAddUsers As Boolean, AllowChangePasswords As Boolean, AppCode As String) As Integer
         Me.AppCode = AppCode
-        Dim lng = LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, AllowChangePasswords)
-        Me.AppCode = "BICORE"
-        Return lng
+        Try
+            Dim lng = LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, AllowChangePasswords)
+            Return lng
+        Finally
+            Me.AppCode = "BICORE"
+        End Try
     End Function
 
     Public Function LaunchSecurityManager(ByVal BypassSecurityAdmiPassword As Boolean, AllowAddUsers As Boolean, AllowChangePasswords As Boolean) As Integer Implements Interfaces.ILauncher.LaunchSecurityManager
@@ -489,7 +492,7 @@ Public Class Launcher
     End Function
 
     Public Function LaunchSecurityManager(ByVal BypassSecurityAdmiPassword As Boolean, AllowAddUsers As Boolean) As Integer
-        LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, False)
+        Return LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, False)
     End Function
 
 
@@ -612,9 +615,12 @@ Public Class Launcher
             If IO.File.Exists(Parent.Specifics.Repository.Path & "\evdavia.svd") Then
                 cd = New CData(_ConnectionString())
 
-                'Derive the Integrated Connection String
-                strIntegratedConnectionString = CStr(cd.ExecuteScalar("SELECT format FROM connection_type WHERE id = " & CType(Parent.DatabaseConnectionDetails.ConnectionType, Integer).ToString))
-                cd.DisConnect()
+                Try
+                    'Derive the Integrated Connection String
+                    strIntegratedConnectionString = CStr(cd.ExecuteScalar("SELECT format FROM connection_type WHERE id = " & CType(Parent.DatabaseConnectionDetails.ConnectionType, Integer).ToString))
+                Finally
+                    cd.DisConnect()
+                End Try
 
                 If strIntegratedConnectionString > "" Then
                     strIntegratedConnectionString = strIntegratedConnectionString.Replace("%SERVER%", Parent.DatabaseConnectionDetails.Server)
@@ -702,10 +708,12 @@ Public Class Launcher
         'Create Connection
         cd = New CData(ConnectionString)
 
-        'Execute The Create Script
-        cd.ExecTransaction(SQL)
-
-        cd.DisConnect()
+        Try
+            'Execute The Create Script
+            cd.ExecTransaction(SQL)
+        Finally
+            cd.DisConnect()
+        End Try
 
     End Function
 
