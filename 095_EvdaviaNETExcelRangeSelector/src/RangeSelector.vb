@@ -15,6 +15,7 @@ Public Class RangeSelector
 
     Dim blnSelectionMade As Boolean
     Public Sub UserSelectRange(ByRef TheBook As Excel.Workbook)
+        blnSelectionMade = False
         frmSelector = New frmRangeSelector(TheBook)
         ' Show is modeless and returns at once; the outcome reaches callers only through the two
         ' events.
