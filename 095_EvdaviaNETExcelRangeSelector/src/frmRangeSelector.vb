@@ -17,6 +17,8 @@ Public Class frmRangeSelector
     Private mblnBypassExcelSelectEvent As Boolean
     Private mblnActive As Boolean
     Private mblnLocked As Boolean
+
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 #End Region
 
 #Region "Properties"
@@ -36,7 +38,7 @@ Public Class frmRangeSelector
         Set(ByVal Value As Boolean)
             mblnLocked = Value
             Dim objUserControl As Object
-            objUserControl.Locked = mblnLocked
+            If objUserControl IsNot Nothing Then objUserControl.Locked = mblnLocked
         End Set
     End Property
     ''' <summary>
@@ -179,6 +181,7 @@ Public Class frmRangeSelector
         Exit Sub
 
 HandleErr:
+        mblnBypassExcelSelectEvent = False
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, mstrSheetName)
         Exit Sub
     End Sub
@@ -230,10 +233,12 @@ HandleErr:
     End Sub
 
     Public Sub AssignBitmapToFormIcon(ByVal bmp As Bitmap, ByRef theForm As Form)
-        Dim icoLocal As Icon = Icon.FromHandle(bmp.GetHicon)
-        theForm.Icon = icoLocal
+        Dim hIcon As IntPtr = bmp.GetHicon
+        Dim icoLocal As Icon = Icon.FromHandle(hIcon)
+        theForm.Icon = CType(icoLocal.Clone(), Icon)
         icoLocal.Dispose()
         icoLocal = Nothing
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
     End Sub
 
 
