@@ -398,9 +398,6 @@ Partial Public Class FmMain
 
                     ' gArrUserIds and gArrUserAssignIds run in step with lstUsers items, index for
                     ' index, so all three must grow and shrink together.
-                    gArrUserIds.Add(UserInstance.ID)
-                    gArrUserAssignIds.Add("")
-
                     If UserInstance.ID > 0 AndAlso gStrTenantCode <> "" Then
                         Dim objData As CData = New CData(Main.GetConfigSVDConnectionString())
                         Dim strQuery As String
@@ -411,6 +408,8 @@ Partial Public Class FmMain
                         objData.ExecuteScalar(strQuery)
                     End If
 
+                    gArrUserIds.Add(UserInstance.ID)
+                    gArrUserAssignIds.Add("")
                     lstUsers.Items.Add(strNewUserName)
 
                 Catch ex As Exception
@@ -483,6 +482,7 @@ Partial Public Class FmMain
 
         Catch ex As Exception
             AppErrorHandler(ex.Message)
+            Throw
         Finally
             objRolesList = Nothing
             objRole = Nothing
