@@ -2,6 +2,7 @@
 
 Imports System.ComponentModel
 Imports System.Drawing.Image
+Imports System.Runtime.InteropServices
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 #End Region
@@ -236,7 +237,13 @@ Partial Public Class FmMain
                 If oPicture IsNot Nothing Then
                     Dim oImage As Image = VB6.IPictureDispToImage(oPicture)
                     Dim oBmp As Bitmap = New Bitmap(oImage)
-                    Me.Icon = Icon.FromHandle(oBmp.GetHicon)
+                    Dim hIcon As IntPtr = oBmp.GetHicon
+                    Using oTempIcon As Icon = Icon.FromHandle(hIcon)
+                        Me.Icon = CType(oTempIcon.Clone(), Icon)
+                    End Using
+                    DestroyIcon(hIcon)
+                    oBmp.Dispose()
+                    oImage.Dispose()
                 End If
             End If
             objIntegrator = Nothing
@@ -309,7 +316,15 @@ Partial Public Class FmMain
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.DrawImage(img, left, top, width, height)
         g.Flush()
-        Return Icon.FromHandle(newBmp.GetHicon)
+        g.Dispose()
+        Dim hIcon As IntPtr = newBmp.GetHicon
+        newBmp.Dispose()
+        Dim newIcon As System.Drawing.Icon
+        Using tempIcon As System.Drawing.Icon = Icon.FromHandle(hIcon)
+            newIcon = CType(tempIcon.Clone(), System.Drawing.Icon)
+        End Using
+        DestroyIcon(hIcon)
+        Return newIcon
     End Function
 
     ''' <summary>
@@ -318,6 +333,13 @@ Partial Public Class FmMain
     Private Shared Function InlineAssignHelper(Of T)(ByRef target As T, ByVal value As T) As T
         target = value
         Return value
+    End Function
+
+    ''' <summary>
+    ''' Releases an icon handle created by Bitmap.GetHicon.
+    ''' </summary>
+    <DllImport("user32.dll")>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
     End Function
 
     '----------------------------------------------------------------------------------------------------'
