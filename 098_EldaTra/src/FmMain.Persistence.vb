@@ -256,6 +256,7 @@ Partial Public Class FmMain
                 MsgBox("SQL Load Internal: " & e.Message)
             End Try
 
+            drD.Close()
             drD = Nothing
 
             If objACE.GetByID(Me.gArrReportUseControlEntityIds(itemIndex)) = True Then
@@ -525,6 +526,7 @@ Partial Public Class FmMain
             drD.Read()
             TenantID = drD.GetValue(0)
         Catch ex1 As InvalidOperationException
+            drD.Close()
             ' The code goes into both CODE and NAME. SQLGetUserList matches users on tenant.name
             ' against the tenant code.
             strSQL = "INSERT INTO tenant (CODE, NAME) VALUES ('" & Main.gStrTenantCode.Replace("'", "''") & "', '" & Main.gStrTenantCode.Replace("'", "''") & "')"
@@ -535,10 +537,13 @@ Partial Public Class FmMain
             Do While drD.Read
                 TenantID = MapNull(drD.GetValue(0), -1)
             Loop
+            drD.Close()
             Call CreateDefaultRoleRecords(objSQL, TenantID)
 
         Catch ex2 As Exception
             MsgBox(ex2.Message)
+        Finally
+            If Not drD.IsClosed Then drD.Close()
         End Try
 
     End Sub
@@ -561,6 +566,7 @@ Partial Public Class FmMain
             Do While drT.Read
                 RoleID = MapNull(drT.GetValue(0), -1)
             Loop
+            drT.Close()
             If RoleID <> -1 Then
                 strSQL = "INSERT INTO tenant_roles (tenant_id,role_id) VALUES (" & CStr(TenantID) & "," & CStr(RoleID) & ")"
                 objSQL.ExecTransaction(strSQL)
@@ -576,6 +582,7 @@ Partial Public Class FmMain
             Do While drT.Read
                 RoleID = MapNull(drT.GetValue(0), -1)
             Loop
+            drT.Close()
             If RoleID <> -1 Then
                 strSQL = "INSERT INTO tenant_roles (tenant_id,role_id) VALUES (" & CStr(TenantID) & "," & CStr(RoleID) & ")"
                 objSQL.ExecTransaction(strSQL)
@@ -632,6 +639,7 @@ Partial Public Class FmMain
             Catch ex1 As Exception
                 MsgBox(ex1.Message)
             End Try
+            drDt.Close()
             ' Only this branch has an ORDER BY, built from gStrReportSortField and
             ' gBlnReportSortDesc.
             strSQL = "SELECT DISTINCT report.id, report.name, report_entity.entity_id " &
@@ -656,6 +664,7 @@ Partial Public Class FmMain
             rnList.Add(CStr(drD.GetValue(1)))
             reList.Add(CStr(drD.GetValue(2)))
         Loop
+        drD.Close()
 
         ' The order is IDs, entity IDs, then names. This differs from the column order, so callers
         ' must index as returned.
@@ -712,6 +721,7 @@ Partial Public Class FmMain
                 arrUsersTypeIDs.Add(accessortype)
             End If
         Loop
+        drD.Close()
 
         Return {arrUsersIDs, arrUsersNames, arrUsersDomain, arrUsersTypeIDs}
 
