@@ -229,12 +229,16 @@ Partial Public Class FmMain
         arrACLIds = New ArrayList
         arrObjectIds = New ArrayList
         arrObjectTypeIds = New ArrayList
-        While Datareader.Read
-            arrIDs.Add(CStr(Datareader.GetValue(0)))
-            arrACLIds.Add(CStr(Datareader.GetValue(1)))
-            arrObjectIds.Add(CStr(Datareader.GetValue(2)))
-            arrObjectTypeIds.Add(CStr(Datareader.GetValue(3)))
-        End While
+        Try
+            While Datareader.Read
+                arrIDs.Add(CStr(Datareader.GetValue(0)))
+                arrACLIds.Add(CStr(Datareader.GetValue(1)))
+                arrObjectIds.Add(CStr(Datareader.GetValue(2)))
+                arrObjectTypeIds.Add(CStr(Datareader.GetValue(3)))
+            End While
+        Finally
+            Datareader.Close()
+        End Try
     End Sub
 
     Private Sub SQLGetEditControlEntities(ByVal RoleId As Integer, ByRef arrReportIDs As ArrayList, ByRef arrACLIds As List(Of Tuple(Of String, String)))
@@ -251,13 +255,17 @@ Partial Public Class FmMain
         Dim Datareader As System.Data.IDataReader = objCall.GetDataReader(strSQL)
         arrReportIDs = New ArrayList
         arrACLIds = New List(Of Tuple(Of String, String))
-        While Datareader.Read
-            arrReportIDs.Add(CStr(Datareader.GetValue(0)))
-            'Account for report edit entries that no longer exist in acl table
-            Dim EditEntryId As String = IIf(IsDBNull(Datareader.GetValue(1)), "", CStr(Datareader.GetValue(1)))
-            Dim EditTemplateEntryID As String = IIf(IsDBNull(Datareader.GetValue(2)), "", CStr(Datareader.GetValue(2)))
-            arrACLIds.Add(New Tuple(Of String, String)(EditEntryId, EditTemplateEntryID))
-        End While
+        Try
+            While Datareader.Read
+                arrReportIDs.Add(CStr(Datareader.GetValue(0)))
+                'Account for report edit entries that no longer exist in acl table
+                Dim EditEntryId As String = If(IsDBNull(Datareader.GetValue(1)), "", CStr(Datareader.GetValue(1)))
+                Dim EditTemplateEntryID As String = If(IsDBNull(Datareader.GetValue(2)), "", CStr(Datareader.GetValue(2)))
+                arrACLIds.Add(New Tuple(Of String, String)(EditEntryId, EditTemplateEntryID))
+            End While
+        Finally
+            Datareader.Close()
+        End Try
     End Sub
 
     Private Sub SQLLoadContainerACLs()
@@ -493,11 +501,12 @@ Partial Public Class FmMain
                     lstUsers.SelectedIndex = 0
                 End If
             End If
+        Catch ex As System.Exception
+            AppErrorHandler(ex.Message)
+        Finally
             chkAllUsers.Enabled = True
             lstUsers.Enabled = True
             Me.Cursor = Cursors.Default
-        Catch ex As System.Exception
-            AppErrorHandler(ex.Message)
         End Try
 
     End Sub
