@@ -157,8 +157,8 @@ Partial Public Class FmMain
     End Sub
 
     Private Sub ToolStripMenuItemRoles_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItemRoles.Click
-        ' Label editing is switched on only for this rename and switched off again in
-        ' AfterLabelEdit. Clicking a node therefore never starts an edit.
+        ' Label editing is switched on only for this rename and switched off again when the
+        ' edit ends or is refused. Clicking a node therefore never starts an edit.
         treeRoles.LabelEdit = True
         treeRoles.SelectedNode.BeginEdit()
     End Sub
@@ -167,6 +167,7 @@ Partial Public Class FmMain
         If IsAllaRixBI() And IsRaltazaRole(treeRoles.SelectedNode.Text) Then
             MessageBox.Show(My.Resources.CANNOT_EDIT_SYS_ROLE, My.Resources.EDIT_ROLE_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
             e.CancelEdit = True ' If it is an Raltaza Role, do not allow editing
+            treeRoles.LabelEdit = False
         End If
     End Sub
 
@@ -289,7 +290,8 @@ Partial Public Class FmMain
     End Sub
 
     Private Sub lblHelp_Click(sender As Object, e As EventArgs) Handles lblHelp.Click
-        Dim tiTooltip As New ToolTip
+        Static tiTooltip As ToolTip
+        If tiTooltip Is Nothing Then tiTooltip = New ToolTip
         tiTooltip.AutoPopDelay = 15000
         tiTooltip.InitialDelay = 250
         tiTooltip.IsBalloon = False
@@ -530,6 +532,7 @@ Partial Public Class FmMain
 
     Private Sub AboutToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AboutToolStripMenuItem.Click
         Dim objApp As Object = Nothing
+        Dim intFormTop As Integer = Me.Top
 
         Try
             If Main.IsAllaRixBI55() Then
@@ -553,6 +556,7 @@ Partial Public Class FmMain
             ' runs so the object is freed.
             ReleaseCOMObject(objApp)
             GC.Collect()
+            Me.Top = intFormTop
         End Try
     End Sub
 
