@@ -565,6 +565,7 @@ Partial Public Class Custom
         Dim RawDataSheet
         Dim sQuery_Part4 As String = ""
         Dim app As Object
+        Dim frm As frmMAPDATA = Nothing
 
         Dim SystemCulture As System.Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
 
@@ -734,7 +735,6 @@ Partial Public Class Custom
             strMapInfo &= LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_DETAILMSG_PART3", "2. You can add your own customized Row Reporting Groups to change your available row options when designing your reports.") & Environment.NewLine & Environment.NewLine
             strMapInfo &= LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_DETAILMSG_PART4", "The mappings and groupings performed here are saved within a grouping field in Sheet1 of your Excel Workbook called ‘{0}’. Please select the Help Icon to learn more about this form.") & Environment.NewLine
             strMapInfo = String.Format(strMapInfo, NewColumnMappedName)
-            Dim frm As frmMAPDATA
 
             If UseCustomisedLabels Then
                 frm = New frmMAPDATA(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_MAP_FINANCIAL_CATEGORIES", "Map Financial Categories to Row Reporting Groups"), strMapInfo, LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_ROW_REPORTING_GROUPS", "Row Reporting Groups"), LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_MAPPED_SYSTEM_CATEGORIES", "Mapped Categories"), LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM__DOMAPACCOUNTCATEGORIES_UNMAPPED_SYSTEM_CATEGORIES", "Unmapped Categories"), dicitionaryCategoryToMapped, dicitionaryMappedToCategory, listColumnNames, MapColumnName, NewColumnMappedName, GetHelpFilePath(TheBook))
@@ -940,6 +940,10 @@ Partial Public Class Custom
             'get rid of the input
             RawDataSheet = Nothing
 
+            If frm IsNot Nothing Then
+                frm.Dispose()
+                frm = Nothing
+            End If
 
         End Try
 
