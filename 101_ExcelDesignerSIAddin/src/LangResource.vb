@@ -36,7 +36,7 @@ Friend Class LangResource
         If TheBinaryImplementation IsNot Nothing Then
             ' The host object is called late-bound with (key, defaultValue). It must expose a
             ' GetResValue method taking two arguments, or InvokeMember throws to the caller.
-            Dim Resource As String = TheBinaryImplementation.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, TheBinaryImplementation, New Object() {key, defaultValue}).ToString()
+            Dim Resource As Object = TheBinaryImplementation.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, TheBinaryImplementation, New Object() {key, defaultValue})
 
             If Resource IsNot Nothing Then
                 retval = Resource.ToString()
