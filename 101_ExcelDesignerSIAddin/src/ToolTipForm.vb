@@ -12,7 +12,9 @@ Public Class ToolTipForm
         ' already enabled the timer, so the interval is set before it is enabled again here.
         Timer1.Interval = Duration
         Timer1.Enabled = True
-        CenterToParent()
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Left = CInt(Left)
+        Me.Top = CInt(Top)
         Label1.Text = ToolTip
 
     End Sub

@@ -467,7 +467,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipUnmapped_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipUnmapped.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_UNMAPPED_CATEGORIES_TO_DESIGNATED_ROW", "Unmapped System Categories need to be mapped to designated Row Reporting Groups in order to be used in report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         ' ShowDialog does not dispose the form when it closes, hence the explicit Dispose.
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
@@ -482,7 +482,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipMapped_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipMapped.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_SYSTEM_CATEGORIES_MAPPED", "System Categories have been mapped to designated Reporting Groups and can be used in report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
     End Sub
@@ -493,7 +493,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipReportingGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipReportingGroup.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_MULTIPLE_REPORT_LAYOUTS", "These Reporting Groups can be used to generate multiple report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
     End Sub
