@@ -11,6 +11,9 @@ Public Class frmMAPDATA
     Dim blnOKPressed As Boolean
 
     Private mstrHelpFilePath As String
+
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub New(ByVal titleDesc As String, ByVal description As String, _
         ByVal mapTODesc As String, ByVal mapFROMDesc As String, ByVal unMappedDesc As String, _
         ByVal mapTO As Dictionary(Of String, String), ByVal mapped As Dictionary(Of String, String), ByVal unMapped As List(Of String), ByVal MapColumnName As String, ByVal NewColumnMappedName As String, ByVal HelpFilePath As String)
@@ -18,7 +21,9 @@ Public Class frmMAPDATA
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        Dim r As System.Drawing.Icon = System.Drawing.Icon.FromHandle(My.Resources.Resources._32_do_account_mappings.GetHicon())
+        Dim hIcon As IntPtr = My.Resources.Resources._32_do_account_mappings.GetHicon()
+        Dim r As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
         Me.Icon = r
 
         Me.Panel1.BackColor = System.Drawing.Color.FromArgb(153, 180, 209)
@@ -445,8 +450,9 @@ Public Class frmMAPDATA
             End If
             Help.ShowHelp(Me, strFilePath, HelpNavigator.Topic, strHelpUrl)
         Else
-            ' A missing help file raises an exception here rather than showing a message box.
-            Throw New Exception(String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_HELP_FILE_NOT_EXISTS", "The help file {0} does not exist."), strFilePath))
+            ' A missing help file is reported in a message box.
+            MessageBox.Show(String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_HELP_FILE_NOT_EXISTS", "The help file {0} does not exist."), strFilePath), _
+                Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
     End Sub
