@@ -170,6 +170,8 @@ Public Class ALOpenXMLRender
             End If
         End If
 
+        spreadSheetDocument.Close()
+
     End Function
 
     Public Function ParametersToSheet(xlWorkBookFileName As String, paramSheetName As String, requestParameterString As String)
@@ -211,7 +213,7 @@ Public Class ALOpenXMLRender
                                               (GetCorrectXLColumnElement(x.Value, 4, rowNum))
                                              )
         )
-        sheetDataElem.Add(" _" & vbLf & "                      ")
+        sheetDataElem.Add(vbLf & "                      ")
 
         Dim strRowData = sheetDataElem.ToString()
         strRowData = Replace(strRowData, "<sheetData>", "")
@@ -221,6 +223,7 @@ Public Class ALOpenXMLRender
 
         'Save the parameters sheet
         worksheetDoc.Save(spreadSheetDocument.WorkbookPart.GetPartById(rid_Sheet).GetStream(FileMode.Create))
+        spreadSheetDocument.Close()
     End Function
 
     Private Function DataTableToXML(dt As DataTable, startRow As Long) As String
