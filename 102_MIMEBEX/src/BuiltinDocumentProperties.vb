@@ -12,8 +12,9 @@ Public Class BuiltinDocumentProperties
     Friend Sub New(OXMLDoc As SpreadsheetDocument)
         mobjOXMLDoc = OXMLDoc
         Dim CorePropsStream As Stream = mobjOXMLDoc.CoreFilePropertiesPart.GetStream()
-        Dim sr As New StreamReader(CorePropsStream)
-        mxdocCore = XDocument.Load(sr)
+        Using sr As New StreamReader(CorePropsStream)
+            mxdocCore = XDocument.Load(sr)
+        End Using
     End Sub
 
     Friend ReadOnly Property XDoc As XDocument
@@ -60,13 +61,18 @@ Public Class BuiltinDocumentProperties
         Dim lclElementTagName As String = Mid(elementTagName, InStr(elementTagName, ":") + 1)
         Dim foundElmnt As XElement
         foundElmnt = XDoc.Descendants.Where(Function(x) x.Name.LocalName = lclElementTagName).FirstOrDefault()
-        mobjDocCurrProp.SetReadValue(foundElmnt.Value)
+        mobjDocCurrProp.SetReadValue(If(foundElmnt Is Nothing, "", foundElmnt.Value))
     End Sub
 
     Private Sub mobjDocCurrProp_ValueSet(elementTagName As String, value As String) Handles mobjDocCurrProp.ValueSet
         Dim lclElementTagName As String = Mid(elementTagName, InStr(elementTagName, ":") + 1)
         Dim foundElmnt As XElement
         foundElmnt = XDoc.Root.Descendants.Where(Function(x) x.Name.LocalName = lclElementTagName).FirstOrDefault()
+        If foundElmnt Is Nothing Then
+            Dim ns As XNamespace = XDoc.Root.GetNamespaceOfPrefix(Left(elementTagName, InStr(elementTagName, ":") - 1))
+            foundElmnt = New XElement(ns + lclElementTagName)
+            XDoc.Root.Add(foundElmnt)
+        End If
         foundElmnt.Value = value
         ' Reads the text back from the element so the property's cached value matches the XML.
         mobjDocCurrProp.SetReadValue(foundElmnt.Value)
@@ -75,7 +81,8 @@ Public Class BuiltinDocumentProperties
     Friend Sub Save()
         ' FileMode.Create replaces the part's contents instead of writing over the start of the
         ' old XML.
-        Dim sw As New StreamWriter(mobjOXMLDoc.CoreFilePropertiesPart.GetStream(FileMode.Create, FileAccess.Write))
-        XDoc.Save(sw)
+        Using sw As New StreamWriter(mobjOXMLDoc.CoreFilePropertiesPart.GetStream(FileMode.Create, FileAccess.Write))
+            XDoc.Save(sw)
+        End Using
     End Sub
 End Class
