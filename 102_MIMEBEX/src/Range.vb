@@ -185,9 +185,9 @@ Public Class Range
         Get
             ' return a range object from this one
             If Not TypeOf mobjRangeStart Is Cell Then Throw New Exception("Can't access Rows property on this type of Range : " & RangeType.ToString)
-            ' The parent is this range, not the worksheet, so Worksheet and Name on the result
-            ' throw.
-            Dim rng As New Range(Me, New Row(DirectCast(mobjRangeStart, Cell).RowNumber), New Row(DirectCast(mobjRangeEnd, Cell).RowNumber)) With {.RangeType = RangeTypeEnum.Rows}
+            ' The parent is this range's parent, so Worksheet and Name on the result use the
+            ' same worksheet.
+            Dim rng As New Range(mobjParent, New Row(DirectCast(mobjRangeStart, Cell).RowNumber), New Row(DirectCast(mobjRangeEnd, Cell).RowNumber)) With {.RangeType = RangeTypeEnum.Rows}
             Return rng
         End Get
     End Property
@@ -195,9 +195,9 @@ Public Class Range
         Get
             ' return a range object from this one
             If Not TypeOf mobjRangeStart Is Cell Then Throw New Exception("Can't access Rows property on this type of Range : " & RangeType.ToString)
-            ' As with Rows, the parent is this range, and only cell-bounded ranges can be split
+            ' As with Rows, the parent is this range's parent, and only cell-bounded ranges can be split
             ' this way.
-            Dim rng As New Range(Me, New Column(DirectCast(mobjRangeStart, Cell).ColumnNumber), New Column(DirectCast(mobjRangeEnd, Cell).ColumnNumber)) _
+            Dim rng As New Range(mobjParent, New Column(DirectCast(mobjRangeStart, Cell).ColumnNumber), New Column(DirectCast(mobjRangeEnd, Cell).ColumnNumber)) _
                     With {.RangeType = RangeTypeEnum.Columns}
             Return rng
         End Get
@@ -205,7 +205,7 @@ Public Class Range
     Public ReadOnly Property Cells As Range
         Get
             ' convert this to a Cells object
-            Return New Range(Me, mobjRangeStart, mobjRangeEnd) With {.RangeType = RangeTypeEnum.Cells}
+            Return New Range(mobjParent, mobjRangeStart, mobjRangeEnd) With {.RangeType = RangeTypeEnum.Cells}
         End Get
     End Property
     Public ReadOnly Property Count As Long
