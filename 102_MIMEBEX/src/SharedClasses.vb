@@ -97,7 +97,9 @@ Public Class Workbook
             ' The workbook part is parsed once and cached; sheet and visibility edits accumulate
             ' here until Save writes them back.
             If mxdocWB Is Nothing Then
-                mxdocWB = System.Xml.Linq.XDocument.Load(New System.IO.StreamReader(Me.OXMLDocument.WorkbookPart.GetStream))
+                Using srWB As New System.IO.StreamReader(Me.OXMLDocument.WorkbookPart.GetStream)
+                    mxdocWB = System.Xml.Linq.XDocument.Load(srWB)
+                End Using
             End If
             Return mxdocWB
         End Get
@@ -105,7 +107,9 @@ Public Class Workbook
     Friend ReadOnly Property SharedStringXDocument() As System.Xml.Linq.XDocument
         Get
             If mxdocSharedString Is Nothing Then
-                mxdocSharedString = System.Xml.Linq.XDocument.Load(New System.IO.StreamReader(Me.OXMLDocument.WorkbookPart.SharedStringTablePart.GetStream))
+                Using srSS As New System.IO.StreamReader(Me.OXMLDocument.WorkbookPart.SharedStringTablePart.GetStream)
+                    mxdocSharedString = System.Xml.Linq.XDocument.Load(srSS)
+                End Using
             End If
             Return mxdocSharedString
         End Get
@@ -203,7 +207,9 @@ Public Class Workbook
             'This requires some finessing and unfortunately I haven't worked out how to 
             'do it using XDocument so I drop down into XMLDocument
             elcXMLDoc = New System.Xml.XmlDocument
-            elcXMLDoc.Load(Me.mxlDoc.WorkbookPart.WorkbookStylesPart.GetStream)
+            Using stmStylesIn As System.IO.Stream = Me.mxlDoc.WorkbookPart.WorkbookStylesPart.GetStream
+                elcXMLDoc.Load(stmStylesIn)
+            End Using
 
             'if this is a file that has ever (in its history) had extended numFmts it needs numFmts element. check for it and create if necessary
             If elcXMLDoc.GetElementsByTagName("numFmts").Count = 0 Then
@@ -236,17 +242,19 @@ Public Class Workbook
                 xelCellXfs = elcXMLDoc.GetElementsByTagName("cellXfs")(0)
                 xelXLNumFmts = xelCellXfs.GetElementsByTagName("xf")
                 ' The returned value is the position of the first cellXfs xf using the date
-                ' numFmtId, not the numFmtId itself; if no xf uses it, sNumFmt stays 0 and style 0
-                ' is returned.
+                ' numFmtId, not the numFmtId itself; if no xf uses it, a new numFmt and xf are
+                ' created below.
                 For i = 0 To xelXLNumFmts.Count - 1
                     If xelXLNumFmts(i).Attributes("numFmtId").Value = lngMaxDateFmt Then
                         sNumFmt = CShort(i)
                         Exit For
                     End If
                 Next i
-                mlngDateNumFmtId = sNumFmt
-                mblnDateNumFmtSet = True
-                Return
+                If i < xelXLNumFmts.Count Then
+                    mlngDateNumFmtId = sNumFmt
+                    mblnDateNumFmtSet = True
+                    Return
+                End If
             End If
             'if key doesn't exist then there was no custom numfmt date style which means there was no customnumFormat in the style to start with
             'so create one from scratch
@@ -313,7 +321,9 @@ Public Class Workbook
             mblnDateNumFmtSet = True
             ' FileMode.Create truncates the styles part so the rewritten XML replaces it rather
             ' than overwriting its start.
-            elcXMLDoc.Save(Me.mxlDoc.WorkbookPart.WorkbookStylesPart.GetStream(System.IO.FileMode.Create))
+            Using stmStylesOut As System.IO.Stream = Me.mxlDoc.WorkbookPart.WorkbookStylesPart.GetStream(System.IO.FileMode.Create)
+                elcXMLDoc.Save(stmStylesOut)
+            End Using
         End If
 
 
@@ -403,11 +413,26 @@ Public Class Workbook
         Close()
 
 
-        'then copy over the existing
-        System.IO.File.Copy(mstrFileName, fileName)
+        Dim strOpenName As String = mstrFileName
+        Try
+            'then copy over the existing
+            System.IO.File.Copy(mstrFileName, fileName)
+            strOpenName = fileName
+        Finally
+            'open it again (No changes yet until close or save
+            InitialiseMe(strOpenName)
+        End Try
 
-        'open it again (No changes yet until close or save
-        InitialiseMe(mstrFileName)
+        Select Case FileFormat
+            Case xlOpenXMLWorkbook
+                mxlDoc.ChangeDocumentType(DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
+            Case xlOpenXMLWorkbookMacroEnabled
+                mxlDoc.ChangeDocumentType(DocumentFormat.OpenXml.SpreadsheetDocumentType.MacroEnabledWorkbook)
+            Case xlOpenXMLTemplate
+                mxlDoc.ChangeDocumentType(DocumentFormat.OpenXml.SpreadsheetDocumentType.Template)
+            Case xlOpenXMLTemplateMacroEnabled
+                mxlDoc.ChangeDocumentType(DocumentFormat.OpenXml.SpreadsheetDocumentType.MacroEnabledTemplate)
+        End Select
 
     End Sub
     Public Sub SaveCopyAs(ByVal fileName As String)
@@ -417,13 +442,15 @@ Public Class Workbook
         Close()
 
         'then copy over the existing
-        System.IO.File.Copy(mstrFileName, fileName)
-
-        'Open it again 
-        '(no changes yet until save).
-        'that statement is not totally true and ignores closed catches etc.
-        '.FALSE if a copy clients should explicitly save if they want the workbook saved
-        InitialiseMe(mstrFileName)
+        Try
+            System.IO.File.Copy(mstrFileName, fileName)
+        Finally
+            'Open it again 
+            '(no changes yet until save).
+            'that statement is not totally true and ignores closed catches etc.
+            '.FALSE if a copy clients should explicitly save if they want the workbook saved
+            InitialiseMe(mstrFileName)
+        End Try
 
 
     End Sub
@@ -451,7 +478,9 @@ Public Class Workbook
         'extract and call our own save of built in document properties. (PrpFn populated by properties, doesn't actually change BIP collection
         Me.BuiltinDocumentProperties.Save()
         ' FileMode.Create truncates the workbook part before the cached XML is written.
-        Me.WBXDocument.Save(New System.IO.StreamWriter(Me.OXMLDocument.WorkbookPart.GetStream(System.IO.FileMode.Create, System.IO.FileAccess.Write)))
+        Using swWB As New System.IO.StreamWriter(Me.OXMLDocument.WorkbookPart.GetStream(System.IO.FileMode.Create, System.IO.FileAccess.Write))
+            Me.WBXDocument.Save(swWB)
+        End Using
 
     End Sub
 End Class
