@@ -97,7 +97,9 @@ Public Class Worksheet
             If mxdocSheet Is Nothing Then
                 ' The sheet XML is loaded once and cached. All edits change this in-memory copy,
                 ' and nothing reaches the package until Save.
-                mxdocSheet = XDocument.Load(New IO.StreamReader(mobjWB.OXMLDocument.WorkbookPart.GetPartById(mstrSheetRelID).GetStream))
+                Using objRdr As New IO.StreamReader(mobjWB.OXMLDocument.WorkbookPart.GetPartById(mstrSheetRelID).GetStream)
+                    mxdocSheet = XDocument.Load(objRdr)
+                End Using
             End If
             Return mxdocSheet
         End Get
@@ -191,7 +193,7 @@ Public Class Worksheet
                     ' Cells whose style id equals the workbook's DateNumFmtId hold OLE Automation
                     ' serials. For example, 1.5 becomes 31 Dec 1899 12:00.
                     If oItem.node.@s.ToString = mobjWB.DateNumFmtId Then
-                        objRetVal = DateTime.FromOADate(objRetVal)
+                        objRetVal = DateTime.FromOADate(Double.Parse(CStr(objRetVal), System.Globalization.CultureInfo.InvariantCulture))
                     End If
                 End If
 
@@ -243,6 +245,7 @@ Public Class Worksheet
 
         ' DBNull is grouped with text and is written as an empty inline string. Text starting with
         ' "=" is written as a formula cell instead.
+        If val Is Nothing Then val = DBNull.Value
         If Type.GetTypeCode(val.GetType) = TypeCode.String Or Type.GetTypeCode(val.GetType) = TypeCode.Char Or Type.GetTypeCode(val.GetType) = TypeCode.DBNull Then
             If Not If(IsDBNull(val), "", val) Like "=*" Then
                 Return <c r=<%= GetColumnNameFromInt(colIndex) & rowNum %> t="inlineStr"><is><t><%= val.ToString %></t></is></c>
@@ -259,12 +262,12 @@ Public Class Worksheet
 
             ' Dates are stored as OLE Automation serials and tagged with the workbook's date
             ' style, so ValueGet can turn them back into DateTime.
-            val = CDate(val).ToOADate.ToString
+            val = CDate(val).ToOADate.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
             Return <c r=<%= GetColumnNameFromInt(colIndex) & rowNum %> s=<%= mobjWB.DateNumFmtId %>><v><%= val %></v></c>
 
         Else
-            Return <c r=<%= GetColumnNameFromInt(colIndex) & rowNum %>><v><%= val.ToString %></v></c>
+            Return <c r=<%= GetColumnNameFromInt(colIndex) & rowNum %>><v><%= Convert.ToString(val, System.Globalization.CultureInfo.InvariantCulture) %></v></c>
         End If
 
 
@@ -442,7 +445,8 @@ Public Class Worksheet
         Next
 
         ' FileMode.Create replaces the part's existing content with the cached document.
-        Dim objStrm As New IO.StreamWriter(mobjWB.OXMLDocument.WorkbookPart.GetPartById(mstrSheetRelID).GetStream(IO.FileMode.Create, IO.FileAccess.Write))
-        SheetXDoc.Save(objStrm)
+        Using objStrm As New IO.StreamWriter(mobjWB.OXMLDocument.WorkbookPart.GetPartById(mstrSheetRelID).GetStream(IO.FileMode.Create, IO.FileAccess.Write))
+            SheetXDoc.Save(objStrm)
+        End Using
     End Sub
 End Class
