@@ -28,19 +28,24 @@ Module modExcelOpenXML
             definedNames = <definedNames></definedNames>
             Dim workbookNode As XElement = (From node In wb.WBXDocument.Descendants(XName.Get("workbook", worksheetSchema))
                                             Select node).FirstOrDefault
-            ' Appended as the last child of the workbook element; the document must have a
-            ' workbook element here.
-            workbookNode.Add(definedNames)
+            ' Placed after sheets, functionGroups or externalReferences, whichever comes last, to
+            ' keep the schema order; the document must have a workbook element here.
+            Dim precedingNode As XElement = (From node In workbookNode.Elements()
+                                             Where node.Name = XName.Get("sheets", worksheetSchema) OrElse node.Name = XName.Get("functionGroups", worksheetSchema) OrElse node.Name = XName.Get("externalReferences", worksheetSchema)).LastOrDefault
+            If precedingNode Is Nothing Then
+                workbookNode.Add(definedNames)
+            Else
+                precedingNode.AddAfterSelf(definedNames)
+            End If
 
         End If
 
         'now add the defined name, but only if it doesn't exist
         Dim definedName As XElement
         If sheet = "" Then
-            ' With no sheet given, the first definedName with this name is taken whatever its
-            ' localSheetId, so a sheet-scoped entry can be overwritten.
+            ' With no sheet given, only a definedName with this name and no localSheetId is taken.
             definedName = (From node In wb.WBXDocument.Descendants(XName.Get("definedName", worksheetSchema))
-                                        Where node.@name = name).FirstOrDefault
+                                        Where node.@name = name AndAlso node.@localSheetId Is Nothing).FirstOrDefault
         Else
             ' localSheetId is zero-based while the sheet Index is one-based, so the sheet with
             ' Index 3 is matched as localSheetId 2.
@@ -90,13 +95,17 @@ Module modExcelOpenXML
 
         Dim xmlDoc As Xml.XmlDocument = Nothing
         xmlDoc = New Xml.XmlDocument(newNameTable)
-        xmlDoc.Load(gMainWorkbook.OXMLDocument.WorkbookPart.GetPartById(strPath).GetStream())
+        Using partStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetPartById(strPath).GetStream()
+            xmlDoc.Load(partStream)
+        End Using
 
         sheetRelId = strPath
 
         'We have the relID, let's find out the name of the sheet tab
         Dim workbookDoc As New Xml.XmlDocument
-        workbookDoc.Load(gMainWorkbook.OXMLDocument.WorkbookPart.GetStream)
+        Using workbookStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetStream
+            workbookDoc.Load(workbookStream)
+        End Using
 
         ' These lookups use qualified names without a namespace manager, so they match only
         ' unprefixed sheet elements whose attribute is written exactly as "r:id".
@@ -127,7 +136,9 @@ Module modExcelOpenXML
 
         Dim xmlSheet As New Xml.XmlDocument()
         sheetRelID = ""
-        xmlSheet.Load(gMainWorkbook.OXMLDocument.WorkbookPart.GetStream)
+        Using workbookStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetStream
+            xmlSheet.Load(workbookStream)
+        End Using
 
         Dim newNameTable As New Xml.NameTable
         Dim namespaceMgr As New Xml.XmlNamespaceManager(newNameTable)
@@ -140,15 +151,17 @@ Module modExcelOpenXML
         '// use an XSLT stylesheet to transform the WordprocessingML to a format that does not utilize namespaces.
 
         Dim strExpr As String
-        ' The value is placed inside single quotes, so it must not contain an apostrophe.
-        strExpr = String.Format("//d:sheet[@{0}='{1}']", searchByWhichSheetAttribute, searchAttributeValue)
+        ' The value is written as an XPath string literal, so it may contain apostrophes.
+        strExpr = String.Format("//d:sheet[@{0}={1}]", searchByWhichSheetAttribute, XPathLiteral(searchAttributeValue))
         Dim xmlNode As Xml.XmlNode = xmlSheet.SelectSingleNode(strExpr, namespaceMgr)
         If xmlNode IsNot Nothing Then
             Dim r_id As Xml.XmlAttribute = xmlNode.Attributes("r:id")
             If r_id IsNot Nothing Then
                 Dim strPath As String = r_id.Value
                 xmlDoc = New Xml.XmlDocument(newNameTable)
-                xmlDoc.Load(gMainWorkbook.OXMLDocument.WorkbookPart.GetPartById(strPath).GetStream())
+                Using partStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetPartById(strPath).GetStream()
+                    xmlDoc.Load(partStream)
+                End Using
 
                 sheetRelID = strPath
             End If
@@ -187,13 +200,21 @@ Module modExcelOpenXML
             Dim r_id As Xml.XmlAttribute = xmlNode.Attributes("r:id")
             If r_id IsNot Nothing Then
                 Dim strPath As String = r_id.Value
-                xDoc = New XDocument(newNameTable)
+                Using partStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetPartById(strPath).GetStream()
+                    xDoc = XDocument.Load(Xml.XmlReader.Create(partStream))
+                End Using
                 sheetRelID = strPath
             End If
         End If
 
         Return xDoc
 
+    End Function
+
+    Private Function XPathLiteral(ByVal value As String) As String
+        If Not value.Contains("'") Then Return "'" & value & "'"
+        If Not value.Contains("""") Then Return """" & value & """"
+        Return "concat('" & value.Replace("'", "', ""'"", '") & "')"
     End Function
     ''' <summary>
     ''' One-based and at most two letters: 1 is "A", 28 is "AB", 702 is "ZZ".
