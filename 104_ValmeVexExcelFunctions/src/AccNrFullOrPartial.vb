@@ -71,8 +71,8 @@ Friend Class AccNrFullOrPartial
             mintTokenEnd -= 1
         End If
 
-        ' -1 means the character at pos cannot start an account number.
-        If mintTokenEnd = -1 Then
+        ' An end before pos means the character at pos cannot start an account number.
+        If mintTokenEnd < mintTokenStart Then
             instanceifmatch = Nothing
             toadvancebyiffound = 0
             Return False
