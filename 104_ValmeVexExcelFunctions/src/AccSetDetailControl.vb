@@ -61,7 +61,9 @@ Friend Class AccSetDetailCell
         ' The value is pushed into the editing control only while one exists. Otherwise it is just
         ' stored on the cell.
         If Me.DataGridView Is Nothing OrElse _
-            Me.DataGridView.EditingControl Is Nothing = True Then
+            Me.DataGridView.EditingControl Is Nothing = True OrElse _
+            Me.DataGridView.CurrentCellAddress.X <> Me.ColumnIndex OrElse _
+            Me.DataGridView.CurrentCellAddress.Y <> rowIndex Then
         Else
             CType(Me.DataGridView.EditingControl, AccSetDetailControl).Value = CStr(value)
         End If
@@ -107,6 +109,7 @@ Friend Class AccSetDetailControl
         mtxtText.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
         mbtnBrowse.Width = Me.Width - mtxtText.Width
         mbtnBrowse.Left = mtxtText.Width
+        mbtnBrowse.Anchor = AnchorStyles.Top Or AnchorStyles.Right
         mbtnBrowse.Image = My.Resources.IMG_GLACCOUNTSET_GLLINKITEM_BROWSE
 
         mtxtText.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
