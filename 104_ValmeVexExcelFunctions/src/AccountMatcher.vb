@@ -308,7 +308,7 @@ Friend Class AccountMatcher
     End Function
 
     Private Shared Function IsAlphaNumericOrWildCard(check As Char) As Boolean
-        Return _alphanumericcharscaseinsensitiverankhash.ContainsKey(check) AndAlso check = "?"(0)
+        Return _alphanumericcharscaseinsensitiverankhash.ContainsKey(check) OrElse check = "?"(0)
     End Function
 
     ''' <summary>
@@ -338,10 +338,10 @@ Friend Class AccountMatcher
             local_tocheck = local_tocheck.Replace("-", "")
 
             For Each replacechar As Char In _caseinsensitivealphabetrankhash.Keys
-                'each letter is replaced by its case insensitive ascii value, prefixed with "0" for the first ten letters
-                local_frompattern = local_frompattern.Replace(replacechar.ToString, If(_caseinsensitivealphabetrankhash(replacechar) < 10, "0", "") & _asciicharscaseinsensitivehash(replacechar).ToString)
-                local_topattern = local_topattern.Replace(replacechar.ToString, If(_caseinsensitivealphabetrankhash(replacechar) < 10, "0", "") & _asciicharscaseinsensitivehash(replacechar).ToString)
-                local_tocheck = local_tocheck.Replace(replacechar.ToString, If(_caseinsensitivealphabetrankhash(replacechar) < 10, "0", "") & _asciicharscaseinsensitivehash(replacechar).ToString)
+                'each letter is replaced by its case insensitive ascii value, which is always two digits
+                local_frompattern = local_frompattern.Replace(replacechar.ToString, _asciicharscaseinsensitivehash(replacechar).ToString)
+                local_topattern = local_topattern.Replace(replacechar.ToString, _asciicharscaseinsensitivehash(replacechar).ToString)
+                local_tocheck = local_tocheck.Replace(replacechar.ToString, _asciicharscaseinsensitivehash(replacechar).ToString)
             Next
             ' Letter expansion can leave the upper bound longer than the expanded account number.
             ' That case is a non-match instead of a Substring error.
