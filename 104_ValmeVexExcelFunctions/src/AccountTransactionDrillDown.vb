@@ -293,6 +293,8 @@ Public Class AccountTransactionDrillDownViaIntelligence
                 ' Sage 50 Database Deleted subsequent to report run?
 
                 ' Lets write the recordset back to the sheet the old way
+                ' The failed paste may have moved the cursor, so start again from the first record
+                mvarRS.MoveFirst()
                 CopyRecordsetToExcelUsingArrayMethod(mvarRS, mvarTransactionCount, mvarWorkSheet.Cells(2, 1))
             End Try
 
