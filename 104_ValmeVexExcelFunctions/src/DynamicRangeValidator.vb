@@ -80,7 +80,7 @@ Public Class DynamicRangeValidator
 
                     ' ExcludeZeroRows is a flag, not a range, so it is not resolved. A blank
                     ' account rule is also left unresolved.
-                    If param.Key <> FormulaParameters.ExcludeZeroRows AndAlso param.Value <> String.Empty Then
+                    If param.Key <> FormulaParameters.ExcludeZeroRows AndAlso param.Value.Trim <> String.Empty Then
                         ' Application.Range resolves an address without a sheet qualifier against
                         ' the active sheet.
                         validationResults = ValidateParameter(param.Key, objApplication.Range(param.Value), activeSheet)
