@@ -438,7 +438,7 @@ Friend Class ExcelFunctionsWorkbookInfo
     End Property
 
     ''' <summary>
-    ''' This returns True only when a direct child of the first node of the first .xaml file in
+    ''' This returns True only when a direct child of the root element of the first .xaml file in
     ''' BIRES\SKIN is system:String with x:Key UseReportingTrees and its text is TRUE, ignoring
     ''' case.
     ''' </summary>
@@ -463,8 +463,8 @@ Friend Class ExcelFunctionsWorkbookInfo
             Return False
         End Try
 
-        If Not xmlDoc.ChildNodes Is Nothing AndAlso xmlDoc.ChildNodes.Count > 0 Then
-            For Each xmlNode As Xml.XmlNode In xmlDoc.ChildNodes(0).ChildNodes
+        If Not xmlDoc.DocumentElement Is Nothing Then
+            For Each xmlNode As Xml.XmlNode In xmlDoc.DocumentElement.ChildNodes
                 If Not xmlNode.Name Is Nothing AndAlso xmlNode.Name.ToUpper() = "SYSTEM:STRING" AndAlso
                     Not xmlNode.Attributes Is Nothing AndAlso xmlNode.Attributes.Count > 0 Then
                     For Each xmlAttr As Xml.XmlAttribute In xmlNode.Attributes
