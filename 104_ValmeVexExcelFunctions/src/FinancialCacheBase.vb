@@ -49,7 +49,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
         ' be deleted first. Because the throw comes before the queue update, a failed add
         ' leaves the queue unchanged.
         mdictCacheEntries.Add(key, entry)
-        mhsetUsageQueue.Add(key)
+        If Not mhsetProtectedKeys.Contains(key) Then mhsetUsageQueue.Add(key)
     End Sub
 
     ''' <summary>
@@ -118,10 +118,9 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
             mhsetUsageQueue.Remove(deleteKey)
             bDeletedEntry = True
 
-            ' When the last queued key goes, the queue and the dictionary are both replaced
-            ' with new empty instances. This also discards any protected entries still in the
-            ' dictionary.
-            If mhsetUsageQueue.Count = 0 Then
+            ' When the last queued key goes and no keys are protected, the queue and the
+            ' dictionary are both replaced with new empty instances.
+            If mhsetUsageQueue.Count = 0 AndAlso mhsetProtectedKeys.Count = 0 Then
                 mhsetUsageQueue.Clear()
                 mhsetUsageQueue = Nothing
                 mhsetUsageQueue = New HashSet(Of TKey)
