@@ -870,7 +870,7 @@ Public MustInherit Class FinancialReportingBase
             bContinue = False
             For Each name As String In DrillDownToBalancesFunctions
                 If Not String.IsNullOrEmpty(name) AndAlso fwo.IndexOf(name.ToUpper & "(") >= 0 Then
-                    fwo = Replace(fwo, name.ToUpper, "", 1, 1)
+                    fwo = Replace(fwo, name.ToUpper & "(", "(", 1, 1)
                     cnt = cnt + 1
                     bContinue = True
                     Exit For
@@ -907,7 +907,7 @@ Public MustInherit Class FinancialReportingBase
             bContinue = False
             For Each name As String In DrillDownToTransactionsFunctions
                 If Not String.IsNullOrEmpty(name) AndAlso fwo.IndexOf(name.ToUpper & "(") >= 0 Then
-                    fwo = Replace(fwo, name.ToUpper, "", 1, 1)
+                    fwo = Replace(fwo, name.ToUpper & "(", "(", 1, 1)
                     cnt = cnt + 1
                     bContinue = True
                     Exit For
