@@ -207,7 +207,7 @@ Class FormulaTracker
 
             ' Get all formulas and filter them by the once that have contain an ALX formula and is not are dynamic range formula.
             Dim dependentFormulaCandidateInfos = GetWorksheetFormulasByName(worksheet, "").Where(Function(c) c.CurrentFormula <> String.Empty _
-                AndAlso (Not currentAlxFormulas.All(Function(t) c.CurrentFormula.Contains(t)))
+                AndAlso (Not currentAlxFormulas.Any(Function(t) c.CurrentFormula.Contains(t)))
             )
 
             For Each formulaInfo In dependentFormulaCandidateInfos
@@ -220,7 +220,12 @@ Class FormulaTracker
                     ' references are never matched.
                     If rangeReferenceInFormula.Contains(":") Then
 
-                        Dim rangeReferenceAsRange = worksheet.Range(rangeReferenceInFormula)
+                        Dim rangeReferenceAsRange As Excel.Range
+                        Try
+                            rangeReferenceAsRange = worksheet.Range(rangeReferenceInFormula)
+                        Catch ex As System.Runtime.InteropServices.COMException
+                            Continue For
+                        End Try
 
                         ' This throws unless LoadDynamicRangeFormulas has already loaded this
                         ' sheet.
@@ -250,6 +255,11 @@ Class FormulaTracker
 
             ' Add this worksheet's info into the 2nd level dictionary keyed by workheet name
             _formulasDependentOnDynamicRangesBySheet.Add(worksheet.Name, worksheetFormulaInfo)
+
+            ' Add the info instances into the dictionary keyed by formula id
+            For Each dependentFormulaInfo As TrackedFormulaInfo In worksheetFormulaInfo
+                _formulasDependentOnDynamicRangesById.Add(dependentFormulaInfo.Id, dependentFormulaInfo)
+            Next
         Next
     End Sub
 
