@@ -67,7 +67,7 @@ Public Class GeneralFunctions
             ' The save runs before the refresh, and ProgressDone is called only after both, and
             ' only when the user answers Yes.
             If MessageBox.Show(helper.GetRealtext("{CLICK_SAVE_CONFIRM_TEXT}"), heading, MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                Me.SaveToIMDB()
+                SaveResult = Me.SaveToIMDB()
                 Me.RefreshFromIMDB()
                 ThisAddIn.ProgressDone()
             End If
