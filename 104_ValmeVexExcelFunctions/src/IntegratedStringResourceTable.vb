@@ -40,7 +40,9 @@ Public Class IntegratedStringResourceTable
         End If
         Dim searchKey As String = IntegratedStringResourceTable.GetKey(resourceID)
         Dim resourceValue As String = "MISSING RESOURCE: " & searchKey
-        If _stringtable.TryGetValue(searchKey, resourceValue) Then
+        Dim storedValue As String = Nothing
+        If _stringtable.TryGetValue(searchKey, storedValue) Then
+            resourceValue = storedValue
             If Not String.IsNullOrEmpty(resourceValue) Then
                 ' Converts the stored literal "\n" and "\r" pairs into real line breaks before
                 ' the placeholders are filled. For example, "A%1\nB" with "x" gives "Ax", a
@@ -48,7 +50,7 @@ Public Class IntegratedStringResourceTable
                 resourceValue = resourceValue.Replace("\n", vbLf)
                 resourceValue = resourceValue.Replace("\r", vbCr)
                 If replacePlaceHoldersWithValues IsNot Nothing Then
-                    For i = 0 To replacePlaceHoldersWithValues.Length - 1
+                    For i = replacePlaceHoldersWithValues.Length - 1 To 0 Step -1
                         resourceValue = resourceValue.Replace("%" & CStr(i + 1), replacePlaceHoldersWithValues(i))
                     Next
                 End If
