@@ -355,7 +355,7 @@ Partial Friend Class IntelligenceBudTaskPaneWinPhoneStyle
             e.DrawBackground()
             e.Graphics.DrawString(CType(lbEllipsisListBox.Items(e.Index), String),
                                   e.Font,
-                                  New SolidBrush(Color.Gray),
+                                  Brushes.Gray,
                                   e.Bounds,
                                   StringFormat.GenericDefault)
             e.DrawFocusRectangle()
@@ -783,6 +783,7 @@ Partial Friend Class IntelligenceBudTaskPaneWinPhoneStyle
 
         For Each reportTreeView As IntelligenceReportingTreeViewClassic In treesclassic
             Me.Controls.Remove(reportTreeView)
+            reportTreeView.Dispose()
         Next
 
         ' Raises ViewChanged even when no tree was removed.
@@ -954,7 +955,7 @@ Partial Friend Class IntelligenceBudTaskPaneWinPhoneStyle
                 Dim selection As String
                 selection = metddlNewAccountsDetail.SelectedText
                 'Reset the drop down 
-                metddlNewAccountsDetail.SelectedText = StringResourceTable.GetStringByResourceID("LABEL_TASKPANE_MISSING_ACCOUNTS_DROPDOWNHEADING")
+                metddlNewAccountsDetail.SelectedText = StringResourceTable.GetStringByResourceID("LABEL_TASKPANE_NEW_ACCOUNTS_DROPDOWNHEADING")
                 ' The formula load runs now. The two queued macros run later on Excel's main
                 ' thread in queue order: accounts are added first, then zero-value accounts are
                 ' removed. Exceptions inside the queued macros are not caught by this Try.
