@@ -138,6 +138,7 @@ Public Class IntelligenceDynamicRanges
         Select Case cmdApplyDynamicRangeFormula.Text.ToUpper()
             Case "NEXT"
                 ClearControls()
+                _dynamicRangeFormula = New DynamicRangeFormula
                 RaiseEvent BackClicked(sender, e)
                 Exit Sub
             Case "FINISH"
