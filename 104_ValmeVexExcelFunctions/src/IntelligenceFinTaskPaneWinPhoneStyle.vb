@@ -553,7 +553,6 @@ Partial Class IntelligenceFinTaskPaneWinPhoneStyle
     ''' tab as inactive. The height is 25 px per entry plus 20, so three folded tabs give 95.
     ''' </summary>
     Private Sub ShowEllipsis()
-        _activeview = ActiveViews.Layouts
         lblListsTab.ForeColor = _tabinactivecolor
         lblFunctionsTab.ForeColor = _tabinactivecolor
         lblReportingTreesTab.ForeColor = _tabinactivecolor
@@ -591,7 +590,7 @@ Partial Class IntelligenceFinTaskPaneWinPhoneStyle
 
             e.DrawBackground()
             If e.Index <> -1 Then
-                e.Graphics.DrawString(lbEllipsisListBox.Items(e.Index), e.Font, New SolidBrush(Color.Gray), e.Bounds, StringFormat.GenericDefault)
+                e.Graphics.DrawString(lbEllipsisListBox.Items(e.Index), e.Font, Brushes.Gray, e.Bounds, StringFormat.GenericDefault)
             End If
             e.DrawFocusRectangle()
 
@@ -1059,6 +1058,9 @@ Partial Class IntelligenceFinTaskPaneWinPhoneStyle
         Next
         For Each r As IntelligenceReportingTreeViewClassic In reptvws
             Controls.Remove(r)
+            RemoveHandler r.NavigateAwayFromReportingTreeView, AddressOf reptvw_NavigateAwayFromReportingTreeView
+            RemoveHandler r.TreeViewActivity, AddressOf reptvw_TreeViewActivity
+            r.Dispose()
         Next
         _activeview = ActiveViews.Trees
         RaiseEvent ViewChanged()
@@ -1327,6 +1329,7 @@ Partial Class IntelligenceFinTaskPaneWinPhoneStyle
     End Sub
 
     Private Sub cmdNewAccountsRefresh_Click(sender As Object, e As EventArgs) Handles cmdNewAccountsRefresh.Click
+        Try
         ' Loads the active sheet's dynamic range formulas before validating. The count check below
         ' reads what this call loaded.
         FormulaTracker.LoadDynamicRangeFormulasAndTheirDependentFormulasForActiveWorksheet()
@@ -1348,6 +1351,9 @@ Partial Class IntelligenceFinTaskPaneWinPhoneStyle
             ' and nothing is queued.
             RaiseEvent ErrorOccurred(New Exception(result.Message))
         End If
+        Catch ex As Exception
+            RaiseEvent ErrorOccurred(ex)
+        End Try
     End Sub
 
     Private Sub cmdNewAccountsRefresh_MouseEnter(sender As Object, e As EventArgs) Handles cmdNewAccountsRefresh.MouseEnter
