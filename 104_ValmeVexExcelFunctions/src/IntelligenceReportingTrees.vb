@@ -25,12 +25,13 @@ Friend Class IntelligenceReportingTrees
         mstrReportingTreeFilesPath = treesPath
         Dim objReportTreeManager As ReportTreeManager
         ' An empty path reads trees from the workbook. A path that does not exist returns here
-        ' with the list already cleared and the no-trees label's visibility unchanged.
+        ' with the list already cleared and the no-trees label shown.
         If Not String.IsNullOrEmpty(treesPath) Then
             If Directory.Exists(treesPath) Then
                 objReportTreeManager = New ReportTreeManager(treesPath)
             Else
                 ' path does not exist
+                lblNoTrees.Visible = True
                 Return
             End If
         Else
