@@ -226,8 +226,8 @@ Friend Class IntelligenceTaskPane
 
             ' Each Data entry is appended on its own line as key:value.
             If comEx.Data IsNot Nothing Then
-                For index As Integer = 0 To comEx.Data.Count - 1
-                    errormessage = errormessage & vbCrLf & comEx.Data.Keys(index).ToString & ":" & comEx.Data.Values(index).ToString
+                For Each entry As System.Collections.DictionaryEntry In comEx.Data
+                    errormessage = errormessage & vbCrLf & entry.Key.ToString & ":" & entry.Value.ToString
                 Next
             End If
 
