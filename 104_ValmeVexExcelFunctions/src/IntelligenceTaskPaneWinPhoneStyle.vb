@@ -178,8 +178,8 @@ Class IntelligenceTaskPaneWinPhoneStyle
                 strErrMessage = strErrMessage + vbCrLf + CustomException.InnerException.Message
             End If
             If CustomException.Data IsNot Nothing Then
-                For i As Integer = 0 To CustomException.Data.Count - 1
-                    strErrMessage = strErrMessage + vbCrLf + CustomException.Data.Keys(i).ToString() + ":" + CustomException.Data.Values(i).ToString()
+                For Each entry As System.Collections.DictionaryEntry In CustomException.Data
+                    strErrMessage = strErrMessage + vbCrLf + entry.Key.ToString() + ":" + entry.Value.ToString()
                 Next
             End If
 
@@ -388,6 +388,9 @@ Class IntelligenceTaskPaneWinPhoneStyle
         Try
             tblDesigner.Hide()
             tblBudgeting.Hide()
+            tblBudgetCodes.Hide()
+            tblBudgetingSecurity.Hide()
+            tblSignIn.Hide()
             lblFinancialsHeading.Font = FontNoBold
             lblBudgetsHeading.Font = FontNoBold
             panHome.Show()
