@@ -149,7 +149,7 @@ Friend Class MemStore
             'used during enumeration, does not need to be a dict used to retreive single items.
             If (mlstAccounts.Count = 0) Then 'CMXD- RDP1688 Changes to support numeral ordering of account numbers
                 ' The list is built only when it is empty, on first read, and is sorted by
-                ' AccountNumber as a string. Later reads return the same list.
+                ' AccountNumber as a string. Later reads return the same list until accounts are reloaded.
                 For Each objAcc As Account In mdictAccounts.Values
                     mlstAccounts.Add(objAcc)
                 Next
@@ -417,6 +417,7 @@ Friend Class MemStore
             intRecordsSuccessfullyLoaded = 0
 
             mdictAccounts = New Dictionary(Of String, Account)()
+            mlstAccounts = New List(Of Account)
             mlstAccountAttribNames = New List(Of String)
 
             'build store from collection of objects
