@@ -201,14 +201,14 @@ Friend Class MetroStyleDropDownPicker
     End Function
 
     ''' <summary>
-    ''' Adds Top for this control and every ancestor, including the outermost one.
+    ''' Adds Top for this control and every ancestor except the outermost one.
     ''' </summary>
     Private Function GetTopRelativeToContainer() As Double
         Dim dblTop As Double = Me.Top
 
         Dim objParent As Control
         objParent = Me.Parent
-        Do While (objParent IsNot Nothing)
+        Do While (objParent IsNot Nothing AndAlso objParent.Parent IsNot Nothing)
             dblTop += objParent.Top
             'Continue on a value might be lost but we don't ever use the previous value to calculate
             objParent = objParent.Parent
@@ -343,6 +343,7 @@ Friend Class MetroStyleDropDownPicker
                 Me.mpnlListHeaderSeparator.Width = Me.mpnlDropDownContainer.Width
                 ' The separator sits right under the 30 px header row, so the items start at 31.
                 Me.mpnlListHeaderSeparator.Top = DROPDOWNLIST_ROWHEIGHT
+                Me.mpnlDropDownContainer.Controls.Add(Me.mpnlListHeaderSeparator)
 
                 Me.mlbxItems.Top = 31
                 'END HEADER TEXT
@@ -384,7 +385,7 @@ Friend Class MetroStyleDropDownPicker
 
                     Dim intDotsWidth As Integer = GetDisplayTextWidth("...")
 
-                    Dim intMaxWidth As Integer = Me.Width
+                    Dim intMaxWidth As Integer = Me.Width - intDotsWidth
 
                     For intItem = 0 To strItem.Length - 1 Step 1
                         If GetDisplayTextWidth(strItem.Substring(0, intItem + 1)) > intMaxWidth Then
@@ -483,7 +484,7 @@ Friend Class MetroStyleDropDownPicker
                     End If
                 Next
 
-                strAbbreviation = Me.SelectedText.Substring(0, intLastTrimmed) & "..."
+                strAbbreviation = Me.SelectedText.Substring(0, intLastTrimmed + 1) & "..."
                 Me.lblSelectedText.Text = strAbbreviation
 
             End If
@@ -540,6 +541,18 @@ Friend Class MetroStyleDropDownPicker
         'Remove the dropdownpart from the panel
         If mblnIsDropped = True Then
             Me.Controls.Remove(Me.mpnlDropDownContainer)
+
+            ' Released after the current event has finished, since the list may still be raising it.
+            Dim pnlContainer As MetroStylePanel = Me.mpnlDropDownContainer
+            Dim lblHeader As Label = Me.mlblListHeaderText
+            Dim pnlSeparator As Panel = Me.mpnlListHeaderSeparator
+            Dim fntHeader As Font = If(lblHeader.Parent IsNot Nothing, lblHeader.Font, Nothing)
+            Me.BeginInvoke(New MethodInvoker(Sub()
+                                                 lblHeader.Dispose()
+                                                 pnlSeparator.Dispose()
+                                                 pnlContainer.Dispose()
+                                                 If fntHeader IsNot Nothing Then fntHeader.Dispose()
+                                             End Sub))
 
             'Now set the width and height of the panel
             Me.Height = Me.mintUndroppedHeight
