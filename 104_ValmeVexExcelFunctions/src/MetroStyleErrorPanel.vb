@@ -104,6 +104,7 @@ Friend Class MetroStyleErrorPanel
             BringToFront()
             While Height < OrigHeight
                 If Height + 10 > OrigHeight Then
+                    Top -= (OrigHeight - Height)
                     Height = OrigHeight
                 Else
                     Height += 10
