@@ -232,6 +232,9 @@ Friend Class MetroStyleList
 
     Public Sub ClearRows()
         ' Resetting mintNextTop makes the next added row start at the top again.
+        For Each row As MetroStyleListItem In mlstRows
+            row.Dispose()
+        Next
         pnlContainer.Controls.Clear()
         mlstRows.Clear()
         mintNextTop = 0
@@ -429,7 +432,7 @@ Friend Class MetroStyleList
         Next
     End Sub
 
-    Private Sub pnlScrollBar_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub pnlScrollBar_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles pnlScrollBar.MouseDown
         Dim mouseLoc As Point = e.Location
         ' A press on the track moves the thumb's top to the pointer, clamped so the whole thumb
         ' stays inside the track.
@@ -443,12 +446,12 @@ Friend Class MetroStyleList
         RepositionRowsToScroller()
     End Sub
 
-    Private Sub VerticalScrollBar1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlScrollBar.MouseDown
+    Private Sub VerticalScrollBar1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VerticalScrollBar1.MouseDown
         ' Dragging lasts from MouseDown until MouseUp clears this flag.
         mblnDragScroller = True
     End Sub
 
-    Private Sub VerticalScrollBar1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlScrollBar.MouseMove
+    Private Sub VerticalScrollBar1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VerticalScrollBar1.MouseMove
 
         If mblnDragScroller = True Then
             Dim pnlScrollBarMouseLoc As Point = pnlScrollBar.PointToClient(VerticalScrollBar1.PointToScreen(e.Location))
@@ -465,7 +468,7 @@ Friend Class MetroStyleList
         End If
     End Sub
 
-    Private Sub VerticalScrollBar1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlScrollBar.MouseUp
+    Private Sub VerticalScrollBar1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VerticalScrollBar1.MouseUp
         mblnDragScroller = False
     End Sub
 
