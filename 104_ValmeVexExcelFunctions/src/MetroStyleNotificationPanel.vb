@@ -179,12 +179,13 @@ Partial Class MetroStyleNotificationPanel
         SlideInStop = False
         SlideoutStop = True 'Do this so that if I get slided out, I'm not stopped halfway through from that event.
 
-        ' Each step adds 10 to Height and moves Top up 10. The last step sets OrigHeight without
-        ' moving Top: going from 0 to 132 takes 14 steps, and the last one adds 2.
+        ' Each step adds 10 to Height and moves Top up 10. The last step sets OrigHeight and
+        ' moves Top up by the remainder: going from 0 to 132 takes 14 steps, and the last one adds 2.
         While Me.Height < OrigHeight
             If SlideInStop Then Exit While
             'Nice slide out effect...
             If Me.Height + 10 > OrigHeight Then
+                Me.Top -= OrigHeight - Me.Height
                 Me.Height = OrigHeight
             Else
                 Me.Height += 10
@@ -246,7 +247,7 @@ Partial Class MetroStyleNotificationPanel
             Loop
 
             'Update the state...
-            SlideState = SlideStates.SlidedOut
+            If Not SlideoutStop Then SlideState = SlideStates.SlidedOut
 
         End If
     End Sub
