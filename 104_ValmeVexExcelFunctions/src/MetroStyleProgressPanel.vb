@@ -193,7 +193,7 @@ Friend Class MetroStyleProgressPanel
                     Threading.Thread.Sleep(25)
                 End If
             End While
-            Me.SlideState = SlideStates.SlidedOut
+            If Me.SlideoutStop = False Then Me.SlideState = SlideStates.SlidedOut
         End If
 
     End Sub
