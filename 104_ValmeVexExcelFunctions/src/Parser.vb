@@ -129,6 +129,7 @@ Friend Class Parser
                 intPos = BuildExpressionTreeNodes(node.Nodes, tokens, i + 1, nestedOperators)
                 ' The loop continues after the last token the nested call consumed.
                 i = intPos
+                blnNestedExpression = False
                 nodes.Add(node)
             ElseIf TypeOf tokens(i) Is AccLinkBase Then
                 Dim va As GLLinkOperand
@@ -331,10 +332,14 @@ Friend Class Parser
     Private Function BracketsValid(ByVal tokens As List(Of IToken)) As Boolean
         Dim obrb As Integer = 0
         Dim cbrb As Integer = 0
+        Dim intUnclosedOrbPosition As Integer = 0
 
         For Each token In tokens
             If TypeOf token Is ORB Then
                 obrb += 1
+                If obrb - cbrb = 1 Then
+                    intUnclosedOrbPosition = token.TokenStartPosition
+                End If
             End If
 
             If TypeOf token Is CRB Then
@@ -350,6 +355,7 @@ Friend Class Parser
         If obrb = cbrb Then
             Return True
         Else
+            mintParseErrorPosition = intUnclosedOrbPosition
             Return False
         End If
     End Function
