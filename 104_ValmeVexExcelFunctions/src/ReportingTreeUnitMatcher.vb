@@ -347,9 +347,7 @@ Friend Class ReportingTreeUnitMatcher
                 Dim firstPass As Boolean = True
                 Dim dimsAndValues As Dictionary(Of String, List(Of Object)) = GetDimensionAndValuesDictionary(treeEntity.BusinessRule)
                 If dimsAndValues.Keys.Count = 0 Then
-                    Dim ret2() As Integer = allMatchingRows.Distinct.ToArray
-                    wbMemStore.ReportingTreeDimensionalUnitMatchingRowsCache.AddEntry(guid, allMatchingRows)
-                    Return ret2
+                    Continue For
                 End If
 
                 For Each dimension As String In dimsAndValues.Keys
