@@ -228,6 +228,7 @@ Friend Class SDKInfo
             Throw New Exception(StringResourceTable.GetStringByResourceID("ERR_DRILL_COULDNT_CONNECT_TO_METABASE", ex.Message), ex)
         End Try
 
+        Try
         'GET THE REPORT ID
         strReportName = drillDownReportName
         strQuery = "select id, name from report where name = '" & strReportName.Replace("'", "''") & "'"
@@ -390,6 +391,7 @@ Friend Class SDKInfo
         If showDebugMessages Then MsgBox("Connection String: " + objDBConnection.ConnectionString)
         objDBConnection.Open()
 
+        Try
         If showDebugMessages Then MsgBox("Ado connection opened.")
 
         strDrillDownSql = strSource
@@ -418,6 +420,13 @@ Friend Class SDKInfo
 
         Return CType(objTransactionsRecordSet, ADODB.Recordset)
 
+        Catch
+            objDBConnection.Close()
+            Throw
+        End Try
+        Finally
+            objMetaConnection.Close()
+        End Try
     End Function
 
     Friend Sub Dispose()
