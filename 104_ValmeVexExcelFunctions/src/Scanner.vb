@@ -8,7 +8,7 @@ Option Strict On
 Friend Class Scanner
     Public Function Scan(ByVal GLLink As String) As List(Of IToken)
         Dim scannedtokens As New List(Of IToken)
-        Dim chars() As Char = GLLink.ToCharArray
+        Dim chars() As Char = If(GLLink, "").ToCharArray
         Dim token As IToken
         Dim toadvance As Integer = 0
 
@@ -94,6 +94,8 @@ Friend Class Scanner
                     ' skipleapon counts SET, the opening bracket, the inner tokens and the closing
                     ' bracket. With Next this moves past all of them.
                     i += skipleapon - 1
+                Else
+                    newtokens2.Add(scannedtokens(i))
                 End If
             Else
                 newtokens2.Add(scannedtokens(i))
