@@ -16,10 +16,10 @@ Friend Class StringResourceLoader
                 lineParts.Add(currentCSVValue)
                 currentCSVValue = ""
                 inEmbeddedStringSection = False
-            ElseIf (currentCSVValue = "" AndAlso csvLine(i) = Chr(34)) Then
+            ElseIf (currentCSVValue = "" AndAlso Not inEmbeddedStringSection AndAlso csvLine(i) = Chr(34)) Then
                 inEmbeddedStringSection = True
             Else
-                If (currentCSVValue <> "" AndAlso csvLine(i) = Chr(34)) Then
+                If (inEmbeddedStringSection AndAlso csvLine(i) = Chr(34)) Then
                     If inEmbeddedStringSection AndAlso i + 1 < csvLine.Length AndAlso
                       csvLine(i + 1) = Chr(34) Then
                         currentCSVValue &= Chr(34)
@@ -27,7 +27,7 @@ Friend Class StringResourceLoader
                         Continue For
                     End If
                 End If
-                If (currentCSVValue <> "" AndAlso csvLine(i) = Chr(34)) AndAlso inEmbeddedStringSection AndAlso
+                If (inEmbeddedStringSection AndAlso csvLine(i) = Chr(34)) AndAlso inEmbeddedStringSection AndAlso
                   i + 1 < csvLine.Length AndAlso csvLine(i + 1) <> Chr(34) Then
                     lineParts.Add(currentCSVValue)
                     currentCSVValue = ""
@@ -39,7 +39,7 @@ Friend Class StringResourceLoader
                         i += 1
                         Continue For
                     End If
-                ElseIf (currentCSVValue <> "" AndAlso csvLine(i) = Chr(34)) AndAlso inEmbeddedStringSection And i + 1 = csvLine.Length Then
+                ElseIf (inEmbeddedStringSection AndAlso csvLine(i) = Chr(34)) AndAlso inEmbeddedStringSection And i + 1 = csvLine.Length Then
                     lineParts.Add(currentCSVValue)
                     currentCSVValue = ""
                     inEmbeddedStringSection = False
