@@ -109,7 +109,7 @@ Partial Public Class ThisAddIn
 		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFrenchSenegal, New KeyValuePair(Of String, String)("French as spoken in Senegal.", "fr"))
 		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFrenchWestIndies, New KeyValuePair(Of String, String)("French as spoken in the West Indies.", "fr"))
 		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFrenchZaire, New KeyValuePair(Of String, String)("French as spoken in Zaire.", "fr"))
-		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFrisianNetherlands, New KeyValuePair(Of String, String)("French as spoken in the Netherlands.", "fr"))
+		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFrisianNetherlands, New KeyValuePair(Of String, String)("Frisian as spoken in the Netherlands.", "fri"))
 		mdictLanguageMap.Add(Microsoft.Office.Core.MsoLanguageID.msoLanguageIDFulfulde, New KeyValuePair(Of String, String)("Fulfulde.", "fu"))
 		' Both Gaelic entries use "gae", so Irish and Scottish settings are not told apart by
 		' code.
