@@ -98,7 +98,7 @@ Partial Public Class ThisAddIn
     ''' </summary>
     Public Shared Sub WorkbookOpened(ByVal workbook As Excel.Workbook)
         doButtonEnabling(False)  ' Disable 'refresh' functionality as soon as the workbook is opened
-        If (workbook IsNot Nothing AndAlso workbook.ActiveSheet IsNot Nothing) Then
+        If (workbook IsNot Nothing AndAlso TypeOf workbook.ActiveSheet Is Excel.Worksheet) Then
             SheetActivated(CType(workbook.ActiveSheet, Excel.Worksheet))
         End If
         WorkbookActivated(workbook)
@@ -241,6 +241,7 @@ Partial Public Class ThisAddIn
             If mblnWorkbookActivating Then
                 Exit Sub
             End If
+            mblnWorkbookActivating = True
         End SyncLock
 
         Try
@@ -522,6 +523,7 @@ Partial Public Class ThisAddIn
                         Do
 
                             sheetKey = lstSheetsToRecalculate(0)
+                            sheetfound = False
 
                             For Each wks As Excel.Worksheet In workbook.Sheets
                                 If String.Compare(sheetKey, wks.Name) = 0 Then
