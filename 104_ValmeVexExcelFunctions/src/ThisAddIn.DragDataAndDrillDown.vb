@@ -48,7 +48,7 @@ Partial Public Class ThisAddIn
                                               GetUIVariables.Key, GetUIVariables.Value)
 
         ' Builds a clipboard HTML payload. The header lines carry placeholders that are replaced
-        ' with character offsets once the whole string exists.
+        ' with UTF-8 byte offsets once the whole string exists.
         sb.Append("Version:1.0")
         sb.Append(vbNewLine)
         sb.Append("StartHTML:[beginhtm]")
@@ -241,15 +241,15 @@ Partial Public Class ThisAddIn
         ' Each placeholder is exactly ten characters and each offset is padded to ten digits with
         ' "D10", so a replacement never changes the string's length and offsets found earlier stay
         ' valid. Keep that pairing if a placeholder is renamed.
-        result = result.Replace("[beginhtm]", result.IndexOf("<html").ToString("D10"))
-        ' The end offset is the index of the final character, not the length. With a 500-character
+        result = result.Replace("[beginhtm]", Encoding.UTF8.GetByteCount(result.Substring(0, result.IndexOf("<html"))).ToString("D10"))
+        ' The end offset is the byte index of the final character, not the length. With a 500-byte
         ' payload the header reads 0000000499.
-        result = result.Replace("[end  htm]", (result.Length - 1).ToString("D10"))
+        result = result.Replace("[end  htm]", (Encoding.UTF8.GetByteCount(result) - 1).ToString("D10"))
         ' The fragment offsets point at the start of the StartFragment and EndFragment comment
         ' markers. They are found after the header offsets are filled in, which works only because
         ' those replacements kept the length.
-        result = result.Replace("[beginfra]", result.IndexOf("<!--StartFragment-->").ToString("D10"))
-        result = result.Replace("[end  fra]", result.IndexOf("<!--EndFragment-->").ToString("D10"))
+        result = result.Replace("[beginfra]", Encoding.UTF8.GetByteCount(result.Substring(0, result.IndexOf("<!--StartFragment-->"))).ToString("D10"))
+        result = result.Replace("[end  fra]", Encoding.UTF8.GetByteCount(result.Substring(0, result.IndexOf("<!--EndFragment-->"))).ToString("D10"))
 
         Return result
 
@@ -350,7 +350,7 @@ Partial Public Class ThisAddIn
                 czMidFunctionName = "KÖZÉP"
             ElseIf langCode = MsoLanguageID.msoLanguageIDItalian Then
                 czMidFunctionName = "STRINGA.ESTRAI"
-            ElseIf langCode = MsoLanguageID.msoLanguageIDNorwegianNynorsk Then
+            ElseIf langCode = MsoLanguageID.msoLanguageIDNorwegianNynorsk OrElse langCode = MsoLanguageID.msoLanguageIDNorwegianBokmol Then
                 czMidFunctionName = "DELTEKST"
             ElseIf langCode = MsoLanguageID.msoLanguageIDDutch Then
                 czMidFunctionName = "DEEL"
