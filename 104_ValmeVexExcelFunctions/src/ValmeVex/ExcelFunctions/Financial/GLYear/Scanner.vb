@@ -2,12 +2,12 @@ Namespace ValmeVex.ExcelFunctions.Financial.GLYear
 Friend Class Scanner
     Public Function Scan(ByVal GLLink As String) As List(Of IToken)
         Dim iresult As List(Of IToken) = New List(Of IToken)
-        Dim chars As Char() = GLLink.ToCharArray
         Dim iToken As IToken = Nothing
         Dim iCached As Integer = 0
 
         ' Empty input yields no tokens, so Parse reports Valid with an empty list.
         If String.IsNullOrEmpty(GLLink) Then Return iresult
+        Dim chars As Char() = GLLink.ToCharArray
 
         ' run through and pick up raw tokens
         For i As Integer = 0 To chars.Length - 1 Step 1
