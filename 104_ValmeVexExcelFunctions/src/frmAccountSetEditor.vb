@@ -19,6 +19,9 @@ Friend Class frmAccountSetEditor
     Private mlstMainAccounts As List(Of MainAccount)
     Private mlstAccounts As List(Of Account)
 
+    <System.Runtime.InteropServices.DllImport("user32.dll")> Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
     ''' <summary>
     ''' New-set mode: with mobjAccSet Nothing, LoadAccountSet only builds empty default rows.
     ''' </summary>
@@ -162,25 +165,37 @@ Friend Class frmAccountSetEditor
         If (Not dgvwLinks.CurrentCell Is Nothing) Then
             If (IsGridRowAccountSet(dgvwLinks.CurrentCell.RowIndex)) Then
                 ' AccountSet Picker
-                Dim frmPicker As New frmAccountSetPicker(mlstAccountSets)
-                frmPicker.Icon = System.Drawing.Icon.FromHandle(My.Resources.ICON_SELECT_ITEM.GetHicon())
-                ' Show our dialog
-                frmPicker.ShowDialog()
-                ' A cancelled picker leaves the cell and formula unchanged.
-                If (frmPicker.DialogResult = DialogResult.OK) Then
-                    dgvwLinks.CurrentCell.Value = frmPicker.SelectedAccountSetName
-                    RefreshGLLinkExpression()
-                End If
+                Dim hIcon As IntPtr = My.Resources.ICON_SELECT_ITEM.GetHicon()
+                Try
+                    Using objIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon), frmPicker As New frmAccountSetPicker(mlstAccountSets)
+                        frmPicker.Icon = objIcon
+                        ' Show our dialog
+                        frmPicker.ShowDialog()
+                        ' A cancelled picker leaves the cell and formula unchanged.
+                        If (frmPicker.DialogResult = DialogResult.OK) Then
+                            dgvwLinks.CurrentCell.Value = frmPicker.SelectedAccountSetName
+                            RefreshGLLinkExpression()
+                        End If
+                    End Using
+                Finally
+                    If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+                End Try
             Else
                 ' Mainaccount or fullaccountnumber picker
-                Dim frmPicker As New frmMainOrFullAccountPicker(mlstMainAccounts, mlstAccounts)
-                frmPicker.Icon = System.Drawing.Icon.FromHandle(My.Resources.ICON_SELECT_ITEM.GetHicon())
-                ' Show our dialog
-                frmPicker.ShowDialog()
-                If (frmPicker.DialogResult = DialogResult.OK) Then
-                    dgvwLinks.CurrentCell.Value = frmPicker.SelectedMainAccountOrFullAccountNumber
-                    RefreshGLLinkExpression()
-                End If
+                Dim hIcon As IntPtr = My.Resources.ICON_SELECT_ITEM.GetHicon()
+                Try
+                    Using objIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hIcon), frmPicker As New frmMainOrFullAccountPicker(mlstMainAccounts, mlstAccounts)
+                        frmPicker.Icon = objIcon
+                        ' Show our dialog
+                        frmPicker.ShowDialog()
+                        If (frmPicker.DialogResult = DialogResult.OK) Then
+                            dgvwLinks.CurrentCell.Value = frmPicker.SelectedMainAccountOrFullAccountNumber
+                            RefreshGLLinkExpression()
+                        End If
+                    End Using
+                Finally
+                    If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
+                End Try
             End If
         End If
     End Sub
@@ -262,11 +277,11 @@ Friend Class frmAccountSetEditor
         End If
         If dgvwLinks.Rows(rowindex).Cells(ACCOUNTSET_YN_COLUMN).Value = ACCSET_YES Then
             'Accset=yes, diable column 4,only allow column 3
-            dgvwLinks.Columns(TOACC_COLUMN).ReadOnly = True
+            dgvwLinks.Rows(rowindex).Cells(TOACC_COLUMN).ReadOnly = True
         Else
             'Accset=no, enable column 3 & 4
-            dgvwLinks.Columns(FROMACC_COLUMN).ReadOnly = False
-            dgvwLinks.Columns(TOACC_COLUMN).ReadOnly = False
+            dgvwLinks.Rows(rowindex).Cells(FROMACC_COLUMN).ReadOnly = False
+            dgvwLinks.Rows(rowindex).Cells(TOACC_COLUMN).ReadOnly = False
         End If
     End Sub
 
