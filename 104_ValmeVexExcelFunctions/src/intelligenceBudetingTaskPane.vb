@@ -233,7 +233,7 @@ Friend Class IntelligenceBudetingTaskPane
             e.DrawBackground()
 
             ' Draw the current item text 
-            e.Graphics.DrawString(lbEllipsisListBox.Items(e.Index), e.Font, New SolidBrush(Color.Gray), e.Bounds, StringFormat.GenericDefault)
+            e.Graphics.DrawString(lbEllipsisListBox.Items(e.Index), e.Font, Brushes.Gray, e.Bounds, StringFormat.GenericDefault)
 
             ' If the ListBox has focus, draw a focus rectangle around the selected item.
             e.DrawFocusRectangle()
