@@ -302,6 +302,8 @@ Class frmManageReportingTrees
 
                     AssertNoInvalidFileNameChars(treeName)
 
+                    ' An empty name is ignored without any message.
+                    If Not String.IsNullOrEmpty(treeName) Then
                     Dim selTree As TreeMeta = ucManageTrees.SelectedReportingTree
                     Dim newtreePathFile As String = modCommon.WrapPath(mobjController.ReportingTreesPath) & treeName & ".tre"
 
@@ -315,6 +317,7 @@ Class frmManageReportingTrees
                     End If
 
                     selTree = Nothing
+                    End If
 
                 End If
             End If
