@@ -161,11 +161,11 @@ Public Class frmTreeSelectWPF
             reportingTreeSelect.txtTreeName.Focus()
         End If
 
-        ' Choosing the existing option selects the first item, so SelectedTree is empty only when
-        ' the list has no items.
+        ' Choosing the existing option selects the first item when none is selected, so SelectedTree
+        ' is empty only when the list has no items.
         If reportingTreeSelect.radEditExisting.IsChecked Then
             If reportingTreeSelect.cboReportTrees.Items.Count > 0 Then
-                reportingTreeSelect.cboReportTrees.SelectedIndex = 0
+                If reportingTreeSelect.cboReportTrees.SelectedIndex < 0 Then reportingTreeSelect.cboReportTrees.SelectedIndex = 0
                 reportingTreeSelect.cboReportTrees.Focus()
             End If
         End If
