@@ -52,16 +52,20 @@ Friend Module modCommon
             MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub AssignBitmapToFormIcon(ByVal bmp As Drawing.Bitmap, ByRef theForm As Form)
 
         ' In order to assign a bitmap to the window's icon the bitmap
         ' must first be converted to an icon.
-        Dim bmpIcon As Icon = Icon.FromHandle(bmp.GetHicon)
+        Dim hIcon As IntPtr = bmp.GetHicon
+        Dim bmpIcon As Icon = Icon.FromHandle(hIcon)
 
         ' Assign the bitmap icon to the window.
-        theForm.Icon = bmpIcon
+        theForm.Icon = CType(bmpIcon.Clone(), Icon)
         bmpIcon.Dispose()
         bmpIcon = Nothing
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
     End Sub
 
 End Module
