@@ -331,7 +331,7 @@ Friend Module modReportingManagement
         ' Remove the directory from file names. 
         Dim i As Long
         For i = 0 To TempFileList.Count - 1
-            TempFileList(i) = TempFileList(i).Replace(tDirectoryLambda, "")
+            If tDirectoryLambda.Length > 0 Then TempFileList(i) = TempFileList(i).Replace(tDirectoryLambda, "")
         Next
 
         ' Open form to get new name. 
@@ -365,12 +365,12 @@ Friend Module modReportingManagement
         If rptTreeEnt.DistributionDirective.ToLower.Contains(dirtveName.ToLower) Then
             ' Escaping keeps regex metacharacters in the name, such as ".", literal.
             Dim escapedName As String = Regex.Escape(dirtveName)
-            If Regex.IsMatch(rptTreeEnt.DistributionDirective, "; " + escapedName, RegexOptions.IgnoreCase) Then
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "; " + escapedName, "", RegexOptions.IgnoreCase).Trim()
-            ElseIf Regex.IsMatch(rptTreeEnt.DistributionDirective, escapedName + ";", RegexOptions.IgnoreCase) Then
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, escapedName + ";", "", RegexOptions.IgnoreCase).Trim()
+            If Regex.IsMatch(rptTreeEnt.DistributionDirective, "; " + escapedName + "(?=\s*;|\s*$)", RegexOptions.IgnoreCase) Then
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "; " + escapedName + "(?=\s*;|\s*$)", "", RegexOptions.IgnoreCase).Trim()
+            ElseIf Regex.IsMatch(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "\s*;", RegexOptions.IgnoreCase) Then
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "\s*;", "", RegexOptions.IgnoreCase).Trim()
             Else
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, escapedName, "", RegexOptions.IgnoreCase).Trim()
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "(?=\s*$)", "", RegexOptions.IgnoreCase).Trim()
             End If
 
         End If
