@@ -133,7 +133,7 @@ Friend Class ucPreviewFilteredData
             If Not Entity Is Nothing Then
                 LoadGridMatchFinder(Entity)
             ElseIf Not _Controller.IsDimensionalReportingTree Then
-                grdPreview.Rows.Clear()
+                grdPreview.DataSource = Nothing
             End If
             UpdateColumnWidths()
         Catch ex As Exception
@@ -178,7 +178,7 @@ Friend Class ucPreviewFilteredData
                 col.Width = avgWidth
                 col.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                 col.Resizable = DataGridViewTriState.True
-            ElseIf sHeader = GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "CompanyName") Then
+            ElseIf sHeader = GetResValue("WINUIREPTREE_PREVIEW_COMPANY", "Company") Then
                 col.Width = controlWidth * 0.32
             Else
                 col.Width = avgWidth
