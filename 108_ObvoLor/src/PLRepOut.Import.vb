@@ -293,6 +293,8 @@ Partial Public Class PLRepOut
                         ' stay on screen.
                         If frmImpRep.Cancelled Then
                             frmImpRep.Close()
+                            FileClose(intImportFileNum)
+                            SafeKillTempFile(strTempUnprotectedFileName, True)
                             'we have to genenerate this event because we raised the start progress bar
                             ' so we must shut it off because we turning on then
                             ShowSimpleProgress(-1, 0, 0, "")
@@ -303,7 +305,7 @@ Partial Public Class PLRepOut
                         If bool_CubeDefMode = True Then
                             ' In cube mode the name is only overridden when edited. Otherwise
                             ' strReportName keeps ForceImportName or stays empty.
-                            If udtReportInfo.Name <> frmImpRep.txtName.Text Then
+                            If StripOutName(udtReportInfo.Name) <> frmImpRep.txtName.Text Then
                                 strReportName = frmImpRep.txtName.Text
                             End If
                         Else
@@ -326,6 +328,8 @@ Partial Public Class PLRepOut
 
                         Else
                             frmImpRep.Close()
+                            FileClose(intImportFileNum)
+                            SafeKillTempFile(strTempUnprotectedFileName, True)
                             'we have to genenerate this event because we raised the start progress bar
                             ' so we must shut it off because we turning on then
                             ShowSimpleProgress(-1, 0, 0, "")
@@ -344,6 +348,8 @@ Partial Public Class PLRepOut
 
                             Else
                                 frmImpRep.Close()
+                                FileClose(intImportFileNum)
+                                SafeKillTempFile(strTempUnprotectedFileName, True)
                                 ' we have to genenerate this event because we raised the start progress bar
                                 ' so we must shut it off because we turning on then
                                 ShowSimpleProgress(-1, 0, 0, "")
@@ -527,8 +533,8 @@ Partial Public Class PLRepOut
                     ' at the top index. IDs and timestamps therefore stay at the same index.
                     If ReportsPastedIndex = -1 Then     'first time
                         ReportsPastedIndex = NewReportID
-                        ReDim intReportIDs(1)
-                        ReDim intReportDateTimeStampes(1)
+                        ReDim intReportIDs(0)
+                        ReDim intReportDateTimeStampes(0)
                         intReportsImported = 1
                     Else
                         intReportsImported = intReportsImported + 1
