@@ -58,6 +58,8 @@ Partial Public Class PLRepOut
 											varStripped = InputBox(GRES.INPUTBOX_IMPORTREPORT_CREATEREPORT_TEMPLATEEXISTS, GRES.INPUTBOX_TITLE_IMPORTREPORT_CREATEREPORT_TEMPLATEEXISTS, varStripped)
 											If Len(Trim(varStripped)) = 0 Then
 												CreateReport = -1
+												rst2.CancelUpdate()
+												rst2.Close()
 												Exit Function
 											Else
 												strTemplatePath = StripPathFromFile(strTemplatePath) & varStripped
@@ -101,6 +103,8 @@ Partial Public Class PLRepOut
 											varStripped = InputBox(GRES.INPUTBOX_IMPORTREPORT_CREATEREPORT_CUBEFILEEXISTS, GRES.INPUTBOX_TITLE_IMPORTREPORT_CREATEREPORT_CUBEFILEEXISTS, varStripped)
 											If Len(Trim(varStripped)) = 0 Then
 												CreateReport = -1
+												rst2.CancelUpdate()
+												rst2.Close()
 												Exit Function
 											Else
 												strHolder = StripPathFromFile(strHolder) & varStripped
@@ -235,13 +239,13 @@ Partial Public Class PLRepOut
 					rstNewCont.Fields(fld.Name).Value = Now
 				Case "prot_usage"
 					' A source value equal to this marker is replaced by CompanyName.
-					If fld.Value = "S~T+A@-M^-P?" Then
+					If MapNull(fld.Value, "") = "S~T+A@-M^-P?" Then
 						rstNewCont.Fields(fld.Name).Value = CompanyName
 					Else
 						rstNewCont.Fields(fld.Name).Value = fld.Value
 					End If
 				Case "prot_creator"
-					If fld.Value = "S~T+A@-M^-P?" Then
+					If MapNull(fld.Value, "") = "S~T+A@-M^-P?" Then
 						rstNewCont.Fields(fld.Name).Value = CompanyName
 					Else
 						rstNewCont.Fields(fld.Name).Value = fld.Value
@@ -326,6 +330,7 @@ Partial Public Class PLRepOut
 			' to be leveraged elsewhere in the PL SW.  Fix: Add code to replace ' with '' in any search for the name
 			rstExpression.Find(" name = '" & Replace(rstInExpression.Fields("Name").Value, "'", "''") & "'")
 			If rstExpression.EOF Then
+				rstExpression.Close()
 				Err.Raise(vbObjectError, , GRES.MSG_ERROR_MISSING_EXPRESSION_FOR_IMPORT(rstInExpression.Fields("Name").Value))
 			Else
 				' The export expression ID
@@ -346,6 +351,7 @@ Partial Public Class PLRepOut
 			End If
 		Loop
 		GenerateContainerMapIDs = aryIDs
+		rstExpression.Close()
 		rstExpression = Nothing
 	End Function
 	' Summary: Create the Container Collections for Parsing purposes.
