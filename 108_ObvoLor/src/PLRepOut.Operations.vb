@@ -249,7 +249,7 @@ Partial Public Class PLRepOut
             If IsArray(situations) Then
                 ReDim Preserve situations(UBound(situations, 1) + 1)
             Else
-                ReDim situations(1)
+                ReDim situations(0)
             End If
             situations(UBound(situations, 1)) = SourcePath & strFileEvaluated
             'move to the next file!!
@@ -257,6 +257,7 @@ Partial Public Class PLRepOut
         Loop
 
         'for each file run the import procedure
+        If Not IsArray(situations) Then Exit Function
         For i = LBound(situations, 1) To UBound(situations, 1)
             ' The test runs on the uppercased full path, so ".olx" and ".OLX" both match. These
             ' class flags keep the last file's values after the loop.
@@ -372,10 +373,10 @@ Partial Public Class PLRepOut
             TargetFile = SourceFile
 
             'replace the source extension with the target (book) extension
-            ExtensionPos = InStr(UCase(TargetFile), ".")
-            If ExtensionPos > 0 Then
-                ' InStr finds the first dot, so everything after it is replaced: "a.b.xl_" becomes
-                ' "a.xls".
+            ExtensionPos = InStrRev(UCase(TargetFile), ".")
+            If ExtensionPos > InStrRev(TargetFile, "\") Then
+                ' InStrRev finds the last dot, so only the extension is replaced: "a.b.xl_" becomes
+                ' "a.b.xls".
                 TargetFile = Left$(TargetFile, ExtensionPos - 1) & "." & DeafaultOutExtension
             End If
 
@@ -421,6 +422,7 @@ Partial Public Class PLRepOut
         FileHandle1 = FreeFile()
         ' Binary-mode positions start at 1, so the next seek to LOF + 1 places the cursor just
         ' past the last byte.
+        Try
         FileOpen(FileHandle1, SourceAndTargetFile, OpenMode.Binary)
         FileHandle2 = FreeFile()
         FileOpen(FileHandle2, SourceFile2, OpenMode.Binary)
@@ -447,6 +449,11 @@ Partial Public Class PLRepOut
             FileGet(FileHandle2, tmp, -1)
             FilePut(FileHandle1, tmp, -1)
         Next
+        Catch
+            If FileHandle2 > 0 Then FileClose(FileHandle2)
+            If FileHandle1 > 0 Then FileClose(FileHandle1)
+            Throw
+        End Try
 
         'close both files
         FileClose(FileHandle1)
