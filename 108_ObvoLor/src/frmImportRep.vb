@@ -64,6 +64,7 @@ Friend Class frmImportRep
 		End With
 		
 		frmI.Close()
+		frmI.Dispose()
 		frmI = Nothing
 		
 		Exit Sub
@@ -71,6 +72,10 @@ Friend Class frmImportRep
 cmdAdd_Click_Error: 
 		
 		sMsg = Err.Description
+		If Not frmI Is Nothing Then
+			frmI.Dispose()
+			frmI = Nothing
+		End If
 		MsgBox(GRES(sMsg), MsgBoxStyle.Exclamation, GRES.MSG_ERROR_TITLE_ADDINGIMPORTFOLDER)
 		
 	End Sub
