@@ -34,9 +34,13 @@ Public Module modSimpleStatus
                 .Value = Value
             End With
 
-            ' The percentage is taken against Max alone, ignoring Min. For example, Value 30 and
-            ' Max 120 give 25.
-            dblPercent = CInt(100 * (Value / Max))
+            ' The percentage is taken across the range from Min to Max. For example, Value 30,
+            ' Min 0 and Max 120 give 25. An empty range counts as complete.
+            If Max <> Min Then
+                dblPercent = CInt(100 * ((CDbl(Value) - Min) / (CDbl(Max) - Min)))
+            Else
+                dblPercent = 100
+            End If
 
             With frmSimpleStatus
                 ' The front label is sized to that percentage of the back label's width.
