@@ -412,7 +412,7 @@ Public Class SecurityManager
     End Function
 
     ''' <summary>
-    ''' A tenant with no accessors leaves lstUsers as Nothing, so Users is not assigned.
+    ''' A tenant with no accessors leaves lstUsers as Nothing, so Users is set to Nothing.
     ''' </summary>
     Private Sub LoadUsers(Optional ByVal TenantID As Long = -1)
         Dim lstTenantAccesors As ArrayList = Nothing
@@ -439,6 +439,8 @@ Public Class SecurityManager
                 For n As Integer = 0 To lstUsers.Count - 1
                     Users(n) = lstUsers(n).Name
                 Next
+            Else
+                Users = Nothing
             End If
 
         Catch ex As Exception
