@@ -1,5 +1,7 @@
 Option Explicit On
 
+Imports System.Collections.Generic
+
 Public Class CustomExcelSubtotaller
 
     Public Enum SubtotalPosition
@@ -38,9 +40,9 @@ Public Class CustomExcelSubtotaller
         '--------------------------------------------------------------------------------
 
         groupByColsC = groupByCols
-        ' The helper column is placed right after the used range's column count and is deleted at
+        ' The helper column is placed right after the used range's last column and is deleted at
         ' the end.
-        groupColField = workSheet.UsedRange.Columns.Count + 1
+        groupColField = workSheet.UsedRange.Column + workSheet.UsedRange.Columns.Count
 
 
         '--- Outermost nesting is the whole range
@@ -138,8 +140,12 @@ Public Class CustomExcelSubtotaller
                     End If
                 End With
             Next
-            ' The next level scans each run of equal values in this column across the whole range.
-            Coordutilstack = GetCoords(workSheet, col, beginRow, lastRow)
+            ' The next level scans each run of equal values in this column within each range of this level.
+            Dim nextCoords As New List(Of Coord)
+            For arrStackCnt = LBound(Coordutilstack) To UBound(Coordutilstack)
+                nextCoords.AddRange(CType(GetCoords(workSheet, col, Coordutilstack(arrStackCnt).StartRow, Coordutilstack(arrStackCnt).EndRow), Coord()))
+            Next
+            Coordutilstack = nextCoords.ToArray()
             stackPos = sortitemCnt - 1
         Next
         '--------------------------------------------------------------------------------
@@ -160,7 +166,7 @@ Public Class CustomExcelSubtotaller
         workSheet.Sort.SortFields.Add(Key:=workSheet.Range(GetXLCol(groupColField) & beginRow & ":" & GetXLCol(groupColField) & GetUsedRowsIncludingUnusedFirstRows(workSheet)), SortOn:=0, Order:=1, DataOption:=0)
         With workSheet.Sort
             .SetRange(workSheet.Range("A" & beginRow & ":" & GetXLCol(groupColField) & GetUsedRowsIncludingUnusedFirstRows(workSheet)))
-            .Header = 0
+            .Header = 2
             .MatchCase = False
             .Orientation = 1  'RowSorts
             .SortMethod = 1    '1 = xlPinYin  '2 = xlStroke
@@ -223,7 +229,7 @@ Public Class CustomExcelSubtotaller
                                 For Each subtotalCol As Long In subtotalCols
                                     ' SUBTOTAL(9, …) sums the range but skips other SUBTOTAL
                                     ' cells, so nested totals are not counted twice.
-                                    workSheet.Range(GetXLCol(subtotalCol) & SG_End - 1).Formula = "=SUBTOTAL(9," & GetXLCol(subtotalCol) & SG_Start & ":" & GetXLCol(subtotalCol) & (SG_End - 1) & ")"
+                                    workSheet.Range(GetXLCol(subtotalCol) & SG_End).Formula = "=SUBTOTAL(9," & GetXLCol(subtotalCol) & SG_Start & ":" & GetXLCol(subtotalCol) & (SG_End - 1) & ")"
                                 Next
                             End If
                         End If
@@ -237,7 +243,7 @@ Public Class CustomExcelSubtotaller
                     workSheet.Range(SG_Start & ":" & SG_End - 1).Group()
                     If Not subtotalCols Is Nothing Then
                         For Each subtotalCol As Long In subtotalCols
-                            workSheet.Range(GetXLCol(subtotalCol) & SG_End - 1).Formula = "=SUBTOTAL(9," & GetXLCol(subtotalCol) & SG_Start & ":" & GetXLCol(subtotalCol) & (SG_End - 1) & ")"
+                            workSheet.Range(GetXLCol(subtotalCol) & SG_End).Formula = "=SUBTOTAL(9," & GetXLCol(subtotalCol) & SG_Start & ":" & GetXLCol(subtotalCol) & (SG_End - 1) & ")"
                         Next
                     End If
                 End If
