@@ -81,7 +81,7 @@ Public Class ExpressionTokenizer
 
                 For Each innerOperand In lstOperandsInOrder
 
-                    If innerOperand <> operand Then
+                    If Not String.Equals(innerOperand, operand, StringComparison.CurrentCultureIgnoreCase) Then
 
                         If InStr(innerOperand, operand, CompareMethod.Text) > 0 Then
                             blnDuplicateFound = True
