@@ -118,7 +118,7 @@ Partial Public Class RDAExcelReportRenderer
                     i = i + 1
                     isStatIntervalBasedColumn = False
                     ' Rows that are not data rows stay empty in the written range.
-                    arrValues(i, 1) = vbEmpty
+                    arrValues(i, 1) = Nothing
                     If TypeOf (RSTRow) Is RowSetDataRow Then
                         If Not objRenderColumn.NativeColumnSetColumn Is Nothing AndAlso TypeOf (objRenderColumn.NativeColumnSetColumn) Is CalcColumn Then   ' Is Nothing can arise if user has moved a CalcColumn containing Variance settings from a group to an area 
                             ' for variance columns we will negate the value if storage type is percentage
