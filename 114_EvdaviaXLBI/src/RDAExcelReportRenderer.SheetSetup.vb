@@ -121,6 +121,7 @@ Partial Public Class RDAExcelReportRenderer
 
             If .Hidden Then
                 mobjSheetTarget.Columns(.ColumnNumber).ColumnWidth = 0
+                Exit Sub
             End If
 
 DoWidth:
