@@ -28,6 +28,7 @@ Partial Public Class RDAExcelReportRenderer
 		HeadingRow += intPageFieldRow
 
 		DataStartRow += intPageFieldRow
+		lngPrevPTStartRow = UsedRows + 8 + 2
 
 		mobjSheetTarget.Cells(lngHeadingRowStart + 1, mobjRenderCols.FirstVisibleColumn.ColumnNumber + 1).Value = mobjReportDef.PageField.Name
 		For intIndex As Integer = 0 To mlstPageFieldValues.Count - 1
@@ -97,6 +98,7 @@ Partial Public Class RDAExcelReportRenderer
 			ColumnValuesStartRow += lngPTRowCount
 
 			HorizontalGroupByColumnValuesRow += lngPTRowCount
+			lngHeadingRowStart += lngPTRowCount
 		End If
 
 		mobjWB.ShowPivotTableFieldList = False
