@@ -148,6 +148,7 @@ Partial Public Class RDAExcelReportRenderer
         For Each rowRST As RowSetRowBase In mobjRST.Rows
             If TypeOf rowRST Is RowSetCalcRow Then
                 fx1 = CType(rowRST, RowSetCalcRow).Calculation
+                useVariancePercent = False
                 If CType(rowRST, RowSetCalcRow).CustomDefaultNumberFormat IsNot Nothing Then
                     useVariancePercent = CType(rowRST, RowSetCalcRow).CustomDefaultNumberFormat Like "*%*"
                 End If
@@ -156,7 +157,7 @@ Partial Public Class RDAExcelReportRenderer
                     'This is in fact the row number in Excel, NOT the row index
                     fx1 = fx1.Replace("@" & mobjRST.Rows(i).RowCode & "@", "R" & DataStartRow + i & "C")
                 Next
-                fx1 = "IFERROR(" & fx1 & ", 0)"         ' Wrap error handling
+                fx1 = "IFERROR(" & If(Left(fx1, 1) = "=", Mid(fx1, 2), fx1) & ", 0)"         ' Wrap error handling
                 fx1 = IIf(Left(fx1, 1) <> "=", "=", "") & fx1                       'Excel requires an = at the start of all formulas (requirement of applyFormulas function), but top level functions also have an = sign, so we have to account for this.
                 ' Variance columns receive this plus-only form.
                 fx2 = MINUSTOPLUS(fx1)
@@ -191,7 +192,7 @@ Partial Public Class RDAExcelReportRenderer
                         fxVarNumFormat = col.CustomNumberFormat
 
                         'This only gets called if they are non-aggregated
-                        fxVarVal = "IFERROR(" & fxVarVal & ", 0)"         ' Wrap error handling
+                        fxVarVal = "IFERROR(" & If(Left(fxVarVal, 1) = "=", Mid(fxVarVal, 2), fxVarVal) & ", 0)"         ' Wrap error handling
                         For Each col2 As RDARenderColumn In mobjRenderCols.ColumnList
                             If col2 Is col OrElse col2.NativeColumnSetColumn Is Nothing Then Continue For
                             If col2.GroupSuffix <> col.GroupSuffix Then Continue For
@@ -201,7 +202,7 @@ Partial Public Class RDAExcelReportRenderer
                             ' "RC5".
                             fxVarVal = fxVarVal.Replace(col2.NativeColumnSetColumn.Name & col.GroupSuffix, "RC" & col2.ColumnNumber)
                         Next
-                        fxVarVal = IIf(Left(col.ValueCalc, 1) <> "=", "=", "") & fxVarVal       'Excel requires an = at the start of all formulas (requirement of applyFormulas function), but top level functions also have an = sign, so we have to account for this.
+                        fxVarVal = IIf(Left(fxVarVal, 1) <> "=", "=", "") & fxVarVal       'Excel requires an = at the start of all formulas (requirement of applyFormulas function), but top level functions also have an = sign, so we have to account for this.
 
                         If Not useVariancePercent Then
                             If fx2Range <> "" Then fx2Range &= LanguageSpecifics.GetRangeSeparator()
