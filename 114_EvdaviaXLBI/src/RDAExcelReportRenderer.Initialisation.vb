@@ -103,7 +103,7 @@ Partial Public Class RDAExcelReportRenderer
                                         Exit For
                                     End If
                                 Next
-                                If Not found Then
+                                If Not found AndAlso Not newRows.Exists(Function(r) r.ID = CType(element, RowSetRowBase).ID) Then
                                     newRows.Add(CType(element, RowSetRowBase))
                                     allFound = False
                                 End If
