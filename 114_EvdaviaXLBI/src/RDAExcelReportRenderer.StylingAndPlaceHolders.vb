@@ -363,6 +363,8 @@ Partial Public Class RDAExcelReportRenderer
                             Else
                                 sbResults.Append("")
                             End If
+                        ElseIf currentPlaceHolderValue Like "DETAIL_ACCOUNTATTRIB::*" Then
+                            sbResults.Append("@@" & currentPlaceHolderValue & "@@")
                         End If
                         currentPlaceHolderValue = ""
                     End If
@@ -387,7 +389,8 @@ Partial Public Class RDAExcelReportRenderer
                 strResults = Replace(strResults, "@@DETAIL_ACCOUNTATTRIB::" & sAttribName & "@@", """" & sAttribValue & """", 1, -1, CompareMethod.Text)
             Next
         End If
-        Return strResults
+        ' A detail attribute this row does not have yields no text.
+        Return RemovePlaceHoldersOfTypeFromCalculation("DETAIL_ACCOUNTATTRIB", strResults)
 
     End Function
 
