@@ -685,7 +685,7 @@ Public Class RenderColumns
         strUpToDateCalc = Replace(strUpToDateCalc, "|", "")
         strUpToDateCalc = objTokeniser.GetUntokenizedExpressionFromExpressionUsingCurrentTokens(strUpToDateCalc)
         'Prefix a minus sign if the CURRENT render column is a variance calculation
-        If Not renderColumn.NativeColumnSetColumn Is Nothing AndAlso TypeOf renderColumn.NativeColumnSetColumn Is CalcColumn AndAlso CType(renderColumn.NativeColumnSetColumn, CalcColumn).IsVariance Then strUpToDateCalc = "-XLG_SC*(" & strUpToDateCalc & ")"
+        If String.IsNullOrEmpty(recursiveCalc) AndAlso Not renderColumn.NativeColumnSetColumn Is Nothing AndAlso TypeOf renderColumn.NativeColumnSetColumn Is CalcColumn AndAlso CType(renderColumn.NativeColumnSetColumn, CalcColumn).IsVariance Then strUpToDateCalc = "-XLG_SC*(" & strUpToDateCalc & ")"
 
         Return strUpToDateCalc
     End Function
