@@ -35,7 +35,7 @@ Public Class RowGroupCoordinate
             Return mblnIsRawData
         End Get
         Set(Value As Boolean)
-            mblnIsRawData = False
+            mblnIsRawData = Value
         End Set
     End Property
 
