@@ -56,8 +56,8 @@ Public Class WhatIFAnalyzer
         objHeadR = mobjRepSheet.Range("XLGENIE_COLUMNHEADINGS_ROW")
 
 
-        ' The upper bound is a column count, not the last used column's index.
-        For iCol = objFirstCol.Column To mobjRepSheet.UsedRange.Columns.Count
+        ' The upper bound is the last used column's index.
+        For iCol = objFirstCol.Column To mobjRepSheet.UsedRange.Column + mobjRepSheet.UsedRange.Columns.Count - 1
             ' A column qualifies only when its XLG_WI_COL cell is filled and the template data row
             ' has a formula in it.
             If CStr(objCell.Cells(1, iCol).Value) <> "" Then
@@ -115,7 +115,7 @@ Public Class WhatIFAnalyzer
         Next
 
         'Add the last grouping.
-        If Not objGrping Is Nothing Then
+        If Not objGrping Is Nothing AndAlso objGrping.DataEndRow > objGrping.DataStartRow Then
             mlstGroupings.Add(objGrping)
         End If
     End Sub
