@@ -315,9 +315,9 @@ Module modRender
 					rangeName = Trim(rangeName)
 					delimiter = Mid(rvWork, posComma + 1)
 					delimiter = Trim(delimiter)
-					' Only single-quoted delimiters are unwrapped here. Example: "'; '" becomes ";
+					' Single-quoted and double-quoted delimiters are unwrapped here. Example: "'; '" becomes ";
 					' ".
-					If delimiter.StartsWith("'") And delimiter.EndsWith("'") Then
+					If (delimiter.StartsWith("'") And delimiter.EndsWith("'")) Or (delimiter.StartsWith("""") And delimiter.EndsWith("""")) Then
 						delimiter = Mid(delimiter, 2)
 						delimiter = Mid(delimiter, 1, Len(delimiter) - 1)
 					End If
@@ -346,7 +346,7 @@ Module modRender
 							' An empty distinct list is stored as a single space, so the name
 							' never refers to an empty string.
 							If String.IsNullOrEmpty(combinedStr) Then combinedStr = " "
-							workbook.Names(variableName).RefersToR1C1 = "=""" & combinedStr & """"
+							workbook.Names(variableName).RefersToR1C1 = "=""" & Replace(combinedStr, """", """""") & """"
 						End If
 					End If
 				End If
