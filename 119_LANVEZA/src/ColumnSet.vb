@@ -65,6 +65,8 @@ Public Class ColumnSet
 		If mblnLoadedFromWB = False And IO.File.Exists(mstrColSetXMLFile) Then
 			Me.LoadFromFile(mstrColSetXMLFile)
 		End If
+		' The sheet name given here, when there is one, is the sheet the raw columns are read from.
+		If Not String.IsNullOrEmpty(dataSheetName) Then mstrDataSheetName = dataSheetName
 
 
 		' Runs after loading so that stored columns keep their settings. Only raw columns whose
@@ -308,8 +310,8 @@ Public Class ColumnSet
 	Public Sub AddCalculatedColumn(calculatedColumn As CalcColumn)
 
 		Me.mlstCalcColumns.Add(calculatedColumn)
-		' Only columns added here get the listener. Columns assigned through the CalcColumns
-		' setter, including every column loaded by LoadFromString, do not.
+		' Columns added here and columns loaded by LoadFromString get the listener. Columns
+		' assigned directly through the CalcColumns setter do not.
 		AddHandler calculatedColumn.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
 
 	End Sub
@@ -339,9 +341,11 @@ Public Class ColumnSet
 			mblnLoadedFromWB = True
 		End If
 
-		' Runs after LoadFromString, so the first worksheet's name always replaces both the stored
-		' sourcesheet and the constructor's dataSheetName. Worksheets is 1-based.
-		mstrDataSheetName = workbook.Worksheets(1).Name
+		' Runs after LoadFromString. The first worksheet's name is used only when neither the stored
+		' sourcesheet nor the constructor's dataSheetName gives one. Worksheets is 1-based.
+		If String.IsNullOrEmpty(mstrDataSheetName) Then
+			mstrDataSheetName = workbook.Worksheets(1).Name
+		End If
 
 	End Sub
 
@@ -377,6 +381,9 @@ Public Class ColumnSet
 		' The setters copy into this instance's lists, so the deserialised instance is not kept.
 		Me.DataColumns = ColSet.DataColumns
 		Me.CalcColumns = ColSet.CalcColumns
+		For Each calc As CalcColumn In mlstCalcColumns
+			AddHandler calc.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
+		Next
 		Me.IdentifierColumns = ColSet.IdentifierColumns
 		Me.CommonReportVariables = ColSet.CommonReportVariables
 		Me.VirtualRows = ColSet.VirtualRows
