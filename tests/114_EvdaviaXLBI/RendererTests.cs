@@ -42,4 +42,30 @@ public class RendererTests
         Assert.Equal("4000", sheet.Range["A2"].Value);
         Assert.False(WorkbookInspector.WasWorksheetGeneratedByGenie(wb, sheet.Name));
     }
+
+    [Fact]
+    public void GlobalDistinctListIsAValidTextNameForADoubleQuotedDelimiter()
+    {
+        var wb = new Excel.Application().Workbooks.Add();
+        var sheet = (Excel.Worksheet)wb.Worksheets[1];
+        sheet.Range["A1"].Value = "Product";
+        sheet.Range["A2"].Value = "5\" Pipe";
+        sheet.Range["A3"].Value = "Valve";
+        sheet.Range["A4"].Value = "Valve";
+        sheet.Names.Add("Product", sheet.Range["A1:A4"]);
+        var columns = new ColumnSet { GlobalReportVariables = new[] { new ReportVariable { Name = "@@GLOBAL_PRODUCTS", Calculation = "DISTINCTLIST($$SOURCE.Product, \"; \")" } } };
+
+        modRender.SetUpGlobalNamedRangeReportVariables(wb, columns, sheet);
+
+        Assert.Equal("=\"5\"\" Pipe; Valve\"", wb.Names.Item("XLGENIE_GLOBAL_PRODUCTS").RefersTo);
+    }
+
+    [Fact]
+    public void RowCalculationWithOperandsDifferingOnlyInCaseIsRewritten()
+    {
+        // Row codes are matched case-sensitively, so R1 and r1 are two rows of one calculation.
+        var rewrite = System.Threading.Tasks.Task.Run(() => new ExpressionProcessor("R1-r1").ReplaceOperandWithValue("R1", "R12C[0]"));
+        Assert.True(rewrite.Wait(10000), "the tokenizer did not finish");
+        Assert.Equal("R12C[0]-r1", rewrite.Result);
+    }
 }
