@@ -427,11 +427,11 @@ Public Class Worksheet
 
             Dim dtTmp As DateTime = CType(oVal, DateTime)
             Dim dblDate As Double = dtTmp.ToOADate
-            oVal = dblDate.ToString
+            oVal = dblDate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Return <c r=<%= GetColumnNameFromInt(colIndex + 1) & rowNum %> s=<%= mobjWB.DateNumFmtId %>><v><%= oVal %></v></c>
 
         Else
-            Return <c r=<%= GetColumnNameFromInt(colIndex + 1) & rowNum %>><v><%= oVal.ToString %></v></c>
+            Return <c r=<%= GetColumnNameFromInt(colIndex + 1) & rowNum %>><v><%= Convert.ToString(oVal, System.Globalization.CultureInfo.InvariantCulture) %></v></c>
         End If
     End Function
 
