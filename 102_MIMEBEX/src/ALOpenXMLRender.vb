@@ -278,11 +278,11 @@ Public Class ALOpenXMLRender
             End If
         ElseIf System.Type.GetTypeCode(dataVal.GetType) = TypeCode.DateTime Then
             'turn the date value into a daynum format 
-            dataVal = CDate(dataVal).ToOADate.ToString
+            dataVal = CDate(dataVal).ToOADate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XAttribute(XName.[Get]("s", ""), mlngDatenumFmtId), New XElement(XName.[Get]("v", ""), dataVal))
             Return returnedXElm
         Else
-            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XElement(XName.[Get]("v", ""), dataVal.ToString))
+            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XElement(XName.[Get]("v", ""), Convert.ToString(dataVal, System.Globalization.CultureInfo.InvariantCulture)))
             Return returnedXElm
         End If
     End Function
@@ -306,11 +306,11 @@ Public Class ALOpenXMLRender
             End If
         ElseIf System.Type.GetTypeCode(val.GetType) = TypeCode.DateTime Then
             'turn the date value into a daynum format 
-            val = CDate(val).ToOADate.ToString
+            val = CDate(val).ToOADate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XAttribute(XName.[Get]("s", ""), mlngDatenumFmtId), New XElement(XName.[Get]("v", ""), val))
             Return returnedXElm
         Else
-            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XElement(XName.[Get]("v", ""), val.ToString))
+            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XElement(XName.[Get]("v", ""), Convert.ToString(val, System.Globalization.CultureInfo.InvariantCulture)))
             Return returnedXElm
         End If
 
