@@ -179,7 +179,9 @@ Module modExcelOpenXML
 
         Dim xmlSheet As New Xml.XmlDocument()
         sheetRelID = ""
-        xmlSheet.Load(gMainWorkbook.OXMLDocument.WorkbookPart.GetStream)
+        Using workbookStream As IO.Stream = gMainWorkbook.OXMLDocument.WorkbookPart.GetStream
+            xmlSheet.Load(workbookStream)
+        End Using
 
         Dim newNameTable As New Xml.NameTable
         Dim namespaceMgr As New Xml.XmlNamespaceManager(newNameTable)
@@ -194,7 +196,7 @@ Module modExcelOpenXML
         Dim xDoc As XDocument = Nothing
 
         Dim strExpr As String
-        strExpr = String.Format("//d:sheet[@{0}='{1}']", searchByWhichSheetAttribute, searchAttributeValue)
+        strExpr = String.Format("//d:sheet[@{0}={1}]", searchByWhichSheetAttribute, XPathLiteral(searchAttributeValue))
         Dim xmlNode As Xml.XmlNode = xmlSheet.SelectSingleNode(strExpr, namespaceMgr)
         If xmlNode IsNot Nothing Then
             Dim r_id As Xml.XmlAttribute = xmlNode.Attributes("r:id")
