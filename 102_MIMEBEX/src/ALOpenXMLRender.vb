@@ -91,7 +91,7 @@ Public Class ALOpenXMLRender
         nsmgr.AddNamespace("s", "http://schemas.openxmlformats.org/spreadsheetml/2006/main")
 
         'Re-write the RawData range to include all the rows in the data.
-        Dim selectQ As String = String.Format("//d:sheet[@name='{0}']", sheetName)
+        Dim selectQ As String = String.Format("//d:sheet[@name={0}]", XPathLiteral(sheetName))
 
         'Find the summaryPage sheet and get the relationship id to this
         Dim xn As XmlNode = workbookXmlDoc.SelectSingleNode(selectQ, nsmgr)
@@ -328,7 +328,7 @@ Public Class ALOpenXMLRender
         nsmgr.AddNamespace("d", "http://schemas.openxmlformats.org/spreadsheetml/2006/main")
 
         'Re-write the RawData range to include all the rows in the data.
-        Dim selectQ As String = String.Format("//d:sheet[@name='{0}']", sheetName)
+        Dim selectQ As String = String.Format("//d:sheet[@name={0}]", XPathLiteral(sheetName))
 
         'get the workbook xml
         Dim xn As XmlNode = wkbkDoc.SelectSingleNode(selectQ, nsmgr)

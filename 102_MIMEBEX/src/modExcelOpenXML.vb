@@ -213,7 +213,7 @@ Module modExcelOpenXML
 
     End Function
 
-    Private Function XPathLiteral(ByVal value As String) As String
+    Friend Function XPathLiteral(ByVal value As String) As String
         If Not value.Contains("'") Then Return "'" & value & "'"
         If Not value.Contains("""") Then Return """" & value & """"
         Return "concat('" & value.Replace("'", "', ""'"", '") & "')"
