@@ -7,7 +7,7 @@ Friend Class LangResource
         Dim dllResource = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
 
         If dllResource Is Nothing = False Then
-            Dim getResource = dllResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, dllResource, New [Object]() {key, defaultValue}).ToString()
+            Dim getResource = dllResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, dllResource, New [Object]() {key, defaultValue})
 
             If getResource Is Nothing = False Then
                 Return getResource.ToString()
