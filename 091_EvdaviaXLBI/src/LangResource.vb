@@ -10,7 +10,7 @@ Friend Class LangResource
 		If Not objGlobal Is Nothing Then
 			' Late-bound call, so the shared object only needs a public GetResValue taking the
 			' key and the default.
-			Dim objValue As Object = objGlobal.GetType.InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, objGlobal, New Object() {key, defaultValue}).ToString
+			Dim objValue As Object = objGlobal.GetType.InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, objGlobal, New Object() {key, defaultValue})
 			If Not objValue Is Nothing Then GetResValue = objValue.ToString Else GetResValue = ""
 		Else
 			' With no shared object the default text is returned unchanged.
