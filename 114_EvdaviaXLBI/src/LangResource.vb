@@ -5,7 +5,7 @@ Friend Class LangResource
         Dim linkDesignerObject As Object = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
 
         If Not linkDesignerObject Is Nothing Then
-            Dim [string] As Object = linkDesignerObject.GetType().InvokeMember("GetResValue", Reflection.BindingFlags.InvokeMethod, Nothing, linkDesignerObject, New Object() {key, defaultValue}).ToString()
+            Dim [string] As Object = linkDesignerObject.GetType().InvokeMember("GetResValue", Reflection.BindingFlags.InvokeMethod, Nothing, linkDesignerObject, New Object() {key, defaultValue})
             If [string] IsNot Nothing Then
                 Return [string].ToString()
             End If
