@@ -9,7 +9,7 @@ namespace Evdavia.NET.Publishing
             object globalLanguageResource = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
             if (globalLanguageResource != null)
             {
-                object tempVal = globalLanguageResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, globalLanguageResource, new object[]{key, defaultValue}).ToString();
+                object tempVal = globalLanguageResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, globalLanguageResource, new object[]{key, defaultValue});
                 if ((tempVal != null))
                 {
                     return tempVal.ToString();
