@@ -17,9 +17,9 @@ namespace Evdavia.NET.ReportingTrees
 			object objRes = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
 			if (objRes != null)
 			{
-				string strTemp = objRes.GetType().InvokeMember("GetResValue", 
+				object strTemp = objRes.GetType().InvokeMember("GetResValue", 
 					System.Reflection.BindingFlags.InvokeMethod, 
-					null, objRes, new object[] {key, defaultValue}).ToString();
+					null, objRes, new object[] {key, defaultValue});
 				//return the string from Globalized DLL.
 				if (strTemp != null)
 				{
