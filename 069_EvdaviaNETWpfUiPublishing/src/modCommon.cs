@@ -17,7 +17,7 @@ namespace Evdavia.NET.WpfUi.Publishing
             object objLangSync = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
             if (objLangSync != null)
             {
-                string strLangValue = objLangSync.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, objLangSync, new object[] { key, defaultValue }).ToString();
+                object strLangValue = objLangSync.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, objLangSync, new object[] { key, defaultValue });
                 if (strLangValue != null)
                     return strLangValue.ToString();
                 else
