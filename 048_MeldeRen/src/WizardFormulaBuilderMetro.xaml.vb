@@ -85,7 +85,7 @@ Public Class WizardFormulaBuilderMetro
       End If
 
       'Added to work around issue with components with the same name when using FindName
-      gRndRandom = New Random(TimeOfDay.Second + TimeOfDay.Minute)
+      gRndRandom = New Random()
 
 
 
@@ -765,12 +765,19 @@ Public Class WizardFormulaBuilderMetro
 
   End Sub
 
+  Private Sub txtValue_PreviewTextInput(sender As Object, e As TextCompositionEventArgs) Handles txtValue.PreviewTextInput
+    ' A digit key can type a symbol, depending on Shift and the keyboard layout, so the typed
+    ' text is checked too.
+    If Not (e.Text.Length = 1 AndAlso (Char.IsDigit(e.Text(0)) OrElse e.Text = "." OrElse e.Text = ",")) Then e.Handled = True
+  End Sub
+
   Private Sub btnAddValue_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnAddValue.Click
 
     Dim lStrValue As String
     Dim lTbNewValue As ToggleButton
 
     lStrValue = txtValue.Text
+    If String.IsNullOrEmpty(lStrValue) Then Exit Sub
 
     lTbNewValue = New ToggleButton
     lTbNewValue.Content = lStrValue
