@@ -526,7 +526,7 @@ Public Class WizardFormulaBuilder
         mcMain.GoToMessageMode(Message)
         mcMain.IsHitTestVisible = True
         mcMain.Tag = "Message"
-        Dim aAnim As New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+        Dim aAnim As New DoubleAnimation(1, TimeSpan.FromSeconds(1))
         mcMain.BeginAnimation(OpacityProperty, aAnim)
     End Sub
 
@@ -534,7 +534,7 @@ Public Class WizardFormulaBuilder
         mcMain.GoToInputMode(Message)
         mcMain.IsHitTestVisible = True
         mcMain.Tag = "Input"
-        Dim aAnim As New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+        Dim aAnim As New DoubleAnimation(1, TimeSpan.FromSeconds(1))
         mcMain.BeginAnimation(OpacityProperty, aAnim)
         mcMain.tbInput.Focus()
     End Sub

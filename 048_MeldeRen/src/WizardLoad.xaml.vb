@@ -152,7 +152,7 @@ Partial Public Class WizardLoad
     rectBlockerMessage.Visibility = Windows.Visibility.Visible
 
     ' Perform animations
-    Dim daShow As New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+    Dim daShow As New DoubleAnimation(1, TimeSpan.FromSeconds(1))
     ' The animation holds its end value, which overrides any Opacity set directly, so HideQuestion
     ' has to animate it back.
     qcMain.BeginAnimation(UIElement.OpacityProperty, daShow)

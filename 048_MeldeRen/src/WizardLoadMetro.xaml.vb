@@ -99,9 +99,7 @@ Partial Public Class WizardLoadMetro
 
     rectBlockerMessage.Visibility = Visibility.Visible
 
-    ' Opacity draws as fully opaque from 1, so with a target of 100 the visible fade takes roughly
-    ' the first hundredth of the second.
-    Dim oAnimation As DoubleAnimation = New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+    Dim oAnimation As DoubleAnimation = New DoubleAnimation(1, TimeSpan.FromSeconds(1))
     qcMain.BeginAnimation(UIElement.OpacityProperty, oAnimation)
   End Sub
 
@@ -170,7 +168,7 @@ Partial Public Class WizardLoadMetro
 
     rectBlockerMessage.Visibility = Visibility.Visible
 
-    Dim oAnimation As DoubleAnimation = New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+    Dim oAnimation As DoubleAnimation = New DoubleAnimation(1, TimeSpan.FromSeconds(1))
     mcMain.BeginAnimation(UIElement.OpacityProperty, oAnimation)
   End Sub
 
@@ -181,7 +179,7 @@ Partial Public Class WizardLoadMetro
 
     rectBlockerMessage.Visibility = Visibility.Visible
 
-    Dim oAnimation As DoubleAnimation = New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+    Dim oAnimation As DoubleAnimation = New DoubleAnimation(1, TimeSpan.FromSeconds(1))
     mcMain.BeginAnimation(UIElement.OpacityProperty, oAnimation)
   End Sub
 

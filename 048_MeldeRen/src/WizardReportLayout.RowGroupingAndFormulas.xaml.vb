@@ -608,7 +608,7 @@ Partial Public Class WizardReportLayout
         ToggleButtonsEnabled()
         gridBottomLeftButtons.IsEnabled = False
 
-        Dim daAppear As New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+        Dim daAppear As New DoubleAnimation(1, TimeSpan.FromSeconds(1))
         qcMain.BeginAnimation(UIElement.OpacityProperty, daAppear)
 
     End Sub
@@ -682,7 +682,7 @@ Partial Public Class WizardReportLayout
         ToggleButtonsEnabled()
         gridBottomLeftButtons.IsEnabled = False
 
-        Dim daAppear As New DoubleAnimation(100, TimeSpan.FromSeconds(1))
+        Dim daAppear As New DoubleAnimation(1, TimeSpan.FromSeconds(1))
         mcMain.BeginAnimation(UIElement.OpacityProperty, daAppear)
 
     End Sub
