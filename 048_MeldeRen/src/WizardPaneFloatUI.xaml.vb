@@ -45,6 +45,7 @@ Partial Public Class WizardPaneFloatUI
     ''' </summary>
     Dim textBlockAnimateInterval As Double = 0.5
     Dim gDTTextAnimator As DispatcherTimer
+    Dim introCompletedHandler As EventHandler = AddressOf IntroPane_Completed
 
     Public Sub StartAnimateLoadingText()
         gDTTextAnimator = New DispatcherTimer()
@@ -104,7 +105,8 @@ Partial Public Class WizardPaneFloatUI
 
     Private Sub RunIntroPane()
         Dim story As Storyboard = CType(Resources("IntroPane"), Storyboard)
-        AddHandler story.Completed, AddressOf IntroPane_Completed
+        RemoveHandler story.Completed, introCompletedHandler
+        AddHandler story.Completed, introCompletedHandler
         story.Begin(Me)
     End Sub
 
