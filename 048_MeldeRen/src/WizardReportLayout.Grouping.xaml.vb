@@ -38,8 +38,10 @@ Partial Public Class WizardReportLayout
 
         If Custom Then
             btnGroupingCustom.Tag = "X"
+            btnGroupingCustom.IsChecked = True
         Else
             btnGrouping.Tag = "X"
+            btnGrouping.IsChecked = True
         End If
 
         AnimateBorderGrouping(True, Custom)

@@ -241,8 +241,10 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub OpenBorderGrouping(Custom As Boolean)
         If Custom = True Then
             btnGroupingCustom.Tag = "X"
+            btnGroupingCustom.IsChecked = True
         Else
             btnGrouping.Tag = "X"
+            btnGrouping.IsChecked = True
         End If
         ' The blocker is shown only for the period grouping panel. The quarters panel opens
         ' without it.
@@ -261,8 +263,10 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub OpenBorderGroupingQ(Custom As Boolean)
         If Custom = True Then
             btnQuartersCustom.Tag = "X"
+            btnQuartersCustom.IsChecked = True
         Else
             btnQuarters.Tag = "X"
+            btnQuarters.IsChecked = True
         End If
         AnimateBorderGroupingQ(True, Custom)
     End Sub
