@@ -546,7 +546,7 @@ Partial Public Class WizardReportLayoutMetro
             Dim arg As cReportOptionItemDataMetro = DirectCast(DirectCast(e.OriginalSource, Button).DataContext, cReportOptionItemDataMetro)
 
             If arg.LookupType = ParameterLookup.LookupTypes.ReportingTreeLookup Then
-                Dim frmIS As New frmInputSelect(GetTreeNamesList(), GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
+                Using frmIS As New frmInputSelect(GetTreeNamesList(), GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
                 frmIS.ShowDialog()
                 If frmIS.DialogResult = System.Windows.Forms.DialogResult.OK Then
                     Dim repUnit As ReportTreeEntity = GetUserSelectedReportTreeUnit(frmIS.InputValue)
@@ -556,6 +556,7 @@ Partial Public Class WizardReportLayoutMetro
                         arg.Save(GetReportingTreeUnitPathText(repUnit))
                     End If
                 End If
+                End Using
 
             Else
                 If arg.LookupData Is Nothing Then
