@@ -109,8 +109,8 @@ Partial Public Class WizardReportLayout
         gLstGroupMarkersIndex = New List(Of Integer)
         For Each col In DataSource.DataColumns
             Dim strTemp As String = col.Name
-            ' Names shorter than two characters make Substring throw.
-            If strTemp.Substring(strTemp.Length - 2).Contains("12") Then
+            ' Names shorter than two characters cannot end in "12".
+            If strTemp.EndsWith("12", System.StringComparison.Ordinal) Then
                 Dim strGroupMarker As String = strTemp.Substring(0, strTemp.Length - 2)
                 gLstGroupMarkers.Add(strGroupMarker)
             ElseIf strTemp.Contains("_12_") Then
