@@ -49,6 +49,7 @@ Public Class fmWizard
     Private Sub tTopMost_Tick(ByVal sender As Object, ByVal e As EventArgs)
         'timer tick event
         DirectCast(sender, Timer).Enabled = False
+        DirectCast(sender, Timer).Dispose()
         ' The timer is disabled first so that it fires only once.
         Me.TopMost = False
         sender = Nothing
