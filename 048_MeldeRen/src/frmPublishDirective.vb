@@ -189,6 +189,7 @@ Public Class frmPublishDirective
     Private Sub tTopMost_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         'This function is called when the time expires
         DirectCast(sender, Timer).Enabled = False
+        DirectCast(sender, Timer).Dispose()
         Me.TopMost = False
         sender = Nothing
     End Sub
