@@ -56,6 +56,7 @@ Public Class frmSetupDist
     Private Sub tTopMost_Tick(sender As Object, e As EventArgs)
         ' Disabled first so each timer ticks only once.
         DirectCast(sender, Timer).Enabled = False
+        DirectCast(sender, Timer).Dispose()
         Me.TopMost = False
         sender = Nothing
     End Sub
