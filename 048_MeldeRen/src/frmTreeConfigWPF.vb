@@ -66,6 +66,7 @@ Public Class frmTreeConfigWPF
     Private Sub tTopMost_Tick(sender As Object, e As EventArgs)
         ' Disable the timer first so the tick fires only once.
         CType(sender, Timer).Enabled = False
+        CType(sender, Timer).Dispose()
         Me.TopMost = False
         sender = Nothing
     End Sub
