@@ -91,6 +91,7 @@ Friend Class frmTreeConfigWPF
     Private Sub tTopMost_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The timer disables itself on its first tick, so TopMost is only reset once.
         CType(sender, System.Windows.Forms.Timer).Enabled = False
+        CType(sender, System.Windows.Forms.Timer).Dispose()
         TopMost = False
         sender = Nothing
     End Sub
