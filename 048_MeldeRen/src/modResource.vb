@@ -190,6 +190,7 @@ Module modResource
                     ' Cleared only once the file parses, so a failed load keeps the previous local
                     ' strings.
                     _resourceListLocal.Clear()
+                    ret = True
                     For row As Integer = LBound(ResDes, 1) To UBound(ResDes, 1)
                         Dim r As New ResourceItem
                         For col As Integer = LBound(ResDes, 2) To UBound(ResDes, 2)
