@@ -214,6 +214,7 @@ Friend Class LangResource
                         ' The list is cleared only after the file is read as an array, so a failed
                         ' read keeps the strings already loaded.
                         _resourceList.Clear()
+                        SuccessResult = True
 
                         ' Each row gives type, key and value in columns 0, 1 and 2. Extra columns
                         ' are ignored, and missing ones leave those fields Nothing.
