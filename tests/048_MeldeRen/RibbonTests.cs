@@ -149,6 +149,22 @@ namespace MeldeRen.Tests
         }
 
         [Fact]
+        public void Metadata_path_of_a_wizard_workbook_that_was_closed_is_empty()
+        {
+            OpenReport();
+            var old = addIn.WorkbookName;
+            try
+            {
+                addIn.WorkbookName = Path.GetFileName(file);
+                Assert.NotEqual("", modReportingTrees.GetMetaDataPath(false));
+                addIn.WorkbookName = "closed-" + Guid.NewGuid().ToString("N") + ".xlsx";
+                Assert.Equal("", modReportingTrees.GetMetaDataPath(false));
+                Assert.Equal("", modReportingTrees.GetReportingTreesPath2());
+            }
+            finally { addIn.WorkbookName = old; }
+        }
+
+        [Fact]
         public void Reporting_trees_and_publishing_stop_at_their_wpf_forms()
         {
             foreach (var button in new[] { ribbon.btnReportingTrees, ribbon.btnPublishing })
