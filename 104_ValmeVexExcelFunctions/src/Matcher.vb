@@ -413,12 +413,11 @@ Class Matcher
         tmpstr = tmpstr.Replace("-", "")
 
         For Each c As Char In _caseinsensitivealphabetrankhash.Keys
-            ' Each letter becomes the decimal code of its upper-case form, with a leading zero
-            ' when its rank is below 10. So A-J become three digits ("A" and "a" both give "065")
-            ' and K-Z become two ("K" gives "75"). Other characters are left for the parse below.
-            frompatternstr = frompatternstr.Replace(c.ToString(), If(_caseinsensitivealphabetrankhash.Item(c) < 10, "0", "") + _asciicharscaseinsensitivehash.Item(c).ToString())
-            topatternpstr = topatternpstr.Replace(c.ToString(), If(_caseinsensitivealphabetrankhash.Item(c) < 10, "0", "") + _asciicharscaseinsensitivehash.Item(c).ToString())
-            tmpstr = tmpstr.Replace(c.ToString(), If(_caseinsensitivealphabetrankhash.Item(c) < 10, "0", "") + _asciicharscaseinsensitivehash.Item(c).ToString())
+            ' Each letter becomes the two-digit decimal code of its upper-case form ("A" and "a"
+            ' both give "65"). Other characters are left for the parse below.
+            frompatternstr = frompatternstr.Replace(c.ToString(), _asciicharscaseinsensitivehash.Item(c).ToString())
+            topatternpstr = topatternpstr.Replace(c.ToString(), _asciicharscaseinsensitivehash.Item(c).ToString())
+            tmpstr = tmpstr.Replace(c.ToString(), _asciicharscaseinsensitivehash.Item(c).ToString())
         Next
 
         ' Mapping letters lengthens the strings by different amounts, so the lengths are checked
@@ -430,8 +429,8 @@ Class Matcher
         End If
 
         ' Only the leading part of the code, as long as the mapped upper bound, is compared, which
-        ' makes this a prefix test. Example: from "A?" gives "0650", to "A?" gives "0659", and
-        ' "a5x" gives "065588", which is cut to "0655"; 655 lies in 650 to 659.
+        ' makes this a prefix test. Example: from "A?" gives "650", to "A?" gives "659", and
+        ' "a5x" gives "65588", which is cut to "655"; 655 lies in 650 to 659.
         tmpstr = tmpstr.Substring(0, topatternpstr.Length)
 
         Dim tmpstrnumeric As UInt64 = 0
