@@ -47,7 +47,7 @@ Class StringResourceTable
             val = val.Replace("\r", vbCr)
 
             If replacePlaceHoldersWithValues IsNot Nothing Then
-                For i = 0 To replacePlaceHoldersWithValues.Length - 1
+                For i = replacePlaceHoldersWithValues.Length - 1 To 0 Step -1
 
                     ' Placeholders are one-based: element 0 replaces %1, element 1 replaces %2.
                     val = val.Replace("%" & CStr(i + 1), replacePlaceHoldersWithValues(i))
