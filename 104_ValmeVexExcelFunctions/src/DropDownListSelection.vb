@@ -270,8 +270,8 @@ Public Class DropDownListSelection
     Private Sub lstItems_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles lstItems.DrawItem
         Dim index As Integer = e.Index
         With e.Graphics
-            .DrawRectangle(New Pen(Color.Black), e.Bounds)
-            .DrawString(lstItems.Items(e.Index).ToString(), e.Font, New SolidBrush(Color.Black), e.Bounds, StringFormat.GenericDefault)
+            .DrawRectangle(Pens.Black, e.Bounds)
+            .DrawString(lstItems.Items(e.Index).ToString(), e.Font, Brushes.Black, e.Bounds, StringFormat.GenericDefault)
             e.DrawFocusRectangle() 'draws a rectangle for the focused item
         End With
     End Sub
