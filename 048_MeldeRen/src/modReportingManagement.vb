@@ -90,12 +90,12 @@ Public Module modReportingManagement
         If rptTreeEnt.DistributionDirective Is Nothing Then Exit Sub
         If rptTreeEnt.DistributionDirective.ToLower.Contains(dirtveName.ToLower) Then
             Dim escapedName As String = Regex.Escape(dirtveName)
-            If Regex.IsMatch(rptTreeEnt.DistributionDirective, "; " + escapedName, RegexOptions.IgnoreCase) Then
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "; " + escapedName, "", RegexOptions.IgnoreCase).Trim()
-            ElseIf Regex.IsMatch(rptTreeEnt.DistributionDirective, escapedName + ";", RegexOptions.IgnoreCase) Then
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, escapedName + ";", "", RegexOptions.IgnoreCase).Trim()
+            If Regex.IsMatch(rptTreeEnt.DistributionDirective, "; " + escapedName + "(?=\s*;|\s*$)", RegexOptions.IgnoreCase) Then
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "; " + escapedName + "(?=\s*;|\s*$)", "", RegexOptions.IgnoreCase).Trim()
+            ElseIf Regex.IsMatch(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "\s*;", RegexOptions.IgnoreCase) Then
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "\s*;", "", RegexOptions.IgnoreCase).Trim()
             Else
-                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, escapedName, "", RegexOptions.IgnoreCase).Trim()
+                rptTreeEnt.DistributionDirective = Regex.Replace(rptTreeEnt.DistributionDirective, "(?<=^|;\s*)" + escapedName + "(?=\s*$)", "", RegexOptions.IgnoreCase).Trim()
             End If
         End If
     End Sub
