@@ -50,8 +50,14 @@ Public Module modCommon
         End Try
     End Sub
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub AssignBitmapToFormIcon(ByVal bmp As Drawing.Bitmap, ByRef theForm As Form)
-        theForm.Icon = Icon.FromHandle(bmp.GetHicon)
+        Dim hIcon As IntPtr = bmp.GetHicon
+        Using bmpIcon As Icon = Icon.FromHandle(hIcon)
+            theForm.Icon = CType(bmpIcon.Clone(), Icon)
+        End Using
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
     End Sub
 
     ''' <summary>
