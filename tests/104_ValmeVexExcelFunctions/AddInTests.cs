@@ -144,4 +144,52 @@ public class AddInTests
         Assert.Throws<Exception>(() => reloaded.GetAccountSet("Payroll"));
         Directory.Delete(meta, true);
     }
+
+    const BindingFlags AnyStatic = BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Static;
+
+    [Fact]
+    public void DrillDownCountsEachGLFunctionCallOnceBesideANameThatStartsLikeIt()
+    {
+        // Mono cannot list the WPF types of every loaded assembly, so the list of drillable functions is
+        // taken from the reporting functions' own class, as the add-in's scan finds it there.
+        var names = typeof(Lorvovia.ExcelFunctions.LorvoviaFunctions).GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.DeclaredOnly)
+            .Where(m => m.IsDefined(typeof(CanDrillDownToBalanceAttribute), false)).Select(m => m.Name).ToList();
+        typeof(FinancialReportingBase).GetField("mlstDrillDownToBalancesFunctions", AnyStatic).SetValue(null, names);
+        var count = typeof(FinancialReportingBase).GetMethod("GetFormulaDrillDownToBalanceSupportedGLFunctionCount", AnyStatic);
+        Assert.Equal(1, count.Invoke(null, new object[] { "=GLActualPrior*2+GLActual(\"4000\",\"2024\",\"1\",\"01\")" }));
+        Assert.Equal(2, count.Invoke(null, new object[] { "=GLBudgetYTD(\"4000\")-GLBudget(\"4000\")" }));
+    }
+
+    [Fact]
+    public void StringResourceFillsTenPlaceholdersAndMarksAMissingResource()
+    {
+        var values = new[] { "a", "b", "c", "d", "e", "f", "g", "h", "i", "j" };
+        var table = (Dictionary<string, string>)typeof(IntegratedStringResourceTable).GetField("_stringtable", AnyStatic).GetValue(null);
+        var addInType = typeof(ThisAddIn).Assembly.GetType("ValmeVex.ExcelFunctions.StringResourceTable");
+        var addInTable = (Dictionary<string, string>)addInType.GetField("_stringtable", AnyStatic).GetValue(null);
+        table["TEST_TEN_PLACEHOLDERS"] = addInTable["TEST_TEN_PLACEHOLDERS"] = "%1-%10";
+        try
+        {
+            Assert.Equal("a-j", IntegratedStringResourceTable.GetStringByResourceID("test_ten_placeholders", values));
+            Assert.Equal("a-j", addInType.GetMethod("GetStringByResourceID", AnyStatic).Invoke(null, new object[] { "test_ten_placeholders", values }));
+        }
+        finally { table.Remove("TEST_TEN_PLACEHOLDERS"); addInTable.Remove("TEST_TEN_PLACEHOLDERS"); }
+        Assert.Equal("MISSING RESOURCE: NO_SUCH_RESOURCE", IntegratedStringResourceTable.GetStringByResourceID("No_Such_Resource"));
+    }
+
+    [Fact]
+    public void ReportingTreesAreEnabledByASkinFileThatStartsWithAnXmlDeclaration()
+    {
+        string sdk = Path.Combine(Path.GetTempPath(), "sdk-" + Guid.NewGuid().ToString("N"));
+        string skin = Path.Combine(sdk, "BIRES", "SKIN");
+        Directory.CreateDirectory(skin);
+        File.WriteAllText(Path.Combine(skin, "Theme.xaml"), "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
+            "<ResourceDictionary xmlns=\"http://schemas.microsoft.com/winfx/2006/xaml/presentation\" xmlns:x=\"http://schemas.microsoft.com/winfx/2006/xaml\" xmlns:system=\"clr-namespace:System;assembly=mscorlib\">" +
+            "<system:String x:Key=\"UseReportingTrees\">TRUE</system:String></ResourceDictionary>");
+        var infoType = typeof(ThisAddIn).Assembly.GetType("ValmeVex.ExcelFunctions.ExcelFunctionsWorkbookInfo");
+        var info = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(infoType);
+        var enabled = infoType.GetMethod("IsReportingTreesEnabled", BindingFlags.NonPublic | BindingFlags.Instance);
+        Assert.Equal(true, enabled.Invoke(info, new object[] { sdk }));
+        Directory.Delete(sdk, true);
+    }
 }
