@@ -10,13 +10,13 @@ Namespace ValmeVex.ExcelFunctions.Financial.GLPeriod
 
 
             Dim tokenList As New List(Of IToken)
-            Dim chars() As Char = GLLink.ToCharArray
             Dim pToken As IToken
             Dim toadvancebyiffound As Integer = 0
 
             If String.IsNullOrEmpty(GLLink) Then
                 Return tokenList
             End If
+            Dim chars() As Char = GLLink.ToCharArray
 
             ' Every character starts some token, because InvalidChars takes whatever the others
             ' refuse, so the advance is at least 1. An advance of 0 would leave i in place and
