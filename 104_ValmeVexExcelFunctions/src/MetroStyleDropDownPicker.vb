@@ -397,7 +397,7 @@ Friend Class MetroStyleDropDownPicker
                         End If
                     Next
 
-                    strAbbreviation = strItem.Substring(0, intLastTrimmed) & "..."
+                    strAbbreviation = strItem.Substring(0, intLastTrimmed + 1) & "..."
 
                     mlbxItems.AddRow2(strItem, strAbbreviation, Guid.NewGuid.ToString, "", False)
 
