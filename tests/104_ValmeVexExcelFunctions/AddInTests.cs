@@ -119,6 +119,15 @@ public class AddInTests
         Assert.Equal(1.0, expr.Evaluate(op => CountMatches(op, accounts)));
     }
 
+    [Fact]
+    public void GLLinkGroupHoldingAnInnerGroupEndsAtItsOwnBracket()
+    {
+        var values = new Dictionary<string, double> { ["1000-00"] = 1, ["4000-00"] = 10, ["4500-10"] = 100, ["5000-00"] = 1000, ["6000-00"] = 10000 };
+        var expr = new GLLinkExpression("1000-00 - (4000-00 + (4500-10 - 5000-00)) + 6000-00");
+        Assert.True(expr.IsValid);
+        Assert.Equal(10891.0, expr.Evaluate(op => values[op.Text]));
+    }
+
     [Theory]
     [InlineData("(4000-00 + 1000-00")]
     [InlineData("4000-00 TO")]
@@ -127,6 +136,18 @@ public class AddInTests
         var expr = new GLLinkExpression(link);
         Assert.False(expr.IsValid);
         Assert.ThrowsAny<Exception>(() => expr.Evaluate(op => 0));
+    }
+
+    [Fact]
+    public void StringResourceFileKeepsEmptyAndQuoteLedValues()
+    {
+        string file = Path.GetTempFileName();
+        File.WriteAllText(file, "EMPTY,\"\",x\nQUOTED,\"\"\"Total\"\" of %1\"\n");
+        var strings = new StringResourceLoader().GetStringsFromCSVResourceFile(file);
+        File.Delete(file);
+        Assert.Equal(new[] { "EMPTY", "QUOTED" }, strings.Select(s => s.Key));
+        Assert.Equal("", strings[0].Value);
+        Assert.Equal("\"Total\" of %1", strings[1].Value);
     }
 
     [Fact]
