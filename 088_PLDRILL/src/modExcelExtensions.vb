@@ -670,7 +670,7 @@ oSheet = oBook.Worksheets(sSheet)
 Else
 oSheet = oBook.ActiveSheet
 End If
-If InStr(strDestRange, "!R") <> 0 Then
+If InStr(strDestRange, "!") <> 0 AndAlso Mid(strDestRange, InStr(strDestRange, "!") + 1) Like "R#*C#*" AndAlso Not Mid(strDestRange, InStr(strDestRange, "!") + 1) Like "*[!0-9RC]*" Then
 strDestRange = Mid(strDestRange, InStr(strDestRange, "!") + 1)
 lRowDest = Mid(strDestRange, InStr(strDestRange, "R") + 1, InStr(strDestRange, "C") - (InStr(strDestRange, "R") + 1))
 lColDest = Mid(strDestRange, InStr(strDestRange, "C") + 1)
