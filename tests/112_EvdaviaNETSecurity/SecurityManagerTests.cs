@@ -51,6 +51,20 @@ namespace Evdavia.NET.Security.Tests
         }
 
         [Fact]
+        public void ATenantWithoutUsersListsNoneAfterAnotherTenant()
+        {
+            using (var repo = new Repository())
+            {
+                var sm = new SecurityManager(repo.ConnectionString);
+                sm.EnsureTenant("T1");
+                sm.EnsureTenant("T2");
+                sm.CreateUser("erin", "Users", "", "T1");
+                Assert.Equal(new[] { "erin" }, sm.GetUserNames("T1"));
+                Assert.Empty(sm.GetUserNames("T2"));
+            }
+        }
+
+        [Fact]
         public void UserWithUnknownRoleIsCreatedWithoutAssignment()
         {
             using (var repo = new Repository())
