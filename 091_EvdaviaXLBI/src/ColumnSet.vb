@@ -338,9 +338,8 @@ Public Class ColumnSet
     Public Sub AddCalculatedColumn(calculatedColumn As CalcColumn)
         ' Order of the next two lines important
         mlstCalcColumns.Add(calculatedColumn)
-        ' Only columns added through this method get the handler. Calc columns loaded through
-        ' the CalcColumns setter, for example when deserialising, are never wired to
-        ' BeforeCalcSetListener.
+        ' Columns added through this method and columns loaded by LoadFromString get the handler.
+        ' Columns assigned directly through the CalcColumns setter do not.
         AddHandler calculatedColumn.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
     End Sub
 
@@ -386,6 +385,9 @@ Public Class ColumnSet
         ' its DataColumns and CalcColumns here never triggers display-name evaluation.
         Me.DataColumns = ColSet.DataColumns
         Me.CalcColumns = ColSet.CalcColumns
+        For Each calc As CalcColumn In mlstCalcColumns
+            AddHandler calc.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
+        Next
         Me.IdentifierColumns = ColSet.IdentifierColumns
 
         Me.CommonReportVariables = ColSet.CommonReportVariables
