@@ -33,4 +33,15 @@ public class RowSetCalcTests
         Assert.False(result.Success);
         Assert.NotEmpty(result.Errors);
     }
+
+    [Fact]
+    public void CalcColumnsThatNameEachOtherStillGiveTheirDataColumns()
+    {
+        var cs = new ColumnSet();
+        var amt = cs.GetNewDataColumn(); amt.Name = "AMT";
+        var a = cs.GetNewCalcColumn(); a.Name = "A"; a.Calculation = "B+AMT";
+        var b = cs.GetNewCalcColumn(); b.Name = "B"; b.Calculation = "A*2";
+        var parser = new ColumnCalculationParser(new List<ColumnBase> { amt, a, b }, ColumnCalculationParser.ColumnPropertyUsedInCalc.ColumnName);
+        Assert.Equal(new[] { "AMT" }, ((List<StaticColumn>)parser.GetAllDataColumnsForCalc("A")).Select(c => c.Name).ToArray());
+    }
 }
