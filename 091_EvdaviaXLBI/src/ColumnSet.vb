@@ -559,8 +559,11 @@ exitpoint:
         ' The side file path is set only by the workbook constructor. An existing file is
         ' overwritten, not appended to.
         Dim objStreamWriter As New StreamWriter(mstrColSetXMLFile)
-        objSerializer.Serialize(objStreamWriter, Me)
-        objStreamWriter.Close()
+        Try
+            objSerializer.Serialize(objStreamWriter, Me)
+        Finally
+            objStreamWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>

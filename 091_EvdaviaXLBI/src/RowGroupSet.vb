@@ -438,8 +438,11 @@ Public Class RowGroupSet
         Dim xmlSerializer As New Xml.Serialization.XmlSerializer(GetType(RowGroupSet))
         ' Overwrites any existing side file.
         Dim objWriter As New StreamWriter(mstrRowGroupSetXMLFile)
-        xmlSerializer.Serialize(objWriter, Me)
-        objWriter.Close()
+        Try
+            xmlSerializer.Serialize(objWriter, Me)
+        Finally
+            objWriter.Close()
+        End Try
     End Sub
 
     Public Sub Save()
