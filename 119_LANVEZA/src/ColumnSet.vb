@@ -647,8 +647,11 @@ Public Class ColumnSet
 		' mstrColSetXMLFile is set only by the workbook constructor. The file is overwritten.
 		Dim WriteFileStream As New IO.StreamWriter(mstrColSetXMLFile)
 
-		ser.Serialize(WriteFileStream, Me)
-		WriteFileStream.Close()
+		Try
+			ser.Serialize(WriteFileStream, Me)
+		Finally
+			WriteFileStream.Close()
+		End Try
 
 	End Sub
 
