@@ -32,14 +32,16 @@ Module modExcel
                ' Returns False only when the sheet is missing and Raiserror is False.
                If Raiserror = True Then
                   On Error GoTo 0
-                  Err.Raise(Err.Number, "", "The worksheet [" & SheetName & "] that was specified does not exist.")
+                  Err.Raise(9, "", "The worksheet [" & SheetName & "] that was specified does not exist.")
                Else
                   Exit Function
                End If
 
             Case Else : 'Fall out - someone else handles it
+               Dim errNumber As Integer = Err.Number
+               Dim errDescription As String = Err.Description
                On Error GoTo 0
-               Err.Raise(Err.Number, , Err.Description)
+               Err.Raise(errNumber, , errDescription)
                Exit Function
 
          End Select
@@ -217,9 +219,8 @@ Module modExcel
          With aSheet
 
             MinCol = CLng(.UsedRange.Column)
-            ' End(xlToRight) stops at the first blank heading, so headings after a gap in row 1
-            ' are not searched.
-            MaxCol = CLng(.UsedRange.End(xlToRight).Column)
+            ' The last used column, so headings after a gap in row 1 are searched too.
+            MaxCol = CLng(.UsedRange.Column + .UsedRange.Columns.Count - 1)
 
             ' Returns the first match as a column number in text. No match returns "-1".
             For Col = MinCol To MaxCol
