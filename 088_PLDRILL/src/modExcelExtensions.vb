@@ -222,7 +222,7 @@ s = TheBook.Worksheets(Sheet)
 LocateCol = -1
 With s
 lIndex = .UsedRange.Column
-lMaxCol = .UsedRange.End(Microsoft.Office.Interop.Excel.XlDirection.xlToRight).Column
+lMaxCol = .UsedRange.Column + .UsedRange.Columns.Count - 1
 For lCol = lIndex To lMaxCol
 If .Cells(1, lCol).value = Title Then
 LocateCol = lCol
