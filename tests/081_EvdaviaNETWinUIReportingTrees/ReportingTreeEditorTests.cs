@@ -86,4 +86,32 @@ public class ReportingTreeEditorTests
         Assert.Empty(dialogs);
         Directory.Delete(dir, true);
     }
+
+    [Fact]
+    public void DeletingAUnitKeepsItsChildrenUnderItsParent()
+    {
+        NewTree(out string dir);
+        var income = new ReportTreeEntity("2", "Income", "4*");
+        income.AddChild(new ReportTreeEntity("4", "Sales", "41*"));
+        ITreeEntity root = new ReportTreeEntity("1", "Group", "1000 TO 5999");
+        ((ReportTreeEntity)root).AddChild(income);
+        ((ReportTreeEntity)root).AddChild(new ReportTreeEntity("3", "Costs", "5*"));
+        using (var form = new Form())
+        {
+            var editor = Show(form, new ucReportingTree(dir, ref root, true, false));
+            var grid = editor.dgdEntities;
+            // The grid raises UserDeletingRow before it drops the row, as on the Delete key.
+            var row = grid.Rows[0];
+            typeof(ucReportingTree).GetMethod("dgdEntities_UserDeletingRow", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(editor, new object[] { grid, new DataGridViewRowCancelEventArgs(row) });
+            grid.Rows.Remove(row);
+            editor.SaveTree();
+        }
+        using (var form = new Form())
+        {
+            var reader = Show(form, new ucReportingTree(dir, "Group.tre"));
+            Assert.Equal(new[] { "Costs", "Sales" }, reader.tvReportingTree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text));
+        }
+        Assert.Empty(dialogs);
+        Directory.Delete(dir, true);
+    }
 }
