@@ -87,5 +87,17 @@ namespace ALScopeManager.Tests
                 Assert.False(manager.lstObjectScope.Items["T1"].Checked);
             }
         }
+
+        [Fact]
+        public void ASecondTenantIsAssignedAndARepeatAddsNoRow()
+        {
+            using (var repo = NewRepository())
+            {
+                var report = ALTenanAssignment.eMetaDataObjectType.Report;
+                var assignment = new ALTenanAssignment(repo.ConnectionString) { ObjectId = 102, ObjectTypeId = (long)report };
+                foreach (var tenant in new long[] { 1, 2, 1 }) assignment.AssignObjectToTenant(tenant, 102, report);
+                Assert.Equal(new[] { 1L, 2L }, TenantsOf(repo, 102, report));
+            }
+        }
     }
 }
