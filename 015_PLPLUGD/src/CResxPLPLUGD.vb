@@ -64,7 +64,7 @@ Partial Friend Class CResxPLPLUGD
                 StringArgs = New Object() {StringArgs}
             End If
 
-            For n = LBound(StringArgs) To UBound(StringArgs)
+            For n = UBound(StringArgs) To LBound(StringArgs) Step -1
                 GetValue = Replace$(GetValue, "%" & n + 1, StringArgs(n))
             Next n
         End If

@@ -43,7 +43,7 @@ Friend Class frmInsertScriptWizard
 				lvarParams = lobjPLangCmd.Parameters
 				
 				If Not IsNothing(lvarParams) Then
-					For i = LBound(lvarParams) To UBound(lvarParams)
+					For i = UBound(lvarParams) To LBound(lvarParams) Step -1
 						' Replace the param place holder in the syntax
 						' with the user entered param...
 						If Not (txtParam.UBound < i + 1) Then

@@ -924,8 +924,8 @@ Friend Class CResxPLDRILL
             ' example, "Missing %1" with StringArgs "Sheet2" becomes "Missing Sheet2".
             If Not IsArray(StringArgs) Then StringArgs = New Object() {StringArgs}
             ' Arrays created in VB.NET start at index 0, so element 0 fills %1, element 1 fills
-            ' %2, and so on. Markers are replaced in that order, one argument at a time.
-            For i = LBound(StringArgs) To UBound(StringArgs)
+            ' %2, and so on. Markers are replaced from the last down, so %1 does not eat the start of %10.
+            For i = UBound(StringArgs) To LBound(StringArgs) Step -1
                 GetValue = Replace(GetValue, "%" & CStr(i + 1), CStr(StringArgs(i)))
             Next
         End If
