@@ -38,8 +38,10 @@ Partial Public Class WizardReportLayout
 
         If Custom Then
             btnGroupingCustom.Tag = "X"
+            btnGroupingCustom.IsChecked = True
         Else
             btnGrouping.Tag = "X"
+            btnGrouping.IsChecked = True
         End If
 
         AnimateBorderGrouping(True, Custom)
@@ -59,8 +61,10 @@ Partial Public Class WizardReportLayout
 
         If Custom Then
             btnQuartersCustom.Tag = "X"
+            btnQuartersCustom.IsChecked = True
         Else
             btnQuarters.Tag = "X"
+            btnQuarters.IsChecked = True
         End If
 
         AnimateBorderGroupingQ(True, Custom)

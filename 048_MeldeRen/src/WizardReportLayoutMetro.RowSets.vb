@@ -363,6 +363,7 @@ Partial Public Class WizardReportLayoutMetro
             frm.ShowDialog()
             If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
                 Dim strRSname = frm.InputValue
+                If String.IsNullOrEmpty(strRSname) Then Exit Sub
                 Dim mgr As New RowSetManager(Globals.ThisAddIn.Application.ActiveWorkbook)
                 'Make sure it doesn't already exists
                 If mgr.DoesRowSetExist(strRSname) Then
@@ -465,6 +466,7 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub manageRSRename_Click(sender As Object, e As EventArgs)
         Try
             Dim mngr As ucManageRowSets = DirectCast(Me.gridRowSets.Children(0), ucManageRowSets)
+            If mngr.SelectedRowSet Is Nothing Then Exit Sub
             Dim frm As frmInputStringMetro = New frmInputStringMetro(GetResValue("EVDAVIAWIZARD_ENTER_NEWROWSETNAME", "Enter New Row Set Name"), mngr.SelectedRowSet.Name)
             frm.ShowDialog()
             If frm.DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -544,7 +546,7 @@ Partial Public Class WizardReportLayoutMetro
             Dim arg As cReportOptionItemDataMetro = DirectCast(DirectCast(e.OriginalSource, Button).DataContext, cReportOptionItemDataMetro)
 
             If arg.LookupType = ParameterLookup.LookupTypes.ReportingTreeLookup Then
-                Dim frmIS As New frmInputSelect(GetTreeNamesList(), GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
+                Using frmIS As New frmInputSelect(GetTreeNamesList(), GetResValue("SELECT_A_REPORTING_TREE_WIZARDREPORTLAYOUT_BTNSELECTREPORTINGTREE_CLICK", "Select a Reporting Tree"))
                 frmIS.ShowDialog()
                 If frmIS.DialogResult = System.Windows.Forms.DialogResult.OK Then
                     Dim repUnit As ReportTreeEntity = GetUserSelectedReportTreeUnit(frmIS.InputValue)
@@ -554,6 +556,7 @@ Partial Public Class WizardReportLayoutMetro
                         arg.Save(GetReportingTreeUnitPathText(repUnit))
                     End If
                 End If
+                End Using
 
             Else
                 If arg.LookupData Is Nothing Then

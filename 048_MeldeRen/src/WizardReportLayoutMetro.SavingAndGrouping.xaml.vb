@@ -106,6 +106,7 @@ Partial Public Class WizardReportLayoutMetro
             End If
         Catch ex As Exception
             AppErrorHandler(ex.Message, "DoSaveLayout1")
+            blnRet = False
         End Try
         If blnRet = True Then
             Dim oExcelApplication As Object = Nothing
@@ -119,10 +120,13 @@ Partial Public Class WizardReportLayoutMetro
                 If oExcelApplication IsNot Nothing Then
                     If Me.DataSource.SaveLayout(Silent) = False Then blnRet = False
                     oExcelApplication = Nothing
+                Else
+                    blnRet = False
                 End If
                 Mouse.SetCursor(Cursors.Arrow)
             Catch ex As Exception
                 AppErrorHandler(ex.Message, "DoSaveLayout2")
+                blnRet = False
             Finally
                 oExcelApplication = Nothing
                 ' Forces a collection and waits for finalizers, so the dropped reference to the
@@ -237,8 +241,10 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub OpenBorderGrouping(Custom As Boolean)
         If Custom = True Then
             btnGroupingCustom.Tag = "X"
+            btnGroupingCustom.IsChecked = True
         Else
             btnGrouping.Tag = "X"
+            btnGrouping.IsChecked = True
         End If
         ' The blocker is shown only for the period grouping panel. The quarters panel opens
         ' without it.
@@ -257,8 +263,10 @@ Partial Public Class WizardReportLayoutMetro
     Private Sub OpenBorderGroupingQ(Custom As Boolean)
         If Custom = True Then
             btnQuartersCustom.Tag = "X"
+            btnQuartersCustom.IsChecked = True
         Else
             btnQuarters.Tag = "X"
+            btnQuarters.IsChecked = True
         End If
         AnimateBorderGroupingQ(True, Custom)
     End Sub

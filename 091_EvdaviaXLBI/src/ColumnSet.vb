@@ -84,6 +84,9 @@ Public Class ColumnSet
             LoadFromFile(mstrColSetXMLFile)
         End If
 
+        'The sheet name given here is the one this column set reads its data from; none given keeps the first worksheet
+        If dataSheetName <> "" Then Me.mstrDataSheetName = dataSheetName
+
         If Me.DataSourceType = DataSourceTypes.worksheet Then
             'Get all the columns in the apprpriate source (worksheet?) and add those into COLX fields if we don't have those fields defined
             For Each col As RawColumn In Me.RawColumns
@@ -335,9 +338,8 @@ Public Class ColumnSet
     Public Sub AddCalculatedColumn(calculatedColumn As CalcColumn)
         ' Order of the next two lines important
         mlstCalcColumns.Add(calculatedColumn)
-        ' Only columns added through this method get the handler. Calc columns loaded through
-        ' the CalcColumns setter, for example when deserialising, are never wired to
-        ' BeforeCalcSetListener.
+        ' Columns added through this method and columns loaded by LoadFromString get the handler.
+        ' Columns assigned directly through the CalcColumns setter do not.
         AddHandler calculatedColumn.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
     End Sub
 
@@ -356,7 +358,7 @@ Public Class ColumnSet
 
         ' This runs whether or not a stored part was found, and after LoadFromString, so both
         ' the stored sourcesheet and the sheet name given to the constructor are replaced by
-        ' the first worksheet's name. Only a later LoadFromFile can set it again.
+        ' the first worksheet's name. The workbook constructor sets the given name again afterwards.
         Me.mstrDataSheetName = workbook.Worksheets(1).Name
     End Sub
 
@@ -383,6 +385,9 @@ Public Class ColumnSet
         ' its DataColumns and CalcColumns here never triggers display-name evaluation.
         Me.DataColumns = ColSet.DataColumns
         Me.CalcColumns = ColSet.CalcColumns
+        For Each calc As CalcColumn In mlstCalcColumns
+            AddHandler calc.BeforeSettingCalc_Parse, AddressOf Me.BeforeCalcSetListener
+        Next
         Me.IdentifierColumns = ColSet.IdentifierColumns
 
         Me.CommonReportVariables = ColSet.CommonReportVariables
@@ -554,8 +559,11 @@ exitpoint:
         ' The side file path is set only by the workbook constructor. An existing file is
         ' overwritten, not appended to.
         Dim objStreamWriter As New StreamWriter(mstrColSetXMLFile)
-        objSerializer.Serialize(objStreamWriter, Me)
-        objStreamWriter.Close()
+        Try
+            objSerializer.Serialize(objStreamWriter, Me)
+        Finally
+            objStreamWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -64,7 +64,9 @@ Public Class RowGroupSet
                 ' An in-memory source only gets this notice group; lstDistinctValues stays empty,
                 ' so the loop below adds nothing.
                 Dim aDG As New DataGroup With {.ID = "INFO", .Name = "Please use RowSet from now on - RowGroupSet is being phased out", .Type = "data"}
-                mlstDataGroups.Add(aDG)
+                If Not mlstDataGroups.Exists(Function(grp) grp.ID = aDG.ID) Then
+                    mlstDataGroups.Add(aDG)
+                End If
 
             Else
                 lstDistinctValues = modExcelUtilities.GetDistinctRangeColumn1Values(theBook, dataSheetName, GroupByColumn, 1L)
@@ -436,8 +438,11 @@ Public Class RowGroupSet
         Dim xmlSerializer As New Xml.Serialization.XmlSerializer(GetType(RowGroupSet))
         ' Overwrites any existing side file.
         Dim objWriter As New StreamWriter(mstrRowGroupSetXMLFile)
-        xmlSerializer.Serialize(objWriter, Me)
-        objWriter.Close()
+        Try
+            xmlSerializer.Serialize(objWriter, Me)
+        Finally
+            objWriter.Close()
+        End Try
     End Sub
 
     Public Sub Save()

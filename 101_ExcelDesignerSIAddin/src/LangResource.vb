@@ -36,7 +36,7 @@ Friend Class LangResource
         If TheBinaryImplementation IsNot Nothing Then
             ' The host object is called late-bound with (key, defaultValue). It must expose a
             ' GetResValue method taking two arguments, or InvokeMember throws to the caller.
-            Dim Resource As String = TheBinaryImplementation.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, TheBinaryImplementation, New Object() {key, defaultValue}).ToString()
+            Dim Resource As Object = TheBinaryImplementation.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, Nothing, TheBinaryImplementation, New Object() {key, defaultValue})
 
             If Resource IsNot Nothing Then
                 retval = Resource.ToString()
@@ -214,6 +214,7 @@ Friend Class LangResource
                         ' The list is cleared only after the file is read as an array, so a failed
                         ' read keeps the strings already loaded.
                         _resourceList.Clear()
+                        SuccessResult = True
 
                         ' Each row gives type, key and value in columns 0, 1 and 2. Extra columns
                         ' are ignored, and missing ones leave those fields Nothing.

@@ -11,6 +11,9 @@ Public Class frmMAPDATA
     Dim blnOKPressed As Boolean
 
     Private mstrHelpFilePath As String
+
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Sub New(ByVal titleDesc As String, ByVal description As String, _
         ByVal mapTODesc As String, ByVal mapFROMDesc As String, ByVal unMappedDesc As String, _
         ByVal mapTO As Dictionary(Of String, String), ByVal mapped As Dictionary(Of String, String), ByVal unMapped As List(Of String), ByVal MapColumnName As String, ByVal NewColumnMappedName As String, ByVal HelpFilePath As String)
@@ -18,7 +21,9 @@ Public Class frmMAPDATA
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        Dim r As System.Drawing.Icon = System.Drawing.Icon.FromHandle(My.Resources.Resources._32_do_account_mappings.GetHicon())
+        Dim hIcon As IntPtr = My.Resources.Resources._32_do_account_mappings.GetHicon()
+        Dim r As System.Drawing.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcon)
         Me.Icon = r
 
         Me.Panel1.BackColor = System.Drawing.Color.FromArgb(153, 180, 209)
@@ -445,8 +450,9 @@ Public Class frmMAPDATA
             End If
             Help.ShowHelp(Me, strFilePath, HelpNavigator.Topic, strHelpUrl)
         Else
-            ' A missing help file raises an exception here rather than showing a message box.
-            Throw New Exception(String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_HELP_FILE_NOT_EXISTS", "The help file {0} does not exist."), strFilePath))
+            ' A missing help file is reported in a message box.
+            MessageBox.Show(String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_HELP_FILE_NOT_EXISTS", "The help file {0} does not exist."), strFilePath), _
+                Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
     End Sub
@@ -467,7 +473,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipUnmapped_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipUnmapped.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_UNMAPPED_CATEGORIES_TO_DESIGNATED_ROW", "Unmapped System Categories need to be mapped to designated Row Reporting Groups in order to be used in report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         ' ShowDialog does not dispose the form when it closes, hence the explicit Dispose.
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
@@ -482,7 +488,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipMapped_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipMapped.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_SYSTEM_CATEGORIES_MAPPED", "System Categories have been mapped to designated Reporting Groups and can be used in report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
     End Sub
@@ -493,7 +499,7 @@ Public Class frmMAPDATA
 
     Private Sub picTipReportingGroup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles picTipReportingGroup.Click
         Dim frmToolClick As New ToolTipForm(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_FRMMAPDATA_MULTIPLE_REPORT_LAYOUTS", "These Reporting Groups can be used to generate multiple report layouts"), _
-                                    3000, Me.Cursor.HotSpot.X, Me.Cursor.HotSpot.Y)
+                                    3000, MousePosition.X, MousePosition.Y + 20)
         frmToolClick.ShowDialog()
         frmToolClick.Dispose()
     End Sub

@@ -91,7 +91,7 @@ Public Class ALOpenXMLRender
         nsmgr.AddNamespace("s", "http://schemas.openxmlformats.org/spreadsheetml/2006/main")
 
         'Re-write the RawData range to include all the rows in the data.
-        Dim selectQ As String = String.Format("//d:sheet[@name='{0}']", sheetName)
+        Dim selectQ As String = String.Format("//d:sheet[@name={0}]", XPathLiteral(sheetName))
 
         'Find the summaryPage sheet and get the relationship id to this
         Dim xn As XmlNode = workbookXmlDoc.SelectSingleNode(selectQ, nsmgr)
@@ -170,6 +170,8 @@ Public Class ALOpenXMLRender
             End If
         End If
 
+        spreadSheetDocument.Close()
+
     End Function
 
     Public Function ParametersToSheet(xlWorkBookFileName As String, paramSheetName As String, requestParameterString As String)
@@ -211,7 +213,7 @@ Public Class ALOpenXMLRender
                                               (GetCorrectXLColumnElement(x.Value, 4, rowNum))
                                              )
         )
-        sheetDataElem.Add(" _" & vbLf & "                      ")
+        sheetDataElem.Add(vbLf & "                      ")
 
         Dim strRowData = sheetDataElem.ToString()
         strRowData = Replace(strRowData, "<sheetData>", "")
@@ -221,6 +223,7 @@ Public Class ALOpenXMLRender
 
         'Save the parameters sheet
         worksheetDoc.Save(spreadSheetDocument.WorkbookPart.GetPartById(rid_Sheet).GetStream(FileMode.Create))
+        spreadSheetDocument.Close()
     End Function
 
     Private Function DataTableToXML(dt As DataTable, startRow As Long) As String
@@ -275,11 +278,11 @@ Public Class ALOpenXMLRender
             End If
         ElseIf System.Type.GetTypeCode(dataVal.GetType) = TypeCode.DateTime Then
             'turn the date value into a daynum format 
-            dataVal = CDate(dataVal).ToOADate.ToString
+            dataVal = CDate(dataVal).ToOADate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XAttribute(XName.[Get]("s", ""), mlngDatenumFmtId), New XElement(XName.[Get]("v", ""), dataVal))
             Return returnedXElm
         Else
-            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XElement(XName.[Get]("v", ""), dataVal.ToString))
+            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex + 1) & rowNum)), New XElement(XName.[Get]("v", ""), Convert.ToString(dataVal, System.Globalization.CultureInfo.InvariantCulture)))
             Return returnedXElm
         End If
     End Function
@@ -303,11 +306,11 @@ Public Class ALOpenXMLRender
             End If
         ElseIf System.Type.GetTypeCode(val.GetType) = TypeCode.DateTime Then
             'turn the date value into a daynum format 
-            val = CDate(val).ToOADate.ToString
+            val = CDate(val).ToOADate.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XAttribute(XName.[Get]("s", ""), mlngDatenumFmtId), New XElement(XName.[Get]("v", ""), val))
             Return returnedXElm
         Else
-            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XElement(XName.[Get]("v", ""), val.ToString))
+            Dim returnedXElm As New XElement(XName.[Get]("c", ""), New XAttribute(XName.[Get]("r", ""), (GetColumnNameFromInt(colIndex) & rowNum)), New XElement(XName.[Get]("v", ""), Convert.ToString(val, System.Globalization.CultureInfo.InvariantCulture)))
             Return returnedXElm
         End If
 
@@ -325,7 +328,7 @@ Public Class ALOpenXMLRender
         nsmgr.AddNamespace("d", "http://schemas.openxmlformats.org/spreadsheetml/2006/main")
 
         'Re-write the RawData range to include all the rows in the data.
-        Dim selectQ As String = String.Format("//d:sheet[@name='{0}']", sheetName)
+        Dim selectQ As String = String.Format("//d:sheet[@name={0}]", XPathLiteral(sheetName))
 
         'get the workbook xml
         Dim xn As XmlNode = wkbkDoc.SelectSingleNode(selectQ, nsmgr)
