@@ -282,6 +282,16 @@ Public Class ExpressionParser
           ' The group is replaced by the operand "expr", so the enclosing group sees an ordinary
           ' operand. "(a+(b))" becomes "(a+expr)" and then "expr", after which no "(" remains
           ' and the loop ends.
+          Dim strBefore As String = strExpr.Substring(0, lngStartPos).TrimEnd()
+          Dim strAfter As String = strExpr.Substring(lngEndPos + 1).TrimStart()
+          If (strBefore <> "" AndAlso Not strBefore.EndsWith("(") AndAlso Not strBefore.EndsWith("-") AndAlso Not lstOperators.Any(Function(op) strBefore.EndsWith(op))) OrElse (strAfter <> "" AndAlso Not strAfter.StartsWith(")") AndAlso Not lstOperators.Any(Function(op) strAfter.StartsWith(op))) Then
+            If Not blnDontShowInvalidExpression Then
+              oRet.Errors.Add(New ParseError With {.Type = ParseError.ErrorType.InvalidExpression, .ErrorData = ""})
+              oRet.Success = False
+              blnDontShowInvalidExpression = True
+            End If
+          End If
+
           strExpr = strExpr.Substring(0, lngStartPos) & "expr" & strExpr.Substring(lngEndPos + 1)
 
         Else
