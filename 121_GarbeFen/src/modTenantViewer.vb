@@ -29,7 +29,7 @@ Module modTenantViewer
         gStrAppCore = ""
         ' With no switch at all, the whole raw command line becomes the path.
         If Not (Command.Contains(CONST_AppCore) Or Command.Contains(CONST_UICulture) Or Command.Contains(CONST_RepositoryPathSearch)) Then
-            gStrRepositoryPath = Command()
+            gStrRepositoryPath = Command().Trim().Trim(""""c)
             Return
         End If
 
