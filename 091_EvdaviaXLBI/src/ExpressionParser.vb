@@ -332,6 +332,17 @@ Public Class ExpressionParser
                         End If
                     End If
 
+                    ' A group needs an operator, a bracket or the end on each side, so "a(b)" and "(a)(b)" are invalid.
+                    Dim strBefore As String = sanitizedExpression.Substring(0, xstartBracket).TrimEnd()
+                    Dim strAfter As String = sanitizedExpression.Substring(xendBracket + 1).TrimStart()
+                    If (strBefore <> "" AndAlso Not strBefore.EndsWith("(") AndAlso Not strBefore.EndsWith("-") AndAlso Not lstOperators.Any(Function(op) strBefore.EndsWith(op))) OrElse (strAfter <> "" AndAlso Not strAfter.StartsWith(")") AndAlso Not lstOperators.Any(Function(op) strAfter.StartsWith(op))) Then
+                        If bolParsingError = False Then
+                            objResult.Errors.Add(New ParseError With {.Type = ParseError.ErrorType.InvalidExpression, .ErrorData = ""})
+                            objResult.Success = False
+                            bolParsingError = True
+                        End If
+                    End If
+
                     sanitizedExpression = sanitizedExpression.Substring(0, xstartBracket) & "expr" & sanitizedExpression.Substring(xendBracket + 1)
                 Else
                     bolParsingComplete = True

@@ -27,6 +27,7 @@ public class RowSetCalcTests
     [InlineData("@R1@+@R9@")]
     [InlineData("(@R1@+@R2@")]
     [InlineData("@R1@+")]
+    [InlineData("@R1@(@R2@)")]
     public void BadCalcIsReported(string calc)
     {
         var result = new RowSetCalcParser(Rows()).Parse(calc);
