@@ -19,7 +19,7 @@ Class CBasicAuthenticationDetails
         ' This approach will not be required in the long term as other authentication mechanisms will be used
 
 
-        Dim i1
+        Dim DetailParts
         Dim sDefault As String = "{ApiKey:*,Password:*}"
 
         ' "{ApiKey:A1B2C3D4E5F6,Password:QWERTYUIOP233}"
@@ -27,13 +27,13 @@ Class CBasicAuthenticationDetails
 
         mstrUserName = UserName
 
-        i1 = Split(Details, ",Password:")
-        mstrApiKey = i1(LBound(i1))
+        DetailParts = Split(Details, ",Password:")
+        mstrApiKey = DetailParts(LBound(DetailParts))
         mstrApiKey = Mid(mstrApiKey, 9)
 
         ' If the text ",Password:" occurs more than once, only the last segment becomes the
         ' password.
-        mstrPassword = i1(UBound(i1))
+        mstrPassword = DetailParts(UBound(DetailParts))
         mstrPassword = Left(mstrPassword, Len(mstrPassword) - 1)
     End Sub
 
