@@ -21,9 +21,9 @@ Partial Friend Class CXLentRender
         Dim ColName As String
         Dim strError As String
         Dim RowCnt As Integer
-        Dim Boo1 As Boolean
-        Dim Boo2 As Boolean
-        Dim dummy As String
+        Dim bRemovingNames As Boolean
+        Dim bNamingColumns As Boolean
+        Dim strLegalName As String
         Dim bOff As Boolean
         bOff = GSesh("ToggleCalcOffDuringRangeNaming")
         If bOff Then
@@ -42,17 +42,17 @@ Partial Friend Class CXLentRender
             If Not objNamedRanges.IsInCollection(SheetData.Name) Then
                 objNamedRanges.Add(SheetData.Name, SheetData.Name)
                 RowCnt = SheetData.UsedRange.Rows.count
-                Boo1 = True
-                RemoveNamesMethod2(TheBook, SheetData.Name)
-                Boo1 = False
+                bRemovingNames = True
+                RemoveNamesByLookup(TheBook, SheetData.Name)
+                bRemovingNames = False
                 With SheetData
-                    Boo2 = True
+                    bNamingColumns = True
                     For ColCntInt = 0 To DataColumnCounts(DataColumnCountsLbound) - 1
                         ColName = .Cells(1, ColCntInt + 1).Value
                         strSrc = .Name
-                        dummy = LegitimiseNamedRange(ColName, strSrc)
+                        strLegalName = LegitimiseNamedRange(ColName, strSrc)
                         .Name = strSrc
-                        ColName = dummy
+                        ColName = strLegalName
                         If ColName > "" Then
                             With .Columns(ColCntInt + 1)
                                 .Name = "'" & .Parent.Name & "'!" & ColName
@@ -63,11 +63,11 @@ Partial Friend Class CXLentRender
                     AddUsedDataRangeName(SheetData, "RawData", .UsedRange)
                     'Add Excel named range indicating columns that cannot be formatted as values
                     ColName = "RawDataCols"
-                    Dim xperiment As Object = SheetData.Range(.Columns(1), .Columns(.UsedRange.Columns.count))
-                    With xperiment
+                    Dim oRawDataCols As Object = SheetData.Range(.Columns(1), .Columns(.UsedRange.Columns.count))
+                    With oRawDataCols
                         .Name = "'" & .Parent.Name & "'!" & ColName
                     End With
-                    Boo2 = False
+                    bNamingColumns = False
                 End With
             End If
             DataColumnCountsLbound = DataColumnCountsLbound + 1
@@ -191,10 +191,10 @@ Partial Friend Class CXLentRender
         End If
         Exit Sub
 Err_AddNameRanges:
-        If Boo1 Then
+        If bRemovingNames Then
             strError = Err.Description
         Else
-            If Boo2 Then
+            If bNamingColumns Then
                 strError = GLOB.AXLentAdmin.Errors.Item("ERROR_NAMING_RANGES_SPECIFIC").DDescription(New Object() {Err.Description, ColName})
             Else
                 strError = GLOB.AXLentAdmin.Errors.Item("ERROR_NAMING_RANGES").DDescription(New Object() {Err.Description})

@@ -7,7 +7,7 @@ Partial Friend Class CXLentRender
 
     Private gintNamesDeleted As Integer
     Private Ar_NAMESSHEET As Object
-    Private gintNamesDeleted2 As Integer
+    Private gintNamesDeletedByLookup As Integer
 
 #Region "ETL"
     Public Function CloneTableExist(ByRef Connection As ADODB.Connection, Name As String, ByRef rstX As ADODB.Recordset, MaxColumnsToClone As Integer) As Boolean
@@ -227,7 +227,7 @@ Partial Friend Class CXLentRender
 #End Region
 
 #Region ""
-    Public Sub RemoveNamesMethod1(ByRef TheBook As Object, SheetName As String)
+    Public Sub RemoveNamesByScan(ByRef TheBook As Object, SheetName As String)
         Dim I As Integer
         Dim N As String
         On Error GoTo L0
@@ -250,7 +250,7 @@ Partial Friend Class CXLentRender
 L0:
         GLOB.AXLentAdmin.Errors("ERROR_REMOVING_NAMING_RANGES").RaiseMe(New Object() {Err.Description, N})
     End Sub
-    Public Sub RemoveNamesMethod2(ByRef TheBook As Object, SheetName As String)
+    Public Sub RemoveNamesByLookup(ByRef TheBook As Object, SheetName As String)
         Dim I As Integer
         Dim N As String
         Dim lastI As Integer
@@ -265,7 +265,7 @@ L0:
                 If Ar_NAMESSHEET(2, I) = SheetName Then
                     N = Ar_NAMESSHEET(1, I)
                     TheBook.Names.Item(N).Delete()
-                    gintNamesDeleted2 += 1
+                    gintNamesDeletedByLookup += 1
                 End If
             Next I
 
