@@ -164,8 +164,8 @@ Partial Friend Class CXLentRender
                 ReDim vKeyOrdinals(UBound(TargetUniqueKey))
                 For j = LBound(TargetUniqueKey) To UBound(TargetUniqueKey)
                     nOrdinal = 0
-                    Dim strDataType2 As String
-                    strDataType2 = ""
+                    Dim strWrapper As String
+                    strWrapper = ""
 
                     For Each fld In targetData.Fields
 
@@ -173,13 +173,13 @@ Partial Friend Class CXLentRender
                             ' A key name that matches no target field leaves its ordinal empty.
                             ' Each source row then raises ETL_TARGET_KEY_NOT_FOUND.
                             vKeyOrdinals(j) = nOrdinal
-                            strDataType2 = GetDataTypeAttribute(fld.Type, "WRAPPER", "")
+                            strWrapper = GetDataTypeAttribute(fld.Type, "WRAPPER", "")
 
                         End If
                         nOrdinal = nOrdinal + 1
                     Next
 
-                    vPKCriteria = vPKCriteria & TargetUniqueKey(j) & " = " & strDataType2 & "@" & CStr(j) & "@" & strDataType2
+                    vPKCriteria = vPKCriteria & TargetUniqueKey(j) & " = " & strWrapper & "@" & CStr(j) & "@" & strWrapper
 
                     If Not j = UBound(TargetUniqueKey) Then vPKCriteria = vPKCriteria & " AND "
                 Next
