@@ -79,7 +79,7 @@ Friend Class CDistributer
         Dim oPublisher As Object
         Dim sDirName As String
         Dim CColDirectives As Collection
-        Dim vItem2 As Object
+        Dim vSheet As Object
 
         blnErrorsOccurred = False
         strDetailedErrors = ""
@@ -171,8 +171,8 @@ Friend Class CDistributer
                     'UPGRADE_WARNING: Couldn't resolve default property of object vArray(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     For vII = LBound(vArray(1, vI)) To UBound(vArray(1, vI))
                         'UPGRADE_WARNING: Couldn't resolve default property of object vArray(1, vI)(vII). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        vItem2 = vArray(1, vI)(vII)
-                        oPublisher.AddToCOMWorksheetList(vItem2)
+                        vSheet = vArray(1, vI)(vII)
+                        oPublisher.AddToCOMWorksheetList(vSheet)
 
                     Next vII
                     ' Errors reported by the publisher do not stop later groups. They are
