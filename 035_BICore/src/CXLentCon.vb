@@ -1666,10 +1666,10 @@ ErrHandler:
     ''' "DSN=x;PWD=secret;UID=u" becomes "DSN=x;PWD=*******;UID=u".
     ''' </summary>
     Public Sub ConnectionProperties()
-        Dim obj As Object, rst As ADODB.Recordset
+        Dim oConnectionExt As Object, rst As ADODB.Recordset
         Dim i As Integer, Prefix As String, Sfx As String
-        obj = CreateObject("PLPLUGA.PLConnectionExt")
-        rst = obj.ConnectionProps(ConnectionString)
+        oConnectionExt = CreateObject("PLPLUGA.PLConnectionExt")
+        rst = oConnectionExt.ConnectionProps(ConnectionString)
         rst.Sort = "name"
         With rst
             .Find("Name = 'Extended Properties'")

@@ -2307,8 +2307,8 @@ Err_Proc:
 
         j = 0
 
-        Dim flag As Boolean '   Used to flag whether the columns of the indexes can be read
-        Dim colflag As Boolean
+        Dim bColumnsReadable As Boolean '   Used to flag whether the columns of the indexes can be read
+        Dim bColumnsTested As Boolean
         Dim Columns As String
         Dim ColCount, MaxCol As Integer
         Dim tmp As String
@@ -2319,17 +2319,17 @@ Err_Proc:
             j = j + 1
 
 
-            If flag = False And colflag = False Then
+            If bColumnsReadable = False And bColumnsTested = False Then
 
                 On Error Resume Next
                 ColCount = idx.Columns.Count
-                colflag = True
+                bColumnsTested = True
                 tmp = Err.Description
-                flag = (Err.Number = 0)
+                bColumnsReadable = (Err.Number = 0)
                 Err.Clear()
                 On Error GoTo 0
             End If
-            If flag Then
+            If bColumnsReadable Then
 
                 Columns = ""
                 MaxCol = idx.Columns.Count - 1

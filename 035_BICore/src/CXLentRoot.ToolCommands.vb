@@ -68,7 +68,7 @@ Partial Public Class CXLentRoot
 
 	Public Sub ConfigureDCSAddress()
 		Dim o, SelObjects As Object
-		Dim obj As IBrowsable
+		Dim oSelFrom As IBrowsable
 		Dim iLoopCount As Short
 		Dim bCancelled As Boolean
 		Dim iSelectMode, DefaultLaunchMode As Short
@@ -85,9 +85,9 @@ Partial Public Class CXLentRoot
 
 		frm = Nothing
 		SelObjects = Nothing
-		obj = Nothing
+		oSelFrom = Nothing
 
-		SelObjects = UserSelectMultiple(obj, bCancelled, iSelectMode, vMsg, Nothing, Nothing, frm, 0, CStr(GSesh("SAAS_SITE_URL")), Nothing, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", True, False, Nothing, Nothing, False, -1, Nothing)
+		SelObjects = UserSelectMultiple(oSelFrom, bCancelled, iSelectMode, vMsg, Nothing, Nothing, frm, 0, CStr(GSesh("SAAS_SITE_URL")), Nothing, "[Null]", "", modPLGUI.LookupButtonMode.eLookupCombo, -1, -1, "Name", True, False, Nothing, Nothing, False, -1, Nothing)
 
 		If IsArray(SelObjects) Then
 			SelObjects = SelObjects(0)
