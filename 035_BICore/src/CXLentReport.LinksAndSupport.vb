@@ -249,10 +249,10 @@ Partial Class CXLentReport
             Dim lintIndex As Integer
             Dim lstrSQL As String
             Dim llngReportID As Object
-            Dim arrTemp1 As Object
+            Dim arrMerged As Object
             Dim CurrentArray As Object
-            Dim lintCount1 As Integer
-            Dim lintCount2 As Integer
+            Dim lintUpper As Integer
+            Dim lintLower As Integer
             Dim TempArray As Object
             Dim i As Integer
 
@@ -292,22 +292,22 @@ Partial Class CXLentReport
                     ' Union children are merged column by column. The result is as long as the
                     ' longest child, and a column is flagged when any child flags it. For example,
                     ' flags [0,1] and [1,0,0] give [1,1,0].
-                    If IsArray(arrTemp1) Then
+                    If IsArray(arrMerged) Then
 
-                        lintCount1 = UBound(arrTemp1)
-                        lintCount2 = LBound(arrTemp1)
+                        lintUpper = UBound(arrMerged)
+                        lintLower = LBound(arrMerged)
 
-                        If lintCount1 < UBound(CurrentArray) Then lintCount1 = UBound(CurrentArray)
+                        If lintUpper < UBound(CurrentArray) Then lintUpper = UBound(CurrentArray)
                         ' The merged array starts at 0 in every slot so that a shorter child
                         ' leaves the extra columns unflagged.
-                        ReDim TempArray(lintCount1)
+                        ReDim TempArray(lintUpper)
 
                         For i = LBound(TempArray) To UBound(TempArray)
                             TempArray(i) = 0
                         Next i
 
-                        For i = LBound(arrTemp1) To UBound(arrTemp1)
-                            TempArray(i) = TempArray(i) Or arrTemp1(i)
+                        For i = LBound(arrMerged) To UBound(arrMerged)
+                            TempArray(i) = TempArray(i) Or arrMerged(i)
                         Next
 
                         For i = LBound(CurrentArray) To UBound(CurrentArray)
@@ -320,12 +320,12 @@ Partial Class CXLentReport
                             TempArray(i) = Math.Abs(TempArray(i))
                         Next
 
-                        arrTemp1 = TempArray
+                        arrMerged = TempArray
                     Else
 
                         ' The first child seeds both arrays, so a single-child union returns that
                         ' child's flags unchanged.
-                        arrTemp1 = CurrentArray
+                        arrMerged = CurrentArray
                         TempArray = CurrentArray
                     End If
                 Next

@@ -27,7 +27,7 @@ Partial Friend Class CXLentReport
         Dim sConnectionString As String
         Dim vAllParams As Object
         Dim vField As Object
-        Dim lCount2 As Integer
+        Dim lNextTabIndex As Integer
         Dim bHasSub As Boolean
 
         ' ensure that params load for union reports or etlpackages
@@ -83,12 +83,12 @@ Partial Friend Class CXLentReport
                         End If
                     End With
                     oefParam.lblRepName.Text = Me.Name
-                    lCount2 = oefParam.cmdSelect.Item(0).TabIndex + 1
+                    lNextTabIndex = oefParam.cmdSelect.Item(0).TabIndex + 1
 
                     ' Tab order: each prompt row takes three stops (label, textbox, button), then
                     ' OK and Cancel follow. With two rows the rows use 0 to 5, OK gets 6 and
                     ' Cancel gets 7.
-                    lCount2 = 0
+                    lNextTabIndex = 0
                     lPIndex = 0
                     ' Only rows whose operator needs a comparator get a prompt row, and lPIndex
                     ' advances only for them, so a control index can differ from the row's
@@ -110,8 +110,8 @@ Partial Friend Class CXLentReport
                             oefParam.lblSelect.Item(lPIndex).Text = .Fields("report_entity_name").Value
                             oefParam.lblSelect.Item(lPIndex).Visible = True
 
-                            oefParam.lblSelect.Item(lPIndex).TabIndex = lCount2
-                            lCount2 = lCount2 + 1
+                            oefParam.lblSelect.Item(lPIndex).TabIndex = lNextTabIndex
+                            lNextTabIndex = lNextTabIndex + 1
 
                             If ReturnPlaceHoldersOnly Then
                                 ' Replace swaps every "n" in the format, so the format should
@@ -153,12 +153,12 @@ Partial Friend Class CXLentReport
                             oefParam.ToolTip1.SetToolTip(oefParam.txtSelect.Item(lPIndex), IIf(MapNull(.Fields("input_mask").Value, "") > "", "[" & .Fields("input_mask").Value & "]", ""))
 
                             oefParam.txtSelect.Item(lPIndex).Visible = True
-                            oefParam.txtSelect.Item(lPIndex).TabIndex = lCount2
-                            lCount2 = lCount2 + 1
+                            oefParam.txtSelect.Item(lPIndex).TabIndex = lNextTabIndex
+                            lNextTabIndex = lNextTabIndex + 1
 
                             oefParam.cmdSelect.Item(lPIndex).Visible = True
-                            oefParam.cmdSelect.Item(lPIndex).TabIndex = lCount2
-                            lCount2 = lCount2 + 1
+                            oefParam.cmdSelect.Item(lPIndex).TabIndex = lNextTabIndex
+                            lNextTabIndex = lNextTabIndex + 1
 
                             oefParam.lblType.Item(lPIndex).Text = GetDataTypeAttribute(CInt(.Fields("adtype").Value), "TECHDESC", "")
                             oefParam.lblType.Item(lPIndex).Tag = .Fields("adtype").Value
@@ -254,10 +254,10 @@ Partial Friend Class CXLentReport
                         End If
                         .MoveNext()
                     End While
-                    oefParam.cmdOk.TabIndex = lCount2
-                    lCount2 = lCount2 + 1
-                    oefParam.cmdCancel.TabIndex = lCount2
-                    lCount2 = lCount2 + 1
+                    oefParam.cmdOk.TabIndex = lNextTabIndex
+                    lNextTabIndex = lNextTabIndex + 1
+                    oefParam.cmdCancel.TabIndex = lNextTabIndex
+                    lNextTabIndex = lNextTabIndex + 1
 
                     ' The form is sized, placed and possibly shown only when at least one prompt
                     ' row was built.
