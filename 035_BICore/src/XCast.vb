@@ -217,8 +217,8 @@ Module XCast
                             ' The cube-definition test is inside the child loop, so bIsCubeDef
                             ' becomes True only when the source has at least one child row. A cube
                             ' definition with no children gets no cube file update.
-                            Dim oRepclone1 As CXLentReport = XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport))
-                            If oRepclone1.IsCubeDefinition Then
+                            Dim oRepClone As CXLentReport = XCast.CastXReport(CType(CopyInstructs.ObjectClone, CXLentReport))
+                            If oRepClone.IsCubeDefinition Then
 
                                 bIsCubeDef = True
                                 If Not .Children.NoData Then
