@@ -18,10 +18,8 @@ Public Module System_Drawing_Icon
         Res = Nothing
         ' Any failure, including a Nothing key, ends with Nothing being returned.
         Try
-            Dim Key2 As String
             ' Resource names are "ico" plus the key in upper case, so "open" looks up "icoOPEN".
-            Key2 = "ico" + key.ToUpper
-            objToDispose = Global.BICore.My.Resources.ResourceManager.GetObject(Key2)
+            objToDispose = Global.BICore.My.Resources.ResourceManager.GetObject("ico" + key.ToUpper)
             If objToDispose IsNot Nothing AndAlso objToDispose.[GetType]() Is GetType(Icon) Then
                 Res = CType(IconConverter.GetIPictureDispFromImage(DirectCast(objToDispose, Icon)), stdole.StdPicture)
                 Return Res
