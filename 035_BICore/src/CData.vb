@@ -645,14 +645,14 @@ DisConnect_Error:
                 ' Orders} = {0} #THEN# CREATE TABLE ..." calls Evaluate("0" or "1", "=", "0").
                 ' #THEN# and both brace pairs are required.
                 If Left(strCmd, 4) = "#IF#" Then
-                    strCondition = Trim(CType(Mid(strCmd, 5), String))
-                    strCondition = Trim(CType(Left(strCondition, InStr(strCondition, "#THEN#") - 1), String))
-                    strCmd = Trim(CType(Mid(strCmd, InStr(strCmd, "#THEN#") + 6), String))
+                    strCondition = Trim(Mid(strCmd, 5))
+                    strCondition = Trim(Left(strCondition, InStr(strCondition, "#THEN#") - 1))
+                    strCmd = Trim(Mid(strCmd, InStr(strCmd, "#THEN#") + 6))
 
-                    strCondLHS = Trim(CType(Left(strCondition, InStr(strCondition, "}")), String))
+                    strCondLHS = Trim(Left(strCondition, InStr(strCondition, "}")))
                     strCondition = Mid(strCondition, InStr(strCondition, "}") + 1)
-                    strCondRHS = Trim(CType(Left(strCondition, InStr(strCondition, "{") - 1), String))
-                    strInstruct = Trim(CType(Mid(strCondition, InStr(strCondition, "{")), String))
+                    strCondRHS = Trim(Left(strCondition, InStr(strCondition, "{") - 1))
+                    strInstruct = Trim(Mid(strCondition, InStr(strCondition, "{")))
 
                     'strip outer {} from rhs and lhs
                     strCondLHS = Replace(Replace(strCondLHS, "{", ""), "}", "")
@@ -669,18 +669,18 @@ DisConnect_Error:
                     ElseIf UCase(Left(strCondLHS, 5)) = "SHELL" Then
                         strCondLHS = CStr(ShellAndWaitII(Mid(strCondLHS, 7)))
                     ElseIf UCase(Left(strCondLHS, 11)) = "FILE_EXISTS" Then
-                        strCondLHS = Trim(CType(Mid(strCondLHS, 12), String))
+                        strCondLHS = Trim(Mid(strCondLHS, 12))
                         strCondLHS = CStr(System.Math.Abs(CInt(DoesFileExist(strCondLHS, False))))
                     ElseIf UCase(Left(strCondLHS, 12)) = "TABLE_EXISTS" Then
-                        strCondLHS = Trim(CType(Mid(strCondLHS, 13), String))
+                        strCondLHS = Trim(Mid(strCondLHS, 13))
                         strCondLHS = CStr(System.Math.Abs(CInt(DoesTableExist(strCondLHS))))
 
                     ElseIf UCase(Left(strCondLHS, 11)) = "VIEW_EXISTS" Then
-                        strCondLHS = Trim(CType(Mid(strCondLHS, 12), String))
+                        strCondLHS = Trim(Mid(strCondLHS, 12))
                         strCondLHS = CStr(System.Math.Abs(CInt(DoesViewExist(strCondLHS))))
 
                     ElseIf UCase(Left(strCondLHS, Len("INDEX_EXISTS"))) = "INDEX_EXISTS" Then
-                        strCondLHS = Trim(CType(Mid(strCondLHS, Len("INDEX_EXISTS") + 1), String))
+                        strCondLHS = Trim(Mid(strCondLHS, Len("INDEX_EXISTS") + 1))
                         strCondLHS = CStr(System.Math.Abs(CInt(DoesIndexExist(strCondLHS))))
 
                     ElseIf UCase(Left(strCondLHS, 12)) = "METABASE_VER" Then
@@ -718,8 +718,8 @@ DisConnect_Error:
                     ' #LABEL#, #INFO_MESSAGE# and #SET# do nothing here: labels are collected
                     ' before the loop, and #SET# is evaluated by ResetVariables.
                     If Left(strCmd, 1) = "#" Then
-                        strProgText = CType(Left(strCmd, InStr(Mid(strCmd, 2), "#") + 1), String)
-                        strCmd = Trim(CType(Mid(strCmd, Len(strProgText) + 1), String))
+                        strProgText = Left(strCmd, InStr(Mid(strCmd, 2), "#") + 1)
+                        strCmd = Trim(Mid(strCmd, Len(strProgText) + 1))
                     ElseIf Left(strCmd, 2) = "--" Then
                         strProgText = "#COMMENT#"
                     Else
@@ -1152,10 +1152,10 @@ Abort_Batch:
             strItem = CType(SubstituteSysVars(strItem, False, False, False, Nothing, Nothing, False), String)
 
             If DoLabels Then
-                If Left(Trim(CType(strItem, String)), 1) = ":" Then
+                If Left(Trim(strItem), 1) = ":" Then
                     If ClnLabels Is Nothing Then ClnLabels = New Collection
 
-                    strItem = Trim(CType(Mid(strItem, 2), String))
+                    strItem = Trim(Mid(strItem, 2))
 
                     ' Collection keys ignore case, and the first occurrence of a label wins, so
                     ' ":Start" and ":START" are the same label.
@@ -1166,19 +1166,19 @@ Abort_Batch:
             End If
 
             If DoVariables Then
-                If Left(Trim(CType(strItem, String)), 1) = ":" Then
+                If Left(Trim(strItem), 1) = ":" Then
                     'Skip labels
 
-                ElseIf Left(Trim(CType(strItem, String)), 5) = "#SET#" Then
+                ElseIf Left(Trim(strItem), 5) = "#SET#" Then
 
                     If clnVariables Is Nothing Then clnVariables = New Collection
 
                     ' Syntax is "#SET# @NAME@ = expression". Example: "#SET# @CNT@ = SELECT
                     ' COUNT(*) FROM t" stores the scalar under @CNT@. A missing "=" makes Left
                     ' fail.
-                    strItem = Trim(CType(Mid(strItem, 6), String))   'take off #SET#
-                    strVar = Trim(CType(Left(strItem, InStr(strItem, "=") - 1), String))
-                    strInstruct = Trim(CType(Mid(strItem, InStr(strItem, "=") + 1), String))
+                    strItem = Trim(Mid(strItem, 6))   'take off #SET#
+                    strVar = Trim(Left(strItem, InStr(strItem, "=") - 1))
+                    strInstruct = Trim(Mid(strItem, InStr(strItem, "=") + 1))
 
                     strInstruct = SubstituteScriptVars(strInstruct, clnVariables)
 
@@ -1190,7 +1190,7 @@ Abort_Batch:
 
                         ' The text after the last ";" is split off. The rest is the query, merged
                         ' with "||" as the row delimiter and "" as the column delimiter.
-                        strInstruct = Trim(CType(Replace(strInstruct, "MERGEDATA", ""), String))
+                        strInstruct = Trim(Replace(strInstruct, "MERGEDATA", ""))
 
                         If Left(strInstruct, 1) = "(" Then strInstruct = Mid(strInstruct, 2)
 
@@ -1198,15 +1198,15 @@ Abort_Batch:
 
                         Dim strRows As String
 
-                        strRows = CType(Mid(strInstruct, CInt(RInstr(strInstruct, ";") + 1)), String)
+                        strRows = Mid(strInstruct, CInt(RInstr(strInstruct, ";") + 1))
 
-                        strInstruct = CType(Left(strInstruct, CInt(RInstr(strInstruct, ";") - 1)), String)
+                        strInstruct = Left(strInstruct, CInt(RInstr(strInstruct, ";") - 1))
                         strInstruct = CType(GetDataMergeString(strInstruct, "||", "", False), String)
 
 
                     ElseIf UCase(Left(strInstruct, 7)) = "REPLACE" Then
 
-                        strInstruct = Trim(CType(Replace(strInstruct, "REPLACE", ""), String))
+                        strInstruct = Trim(Replace(strInstruct, "REPLACE", ""))
 
                         If Left(strInstruct, 1) = "(" Then strInstruct = Mid(strInstruct, 2)
 
@@ -1223,7 +1223,7 @@ Abort_Batch:
 
                     ElseIf UCase(strInstruct) Like "TEMPLATESIZE*" Then
 
-                        strInstruct = Trim(CType(Mid(strInstruct, Len("TEMPLATESIZE") + 1), String))
+                        strInstruct = Trim(Mid(strInstruct, Len("TEMPLATESIZE") + 1))
                         strInstruct = CStr(GetReportTemplateSize(CInt(strInstruct)))
                     ElseIf UCase(Left(strInstruct, 12)) = "METABASE_VER" Then
                         strInstruct = CStr(MapNull(GData.GetDataValue("SELECT metabase_version FROM master"), ""))
@@ -1240,17 +1240,17 @@ Abort_Batch:
 
                     ' The name is checked after the expression has been evaluated, so its query
                     ' has already run.
-                    If Left(CType(strVar, String), 1) <> "@" Then
+                    If Left(strVar, 1) <> "@" Then
                         GLOB.AXLentAdmin.Errors("ALR_DEFINED_ERROR").RaiseMe(New Object() {"The variable " & strVar & " in the file [" & FileName & "] is not prefixed with an @ character."})
                     End If
 
-                    If Right(CType(strVar, String), 1) <> "@" Then
+                    If Right(strVar, 1) <> "@" Then
                         GLOB.AXLentAdmin.Errors("ALR_DEFINED_ERROR").RaiseMe(New Object() {"The variable " & strVar & " in the file [" & FileName & "] is not sufffixed with an @ character."})
                     End If
 
                     ' An existing variable keeps its collection position, so substitution order
                     ' follows first definition.
-                    If Not IsInEditsCollection(clnVariables, CType(strVar, String)) Then
+                    If Not IsInEditsCollection(clnVariables, strVar) Then
                         CL_VAR = New CIDValPair
                         CL_VAR.ID = strVar
                         CL_VAR.Value = strInstruct
@@ -1380,7 +1380,7 @@ Abort_Batch:
             ' t".
             If UCase(strSQL) Like "SELECT TOP *" Then
 
-                strSQL = "SELECT|TOP(" & CType(Mid(strSQL, 12), String)
+                strSQL = "SELECT|TOP(" & Mid(strSQL, 12)
 
                 If InStr(strSQL, " ") > 12 Then
                     strSQL = Left(strSQL, CInt(InStr(strSQL, " ")) - 1) & ")" & Mid(strSQL, InStr(strSQL, " "))
@@ -1658,7 +1658,7 @@ Abort_Batch:
         If UniqueTable <> "" Then
             If Not IsConnectionForSQLCE() Then
                 rs.Properties("Unique Catalog").Value = "Evdavia"
-                rs.Properties("Unique Table").Value = CType(UniqueTable, String)
+                rs.Properties("Unique Table").Value = UniqueTable
             Else
                 rs.DataMember = UniqueTable
             End If
@@ -1818,7 +1818,7 @@ Abort_Batch:
 
         intPos = InStr(CType(SQL, String), "}")
         If intPos > 0 Then
-            SQL = Trim(CType(Mid(CType(SQL, String), intPos + 1), String))
+            SQL = Trim(Mid(CType(SQL, String), intPos + 1))
         End If
 
         StripTableCheckSyntaxFromSQL = CType(SQL, String)
