@@ -967,7 +967,7 @@ DisConnect_Error:
 
                         On Error Resume Next
 
-                        If Trim$(Replace(Replace(strCmd, vbCrLf, " "), Chr(13), " ")) > "" Then
+                        If Trim$(Replace(Replace(strCmd, vbCrLf, " "), vbCr, " ")) > "" Then
 
                             Dim mconTempConnection As ADODB.Connection
 
