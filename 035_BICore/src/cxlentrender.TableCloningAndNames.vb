@@ -413,7 +413,7 @@ L0:
             A = Trim(A)
             A = Replace(A, vbCrLf, "")
             A = Replace(A, vbCr, "")
-            A = Replace(A, Chr(10), "")
+            A = Replace(A, vbLf, "")
             FieldSourceNames(I) = A
         Next I
     End Sub
