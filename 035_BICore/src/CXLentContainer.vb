@@ -1694,7 +1694,7 @@ Err_Look:
 
         If IsContainerUsed() Then
             strDepType = GLOB.AXLentAdmin.GetLabel("DEPENDANCY_LIST", New Object() {Me.GetDependantReports})
-            MsgBox(CStr(strDepType), vbInformation, GLL("HEAD_DEPENDS_LIST"))
+            MsgBox(strDepType, vbInformation, GLL("HEAD_DEPENDS_LIST"))
 
         Else
             MsgBox(GLL("MSG_CONTAINER_NO_DEPENDS"), vbInformation, GLL("HEAD_NO_DEPENDS"))
@@ -2465,7 +2465,7 @@ Err_Proc:
 
             ShowSimpleProgress(-1, 0, 0, "", False)
 
-            If CStr(strReturn) <> "" Then
+            If strReturn <> "" Then
 
                 MsgBox(strReturn, vbOKOnly + vbInformation, modCommonResources.MsgHeadCheckFailed())
 
