@@ -390,8 +390,7 @@ Public Class BulkImportManager
     End Sub
 
     Public Function GetConsolidationConnectionName() As String
-        Dim sName As String = modCommonExtensions.MapNull(GData.GetDataValue("SELECT top 1 name FROM connection_info WHERE extra_1_int = -1"), "")
-        Return sName
+        Return modCommonExtensions.MapNull(GData.GetDataValue("SELECT top 1 name FROM connection_info WHERE extra_1_int = -1"), "")
     End Function
 
     Public Function IsConsolidatedReport(ByVal reportName As String) As Boolean
@@ -399,8 +398,7 @@ Public Class BulkImportManager
     End Function
     Public Function GetParentFolderName(ByVal filePath As String) As String
         Dim parentDirectory As String = IO.Path.GetDirectoryName(filePath)
-        Dim parentFolderName As String = IO.Path.GetFileName(parentDirectory)
-        Return parentFolderName
+        Return IO.Path.GetFileName(parentDirectory)
     End Function
 
 End Class

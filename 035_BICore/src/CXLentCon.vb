@@ -958,8 +958,7 @@ CSErr:
         Get
             Dim UseDateTimeFmtSupport As Boolean = FeatureSupported(17)
             If UseDateTimeFmtSupport Then
-                Dim val As Object = MapNull(RawData.Fields("use_date_time_format").Value, False)
-                Return val
+                Return MapNull(RawData.Fields("use_date_time_format").Value, False)
 
             Else
                 Return False
