@@ -374,15 +374,15 @@ Now_Check_If_No_Output:
         ' they fall back to a plain comma split.
         If InStr(ParamVals, """") > 0 Then
             On Error Resume Next
-            WrapParam = WrapParam1(ParamVals, TType)
+            WrapParam = WrapParamQuotedList(ParamVals, TType)
             If Err.Number Then
                 Err.Clear()
                 On Error GoTo 0
-                WrapParam = WrapParam2(ParamVals, TType)
+                WrapParam = WrapParamCommaList(ParamVals, TType)
             End If
 
         Else
-            WrapParam = WrapParam2(ParamVals, TType)
+            WrapParam = WrapParamCommaList(ParamVals, TType)
         End If
     End Function
     ''' <summary>
@@ -395,7 +395,7 @@ Now_Check_If_No_Output:
     ''' <returns></returns>
     ''' <remarks>This is the first function tried because if there are no quotes wrapping the values we get errors for 
     ''' GetArratListOFTenantsFromString</remarks>
-    Private Function WrapParam1(ByVal ParamVals As Object, ByVal TType As Integer)
+    Private Function WrapParamQuotedList(ByVal ParamVals As Object, ByVal TType As Integer)
 
         Dim s As String, p As String, i As Integer, x As String
         s = GetDataTypeAttribute(TType, "WRAPPER", "")
@@ -417,7 +417,7 @@ Now_Check_If_No_Output:
                 Next i
             End If
         End If
-        WrapParam1 = x
+        WrapParamQuotedList = x
     End Function
     ''' <summary>
     ''' Wraps the value of a string enclosing the value in quotes or apostraphes 
@@ -427,7 +427,7 @@ Now_Check_If_No_Output:
     ''' <param name="ParamVals">param string containing , delimeted data set names&lt;param&gt;</param>
     ''' <param name="TType">The data type code&lt;param&gt;</param>
     ''' <returns></returns>
-    Private Function WrapParam2(ByVal ParamVals As Object, ByVal TType As Integer)
+    Private Function WrapParamCommaList(ByVal ParamVals As Object, ByVal TType As Integer)
 
         Dim s As String, p As String, i As Integer, x
         s = GetDataTypeAttribute(TType, "WRAPPER", "")
@@ -437,7 +437,7 @@ Now_Check_If_No_Output:
         ' unchanged.
         ParamVals = Replace(ParamVals, ",", s & "," & s)
         ParamVals = s & ParamVals & s
-        WrapParam2 = ParamVals
+        WrapParamCommaList = ParamVals
     End Function
 
     Public Sub IsInFilter(ByVal FilterField As String, ByVal AllowedValues As Object)
