@@ -34,7 +34,7 @@ Module modFeatureEnums
     End Enum
 
     ''' <summary>
-    ''' The report columns the report list selects (CIxsanix.Report).
+    ''' The report columns the report list selects (CXLentReport.BrowseExecAndDelete).
     ''' </summary>
     Public Enum eFeatureConstants
         eAccessLevels = F_REP_ACCESS_LEVEL
