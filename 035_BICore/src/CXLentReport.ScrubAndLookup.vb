@@ -60,12 +60,12 @@ Partial Friend Class CXLentReport
                    bExcelStarted = True
 			
 			    If oRpt IsNot Nothing Then
-				    Dim o As Object = GetPivotTableList(oRpt)
+				    Dim vPivotTables As Object = GetPivotTableList(oRpt)
 				
-				    If IsArray(o) Then
-					    Dim oof As PLLIB.IBrowsable = ArrayToIBrowsable(o, New Object() {"id", "Name", "Worksheet"})
-					    Dim by As Boolean = True
-                           Dim oCol As Object = UserSelectMultiple(oof, by, enumSelectMode.eSelect_Multiple, GLL("PROMPT_SELECT_OBJECT", GLL("OBJ_PLURAL_PIVOT_TABLE", Nothing)), New Object() {"Worksheet"}, Nothing, Nothing, 0, "", New Object() {5000, 2500}, "[Null]", GLL("PROMPT_SCRUB_TEMPLATE_DETAIL", Nothing), LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
+				    If IsArray(vPivotTables) Then
+					    Dim oPivotTableList As PLLIB.IBrowsable = ArrayToIBrowsable(vPivotTables, New Object() {"id", "Name", "Worksheet"})
+					    Dim bReturnItemData As Boolean = True
+                           Dim oCol As Object = UserSelectMultiple(oPivotTableList, bReturnItemData, enumSelectMode.eSelect_Multiple, GLL("PROMPT_SELECT_OBJECT", GLL("OBJ_PLURAL_PIVOT_TABLE", Nothing)), New Object() {"Worksheet"}, Nothing, Nothing, 0, "", New Object() {5000, 2500}, "[Null]", GLL("PROMPT_SCRUB_TEMPLATE_DETAIL", Nothing), LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
 
 					
 					    If Not IsNothing(oCol) Then
@@ -74,7 +74,7 @@ Partial Friend Class CXLentReport
                                    For i = LBound(oCol) To UBound(oCol)
                                        ' Each selected value indexes the second dimension of the
                                        ' pivot table list array.
-                                       CleanPivotItemsInTables(oRpt, o(3, oCol(i)), o(2, oCol(i)), boolClearFilteredPivotTables, moUI)
+                                       CleanPivotItemsInTables(oRpt, vPivotTables(3, oCol(i)), vPivotTables(2, oCol(i)), boolClearFilteredPivotTables, moUI)
                                    Next
 							    If GLOB.AXLentAdmin.AskYesNoQuestion("AUTOSAVE_SCRUBBED_TEMPLATE", Nothing, "") = vbYes Then
 								    oRpt.Save()
