@@ -498,15 +498,15 @@ Friend Class CXLentSchema
 
 
    ' ADDED FOR STAGE 3123
-   Sub AddToFilter(ByVal Filter_Renamed As String)
+   Sub AddToFilter(ByVal NewFilter As String)
 
       ' With no filter present, the new one is used as given. Otherwise it is ANDed in
       ' parentheses, so A = 1 plus B = 2 gives A = 1 AND (B = 2).
       If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-         rstData.Filter = Filter_Renamed
+         rstData.Filter = NewFilter
 
       Else
-         rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+         rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
       End If
 
    End Sub

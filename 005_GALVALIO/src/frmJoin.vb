@@ -1100,8 +1100,8 @@ EventExceptionHandler:
         Dim strLeftField As String
         Dim strRightField As String
         Dim Entry As Integer
-        Dim lngtemp As Object
-        Dim elems_Renamed() As String
+        Dim JoinTables As Object
+        Dim JoinParts() As String
         Dim lngLeftPos As Integer
         Dim lngTopPos As Integer
         Dim JoinType As CJoin.eJoinType
@@ -1110,33 +1110,33 @@ EventExceptionHandler:
         Dim lngLeftTableHeight As Integer
         Dim lngRightTableHeight As Integer
 
-        lngtemp = GetJoinTables(PersistString)
+        JoinTables = GetJoinTables(PersistString)
 
-        Call Progress(LBound(lngtemp), (UBound(lngtemp) - LBound(lngtemp)) + 2, (LBound(lngtemp)), "")
-        For Entry = LBound(lngtemp) To UBound(lngtemp)
-            status("Adding Table " & lngtemp(Entry))
-            AddTable(lngtemp(Entry))
-            Call Progress(Entry + 1, (UBound(lngtemp) - LBound(lngtemp)) + 2, (LBound(lngtemp)), "")
+        Call Progress(LBound(JoinTables), (UBound(JoinTables) - LBound(JoinTables)) + 2, (LBound(JoinTables)), "")
+        For Entry = LBound(JoinTables) To UBound(JoinTables)
+            status("Adding Table " & JoinTables(Entry))
+            AddTable(JoinTables(Entry))
+            Call Progress(Entry + 1, (UBound(JoinTables) - LBound(JoinTables)) + 2, (LBound(JoinTables)), "")
         Next Entry
         Call Progress(-1, -1, -1, "")
 
         Arr = Split(PersistString, vbCrLf)
         For Entry = LBound(Arr) To UBound(Arr)
             Call Progress(Entry, (UBound(Arr)), (LBound(Arr)), "", False)
-            elems_Renamed = Split(Arr(Entry), ":<:>:")
-            strLeftTable = elems_Renamed(LBound(elems_Renamed) + 1)
-            strLeftField = elems_Renamed(LBound(elems_Renamed) + 2)
-            strRightTable = elems_Renamed(LBound(elems_Renamed) + 3)
-            strRightField = elems_Renamed(LBound(elems_Renamed) + 4)
-            lngLeftPos = CInt(elems_Renamed(LBound(elems_Renamed) + 5))
-            lngTopPos = CInt(elems_Renamed(LBound(elems_Renamed) + 6))
-            JoinType = CInt(elems_Renamed(LBound(elems_Renamed) + 7))
+            JoinParts = Split(Arr(Entry), ":<:>:")
+            strLeftTable = JoinParts(LBound(JoinParts) + 1)
+            strLeftField = JoinParts(LBound(JoinParts) + 2)
+            strRightTable = JoinParts(LBound(JoinParts) + 3)
+            strRightField = JoinParts(LBound(JoinParts) + 4)
+            lngLeftPos = CInt(JoinParts(LBound(JoinParts) + 5))
+            lngTopPos = CInt(JoinParts(LBound(JoinParts) + 6))
+            JoinType = CInt(JoinParts(LBound(JoinParts) + 7))
             ' Fields 8 and 9 hold the right table's Left and Top, whatever the variable names say.
             ' MoveTable for strRightTable below reads them.
-            lngLeftTableLeft = elems_Renamed(LBound(elems_Renamed) + 8)
-            lngLeftTableTop = elems_Renamed(LBound(elems_Renamed) + 9)
-            lngLeftTableHeight = CInt(elems_Renamed(LBound(elems_Renamed) + 10))
-            lngRightTableHeight = CInt(elems_Renamed(LBound(elems_Renamed) + 11))
+            lngLeftTableLeft = JoinParts(LBound(JoinParts) + 8)
+            lngLeftTableTop = JoinParts(LBound(JoinParts) + 9)
+            lngLeftTableHeight = CInt(JoinParts(LBound(JoinParts) + 10))
+            lngRightTableHeight = CInt(JoinParts(LBound(JoinParts) + 11))
 
             status("Adding Table " & strLeftTable)
             MoveTable(strLeftTable, lngLeftPos, lngTopPos, lngLeftTableHeight)

@@ -11,7 +11,7 @@ Module modShema
       Dim Result As Recordset
       ' Get the Containers forming a base for a join
       Dim Data As ADODB.Recordset
-      Dim Dummy As ADODB.Recordset
+      Dim CopyRS As ADODB.Recordset
       Dim FieldStruct As ADODB.Field
       Dim RECORDS As Integer
       ' Only the OLAP schema types use Constraints. For every other type all tables are listed and
@@ -43,25 +43,25 @@ Module modShema
       End If
       ' The rows are copied into a recordset with no connection, so the result stays usable after
       ' Data is closed. The copy gets a 1-based "id" before the provider's own columns.
-      Dummy = New Recordset
-      Dummy.Fields.Append("id", DataTypeEnum.adInteger, , FieldAttributeEnum.adFldIsNullable)
+      CopyRS = New Recordset
+      CopyRS.Fields.Append("id", DataTypeEnum.adInteger, , FieldAttributeEnum.adFldIsNullable)
       For Each FieldStruct In Data.Fields
-         Dummy.Fields.Append(FieldStruct.Name, FieldStruct.Type, FieldStruct.DefinedSize, FieldStruct.Attributes)
+         CopyRS.Fields.Append(FieldStruct.Name, FieldStruct.Type, FieldStruct.DefinedSize, FieldStruct.Attributes)
       Next
-      Dummy.Open(, , CursorTypeEnum.adOpenKeyset)
+      CopyRS.Open(, , CursorTypeEnum.adOpenKeyset)
       RECORDS = 0
       ' Only rows that pass the Filter are visited and copied.
       Do While Not Data.EOF
          RECORDS = RECORDS + 1
-         Dummy.AddNew()
-         Dummy.Fields("id").Value = RECORDS
+         CopyRS.AddNew()
+         CopyRS.Fields("id").Value = RECORDS
          For Each FieldStruct In Data.Fields
-            Dummy.Fields(FieldStruct.Name).Value = FieldStruct.Value
+            CopyRS.Fields(FieldStruct.Name).Value = FieldStruct.Value
          Next FieldStruct
-         Dummy.Update()
+         CopyRS.Update()
          Data.MoveNext()
       Loop
-      Result = Dummy
+      Result = CopyRS
       Data.Close()
       Data = Nothing
       Return Result
@@ -80,14 +80,14 @@ Module modShema
    End Function
    Public Function GetRESTAPITables(ByRef SQLPlanner) As Recordset
       Dim Arr() As String
-      Dim Str As String
+      Dim TableNames As String
 
       Arr = SQLPlanner.GetTableNames("")
       ' The names are joined with commas and split again, so a table name containing a comma
       ' becomes two rows.
-      Str = CStr(Array1DToString(Arr, ",", False, False))
+      TableNames = CStr(Array1DToString(Arr, ",", False, False))
 
-      Return GetDummyTableListFromString(Str)
+      Return GetDummyTableListFromString(TableNames)
    End Function
    ''' <summary>
    ''' The list is split on commas with no trimming, so "A, B" yields " B". An empty string yields a
@@ -181,7 +181,7 @@ Module modShema
 
    Public Function GetFieldsII(ByRef Connection As Connection, ByVal ContainerName As String, ContainerType As eContainerTypes, ByVal SQLStandardID As Long, Optional GetByDirectQuery As Boolean = False) As Recordset
       Dim Criteria As Object
-      Dim FROM_Renamed As Object
+      Dim FromTables As Object
       Dim HasWhereClause As Boolean
       Dim SRs As Recordset
       Dim SelectMultipleResult As Object
@@ -211,19 +211,19 @@ Module modShema
          .Append("FQD_COLUMN_SOURCE", DataTypeEnum.adVarChar, 100, FieldAttributeEnum.adFldIsNullable)
       End With
       ContainerFields.Open()
-      FROM_Renamed = StripTablesFromSource(ContainerName, False)
+      FromTables = StripTablesFromSource(ContainerName, False)
       Loop1 = 0
       ' Equal bounds mean the FROM clause names a single table. That table is selected without
       ' asking the user.
-      If LBound(FROM_Renamed) <> UBound(FROM_Renamed) Then
+      If LBound(FromTables) <> UBound(FromTables) Then
 
          ' Rows 1 and 2 hold the index and the alias of each table; row 0 is not filled.
-         SelectMultipleArrayState = New Object(2, UBound(FROM_Renamed)) {}
-         For LoopIndex = LBound(FROM_Renamed) To UBound(FROM_Renamed)
-            FROM_Renamed(LoopIndex) = Trim(CStr(FROM_Renamed(LoopIndex)))
+         SelectMultipleArrayState = New Object(2, UBound(FromTables)) {}
+         For LoopIndex = LBound(FromTables) To UBound(FromTables)
+            FromTables(LoopIndex) = Trim(CStr(FromTables(LoopIndex)))
 
             SelectMultipleArrayState(1, LoopIndex) = LoopIndex
-            SelectMultipleArrayState(2, LoopIndex) = StripOutAlias(CStr(FROM_Renamed(LoopIndex)))
+            SelectMultipleArrayState(2, LoopIndex) = StripOutAlias(CStr(FromTables(LoopIndex)))
          Next
          SelectMultipleResult = UserSelectMultiple(ArrayToIBrowsable(SelectMultipleArrayState, {"id", "Name"}), True, enumSelectMode.eMultiple, "Choose Table(s) to add Expressions from", Nothing, Nothing, Nothing, 0, "", {4000, 4000}, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", False, False, Nothing, Nothing, False, -1, Nothing)
          System.Windows.Forms.Application.DoEvents()
@@ -232,21 +232,21 @@ Module modShema
          End If
       Else
 
-         FROM_Renamed(LBound(FROM_Renamed)) = Trim(CStr(FROM_Renamed(LBound(FROM_Renamed))))
-         SelectMultipleResult = New Object() {LBound(FROM_Renamed)}
+         FromTables(LBound(FromTables)) = Trim(CStr(FromTables(LBound(FromTables))))
+         SelectMultipleResult = New Object() {LBound(FromTables)}
       End If
 
-      If IsArray(FROM_Renamed) Then
+      If IsArray(FromTables) Then
 
-         For Loop2 = LBound(FROM_Renamed) To UBound(FROM_Renamed)
+         For Loop2 = LBound(FromTables) To UBound(FromTables)
 
             ' Columns are read only for the tables whose index is in the selection.
             If IsIn(SelectMultipleResult, Loop2) Then
 
-               HasWhereClause = DoesContainWhereClause(FROM_Renamed(Loop2))
+               HasWhereClause = DoesContainWhereClause(FromTables(Loop2))
 
-               SourceTable = StripOutTable(FROM_Renamed(Loop2))
-               dbAlias = StripOutAlias(FROM_Renamed(Loop2))
+               SourceTable = StripOutTable(FromTables(Loop2))
+               dbAlias = StripOutAlias(FromTables(Loop2))
                ' This is the restriction order for a columns schema: catalog, schema, table,
                ' column. Nothing leaves that position unrestricted.
                Criteria = New Object() {Nothing, Nothing, SourceTable, Nothing}
@@ -303,7 +303,7 @@ Module modShema
                   End While
                Else
                   ' The "1 = 0" condition returns no rows, so only the column metadata is fetched.
-                  SQLSelect = "SELECT * FROM " & FROM_Renamed(Loop2) & " " & IIf(HasWhereClause, "AND", "WHERE") & " 1 = 0"
+                  SQLSelect = "SELECT * FROM " & FromTables(Loop2) & " " & IIf(HasWhereClause, "AND", "WHERE") & " 1 = 0"
 
                   If Not SRs Is Nothing AndAlso SRs.State = ObjectStateEnum.adStateOpen Then
                      SRs.Close()
@@ -637,12 +637,12 @@ Module modShema
       End If
       Return RS
    End Function
-   Public Function DoesContainWhereClause(ByVal Join_Renamed As String) As Boolean
-      Join_Renamed = UCase(Join_Renamed)
+   Public Function DoesContainWhereClause(ByVal JoinSQL As String) As Boolean
+      JoinSQL = UCase(JoinSQL)
       Dim Result As Boolean
       ' WHERE must be bounded by a space or a line break on both sides. A WHERE at the very start,
       ' or one next to a tab or parenthesis, is not detected.
-      Result = InStr(Join_Renamed, " WHERE ") > 0 Or InStr(Join_Renamed, vbCrLf & "WHERE ") > 0 Or InStr(Join_Renamed, " WHERE" & vbCrLf) > 0 Or InStr(Join_Renamed, vbCrLf & "WHERE" & vbCrLf) > 0
+      Result = InStr(JoinSQL, " WHERE ") > 0 Or InStr(JoinSQL, vbCrLf & "WHERE ") > 0 Or InStr(JoinSQL, " WHERE" & vbCrLf) > 0 Or InStr(JoinSQL, vbCrLf & "WHERE" & vbCrLf) > 0
       Return Result
    End Function
    Public Function GetEscapeSequence()
@@ -653,70 +653,70 @@ Module modShema
    ' Returns in an array
    Public Function StripTablesFromSource(ByVal ContainerSource As String, ByVal Aliases As Boolean)
       Dim blnUseAliase As Boolean
-      Dim Join_Renamed As String
+      Dim JoinSQL As String
 
-      Join_Renamed = ContainerSource
+      JoinSQL = ContainerSource
 
       ' Line breaks become spaces and repeated spaces collapse, so the single-space patterns below
       ' match however the SQL was laid out.
-      Join_Renamed = Replace(Join_Renamed, vbCrLf, " ")
-      While InStr(Join_Renamed, "  ") > 0
-         Join_Renamed = Replace(Join_Renamed, "  ", " ")
+      JoinSQL = Replace(JoinSQL, vbCrLf, " ")
+      While InStr(JoinSQL, "  ") > 0
+         JoinSQL = Replace(JoinSQL, "  ", " ")
       End While
 
-      Join_Renamed = Replace(Join_Renamed, vbCrLf, "  ")
+      JoinSQL = Replace(JoinSQL, vbCrLf, "  ")
 
       ' Remove "SELECT" Where clause from FROM clause - everything from WHERE.
       Dim LeftTil As Integer
       ' Always match from first character of "WHERE" clause (if the WHERE clause does not begin with "(" as arguments should)
-      LeftTil = InStr(1, Join_Renamed, " where ", vbTextCompare) - 1
+      LeftTil = InStr(1, JoinSQL, " where ", vbTextCompare) - 1
 
       ' Strip out where clause
-      If LeftTil > 0 Then Join_Renamed = Left(Join_Renamed, LeftTil)
+      If LeftTil > 0 Then JoinSQL = Left(JoinSQL, LeftTil)
 
       ' All parentheses are removed, so nested joins flatten into one list. A subquery in the FROM
       ' clause does not survive as a unit.
-      Join_Renamed = Replace(Join_Renamed, "(", "")
-      Join_Renamed = Replace(Join_Renamed, ")", "")
+      JoinSQL = Replace(JoinSQL, "(", "")
+      JoinSQL = Replace(JoinSQL, ")", "")
 
 
       ' Neatly swap out INNER JOIN FOR JOIN (prior to stripping out ON Criteria, otherwise
       ' make a selection of UCASE and LCase
       ' Replaced with vbTextCompare to remove duplicating
 
-      Join_Renamed = Replace(Join_Renamed, " INNER JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " INNER JOIN ", ",", 1, -1, vbTextCompare)
 
 
-      Join_Renamed = Replace(Join_Renamed, " LEFT JOIN ", ",", 1, -1, vbTextCompare)
-      Join_Renamed = Replace(Join_Renamed, " LEFT OUTER JOIN ", ",", 1, -1, vbTextCompare)
-      Join_Renamed = Replace(Join_Renamed, " FULL OUTER JOIN ", ",", 1, -1, vbTextCompare)
-      Join_Renamed = Replace(Join_Renamed, " RIGHT OUTER JOIN ", ",", 1, -1, vbTextCompare)
-      Join_Renamed = Replace(Join_Renamed, " RIGHT JOIN ", ",", 1, -1, vbTextCompare)
-      Join_Renamed = Replace(Join_Renamed, " CROSS JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " LEFT JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " LEFT OUTER JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " FULL OUTER JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " RIGHT OUTER JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " RIGHT JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " CROSS JOIN ", ",", 1, -1, vbTextCompare)
       ' The bare JOIN must be replaced last, because " JOIN " also occurs inside every keyword
       ' above. Replacing it first would leave "INNER", "LEFT" and so on behind in the table text.
-      Join_Renamed = Replace(Join_Renamed, " JOIN ", ",", 1, -1, vbTextCompare)
+      JoinSQL = Replace(JoinSQL, " JOIN ", ",", 1, -1, vbTextCompare)
 
       ' Each ON condition is cut out up to the next comma, which is the next table after the join
       ' keywords became commas. For "Orders O,Customers C ON O.CustID = C.ID" this leaves "Orders
       ' O,Customers C".
-      LeftTil = CInt(InStr(1, Join_Renamed, " ON ", vbTextCompare)) - 1
+      LeftTil = CInt(InStr(1, JoinSQL, " ON ", vbTextCompare)) - 1
       While LeftTil > 0
          Dim intOff2 As Integer
-         intOff2 = InStr(LeftTil, Join_Renamed, ",", vbTextCompare)
-         If Not intOff2 > 0 Then intOff2 = Len(Join_Renamed) + 1
-         Join_Renamed = Left(Join_Renamed, LeftTil) & Mid(Join_Renamed, intOff2)
-         LeftTil = InStr(1, Join_Renamed, " ON ", vbTextCompare) - 1
+         intOff2 = InStr(LeftTil, JoinSQL, ",", vbTextCompare)
+         If Not intOff2 > 0 Then intOff2 = Len(JoinSQL) + 1
+         JoinSQL = Left(JoinSQL, LeftTil) & Mid(JoinSQL, intOff2)
+         LeftTil = InStr(1, JoinSQL, " ON ", vbTextCompare) - 1
       End While
 
       ' End neatly swap out inner join
 
       blnUseAliase = False
-      Join_Renamed = RTrim(Join_Renamed)
+      JoinSQL = RTrim(JoinSQL)
       ' A trailing comma would otherwise make Split return an empty last element.
-      Join_Renamed = CStr(IIf(Right(Join_Renamed, 1) = ",", Left(Join_Renamed, Len(Join_Renamed) - 1), Join_Renamed))
+      JoinSQL = CStr(IIf(Right(JoinSQL, 1) = ",", Left(JoinSQL, Len(JoinSQL) - 1), JoinSQL))
       ' Generate a list of tables from the list of tables
-      Return Split(Join_Renamed, ",")
+      Return Split(JoinSQL, ",")
    End Function
    Private Function StripOutAlias(ByVal TableExpression As String)
       Dim Escape1 As String
