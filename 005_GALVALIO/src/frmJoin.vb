@@ -644,7 +644,7 @@ EventExceptionHandler:
 
     Public Sub mnuDeleteJoin_Click(ByVal eventSender As System.Object, ByVal eventArgs As EventArgs) Handles mnuDeleteJoin.Click
         'OK, Get index of table in the array of joins !!!!
-        RemoveJoin(CInt(mcmdCurrJoinButtonIndex))
+        RemoveJoin(mcmdCurrJoinButtonIndex)
         DrawJoins()
         ShowSQL()
     End Sub
@@ -749,11 +749,11 @@ EventExceptionHandler:
                 Next lngCurrTableIndex
             End With
 
-            If VB6.PixelsToTwipsX(lvwTable(CInt(NewIndex)).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width) > VB6.PixelsToTwipsX(picERs.Width) Then
-                picERs.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lvwTable(CInt(NewIndex)).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width))
+            If VB6.PixelsToTwipsX(lvwTable(NewIndex).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width) > VB6.PixelsToTwipsX(picERs.Width) Then
+                picERs.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lvwTable(NewIndex).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width))
             End If
-            If VB6.PixelsToTwipsY(lvwTable(CInt(NewIndex)).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height) > VB6.PixelsToTwipsY(picERs.Height) Then
-                picERs.Height = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(lvwTable(CInt(NewIndex)).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height)))
+            If VB6.PixelsToTwipsY(lvwTable(NewIndex).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height) > VB6.PixelsToTwipsY(picERs.Height) Then
+                picERs.Height = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(lvwTable(NewIndex).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height)))
             End If
             '****This is for hooking so as to stop tables and the moveGridlines from flickering****
             If mlngHookCount = 0 Then
@@ -762,12 +762,12 @@ EventExceptionHandler:
                 ReDim Preserve mlgCurrListViewHWND(UBound(mlgCurrListViewHWND) + 1)
             End If
             mlngHookCount = (UBound(mlgCurrListViewHWND) - 1) + 1
-            mlgCurrListViewHWND(UBound(mlgCurrListViewHWND)) = CInt(lvwTable(CInt(NewIndex)).Handle.ToInt32())
+            mlgCurrListViewHWND(UBound(mlgCurrListViewHWND)) = lvwTable(NewIndex).Handle.ToInt32()
 
-            lvwTable.Item(CInt(NewIndex)).BringToFront()
+            lvwTable.Item(NewIndex).BringToFront()
             ' Scrolling a table's list moves its field anchors, so joins are redrawn on every
             ' scroll.
-            Dim csl As ControlScrollListener = New ControlScrollListener(lvwTable(CInt(NewIndex)))
+            Dim csl As ControlScrollListener = New ControlScrollListener(lvwTable(NewIndex))
             AddHandler csl.ControlScrolled, AddressOf lvwTable_ControlScrolled
         Else
             MsgBox("There is already a table [" & TableName & "] in the join.", MsgBoxStyle.Exclamation, "Duplicate table specified")
@@ -1283,7 +1283,7 @@ EventExceptionHandler:
     End Sub
 
     Public Sub mnuToggleJoin_Click(ByVal eventSender As System.Object, ByVal eventArgs As EventArgs) Handles mnuToggleJoin.Click
-        ToggleJoin(CInt(mcmdCurrJoinButtonIndex))
+        ToggleJoin(mcmdCurrJoinButtonIndex)
         DrawJoins()
         ShowSQL()
     End Sub
