@@ -186,30 +186,30 @@ Public Class ALHierarchy
     Public Function GetListOfLeaves() As System.Collections.ArrayList
         ' Criteria shape: row 0 holds property names and row 1 the values, with one column per
         ' condition, all of which must match.
-        Dim searchCriteria_Renamed(1, 0) As Object
-        searchCriteria_Renamed(0, 0) = "IsLeafLevel"
-        searchCriteria_Renamed(1, 0) = 1
-        Return GetSearchedListOf(searchCriteria_Renamed)
+        Dim searchCriteria(1, 0) As Object
+        searchCriteria(0, 0) = "IsLeafLevel"
+        searchCriteria(1, 0) = 1
+        Return GetSearchedListOf(searchCriteria)
     End Function
 
     Public Function GetListOfLeaves(ByVal HierarchyID As Long) As System.Collections.ArrayList
-        Dim searchCriteria_Renamed(1, 1) As Object
-        searchCriteria_Renamed(0, 0) = "IsLeafLevel"
-        searchCriteria_Renamed(1, 0) = 1
-        searchCriteria_Renamed(0, 1) = "HierarchyId"
-        searchCriteria_Renamed(1, 1) = HierarchyID
-        Return GetSearchedListOf(searchCriteria_Renamed)
+        Dim searchCriteria(1, 1) As Object
+        searchCriteria(0, 0) = "IsLeafLevel"
+        searchCriteria(1, 0) = 1
+        searchCriteria(0, 1) = "HierarchyId"
+        searchCriteria(1, 1) = HierarchyID
+        Return GetSearchedListOf(searchCriteria)
     End Function
 
     Public Function GetListOfUnassignedLeaves() As System.Collections.ArrayList
-        Dim searchCriteria_Renamed(1, 2) As Object
-        searchCriteria_Renamed(0, 0) = "IsLeafLevel"
-        searchCriteria_Renamed(1, 0) = 1
-        searchCriteria_Renamed(0, 1) = "ParentId"
-        searchCriteria_Renamed(1, 1) = 0
-        searchCriteria_Renamed(0, 2) = "HierarchyId"
-        searchCriteria_Renamed(1, 2) = Me.HierarchyId
-        Return GetSearchedListOf(searchCriteria_Renamed)
+        Dim searchCriteria(1, 2) As Object
+        searchCriteria(0, 0) = "IsLeafLevel"
+        searchCriteria(1, 0) = 1
+        searchCriteria(0, 1) = "ParentId"
+        searchCriteria(1, 1) = 0
+        searchCriteria(0, 2) = "HierarchyId"
+        searchCriteria(1, 2) = Me.HierarchyId
+        Return GetSearchedListOf(searchCriteria)
     End Function
 
     Public Overrides Sub AddChild(ByVal obj As Object)
@@ -252,13 +252,13 @@ Public Class ALHierarchy
 #Region "Public Methods"
     Public Function GetByCode(ByVal Code As String) As Collections.ArrayList
         Dim arResult As Collections.ArrayList
-        Dim searchCriteria_Renamed(1, 1) As Object
-        searchCriteria_Renamed(0, 0) = "Code"
-        searchCriteria_Renamed(1, 0) = Code
+        Dim searchCriteria(1, 1) As Object
+        searchCriteria(0, 0) = "Code"
+        searchCriteria(1, 0) = Code
 
-        searchCriteria_Renamed(0, 1) = "HierarchyId"
-        searchCriteria_Renamed(1, 1) = Me.HierarchyId
-        arResult = GetSearchedListOf(searchCriteria_Renamed)
+        searchCriteria(0, 1) = "HierarchyId"
+        searchCriteria(1, 1) = Me.HierarchyId
+        arResult = GetSearchedListOf(searchCriteria)
         Return arResult
     End Function
 
