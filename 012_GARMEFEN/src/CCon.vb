@@ -235,15 +235,15 @@ Friend Class CCon
             ' For multi-catalog picklist rows, %CAT% gets no value from the Catalog column.
             If Not IsMultiCatPicklist Then
                 CCat = dvData.Item(miCurrRow).Item("Catalog")
-                PickListCat = CType(CPickList, String)
+                PickListCat = CPickList
             End If
 
             CServer = CType(MapNull(dvData.Item(miCurrRow).Item("Server"), ""), String)
-            PickListServer = CType(CPickList, String)
+            PickListServer = CPickList
 
 
             CUID = CType(MapNull(dvData.Item(miCurrRow).Item("UID"), ""), String)
-            PickListUID = CType(CPickList, String)
+            PickListUID = CPickList
 
             CPWD = CType(MapNull(dvData.Item(miCurrRow).Item("PWD"), ""), String)
 
