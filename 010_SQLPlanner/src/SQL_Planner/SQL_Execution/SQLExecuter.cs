@@ -964,8 +964,7 @@ namespace SQL_Planner.SQL_Execution
             // "UNION ALL" is listed first, so that it is consumed as a whole and not split at
             // "UNION" with a stray "ALL" left behind. The match is case-sensitive and ignores
             // quoting.
-            var statements = SQLStatement.Split(new string[] { "UNION ALL","UNION"}, StringSplitOptions.None).ToArray();
-            return statements;
+            return SQLStatement.Split(new string[] { "UNION ALL","UNION"}, StringSplitOptions.None).ToArray();
         }
         
         private Extractor CreateAndInitializeVIPDataExtractor(List<TABLESPECIFIER> lstWorkerDBTables, List<SELECTQuery> objSELQueries, List<SELECTStatementParts> selectStatementPartsList)
@@ -1074,8 +1073,7 @@ namespace SQL_Planner.SQL_Execution
 
             // One entry per physical table, keyed by its upper-cased name. The first spelling seen
             // is kept.
-            var tablesAndFieldsDistinct = DistinctTablesDictionary.Values.ToList();
-            return tablesAndFieldsDistinct;
+            return DistinctTablesDictionary.Values.ToList();
         }
         
         /// <summary>
