@@ -139,7 +139,7 @@ namespace SQL_Planner
                     {
                         for (int subPtr = 0; subPtr < ptr; subPtr++)
                         {
-                            pharsedSQL.Add((object)sqlParts[subPtr]);
+                            pharsedSQL.Add(sqlParts[subPtr]);
                         }
                     }
 
@@ -148,7 +148,7 @@ namespace SQL_Planner
                 }
                 else
                 {
-                    pharsedSQL.Add((object)sqlParts[ptr]);
+                    pharsedSQL.Add(sqlParts[ptr]);
                     ptr++;
                 }
             }
