@@ -20,9 +20,9 @@ namespace Evdavia.NET.Publishing
                         object customXMLPart = CustomXMLPartsUtilities.GetCustomXMLPartForSerialisedXLBIObject(workBook, ID);
                         if ((customXMLPart != null))
                         {
-                                string tempVarxmlString = (string)customXMLPart.GetType().InvokeMember("XML", System.Reflection.BindingFlags.GetProperty, null, customXMLPart, null);
+                                string xmlString = (string)customXMLPart.GetType().InvokeMember("XML", System.Reflection.BindingFlags.GetProperty, null, customXMLPart, null);
               
-                            LoadFromString(tempVarxmlString);
+                            LoadFromString(xmlString);
                         }
                         _workBook = workBook;
                 }
