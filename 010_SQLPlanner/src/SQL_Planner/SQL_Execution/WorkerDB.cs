@@ -1750,7 +1750,7 @@ namespace SQL_Planner.SQL_Execution
 
             // The ADODB Open arguments are source, connection, cursor type 3 (static), lock type 1
             // (read-only) and options -1. They are passed positionally to the COM method.
-            object[] parameters2 = new object[] { SQL, connection, (ADODB.CursorTypeEnum)3, (ADODB.LockTypeEnum)1, -1 };
+            object[] parameters2 = new object[] { SQL, connection, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1 };
 
             recordsetType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod, null, recordset, parameters2);
 
