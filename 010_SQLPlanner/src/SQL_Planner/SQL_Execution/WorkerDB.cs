@@ -1750,21 +1750,21 @@ namespace SQL_Planner.SQL_Execution
 
             // The ADODB Open arguments are source, connection, cursor type 3 (static), lock type 1
             // (read-only) and options -1. They are passed positionally to the COM method.
-            object[] parameters2 = new object[] { SQL, connection, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1 };
+            object[] openParameters = new object[] { SQL, connection, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly, -1 };
 
-            recordsetType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod, null, recordset, parameters2);
+            recordsetType.InvokeMember("Open", System.Reflection.BindingFlags.InvokeMethod, null, recordset, openParameters);
 
             // The connection is closed only after MakeRS has read the field definitions from the
             // source recordset. The returned recordset is built separately and has no connection
             // of its own.
-            var recordset2 = MakeRS((ADODB.Recordset)recordset);
-            OpenAndFillRS(recordset2, dt);
+            var disconnectedRecordset = MakeRS((ADODB.Recordset)recordset);
+            OpenAndFillRS(disconnectedRecordset, dt);
 
             dt.Dispose();
 
             connType.InvokeMember("Close", System.Reflection.BindingFlags.InvokeMethod, null, connection, null);
 
-            return recordset2;
+            return disconnectedRecordset;
         }
 
         /// <summary>
