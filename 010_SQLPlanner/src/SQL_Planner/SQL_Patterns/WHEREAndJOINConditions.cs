@@ -466,7 +466,7 @@ namespace SQL_Planner.SQL_Patterns
             {
                 Type t = part.GetType();
                 bool overloaded = false;
-                bool overloaded45 = false;
+                bool overloadedWithJoinFlags = false;
                 //get me the method info
                 MemberInfo[] memberInfo = t.GetMethods();
                 if (memberInfo != null)
@@ -486,24 +486,24 @@ namespace SQL_Planner.SQL_Patterns
                     {
                         if (memberInfoItem.ToString() == "System.String ToString(Renamer, Boolean, Boolean)")
                         {
-                            overloaded45 = true;
+                            overloadedWithJoinFlags = true;
                             break;
                         }
                     }
                 }
 
-                if (!overloaded && !overloaded45)
+                if (!overloaded && !overloadedWithJoinFlags)
                     retValue += " " + part.ToString() + " ";
                 else
-                    if (overloaded45)
+                    if (overloadedWithJoinFlags)
                     {
-                        object elo = t.InvokeMember("ToString", BindingFlags.InvokeMethod | BindingFlags.Default, null, part, new object[] { renamer, oldStyleLeftJoin, oldStyleRightJoin });
-                        retValue += " " + (string)elo + " ";
+                        object partText = t.InvokeMember("ToString", BindingFlags.InvokeMethod | BindingFlags.Default, null, part, new object[] { renamer, oldStyleLeftJoin, oldStyleRightJoin });
+                        retValue += " " + (string)partText + " ";
                     }
                     else
                     {
-                        object elo = t.InvokeMember("ToString", BindingFlags.InvokeMethod | BindingFlags.Default, null, part, new object[] { renamer });
-                        retValue += " " + (string)elo + " ";
+                        object partText = t.InvokeMember("ToString", BindingFlags.InvokeMethod | BindingFlags.Default, null, part, new object[] { renamer });
+                        retValue += " " + (string)partText + " ";
                     }
             }
 
