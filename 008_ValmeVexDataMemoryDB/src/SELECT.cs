@@ -324,12 +324,12 @@ namespace ValmeVex.Data.MemoryDB
         {
             if (_takeANDFlag == false)
                 return;
-            string temp = tableName.ToUpper();
-            if (_TablesForWhichToFilterByRowNumbers.Contains(temp))
+            string upperTableName = tableName.ToUpper();
+            if (_TablesForWhichToFilterByRowNumbers.Contains(upperTableName))
             {
                 throw new Exception("TABLEROWNUMBERS filter may only be used once per table");
             }
-            _TablesForWhichToFilterByRowNumbers.Add(temp);
+            _TablesForWhichToFilterByRowNumbers.Add(upperTableName);
         }
 
         public void AddRowsForTableForWhichToFilterOutRows(int[] rowNumbers)
