@@ -9,10 +9,10 @@ namespace Evdavia.NET.Publishing
             object globalLanguageResource = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs");
             if (globalLanguageResource != null)
             {
-                object tempVal = globalLanguageResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, globalLanguageResource, new object[]{key, defaultValue});
-                if ((tempVal != null))
+                object resValue = globalLanguageResource.GetType().InvokeMember("GetResValue", System.Reflection.BindingFlags.InvokeMethod, null, globalLanguageResource, new object[]{key, defaultValue});
+                if ((resValue != null))
                 {
-                    return tempVal.ToString();
+                    return resValue.ToString();
                 }
                 else
                 {
