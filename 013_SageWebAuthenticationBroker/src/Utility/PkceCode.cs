@@ -48,14 +48,14 @@ namespace Sage.WebAuthenticationBroker.Utility
             {
                 // The SHA-256 digest is 32 bytes, which encodes to 44 Base64 characters ending in
                 // one '='. The replacements below turn this into 43 URL-safe characters.
-                string temp = Convert.ToBase64String(hasher.ComputeHash(Encoding.UTF8.GetBytes(codeVerifier)));
+                string challenge = Convert.ToBase64String(hasher.ComputeHash(Encoding.UTF8.GetBytes(codeVerifier)));
 
                 foreach (var replacement in Replacements)
                 {
-                    temp = Regex.Replace(temp, replacement.Key, replacement.Value);
+                    challenge = Regex.Replace(challenge, replacement.Key, replacement.Value);
                 }
 
-                return temp;
+                return challenge;
             }
         }
         /// <summary>
