@@ -68,9 +68,8 @@ Public Class CSecurityAsserter
             orsmatrix = Value
             srsMatrix = orsmatrix
 
-            ' State 1 is the ADO open state. A closed recordset counts as an empty list and is not
-            ' read.
-            If srsMatrix.State <> 1 Then
+            ' A closed recordset counts as an empty list and is not read.
+            If srsMatrix.State <> ADOR.ObjectStateEnum.adStateOpen Then
                 mblnOCEMatrixIsEmpty = True
             ElseIf srsMatrix.EOF And srsMatrix.BOF Then
                 mblnOCEMatrixIsEmpty = True
@@ -108,7 +107,7 @@ Public Class CSecurityAsserter
 
             ' Same rules as the OCEMatrix setter, but FindFCE searches for the action ID alone,
             ' such as "3".
-            If srsMatrix.State <> 1 Then
+            If srsMatrix.State <> ADOR.ObjectStateEnum.adStateOpen Then
                 mblnFCEMatrixIsEmpty = True
             ElseIf srsMatrix.EOF And srsMatrix.BOF Then
                 mblnFCEMatrixIsEmpty = True

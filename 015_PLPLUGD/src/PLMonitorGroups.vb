@@ -20,7 +20,7 @@ Public Class PLMonitorGroups
     Private Sub Class_Terminate_Renamed()
         On Error Resume Next
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADOR.ObjectStateEnum.adStateOpen Then rstData.Close()
         End If
         rstData = Nothing
     End Sub
@@ -185,7 +185,7 @@ Public Class PLMonitorGroups
 
         ' The old recordset is closed before it is replaced so it is not left open.
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADOR.ObjectStateEnum.adStateOpen Then rstData.Close()
         End If
 
         rstData = New ADOR.Recordset

@@ -139,12 +139,12 @@ Public Class PLSecurerFactory
             .OptimisticObjPermit = blnOptimisticObjPermit
             rstRecordset = GetOCEMatrix(LoginID, ObjectTypeID, blnOptimisticObjPermit)
             .OCEMatrix = rstRecordset
-            ' State 1 is ADO adStateOpen, so only an open recordset is closed here.
-            If rstRecordset.State = 1 Then rstRecordset.Close()
+            ' Only an open recordset is closed here.
+            If rstRecordset.State = ADOR.ObjectStateEnum.adStateOpen Then rstRecordset.Close()
             rstRecordset = Nothing
             rst02 = GetFCEMatrix(LoginID, ObjectTypeID, blnOptimisticFuncPermit)
             .FCEMatrix = rst02
-            If rst02.State = 1 Then rst02.Close()
+            If rst02.State = ADOR.ObjectStateEnum.adStateOpen Then rst02.Close()
             rst02 = Nothing
         End With
 

@@ -37,7 +37,7 @@ Module modIxmerixRMSecurity
         End If
 
         rsTemp = GData.GetDataRecordset(strSQL)
-        If rsTemp.State = 1 Then
+        If rsTemp.State = ADOR.ObjectStateEnum.adStateOpen Then
             'do nothing
         End If
 
@@ -72,7 +72,7 @@ Module modIxmerixRMSecurity
         End If
 
         rsTemp = GData.GetDataRecordset(strSQL)
-        If rsTemp.State = 1 Then
+        If rsTemp.State = ADOR.ObjectStateEnum.adStateOpen Then
             'do nothing
         End If
 
