@@ -581,7 +581,7 @@ Module modPLGUI
                     Dim RawImage As System.Drawing.Image
                     RawImage = i.ToBitmap
                     'The entity icons should be converted to 16x16 when large icons are enabled
-                    If CType(RawImage.Size.Height, Integer) > 16 Or CType(RawImage.Size.Width, Integer) > 16 Then
+                    If RawImage.Size.Height > 16 Or RawImage.Size.Width > 16 Then
                         Dim memoryImage As System.Drawing.Image
                         memoryImage = New System.Drawing.Bitmap(16, 16)
                         Using graphicsHandle = System.Drawing.Graphics.FromImage(memoryImage)
