@@ -44,7 +44,7 @@ Friend Class frmOptionSelector
 		
 		Dim intIDX As Integer
 		Dim intOptIDX As Integer
-		Dim V As Integer
+		Dim optionsBottom As Integer
 		Dim oCtrl2 As System.Windows.Forms.Control
 		'
 		' ensure our up down controls are correctly sized and alligned
@@ -111,11 +111,11 @@ Friend Class frmOptionSelector
 		' if we are creating radio buttons then mark the first one checked
 		'
 		If MultiSelects Then
-			' After the loop intOptIDX is one past the last index, so V is the bottom of the last
+			' After the loop intOptIDX is one past the last index, so optionsBottom is the bottom of the last
 			' option plus a gap: 3 options of height 41 with no heading give 127.
-			V = lngOffset + (intOptIDX * chkOption(intIDX - 1).Height) + CONTROL_GAP
+			optionsBottom = lngOffset + (intOptIDX * chkOption(intIDX - 1).Height) + CONTROL_GAP
 		Else
-			V = lngOffset + (intOptIDX * optContType(intIDX - 1).Height) + CONTROL_GAP
+			optionsBottom = lngOffset + (intOptIDX * optContType(intIDX - 1).Height) + CONTROL_GAP
 			' This raises CheckedChanged, so SelectedID and SelectedDesc hold the first option
 			' even if the user changes nothing.
 			optContType.Item(1).Checked = True
@@ -134,7 +134,7 @@ Friend Class frmOptionSelector
 		'
 		' assign the form/frame sizes/positions
 		'
-		Me.Height = V + fraCommand.Height + CONTROL_GAP + 34
+		Me.Height = optionsBottom + fraCommand.Height + CONTROL_GAP + 34
 		' Longer lists stop growing the form at this height and rely on the scroll bar instead.
 		If Me.Height > 534 Then Me.Height = 534
 		fraSelect.Top = lngOffset
