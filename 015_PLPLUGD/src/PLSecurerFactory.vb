@@ -148,7 +148,7 @@ Public Class PLSecurerFactory
             rst02 = Nothing
         End With
 
-        Return CType(x, ISecurityAssert)
+        Return x
     End Function
 
 End Class
