@@ -111,20 +111,20 @@ Public Class PLSecurerFactory
     Private Function GetIxmerixSecurityAsserter(ByVal LoginID As Integer, ByVal ObjectTypeID As eMetaDataObjectType, ByVal Tool As eGUITool) As PLLIB.ISecurityAssert
         Dim blnOptimisticFuncPermit As Boolean
         Dim blnOptimisticObjPermit As Boolean
-        Dim rstRecordset As Recordset
-        Dim rst02 As Recordset
-        Dim x As ISecurityAssert
+        Dim rstOCEMatrix As Recordset
+        Dim rstFCEMatrix As Recordset
+        Dim asserter As ISecurityAssert
 
         ' Both optimistic flags are computed first because each is stored on the asserter and also
         ' passed to its matrix query.
         blnOptimisticFuncPermit = IsOptimisticRoleFunc(LoginID, Tool)
         blnOptimisticObjPermit = IsOptimisticRoleObj(LoginID, Tool)
 
-        x = New CSecurityAsserter
+        asserter = New CSecurityAsserter
 
         ' These three settings exist only on CSecurityAsserter, so they are set through the
         ' concrete type before the interface members.
-        With CType(x, CSecurityAsserter)
+        With CType(asserter, CSecurityAsserter)
             .IntegratedAppName = mstrIntegratedAppName
 
             .UsingNewSecurityManager = mblnUsingNewSecurityManager
@@ -132,23 +132,23 @@ Public Class PLSecurerFactory
             .ReportAccessDeniedMessage = mstrReportAccessDeniedMessage
         End With
 
-        With x
+        With asserter
             .ControlObjectTypeID = ObjectTypeID
             .ControlObjectType = GetSecurableObjectTypeDescThis(ObjectTypeID)
             .OptimisticFuncPermit = blnOptimisticFuncPermit
             .OptimisticObjPermit = blnOptimisticObjPermit
-            rstRecordset = GetOCEMatrix(LoginID, ObjectTypeID, blnOptimisticObjPermit)
-            .OCEMatrix = rstRecordset
+            rstOCEMatrix = GetOCEMatrix(LoginID, ObjectTypeID, blnOptimisticObjPermit)
+            .OCEMatrix = rstOCEMatrix
             ' Only an open recordset is closed here.
-            If rstRecordset.State = ADOR.ObjectStateEnum.adStateOpen Then rstRecordset.Close()
-            rstRecordset = Nothing
-            rst02 = GetFCEMatrix(LoginID, ObjectTypeID, blnOptimisticFuncPermit)
-            .FCEMatrix = rst02
-            If rst02.State = ADOR.ObjectStateEnum.adStateOpen Then rst02.Close()
-            rst02 = Nothing
+            If rstOCEMatrix.State = ADOR.ObjectStateEnum.adStateOpen Then rstOCEMatrix.Close()
+            rstOCEMatrix = Nothing
+            rstFCEMatrix = GetFCEMatrix(LoginID, ObjectTypeID, blnOptimisticFuncPermit)
+            .FCEMatrix = rstFCEMatrix
+            If rstFCEMatrix.State = ADOR.ObjectStateEnum.adStateOpen Then rstFCEMatrix.Close()
+            rstFCEMatrix = Nothing
         End With
 
-        Return x
+        Return asserter
     End Function
 
 End Class
