@@ -392,8 +392,7 @@ Public MustInherit Class CDataEntity
   End Function
 
   Public Function GetDeleteSQL() As String
-    Dim mstrSQL As String = "DELETE FROM " & Me.GetSafeTableName(mstrTableName) & " WHERE " & Me.GetSafeFieldName(Me.mstrIDField) & " = " & Me.ID
-    Return mstrSQL
+    Return "DELETE FROM " & Me.GetSafeTableName(mstrTableName) & " WHERE " & Me.GetSafeFieldName(Me.mstrIDField) & " = " & Me.ID
   End Function
 
   Public Function GetUpdateSQL() As Object
