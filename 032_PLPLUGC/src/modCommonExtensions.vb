@@ -452,8 +452,7 @@ Dim y As List(Of Object) = System.Linq.Enumerable.ToList(Of Object)(Array)
     ' {""}.
     Dim AllStrings = y.All(Function(obj) TypeOf obj Is String)
     If AllStrings Then
-        Dim s() As String = y.Cast(Of String).ToArray()
-        Return s
+        Return y.Cast(Of String).ToArray()
     Else
         Return {""}
     End If
