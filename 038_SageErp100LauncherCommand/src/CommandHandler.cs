@@ -170,23 +170,23 @@ namespace Sage.Erp100.Launcher.Command
                 }
                 foreach (string page in pages)
                 {
-                    string str = PathingUtils.ResolvePath(page);
-                    if (!string.IsNullOrEmpty(str))
+                    string resolvedPage = PathingUtils.ResolvePath(page);
+                    if (!string.IsNullOrEmpty(resolvedPage))
                     {
-                        _launcher.Logger.Debug(string.Format("ExecutePage for: {0}", str));
+                        _launcher.Logger.Debug(string.Format("ExecutePage for: {0}", resolvedPage));
                         try
                         {
                             // A string that Uri cannot parse is retried as a raw string, so both
                             // attempts count as one success.
                             try
                             {
-                                _browser.Navigate(new Uri(str));
+                                _browser.Navigate(new Uri(resolvedPage));
                                 count++;
                             }
                             catch (UriFormatException)
                             {
-                                _launcher.Logger.Warn(string.Format("URI formatting error, attempting URI as string: {0}", str));
-                                _browser.Navigate(str);
+                                _launcher.Logger.Warn(string.Format("URI formatting error, attempting URI as string: {0}", resolvedPage));
+                                _browser.Navigate(resolvedPage);
                                 count++;
                             }
                         }

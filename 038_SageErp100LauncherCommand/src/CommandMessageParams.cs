@@ -102,8 +102,8 @@ namespace Sage.Erp100.Launcher.Command
             foreach (System.Reflection.FieldInfo fieldInfo in typeof(CommandMessageParams).GetFields(System.Reflection.BindingFlags.Static 
                 | System.Reflection.BindingFlags.Public).Where((System.Reflection.FieldInfo fi) => { return fi.IsLiteral && !fi.IsInitOnly; }).ToList())
             {
-                int num = Convert.ToInt32(fieldInfo.GetRawConstantValue());
-                dictionary.Add(num, fieldInfo.Name);
+                int value = Convert.ToInt32(fieldInfo.GetRawConstantValue());
+                dictionary.Add(value, fieldInfo.Name);
             }
             return dictionary;
         }
