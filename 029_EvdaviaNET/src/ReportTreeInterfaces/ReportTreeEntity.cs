@@ -274,15 +274,15 @@ namespace Evdavia.NET.ReportTreeInterfaces
             ReportTreeEntity TreeObj = null;
             ArrayList Entities = new ArrayList();
 
-            string[] tmpBroken = XML.Split(new char[] { '|' });
+            string[] pieces = XML.Split(new char[] { '|' });
 
-            for (int i = 0; i < tmpBroken.Length; i++)
+            for (int i = 0; i < pieces.Length; i++)
             {
-                string z = tmpBroken[i];
+                string piece = pieces[i];
                 // Blank pieces, such as the one after the last '|', are skipped.
-                if (z.Trim().Length > 0)
+                if (piece.Trim().Length > 0)
                 {
-                    TreeObj = (ReportTreeEntity)ObjectSerializer.Deserialize(z, typeof(ReportTreeEntity));
+                    TreeObj = (ReportTreeEntity)ObjectSerializer.Deserialize(piece, typeof(ReportTreeEntity));
 
                     Entities.Add(TreeObj);
 
