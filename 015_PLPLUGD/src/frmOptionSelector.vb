@@ -45,7 +45,7 @@ Friend Class frmOptionSelector
 		Dim intIDX As Integer
 		Dim intOptIDX As Integer
 		Dim optionsBottom As Integer
-		Dim oCtrl2 As System.Windows.Forms.Control
+		Dim lastOption As System.Windows.Forms.Control
 		'
 		' ensure our up down controls are correctly sized and alligned
 		'
@@ -92,7 +92,7 @@ Friend Class frmOptionSelector
 					End If
 				End With
 				oCtrl3 = chkOption.Item(intIDX)
-				oCtrl2 = CacheScroll(oCtrl3)
+				lastOption = CacheScroll(oCtrl3)
 			Else
 				optContType.Load(intIDX)
 				With optContType.Item(intIDX)
@@ -103,7 +103,7 @@ Friend Class frmOptionSelector
 					.TabIndex = optContType(intIDX - 1).TabIndex + 1
 				End With
 				oCtrl3 = optContType.Item(intIDX)
-				oCtrl2 = CacheScroll(oCtrl3)
+				lastOption = CacheScroll(oCtrl3)
 			End If
 			intIDX = intIDX + 1
 		Next intOptIDX
@@ -144,7 +144,7 @@ Friend Class frmOptionSelector
 		fraSelect.Height = (Me.ClientRectangle.Height - (CONTROL_GAP * 2)) - lngOffset
 		picSelect.Width = fraSelect.Width
 		' Top of the last option plus its height gives the full height of the list.
-		fraScroll.Height = Me.EditScrollValue(Me.EditScrollMax) + oCtrl2.Height
+		fraScroll.Height = Me.EditScrollValue(Me.EditScrollMax) + lastOption.Height
 		picSelect.Height = fraScroll.Height
 		With scrScroll
 			.Minimum = Me.EditScrollMin
