@@ -12,18 +12,18 @@ namespace Evdavia.NET.Installation.Advertise
 	{
 		static void Main(string[] args)
 		{
-			string keys, paths, aspath;
+			string keyName, paths, valueName;
 			bool domerge = false,found=false,remove = false;
 			
-			string strproductguid;
+			string subKeyPath;
 			string productguid = "";
 
 			RegistryKey rgkey;
 
 			try
 			{
-				keys = @"HKEY_LOCAL_MACHINE\SOFTWARE\Evdavia (Pty) Ltd\BICORE";
-				aspath = "AppPaths";
+				keyName = @"HKEY_LOCAL_MACHINE\SOFTWARE\Evdavia (Pty) Ltd\BICORE";
+				valueName = "AppPaths";
 
 				if(args.GetLength(0) > 0)
 				{
@@ -38,8 +38,8 @@ namespace Evdavia.NET.Installation.Advertise
 						if (args[0].ToUpper().Substring(0, 2) == "-W")
 						{
 							productguid = GetProductGUID();
-							keys += @"\" + productguid;
-							aspath = "CorePath";
+							keyName += @"\" + productguid;
+							valueName = "CorePath";
 						}
 					}
 				}
@@ -49,33 +49,33 @@ namespace Evdavia.NET.Installation.Advertise
 
 				domerge = true;
 				
-				strproductguid = keys.Replace(@"HKEY_LOCAL_MACHINE\","");
+				subKeyPath = keyName.Replace(@"HKEY_LOCAL_MACHINE\","");
 				
 				
 
-                rgkey = Registry.LocalMachine.CreateSubKey(strproductguid);
+                rgkey = Registry.LocalMachine.CreateSubKey(subKeyPath);
 				
 				// Registry.GetValue returns the "" default when the value is missing but null when
-				// the key is absent, so the key is created first to keep ee.ToString() from
+				// the key is absent, so the key is created first to keep currentValue.ToString() from
 				// failing.
-				var ee = Registry.GetValue(keys,aspath,"");
+				var currentValue = Registry.GetValue(keyName,valueName,"");
 				
 
 				// CodeBase is a file URI, so its prefix is stripped to leave a plain folder path.
 				paths = paths.Replace(@"file:\","");
 
-				string r = ee.ToString();
-				if(r.Length>0)
+				string currentPaths = currentValue.ToString();
+				if(currentPaths.Length>0)
 				{
 					// An entry counts as present only when it is the whole list or sits next to a
 					// separator, at the start, middle or end.
-					if(r == paths || r.Contains(paths+";") || r.Contains(";"+paths))
+					if(currentPaths == paths || currentPaths.Contains(paths+";") || currentPaths.Contains(";"+paths))
 					{
 						found = true;
 					}
 					if(domerge == true && found == false)
 					{
-						paths = r + ";" + paths;
+						paths = currentPaths + ";" + paths;
 					}
 				}
 
@@ -84,7 +84,7 @@ namespace Evdavia.NET.Installation.Advertise
 				// add no duplicate.
 				if(found==false && remove==false)
 				{
-					Registry.SetValue(keys,aspath,paths);
+					Registry.SetValue(keyName,valueName,paths);
 				}
 							
 				
@@ -92,7 +92,7 @@ namespace Evdavia.NET.Installation.Advertise
 				{
 					// Cutting an entry out leaves an empty slot; for example, removing "B" from
 					// "A;B;C" gives "A;;C", which becomes "A;C" after the next step.
-					paths = r.Replace(paths,"");
+					paths = currentPaths.Replace(paths,"");
 					paths = paths.Replace(";;",";");
 
 					if(paths.EndsWith(";"))
@@ -102,7 +102,7 @@ namespace Evdavia.NET.Installation.Advertise
 
 					paths = paths.Trim();
 
-					Registry.SetValue(keys,aspath,paths);
+					Registry.SetValue(keyName,valueName,paths);
 				}
 
 			}
