@@ -37,8 +37,8 @@ namespace ValmeVex.Diagnostics
             // without a dot makes IndexOf return -1 and Substring throw. A host process without a
             // product version falls back to Excel's own version, e.g. "16.0".
             var productversion = _excel.MainModule.FileVersionInfo.ProductVersion ?? _application.Version;
-            var val = productversion.IndexOf('.');
-            productversion = productversion.Substring(0, val);
+            var dotIndex = productversion.IndexOf('.');
+            productversion = productversion.Substring(0, dotIndex);
             _productversionNumber = Convert.ToInt32(productversion);
 
             _blnIs64BitOs=System.Environment.Is64BitOperatingSystem;
