@@ -143,8 +143,7 @@ namespace Sage.Erp100.Launcher.Bie {
             _session = session ?? throw new ArgumentNullException("session");
             _events = new BieEvents(this);
 			
-			var t = typeof(ObtaNor.IExplorerEvents);
-			Guid g = t.GUID;
+			Guid g = typeof(ObtaNor.IExplorerEvents).GUID;
 
             _connectionPointContainer = (IConnectionPointContainer)_session;
 			_connectionPointContainer.FindConnectionPoint(ref g, out _connectionPoint);
