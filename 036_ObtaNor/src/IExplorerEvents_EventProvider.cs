@@ -35,7 +35,7 @@ namespace ObtaNor
             // The GUID built from the bytes above selects the event interface's connection point;
             // if none is found, the out value is null and the following Advise call fails.
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpguid, out tempConnectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tempConnectionPoint;
+            m_ConnectionPoint = tempConnectionPoint;
             // The list holds every advised sink so that remove can find the matching one and
             // unadvise it by cookie.
             m_aEventSinkHelpers = new ArrayList();
