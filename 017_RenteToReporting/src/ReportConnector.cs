@@ -444,12 +444,12 @@ namespace RenteTo.Reporting
                 {
                     try
                     {
-                        string origialAlias = table.Alias;
+                        string originalAlias = table.Alias;
                         // The alias is renamed to the new table name so formulas written against
                         // the new layout resolve; the old alias is recorded for sorts restored
                         // later.
                         report.DatabaseController.ModifyTableAlias(table, convertedTableName);
-                        AddAliasTranslation(string.Empty, origialAlias, convertedTableName);
+                        AddAliasTranslation(string.Empty, originalAlias, convertedTableName);
                     }
                     catch { }
 
@@ -689,10 +689,10 @@ namespace RenteTo.Reporting
             foreach (string _conversionFilename in _conversionFilenames)
             {
                 // Read from the .ini file and return the corresponding string
-                StringBuilder temp = new StringBuilder(256);
-                GetPrivateProfileString(section, key, "", temp, (uint)temp.Capacity, _conversionFilename);
+                StringBuilder buffer = new StringBuilder(256);
+                GetPrivateProfileString(section, key, "", buffer, (uint)buffer.Capacity, _conversionFilename);
 
-                string val = temp.ToString().Trim();
+                string val = buffer.ToString().Trim();
 
                 if (val.Length > 0)
                     return val;

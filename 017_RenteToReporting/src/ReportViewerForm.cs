@@ -61,9 +61,9 @@ namespace RenteTo.Reporting
         {
             // Need to get a reference to the toolstrip and search for the
             // print button.
-            foreach (object obj in crystalReportViewer.Controls)
+            foreach (object control in crystalReportViewer.Controls)
             {
-                ToolStrip toolStrip = obj as ToolStrip;
+                ToolStrip toolStrip = control as ToolStrip;
                 
                 if (toolStrip != null)
                 {
