@@ -41,9 +41,7 @@ namespace Evdavia.NET.ReportingTrees
         public bool IsMatch(string stringToCheck)
         {
 
-            bool isRangeMatch = IsRangeMatch(stringToCheck, LHS, RHS);
-
-            return isRangeMatch;
+            return IsRangeMatch(stringToCheck, LHS, RHS);
         }
 
         /// <summary>
