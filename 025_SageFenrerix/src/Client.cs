@@ -100,14 +100,14 @@ namespace Sage.Fenrerix
             if (response.Content != null)
             {
                 // examine the response
-                var s = response.Content.ReadAsStringAsync().Result;
+                var body = response.Content.ReadAsStringAsync().Result;
 
                 // if there is anything in the response worth looking deeper into, pass it up to ensure success status codes
                 // embed the status message in the exception to make sure it is logged by any error handler around.  the jury
                 // is still out on HttpClient's exception handling.  by all appearances, it eats the specific status code and
                 // fails at providing detail as to the nature of the problem.
-                if (!string.IsNullOrWhiteSpace(s))
-                    throw new HttpRequestException($"({response.StatusCode}) {s}");
+                if (!string.IsNullOrWhiteSpace(body))
+                    throw new HttpRequestException($"({response.StatusCode}) {body}");
             }
 
             // the response did not contain any cargo to explain any problems, pop the default exception
