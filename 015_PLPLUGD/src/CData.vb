@@ -476,7 +476,7 @@ HandleErr:
 
     Public Function GetDataValue(ByVal strSQL As String) As Object
         Dim outData As Object
-        Dim tmp As Object
+        Dim rows As Object
         Dim rs As ADODB.Recordset
         
         rs = New ADODB.Recordset
@@ -504,16 +504,16 @@ HandleErr:
             GetDataValue = Nothing
             GoTo HandleTerminate
         Else
-            tmp = rs.GetRows
+            rows = rs.GetRows
         End If
     
         'Hopefully a scalar should be 1 column and 1 row
-        If IsArray(tmp) Then
+        If IsArray(rows) Then
             ' GetRows indexes as (column, row), so a scalar has exactly one column and one row.
             ' Any wider or longer result raises TO_MANY_RESULTS rather than picking the first
             ' cell.
-            If (UBound(tmp) = LBound(tmp)) And (UBound(tmp, 2) = LBound(tmp, 2)) Then
-                outData = tmp(LBound(tmp), LBound(tmp, 2))
+            If (UBound(rows) = LBound(rows)) And (UBound(rows, 2) = LBound(rows, 2)) Then
+                outData = rows(LBound(rows), LBound(rows, 2))
             Else
                 If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
                 GLOB.CData.Errors("TO_MANY_RESULTS").RaiseMe(strSQL)
