@@ -388,7 +388,7 @@ Public Class CPVSDBName
 
     Private Function CanReadWritePath(ByVal FPath As String, ByRef ErrBuff As String) As Boolean
         Dim FName As String
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         FName = FPath & "CanReadWritePathTest.txt"
         ' Writing and then deleting a real file tests write and delete rights together. Only a
         ' failure sets ErrBuff.
@@ -396,7 +396,7 @@ Public Class CPVSDBName
         Kill(FName)
         CanReadWritePath = True
         Exit Function
-L0:
+ErrHandler:
         CanReadWritePath = False
         ErrBuff = Err.Description
         On Error GoTo -1

@@ -456,7 +456,7 @@ Public Class CPVSServer
     ''' </summary>
     Public ReadOnly Property LocalEngineVersionDetected() As String
         Get
-            On Error GoTo L0
+            On Error GoTo ErrHandler
             Dim Result As String
             Result = PVSServerConn.EngineVersionMajor
             If Result = -1 Then
@@ -466,7 +466,7 @@ Public Class CPVSServer
             End If
 
             Exit Property
-L0:
+ErrHandler:
             LocalEngineVersionDetected = "Error Calling Detection Method"
         End Get
     End Property
