@@ -505,12 +505,12 @@ Module modPLGeneric
     Private Function UserAddOCE(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String)
         Dim aChoice = UserSelectGenericObj("OCD", "Select OCD")
         If aChoice <> -1 Then
-            Dim aChoice2 = UserSelectGenericObj("Role", "Select Role")
-            If aChoice2 <> -1 Then
-                Dim sObjectName As Object = GetRoleName(aChoice2)
-                Dim sObjectName2 As Object = GetOCDName(aChoice)
-                Dim sPromptName As Object = "Role [" & sObjectName & "] : FCD [" & sObjectName2 & "]"
-                Dim vNewChild As Object = CreateGenericChild(ParentObject, sPromptName, ChildTypeKey, New Object() {"acl_id", "role_id"}, New Object() {aChoice, aChoice2})
+            Dim aRoleChoice = UserSelectGenericObj("Role", "Select Role")
+            If aRoleChoice <> -1 Then
+                Dim sObjectName As Object = GetRoleName(aRoleChoice)
+                Dim sOCDName As Object = GetOCDName(aChoice)
+                Dim sPromptName As Object = "Role [" & sObjectName & "] : FCD [" & sOCDName & "]"
+                Dim vNewChild As Object = CreateGenericChild(ParentObject, sPromptName, ChildTypeKey, New Object() {"acl_id", "role_id"}, New Object() {aChoice, aRoleChoice})
                 UserAddOCE = vNewChild
             Else
                 UserAddOCE = False
@@ -522,12 +522,12 @@ Module modPLGeneric
     Private Function UserAddFCE(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String)
         Dim aChoice = UserSelectGenericObj("FCD", "Select FCD")
         If aChoice <> -1 Then
-            Dim aChoice2 = UserSelectGenericObj("Role", "Select Role")
-            If aChoice2 <> -1 Then
-                Dim sObjectName As Object = GetRoleName(aChoice2)
-                Dim sObjectName2 As Object = GetFCDName(aChoice)
-                Dim sPromptName As Object = "Role [" & sObjectName & "] : FCD [" & sObjectName2 & "]"
-                Dim vNewChild As Object = CreateGenericChild(ParentObject, sPromptName, ChildTypeKey, New Object() {"fcl_id", "role_id"}, New Object() {aChoice, aChoice2})
+            Dim aRoleChoice = UserSelectGenericObj("Role", "Select Role")
+            If aRoleChoice <> -1 Then
+                Dim sObjectName As Object = GetRoleName(aRoleChoice)
+                Dim sFCDName As Object = GetFCDName(aChoice)
+                Dim sPromptName As Object = "Role [" & sObjectName & "] : FCD [" & sFCDName & "]"
+                Dim vNewChild As Object = CreateGenericChild(ParentObject, sPromptName, ChildTypeKey, New Object() {"fcl_id", "role_id"}, New Object() {aChoice, aRoleChoice})
                 UserAddFCE = vNewChild
             Else
                 UserAddFCE = False
@@ -538,29 +538,29 @@ Module modPLGeneric
 
     End Function
     Private Function UserAddFCEMulti(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String)
-        Dim aChoice2
+        Dim aRoleChoice
         ' Under a role's child node, the role ID is taken from the parent's parent, so no role
         ' prompt is shown.
         If TypeOf ParentObject Is PLRoleChild Then
-            aChoice2 = ParentObject.Parent.ID
+            aRoleChoice = ParentObject.Parent.ID
         Else
-            aChoice2 = UserSelectGenericObj("Role", "Select Role")
+            aRoleChoice = UserSelectGenericObj("Role", "Select Role")
         End If
-        If aChoice2 <> -1 Then
+        If aRoleChoice <> -1 Then
             ' FCDs already granted to this role are left out, so no second fce row with the same
             ' fcl_id and role_id is created. Each new FCE is named after its FCD.
-            Dim aChoice = UserSelectGenericObjMulti("FCD", "Select FCDs to Assign", "WHERE id NOT IN (SELECT fcl_id FROM fce WHERE role_id = " & CInt(aChoice2) & ")", New Object() {"Id"}, New Object() {5000, 3000, 3500, 500})
+            Dim aChoice = UserSelectGenericObjMulti("FCD", "Select FCDs to Assign", "WHERE id NOT IN (SELECT fcl_id FROM fce WHERE role_id = " & CInt(aRoleChoice) & ")", New Object() {"Id"}, New Object() {5000, 3000, 3500, 500})
             If IsArray(aChoice) Then
-                Dim sObjectName As Object = GetRoleName(aChoice2)
+                Dim sObjectName As Object = GetRoleName(aRoleChoice)
                 Dim vNewChild As Object
                 Dim aNewChildren
-                Dim sObjectName2
+                Dim sFCDName
                 Dim varTmp
                 Dim iNext As Integer
                 For iNext = LBound(aChoice) To UBound(aChoice)
-                    sObjectName2 = GetFCDName(aChoice(iNext))
-                    varTmp = sObjectName2
-                    vNewChild = CreateGenericChild(ParentObject, varTmp, ChildTypeKey, New Object() {"fcl_id", "role_id"}, New Object() {aChoice(iNext), aChoice2})
+                    sFCDName = GetFCDName(aChoice(iNext))
+                    varTmp = sFCDName
+                    vNewChild = CreateGenericChild(ParentObject, varTmp, ChildTypeKey, New Object() {"fcl_id", "role_id"}, New Object() {aChoice(iNext), aRoleChoice})
                     If IsArray(aNewChildren) Then
                         ReDim Preserve aNewChildren(UBound(aNewChildren) + 1)
                     Else
@@ -579,26 +579,26 @@ Module modPLGeneric
     End Function
 
     Private Function UserAddOCEMulti(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String)
-        Dim aChoice2
+        Dim aRoleChoice
         ' Same steps as UserAddFCEMulti, for OCDs and ace rows linked through acl_id.
         If TypeOf ParentObject Is PLRoleChild Then
-            aChoice2 = ParentObject.Parent.ID
+            aRoleChoice = ParentObject.Parent.ID
         Else
-            aChoice2 = UserSelectGenericObj("Role", "Select Role")
+            aRoleChoice = UserSelectGenericObj("Role", "Select Role")
         End If
-        If aChoice2 <> -1 Then
-            Dim aChoice = UserSelectGenericObjMulti("OCD", "Select OCDs to Assign", "WHERE id NOT IN (SELECT acl_id FROM ace WHERE role_id = " & CInt(aChoice2) & ")", New Object() {"Id"}, New Object() {5500, 3000, 4500, 500})
+        If aRoleChoice <> -1 Then
+            Dim aChoice = UserSelectGenericObjMulti("OCD", "Select OCDs to Assign", "WHERE id NOT IN (SELECT acl_id FROM ace WHERE role_id = " & CInt(aRoleChoice) & ")", New Object() {"Id"}, New Object() {5500, 3000, 4500, 500})
             If IsArray(aChoice) Then
-                Dim sObjectName As Object = GetRoleName(aChoice2)
+                Dim sObjectName As Object = GetRoleName(aRoleChoice)
                 Dim vNewChild As Object
                 Dim aNewChildren
-                Dim sObjectName2
+                Dim sOCDName
                 Dim varTmp
                 Dim iNext As Integer
                 For iNext = LBound(aChoice) To UBound(aChoice)
-                    sObjectName2 = GetOCDName(aChoice(iNext))
-                    varTmp = sObjectName2
-                    vNewChild = CreateGenericChild(ParentObject, varTmp, ChildTypeKey, New Object() {"acl_id", "role_id"}, New Object() {aChoice(iNext), aChoice2})
+                    sOCDName = GetOCDName(aChoice(iNext))
+                    varTmp = sOCDName
+                    vNewChild = CreateGenericChild(ParentObject, varTmp, ChildTypeKey, New Object() {"acl_id", "role_id"}, New Object() {aChoice(iNext), aRoleChoice})
                     If IsArray(aNewChildren) Then
                         ReDim Preserve aNewChildren(UBound(aNewChildren) + 1)
                     Else
