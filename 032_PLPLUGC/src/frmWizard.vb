@@ -102,7 +102,7 @@ RType_Err:
 
         Dim iModuleIndex As Integer
         Dim MyArr As Object
-        Dim MyArr2 As Object
+        Dim arrFunctionNames As Object
         Dim sModuleName As String
 
         '** Get the newly selected index of the cb 
@@ -126,13 +126,13 @@ RType_Err:
         MyArr = Parent_Renamed.PlugInModuleFunctionsList(sModuleName, True)
         ' The True list supplies each description and the False list each function name. The loop
         ' takes its bounds from the first list but indexes both, so they must match in length.
-        MyArr2 = Parent_Renamed.PlugInModuleFunctionsList(sModuleName, False)
+        arrFunctionNames = Parent_Renamed.PlugInModuleFunctionsList(sModuleName, False)
 
         '** Add this list of FUNCTIONS to the WIZARD DIALOG
         If IsArray(MyArr) Then
             For iInsert As Integer = LBound(MyArr) To UBound(MyArr)
                 ' "PIN" is the image key set on imgWizard in the designer.
-                With lvwFunc.Items.Insert(iInsert, CStr(MyArr2(iInsert)), "PIN")
+                With lvwFunc.Items.Insert(iInsert, CStr(arrFunctionNames(iInsert)), "PIN")
                     If .SubItems.Count > 1 Then
                         .SubItems(1).Text = CStr(MyArr(iInsert))
                     Else
