@@ -201,7 +201,7 @@ Friend Class frmPicker
 
 
     Private Sub frmPicker_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim oX As System.Windows.Forms.Control
+        Dim viewControl As System.Windows.Forms.Control
         Dim ogroup As Object
         Dim intAdjustment As Integer
         Me.mblnStillLoading = True
@@ -281,8 +281,8 @@ Friend Class frmPicker
         Me.scrMin.Value = 0
         Me.scrSec.Value = 0
 
-        ' Mode must be one of these values. Otherwise Switch yields Nothing and reading oX.Height
-        ' fails, since Load has no error handler.
+        ' Mode must be one of these values. Otherwise Switch yields Nothing and reading
+        ' viewControl.Height fails, since Load has no error handler.
         ogroup = Switch(
             (Me.Mode = modPLGUI.enumSelectMode.eMultiple), CType(Me.lstSelect, Object),
             (Me.Mode = modPLGUI.enumSelectMode.eSingle), CType(Me.lstSelectSingle, Object),
@@ -296,15 +296,15 @@ Friend Class frmPicker
             (Me.Mode = modPLGUI.enumSelectMode.ePickDateTime), CType(Me.calSelect, Object),
             (Me.Mode = modPLGUI.enumSelectMode.ePickPath), CType(Me.txtLockedInput, Object))
 
-        oX = DirectCast(ogroup, System.Windows.Forms.Control)
-        intAdjustment = oX.Height
+        viewControl = DirectCast(ogroup, System.Windows.Forms.Control)
+        intAdjustment = viewControl.Height
 
         ' CustomSize holds width then height in twips, from its lower bound. {6000, 3000} gives a
         ' 400 by 200 px view at 15 twips per pixel. The form width is taken from it next, and
         ' Resize then fits the control back inside with 50-twip margins.
         If IsArray(Me.CustomSize) Then
-            oX.Width = VB6.TwipsToPixelsX(Me.CustomSize(LBound(Me.CustomSize)))
-            oX.Height = VB6.TwipsToPixelsY(Me.CustomSize(LBound(Me.CustomSize) + 1))
+            viewControl.Width = VB6.TwipsToPixelsX(Me.CustomSize(LBound(Me.CustomSize)))
+            viewControl.Height = VB6.TwipsToPixelsY(Me.CustomSize(LBound(Me.CustomSize) + 1))
             intAdjustment = VB6.TwipsToPixelsY(Me.CustomSize(LBound(Me.CustomSize) + 1))
         End If
 
@@ -312,7 +312,7 @@ Friend Class frmPicker
         '//above - now, resize the window appropriately
         '//these are only constant values, 200, 100 and 50 since
         '//TwipsToPixels conversion cause the window to grow sideways
-        Me.Width = oX.Width
+        Me.Width = viewControl.Width
 
         ' Form height in twips is 200 for margins (50 above the view area, 100 between it and the
         ' buttons, 50 below them), plus the view area, the button row, and the caption and
