@@ -76,7 +76,6 @@ Public Class CData
     
     Public ReadOnly Property LasteSQLStateErr() As String
         Get
-            Dim errCurrent As ADODB.Error
             If connDB IsNot Nothing Then
                 If connDB.Errors.Count > 0 Then
                     ' These report the first error in connDB.Errors and return nothing before a
@@ -89,7 +88,6 @@ Public Class CData
     
     Public ReadOnly Property LasteNativeErr() As String
         Get
-            Dim errCurrent As ADODB.Error
             If connDB IsNot Nothing Then
                 If connDB.Errors.Count > 0 Then
                     Return connDB.Errors(0).NativeError
@@ -100,7 +98,6 @@ Public Class CData
     
     Public ReadOnly Property LasteSourceErr() As String
         Get
-            Dim errCurrent As ADODB.Error
             If connDB IsNot Nothing Then
                 If connDB.Errors.Count > 0 Then
                     Return connDB.Errors(0).Source
@@ -111,7 +108,6 @@ Public Class CData
     
     Public ReadOnly Property LastDBMS() As String
         Get
-            Dim errCurrent As ADODB.Error
             If connDB IsNot Nothing Then
                 ' This reads provider properties from connDB directly, so it does not connect by
                 ' itself.
@@ -813,7 +809,6 @@ HandleTerminate:
     End Function
     
     Public Function GetDeleteSQL(ByVal Table As String)
-        Dim lngCnt As Integer
         Dim strSQL As String
         
         ' No WHERE clause is added, so the caller must append one or every row is deleted.
@@ -980,7 +975,6 @@ HandleTerminate:
     Public Function DoesTableExist(ByRef TableName As String) As Boolean
         Dim oFld As ADOX.Table
         Dim objCat As ADOX.Catalog
-        Dim rstFlds As Recordset
         
         objCat = New ADOX.Catalog
         'UPGRADE_WARNING: Couldn't resolve default property of object objCat.ActiveConnection. Click for more: 'ms-help://MS.VSCC/commoner/redir/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -1033,7 +1027,6 @@ HandleTerminate:
     Public Function DoesFieldExist(ByVal TableName As String, ByVal FieldName As String) As Boolean
         Dim oFld As ADOX.Column
         Dim objCat As ADOX.Catalog
-        Dim rstFlds As Recordset
         
         objCat = New ADOX.Catalog
 
@@ -1058,7 +1051,6 @@ HandleTerminate:
     Public Function DoesIndexExist(ByVal IndexName As String) As Boolean
         Dim oInd As ADOX.Index
         Dim objCat As ADOX.Catalog
-        Dim rstFlds As Recordset
         Dim strTables As Object
         Dim strTable As String
         

@@ -200,8 +200,6 @@ Public Class PLMonitor
 
             .Open()
 
-            Dim strDescription As String
-
             ' The title reads the mode flag at refresh time, so a change of mode shows only after
             ' the next Refresh.
             .AddNew(New Object() {"id", "name"}, New Object() {1, _
@@ -386,7 +384,6 @@ Public Class PLMonitor
     Private ReadOnly Property IEditFields() As Collection Implements IEditable.EditFields
         Get
             IEditFields = New Collection
-            Dim o As cField
             With IEditFields
 
             End With

@@ -334,7 +334,6 @@ Public Class PLMonitorGroups
     Private ReadOnly Property IEditFields() As Collection Implements IEditable.EditFields
         Get
             IEditFields = New Collection
-            Dim o As CField
             With IEditFields
 
                 .Add(FieldFactory("name", "Name", 200, 100, enumEditMethod.enumTextEntry, False, Nothing, Nothing, ""))

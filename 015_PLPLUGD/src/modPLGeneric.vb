@@ -14,8 +14,6 @@ Module modPLGeneric
     ''' </summary>
     Public Function GetEditFieldsCollection(ByVal EntityCode As String, ByRef Browse As IBrowsable) As Collection
         GetEditFieldsCollection = New Collection
-        Dim Field As cfield
-        Dim Adding As Boolean
         With GetEditFieldsCollection
             Select Case EntityCode
                 Case Else
@@ -379,8 +377,6 @@ Module modPLGeneric
     ''' object_id is not set. One FCD row is created per chosen function.
     ''' </summary>
     Private Function UserAddFCD(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String, ByVal eRestrictType As eRestrictiveStatus)
-        Dim vChildTypes As Object
-        Dim vCahildTypedescs As Object
         Dim oSelType As IBrowsable
         oSelType = Arrays1DToIBrowsable(New Object() {GetSecurableObjectTypeIDs(False), GetSecurableObjectTypeDescs(False)}, New Object() {"id", "name"})
         oSelType.RawData.Sort = "name"
@@ -440,8 +436,6 @@ Module modPLGeneric
     ''' False when no function is chosen.
     ''' </summary>
     Private Function UserAddFCDSingle(ByRef ParentObject As IBrowsable, ByVal ChildTypeKey As String, ByVal ChildTypeName As String, ByVal eRestrictType As eRestrictiveStatus)
-        Dim vChildTypes As Object
-        Dim vCahildTypedescs As Object
         Dim oSelType As IBrowsable
         oSelType = Arrays1DToIBrowsable(New Object() {GetSecurableObjectTypeIDs(False), GetSecurableObjectTypeDescs(False)}, New Object() {"id", "name"})
         oSelType.RawData.Sort = "name"
