@@ -317,8 +317,6 @@ Public Class CDescribedMacro
 
     Private Sub IBrowsable_Refresh() Implements IBrowsable.Refresh
 
-        Dim strLDA As String
-        Dim vntOLEValues As Object
         Dim strStr As String
         Dim idx As Integer
         Dim strScratchString As String

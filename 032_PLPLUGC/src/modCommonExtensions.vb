@@ -105,7 +105,6 @@ Dim i As Integer
 End Function
 
 Public Function Array2DTo1D(ByRef Data As Object, Optional SpecificColumn As Integer = -1)
-Dim TotalCells As Integer
 Dim RowCnt As Integer
 Dim ColCnt As Integer
 
@@ -204,8 +203,6 @@ Dim objError As CError
 End Sub
 
 Function GetFileAsString(strFile As String)
-Dim strBuf As String
-Dim intBufLen As Integer
 Dim intFile As Integer
 
     intFile = FreeFile()
@@ -222,7 +219,6 @@ End Function
 Function Union2DArrays(ByRef Array1, ByRef Array2)
 Dim FirstArrayColumnCount As Integer
 Dim SecondArrayColumnCount As Integer
-Dim TotalColumnsNeeded As Integer
 Dim NewArray
 Dim NewArrayColNumber As Integer
 Dim i As Integer
@@ -296,7 +292,6 @@ End Function
 Public Sub AppendArrayRow(ByRef SourceArray, SourceRowIndex, ByRef TargetArray)
 Dim i As Integer
 
-    Dim lngPrevDim1Size As Long
     If IsArray(TargetArray) Then
         ' Only the last dimension can grow under Preserve, so rows are held in the second index.
         ReDim Preserve TargetArray(UBound(TargetArray), UBound(TargetArray, 2) + 1)
@@ -549,16 +544,13 @@ Public Function CleanSQLParam(Value As String) As String
 End Function
 
 Function GetArrayListFromCSVString(NamedList As String)
-Dim TmpArry, TmpArry2
+Dim TmpArry2
 Dim i As Integer
-Dim SearchIndex As Integer
 Dim QuoteIndex1 As Integer
 Dim QuoteIndex2 As Integer
-Dim TmpQ()
 Dim TmpStr As String
 Dim NewTmpStr As String
 
-    Dim g_intSourceRow As Integer
     Dim sCSVString As String = NamedList
     
     ' With fewer than two quotes there is nothing to pair, so a plain split is enough.

@@ -132,7 +132,6 @@ Friend Module modCommonExtensionsII
 
         'Crear nuevo recordset
         Dim Rec As New Recordset
-        Dim Fld As Field
         Dim Item As Integer, vName As String, vItem As String
         Dim vFields As Object
 
@@ -220,7 +219,6 @@ Friend Module modCommonExtensionsII
     ''' </summary>
     Public Function StringToASCStreamString(DataString As String, Optional UseUnicode As Boolean = False) As String
         Dim i As Integer, Data2 As ADODB.Stream
-        Dim v As Object
 
         Data2 = New ADODB.Stream
 
@@ -250,7 +248,6 @@ Friend Module modCommonExtensionsII
     End Function
     Public Function ASCStreamStringToString(DataString As String, Optional UseUnicode As Boolean = False) As String
         Dim i As Integer, Data2 As ADODB.Stream
-        Dim v As Object
 
         Data2 = New ADODB.Stream
 
