@@ -212,8 +212,7 @@ namespace PelvaNia.Payroll.SyncClient
         {
             // If WebBrowserControl is null, the null-conditional call yields a null Task and
             // awaiting it throws NullReferenceException.
-            var retval = await WebBrowserControl?.ExecuteScriptAsync(script);
-            return retval;
+            return await WebBrowserControl?.ExecuteScriptAsync(script);
         }
 
         /// <summary>
