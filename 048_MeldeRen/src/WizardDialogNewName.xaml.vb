@@ -1,71 +1,53 @@
-#Region "Imports and Namespace"
+Imports Evdavia.XLBI
 
-Imports System.Windows
-Imports System.Windows.Controls
-Imports System.Windows.Media.Animation
-Imports System.Windows.Interop
-Imports System.Windows.Media
-Imports System.Threading
+Public Class WizardDialogNewName
 
-''' <summary>
-''' Interaction logic for WizardDialogNewName.xaml
-''' </summary>
-Partial Public Class WizardDialogNewNameMetro
-    Inherits System.Windows.Controls.UserControl
     Implements iMenuChild
 
-#End Region
-
-#Region "Private variables"
     Private gObjXLApp As Object
     Private gObjWB As Object
-    Private gObjCS As Global.Evdavia.XLBI.ColumnSet
-    Private gObjCSManager As Global.Evdavia.XLBI.ColumnSetManager
+    Private gObjCS As ColumnSet
+    Private gObjCSManager As ColumnSetManager
     Private gBlnIDColumnNeeded As Boolean
-#End Region
-
-#Region "Events"
-    Public Event ButtonClicked As iMenuChild.ButtonClickedEventHandler Implements iMenuChild.ButtonClicked
-
     Public Delegate Sub TheDelegate()
 
-#End Region
-
-#Region "Code"
+    Public Event ButtonClicked(ButtonName As String, Value As String) Implements iMenuChild.ButtonClicked
 
 
-#Region "INIT"
     Public Sub New()
-        ' This sets the culture on the calling thread before the controls are built. The setting
-        ' stays on that thread after this control is gone.
-        Thread.CurrentThread.CurrentCulture = Helper.GetEnglishCultureInfo()
-
-        ' This call is required by the Windows Form Designer.
-        Me.InitializeComponent()
-
-        ' Add any initialization after the InitializeComponent() call.
+        InitializeComponent()
         Try
-            'set flag in Excel if theme was succesfully loaded
             If Globals.ThisAddIn.ThemeLoaded Then
                 RemoveDefaultThemeFromDictionary(Me.Resources)
             End If
         Catch ex As Exception
             AppErrorHandler(ex.Message, "NewNameNew")
         End Try
+    End Sub
+
+    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
+        Return ""
+    End Function
+
+
+    Private Sub WizardDialogNewName_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        Me.tbEnterLayoutName.Text = GetResValue("ENTER_LAYOUT_NAME_WIZARDDIALOGNEWNAME", "Enter Layout Name")
+        Me.btnClose.Content = GetResValue("BACK_WIZARDDIALOGNEWNAME", "Back")
+        Me.btnNext.Content = GetResValue("NEXT_WIZARDDIALOGNEWNAME", "Next")
+        Try
+            Dim d = New TheDelegate(AddressOf LoadIDSelector)
+            ' ApplicationIdle defers the Excel lookup until the dialog has rendered, so the name
+            ' box appears before the workbook is queried.
+            Me.Dispatcher.BeginInvoke(d, System.Windows.Threading.DispatcherPriority.ApplicationIdle)
+        Catch ex As Exception
+            AppErrorHandler(ex.Message, "NewNameLoad")
+        End Try
 
     End Sub
 
-    Private Sub WizardDialogNewName_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
-        tbEnterLayoutName.Text = GetResValue("ENTER_LAYOUT_NAME_WIZARDDIALOGNEWNAME", "Enter Layout Name")
-        btnNext.Content = GetResValue("EVDAVIAWIZARD_WIZARDDIALOGNEWNAME_OK", "Ok")
-        btnCancel.Content = GetResValue("EVDAVIAWIZARD_WIZARDDIALOGNEWNAME_CANCEL", "Cancel")
-    End Sub
-
-    ''' <summary>
-    ''' Clearing the Excel references and forcing a collection here releases their COM wrappers when
-    ''' the panel is unloaded.
-    ''' </summary>
-    Private Sub WizardDialogNewName_Unloaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Unloaded
+    Private Sub WizardDialogNewName_Unloaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Unloaded
+        ' Drops the workbook references and forces a full collection with finalizers, so the
+        ' wrappers are released when the step unloads rather than at some later collection.
         gObjCSManager = Nothing
         gObjCS = Nothing
         gObjWB = Nothing
@@ -75,20 +57,41 @@ Partial Public Class WizardDialogNewNameMetro
         GC.WaitForFullGCComplete()
     End Sub
 
-    Public Function ReturnHelpTopic() As String Implements iMenuChild.ReturnHelpTopic
-        Return GetHelpTopicValue("LAYOUT_GENERATOR_NEW_LAYOUT")
-    End Function
+    Private Sub LoadIDSelector()
+        Try
+            ' Reset first, so a failed Excel lookup leaves the ID step switched off and CheckID
+            ' never demands a selection.
+            gObjXLApp = Nothing
+            gBlnIDColumnNeeded = False
+            Try
+                gObjXLApp = GetExcelApplication(Globals.ThisAddIn.WorkbookName)
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, GetResValue("ERROR_ACQUIRING_EXCEL_WIZARDDIALOGNEWNAME_LOADIDSELECTOR", "Error Acquiring Excel"))
+            End Try
+            If Not gObjXLApp Is Nothing Then
+                gObjWB = gObjXLApp.ActiveWorkbook
+                gObjCS = New ColumnSet(gObjWB, Globals.ThisAddIn.GetFirstSheetName())
+                gObjCSManager = New ColumnSetManager(gObjWB, Globals.ThisAddIn.GetFirstSheetName())
+                ' With no column set yet, the user must pick an identifier. The flag makes CheckID
+                ' require a unique choice from the data column names listed here.
+                If gObjCSManager.DoesColumnSetExist = False Then
+                    gBlnIDColumnNeeded = True
+                    DirectCast(Me.Resources("OpenIDSelector"), System.Windows.Media.Animation.Storyboard).Begin(Me)
+                    For Each dc In gObjCS.DataColumns
+                        cbColumns.Items.Add(dc.Name)
+                    Next
+                End If
+            End If
+        Catch ex As Exception
+            AppErrorHandler(ex.Message, "LoadIDSelector")
+        End Try
+    End Sub
 
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnClose.Click
+        RaiseEvent ButtonClicked("CLOSE", "")
+    End Sub
 
-#End Region
-
-#Region "NEXT stuff - load layout"
-
-    ''' <summary>
-    ''' Clicking Ok and pressing Return in the name box both go through LoadNewLayout, so they apply
-    ''' the same validation.
-    ''' </summary>
-    Private Sub btnNext_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnNext.Click
+    Private Sub btnNext_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles btnNext.Click
         Try
             LoadNewLayout()
         Catch ex As Exception
@@ -96,123 +99,154 @@ Partial Public Class WizardDialogNewNameMetro
         End Try
     End Sub
 
-    ''' <summary>
-    ''' ButtonClicked is raised only when every check passes. A failed check leaves the dialog open
-    ''' with the error shown.
-    ''' </summary>
     Private Sub LoadNewLayout()
+        ' Nothing is written to the workbook unless every check in CheckLayoutName passed.
         If CheckLayoutName() Then
-            ''Create New Layout from Sheet
+            Dim dc = gObjCS.GetNewDataColumn
+            ' Items are plain strings, so SelectedValue is the chosen column name. Save runs
+            ' before the event, so the next step sees the new identifier.
+            If gObjCS.IdentifierColumns.Length = 0 Then
+                dc.Name = CStr(cbColumns.SelectedValue)
+                gObjCS.AddIdentifierColumn(dc)
+                gObjCS.Save()
+            End If
+            ' The parent receives the entered name behind a fixed prefix. The duplicate check ran
+            ' on the unprefixed text.
             RaiseEvent ButtonClicked("ReportLayout", GetName)
         End If
     End Sub
 
-
     ''' <summary>
-    ''' The checks run in order: empty, then illegal characters, then a clash with an existing
-    ''' report. Each check runs only if the previous ones passed, so at most one error message
-    ''' shows. The result is True only when Excel was acquired and no report has the name. Any
-    ''' exception gives False.
+    ''' Checks run in this order and stop at the first failure, so only one message shows. Only
+    ''' empty text fails the first check; spaces are not trimmed. If Excel cannot be acquired, the
+    ''' result is False with a message box but no inline error.
     ''' </summary>
     Private Function CheckLayoutName() As Boolean
-        Dim blnValid As Boolean = False
-        Dim blnStepOK As Boolean = True
+        Dim result As Boolean = False
+        Dim valid As Boolean = True
 
         Try
-            Dim strReportName As String = txtSheetName.Text.Trim
-
-            ''Check if name is specified
-            If String.IsNullOrEmpty(strReportName) Then
+            Dim user_str As String = txtSheetName.Text
+            If String.IsNullOrEmpty(user_str) Then
                 ShowValidationError(GetResValue("NO_NAME_SPECIFIED_WIZARDDIALOGNEWNAME_CHECKLAYOUTNAME", "No Name Specified"))
-                blnStepOK = False
+                valid = False
             End If
 
-            If blnStepOK Then
-                ''Check for illegal chars
-                If ContainsIllegalChars(strReportName, True) Then
+            If valid Then
+                If CheckID() = False Then
+                    ShowValidationError(GetResValue("SELECTED_ID_INVALID_WIZARDDIALOGNEWNAME_CHECKLAYOUTNAME", "Selected ID Invalid"))
+                    valid = False
+                End If
+            End If
+
+
+            If valid Then
+                If ContainsIllegalChars(user_str, True) Then
                     ShowValidationError(GetResValue("NAME_CONTAINS_ILLEGAL_CHAR_WIZARDDIALOGNEWNAME_CHECKLOAYOUTNAME", "Name Contains Illegal Characters"))
-                    blnStepOK = False
+                    valid = False
                 End If
+            End If
 
-                If blnStepOK Then
-                    ''check if the name already exist
-                    Dim objXLApp As Object = Nothing
-                    ' If Excel cannot be acquired, a message box is shown instead of the inline
-                    ' error, and the function returns False.
-                    Try
-                        objXLApp = GetExcelApplication(Globals.ThisAddIn.WorkbookName)
-                    Catch ex As Exception
-                        MsgBox(ex.Message, MsgBoxStyle.Critical, GetResValue("ERROR_ACQUIRING_EXCEL_WIZARDIDALOGNEWNAME_CHECKLAYOUTNAME", "Error Acquiring Excel"))
-                    End Try
-                    If objXLApp IsNot Nothing Then
-                        ' The clash check looks at the ActiveWorkbook of the acquired application.
-                        Dim reportManager As New Global.Evdavia.XLBI.ReportManager(objXLApp.ActiveWorkbook)
-                        If reportManager.DoesReportExist(strReportName) Then
-                            ShowValidationError(GetResValue("NAME_ALREADY_EXISTS_WIZARDDIALOGNEWNAME_CHECKLAYOUTNAME", "Name Already Exists"))
-                        Else
-                            blnValid = True
-                        End If
+            If valid Then
+                Dim obj_Excel As Object = Nothing
+                Try
+                    obj_Excel = GetExcelApplication(Globals.ThisAddIn.WorkbookName)
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, GetResValue("ERROR_ACQUIRING_EXCEL_WIZARDIDALOGNEWNAME_CHECKLAYOUTNAME", "Error Acquiring Excel"))
+                End Try
+                If Not obj_Excel Is Nothing Then
+                    Dim objReportManager As ReportManager = New ReportManager(obj_Excel.ActiveWorkbook)
+                    If objReportManager.DoesReportExist(user_str) Then
+                        ShowValidationError(GetResValue("NAME_ALREADY_EXISTS_WIZARDDIALOGNEWNAME_CHECKLAYOUTNAME", "Name Already Exists"))
+                    Else
+                        result = True
                     End If
-
-                    ' Clearing the reference and waiting for finalizers lets the COM wrapper for
-                    ' Excel be released before returning.
-                    objXLApp = Nothing
-                    GC.Collect()
-                    GC.WaitForPendingFinalizers()
-                    GC.WaitForFullGCComplete()
                 End If
+                ' Local reference released and collected so the wrapper is not held past
+                ' validation.
+                obj_Excel = Nothing
+                GC.Collect()
+                GC.WaitForPendingFinalizers()
+                GC.WaitForFullGCComplete()
             End If
 
         Catch ex As Exception
             AppErrorHandler(ex.Message, "CheckLayoutName")
         End Try
 
-        Return blnValid
+        Return result
     End Function
 
+    ''' <summary>
+    ''' Selecting the text lets the user type over the rejected name at once.
+    ''' </summary>
     Private Sub ShowValidationError(ByVal Message As String)
-        ' The orange border (RGB 234, 112, 13) marks the box as invalid. Selecting the text means
-        ' the next keystroke replaces it.
-        borderTB.BorderBrush = New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromRgb(234, 112, 13))
-        textBlockError.Text = Message
+        RunAnimation("NameInvalid")
+        Me.textBlockError.Text = Message
         txtSheetName.SelectAll()
         txtSheetName.Focus()
     End Sub
 
-#End Region
-
-#Region "Animations"
-
-    Private Sub iMenuChild_InitMenuChild() Implements iMenuChild.InitMenuChild
+    Private Sub InitMenuChild() Implements iMenuChild.InitMenuChild
         Me.txtSheetName.Focus()
     End Sub
 
-    Private Sub RunAnimation(ByVal Name As String)
-        If Me.Resources(Name) IsNot Nothing Then
-            DirectCast(Me.Resources(Name), Storyboard).Begin(Me)
+
+    ''' <summary>
+    ''' Always True when no identifier is needed. A missing selection or manager plays "IDInvalid";
+    ''' a non-unique column plays "IDInvalidDuplicates", which runs twice.
+    ''' </summary>
+    Private Function CheckID() As Boolean
+        Dim result As Boolean = True
+        Dim duplicates As Boolean = False
+        If gBlnIDColumnNeeded Then
+            If cbColumns.SelectedIndex = -1 Then
+                result = False
+            Else
+                If Not gObjCSManager Is Nothing Then
+                    If gObjCSManager.IsWannabeIdentifierColumnUnique(CStr(cbColumns.SelectedValue)) = False Then
+                        duplicates = True
+                        result = False
+                    End If
+                Else
+                    result = False
+                End If
+            End If
+        End If
+        If result = False Then
+            If duplicates Then
+                RunAnimation("IDInvalidDuplicates")
+            Else
+                RunAnimation("IDInvalid")
+            End If
+        End If
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' An unknown storyboard key is ignored rather than throwing.
+    ''' </summary>
+    Private Sub RunAnimation(Name As String)
+        If Not Me.Resources(Name) Is Nothing Then
+            DirectCast(Me.Resources(Name), System.Windows.Media.Animation.Storyboard).Begin(Me)
         End If
     End Sub
 
     Private Function CheckName() As Boolean
-        Dim blnValid As Boolean = True
-
+        Dim result As Boolean = True
         If String.IsNullOrEmpty(Me.txtSheetName.Text) Then
             RunAnimation("NameInvalid")
-            blnValid = False
+            result = False
         End If
-
-        Return blnValid
+        Return result
     End Function
 
-    ''' <summary>
-    ''' The box text goes out trimmed behind a fixed prefix, matching the trimmed text that
-    ''' validation checked.
-    ''' </summary>
     Private Function GetName() As String
-        Return "╚╚╚" & Me.txtSheetName.Text.Trim
+        Return "╚╚╚" & Me.txtSheetName.Text
     End Function
 
-    Private Sub txtSheetName_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles txtSheetName.KeyDown
+    Private Sub txtSheetName_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles txtSheetName.KeyDown
+        ' Enter takes the same path as Next, with the same error handling.
         If e.Key = System.Windows.Input.Key.Return Then
             Try
                 LoadNewLayout()
@@ -221,31 +255,5 @@ Partial Public Class WizardDialogNewNameMetro
             End Try
         End If
     End Sub
-
-#End Region
-
-#Region "Cancel"
-
-    ''' <summary>
-    ''' Cancel also sends the name, with the "EXIT" action.
-    ''' </summary>
-    Private Sub btnCancel_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles btnCancel.Click
-        RaiseEvent ButtonClicked("EXIT", GetName)
-    End Sub
-
-#End Region
-
-#Region "Handlers"
-
-    Private Sub txtSheetName_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txtSheetName.TextChanged
-        ' A default SolidColorBrush is transparent, so the border is hidden rather than restored
-        ' to a theme colour.
-        borderTB.BorderBrush = New System.Windows.Media.SolidColorBrush()
-        textBlockError.Text = String.Empty
-    End Sub
-
-#End Region
-
-#End Region
 
 End Class
