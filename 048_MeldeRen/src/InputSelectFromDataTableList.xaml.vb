@@ -293,21 +293,21 @@ Partial Public Class InputSelectFromDataTableList
     ''' 100, it gets 120; a negative result becomes 0.
     ''' </summary>
     Public Sub UpdateColumnsWidth(listView As ListView)
-        Dim noColumns As Integer = TryCast(listView.View, GridView).Columns.Count - 1
+        Dim lastColumn As Integer = TryCast(listView.View, GridView).Columns.Count - 1
         If listView.ActualWidth = [Double].NaN Then
             listView.Measure(New Size([Double].PositiveInfinity, [Double].PositiveInfinity))
         End If
-        Dim width__1 As Double = listView.ActualWidth
+        Dim remainingWidth As Double = listView.ActualWidth
 
         For i As Integer = 0 To TryCast(listView.View, GridView).Columns.Count - 1
-            If i <> noColumns Then
-                width__1 -= TryCast(listView.View, GridView).Columns(i).ActualWidth
+            If i <> lastColumn Then
+                remainingWidth -= TryCast(listView.View, GridView).Columns(i).ActualWidth
             End If
         Next
-        If width__1 >= 0 Then
-            TryCast(listView.View, GridView).Columns(noColumns).Width = width__1
+        If remainingWidth >= 0 Then
+            TryCast(listView.View, GridView).Columns(lastColumn).Width = remainingWidth
         Else
-            TryCast(listView.View, GridView).Columns(noColumns).Width = 0
+            TryCast(listView.View, GridView).Columns(lastColumn).Width = 0
         End If
     End Sub
 
