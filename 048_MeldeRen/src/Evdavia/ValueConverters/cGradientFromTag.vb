@@ -82,9 +82,7 @@ Public Class cGradientFromTag
         Dim StartPoint As Windows.Point = New Windows.Point(0.5, -0.1)
         Dim EndPoint As Windows.Point = New Windows.Point(0.5, 1.25)
 
-        Dim l_test2 As Windows.Media.LinearGradientBrush = New Windows.Media.LinearGradientBrush(gsc, StartPoint, EndPoint)
-
-        Return l_test2
+        Return New Windows.Media.LinearGradientBrush(gsc, StartPoint, EndPoint)
     End Function
 
     Private Function GetColourBrushFromTag(ByVal Tag As String) As Windows.Media.SolidColorBrush
