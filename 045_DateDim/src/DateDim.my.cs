@@ -31,9 +31,8 @@ namespace DateDim {
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception Ex = ex;
 				// Every failure, including parse errors, ends here as a message box.
-				MessageBox.Show(Ex.Message);
+				MessageBox.Show(ex.Message);
 				Application.Exit();
 				ProjectData.ClearProjectError();
 			}
