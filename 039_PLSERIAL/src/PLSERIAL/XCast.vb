@@ -17,7 +17,7 @@ Module XCast
 	''' Object.
 	''' </summary>
 	Function CanCastToIDescribeMyChildren(ByRef O As PLLIB.IBrowsable)
-		CanCastToIDescribeMyChildren = CBool(TypeOf O Is PLLIB.IDescribeMyChildren)
+		CanCastToIDescribeMyChildren = TypeOf O Is PLLIB.IDescribeMyChildren
 	End Function
 End Module
 End Namespace
