@@ -205,19 +205,19 @@ Public Class ucJoinableEntity
             ' Only end-scroll (8), line up (0), line down (1), page down (3) and page up (2) raise
             ' ScrollEvent; thumb drags (4, 5) raise nothing until the end-scroll that follows
             ' them.
-            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = 8 Then
+            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = ScrollBarActions.SB_ENDSCROLL Then
                 RaiseEvent ScrollEvent()
             End If
-            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = 0 Then
+            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = ScrollBarActions.SB_LINEUP Then
                 RaiseEvent ScrollEvent()
             End If
-            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = 1 Then
+            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = ScrollBarActions.SB_LINEDOWN Then
                 RaiseEvent ScrollEvent()
             End If
-            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = 3 Then
+            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = ScrollBarActions.SB_PAGEDOWN Then
                 RaiseEvent ScrollEvent()
             End If
-            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = 2 Then
+            If m.Msg.Equals(WM_VSCROLL) AndAlso wParam.ToInt32 = ScrollBarActions.SB_PAGEUP Then
                 RaiseEvent ScrollEvent()
             End If
             ' The message is always passed on, so the list still scrolls. The event fires before
