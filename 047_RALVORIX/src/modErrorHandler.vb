@@ -99,8 +99,7 @@ Module modErrorHandler
             ' Err instead.
             On Error Resume Next
             gobjClassReference.Logger.LogError(lngNumber, strSource, strDescription)
-            ' 48 is the vbExclamation style.
-            If Err.Number <> 0 Then MsgBox("There is a problem attempting to log errors. The error was: " & Err.Description, 48)
+            If Err.Number <> 0 Then MsgBox("There is a problem attempting to log errors. The error was: " & Err.Description, vbExclamation)
         End If
 
     End Function
