@@ -74,8 +74,8 @@ namespace Lorvovia.BankingCloud
       // Setup variables from environment
       wrapper.SetBankingCloudAPIBaseAddress(ApiServiceUrl);
       // An empty default means a missing setting sends an empty header rather than failing here.
-      wrapper.SetProductHeader(_settings.ReadValue("ProductId", string.Empty));
-      wrapper.SetProviderHeader(_settings.ReadValue("ProviderHeader", string.Empty));
+      wrapper.SetProductHeader(_settings.ReadValue(Constants.ProductIdKey, string.Empty));
+      wrapper.SetProviderHeader(_settings.ReadValue(Constants.ProviderHeaderKey, string.Empty));
       wrapper.SetTokenServiceAPIBaseAddress(TokenServiceUrl);
       wrapper.SetPreviewAction(PreviewActionHandler);
       return wrapper;
@@ -107,13 +107,13 @@ namespace Lorvovia.BankingCloud
 
       // DebugMode changes the status on the caller's object, not on a copy, so the returned
       // account also shows authRequired.
-      if (_settings.ReadValue("DebugMode", false))
+      if (_settings.ReadValue(Constants.DebugModeKey, false))
       {
-        account.status = "authRequired";
+        account.status = Constants.AuthRequired;
       }
 
       return account.authAlwaysRequired
-          || string.Equals(account.status, "authRequired", StringComparison.OrdinalIgnoreCase);
+          || string.Equals(account.status, Constants.AuthRequired, StringComparison.OrdinalIgnoreCase);
     }
 
     /// <summary>
@@ -157,7 +157,7 @@ namespace Lorvovia.BankingCloud
       _settings = new MemorySettings();
 
       // Without an "Environment" setting, the QA endpoints are used.
-      _environments = _settings.ReadValue("Environment", Environments.Qa);
+      _environments = _settings.ReadValue(Constants.EnvironmentKey, Environments.Qa);
 
       // This must come after _settings and _environments are set, because InitializeApiWrapper
       // reads both through the URL properties.
@@ -174,9 +174,9 @@ namespace Lorvovia.BankingCloud
       {
         AppWindow = handle.Equals(IntPtr.Zero) ? GetForegroundWindow() : handle,
         EmbeddedResource = "/Lorvovia.BankingCloud;component/Resources/Lorvovia.xaml",
-        ProductName = _settings.ReadValue("ProductName", string.Empty),
-        LearnMoreURL = _settings.ReadValue("LearnMoreUrl", string.Empty),
-        SupportNumber = _settings.ReadValue("SupportNumber", string.Empty),
+        ProductName = _settings.ReadValue(Constants.ProductNameKey, string.Empty),
+        LearnMoreURL = _settings.ReadValue(Constants.LearnMoreUrlKey, string.Empty),
+        SupportNumber = _settings.ReadValue(Constants.SupportNumberKey, string.Empty),
         AppIcon = Resources.Launch32,
         MultipleAccounts = false,
         WebUIEndpoint = WebUIEndpoint,
@@ -250,8 +250,8 @@ namespace Lorvovia.BankingCloud
       var auth = new BankCloudDetails(_settings)
       {
         ProductSigningKey = string.Empty,
-        ProductID = _settings.ReadValue("ProductId", string.Empty),
-        ProviderHeader = _settings.ReadValue("ProviderHeader", string.Empty),
+        ProductID = _settings.ReadValue(Constants.ProductIdKey, string.Empty),
+        ProviderHeader = _settings.ReadValue(Constants.ProviderHeaderKey, string.Empty),
         APIEndpoint = ApiServiceUrl,
         APITokenServiceEndpoint = TokenServiceUrl,
         APIRegion = "US",
@@ -645,8 +645,8 @@ namespace Lorvovia.BankingCloud
     /// </summary>
     public string OrganizationId
     {
-      get => _settings.ReadSecureValue("Organization", string.Empty);
-      set => _settings.WriteSecureValue("Organization", value);
+      get => _settings.ReadSecureValue(Constants.OrganizationKey, string.Empty);
+      set => _settings.WriteSecureValue(Constants.OrganizationKey, value);
     }
 
     public string Token
@@ -665,13 +665,13 @@ namespace Lorvovia.BankingCloud
     {
       // Zero means no override, so the "BatchSize" setting is used, or 100 by default. Assigning 0
       // returns to that behaviour.
-      get => _batchSize != 0 ? _batchSize : _settings.ReadValue("BatchSize", 100);
+      get => _batchSize != 0 ? _batchSize : _settings.ReadValue(Constants.BatchSizeKey, 100);
       set => _batchSize = value;
     }
 
     public string ReadKey()
     {
-      return _settings.ReadSecureValue("Token", string.Empty);
+      return _settings.ReadSecureValue(Constants.TokenKey, string.Empty);
     }
 
     /// <summary>
@@ -680,12 +680,12 @@ namespace Lorvovia.BankingCloud
     /// </summary>
     public string ReadKey(object context)
     {
-      return _settings.ReadSecureValue(context?.ToString() ?? "Token", string.Empty);
+      return _settings.ReadSecureValue(context?.ToString() ?? Constants.TokenKey, string.Empty);
     }
 
     public void WriteKey(string key)
     {
-      _settings.WriteSecureValue("Token", key);
+      _settings.WriteSecureValue(Constants.TokenKey, key);
     }
 
     /// <summary>
@@ -693,7 +693,7 @@ namespace Lorvovia.BankingCloud
     /// </summary>
     public void WriteKey(object context, string key)
     {
-      _settings.WriteSecureValue(context?.ToString() ?? "Token", key);
+      _settings.WriteSecureValue(context?.ToString() ?? Constants.TokenKey, key);
     }
   }
 }
