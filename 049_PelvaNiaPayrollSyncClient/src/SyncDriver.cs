@@ -76,7 +76,7 @@ namespace PelvaNia.Payroll.SyncClient
             }
             catch (System.Exception exc)
             {
-                throw new System.Exception("Authentication failure", exc);
+                throw new System.Exception(Constants.AUTHENTICATION_FAILURE, exc);
             }
         }
 
