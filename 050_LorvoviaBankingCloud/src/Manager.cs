@@ -173,7 +173,7 @@ namespace Lorvovia.BankingCloud
       return new DefaultAppInfo
       {
         AppWindow = handle.Equals(IntPtr.Zero) ? GetForegroundWindow() : handle,
-        EmbeddedResource = "/Lorvovia.BankingCloud;component/Resources/Lorvovia.xaml",
+        EmbeddedResource = Constants.ResourceFile,
         ProductName = _settings.ReadValue(Constants.ProductNameKey, string.Empty),
         LearnMoreURL = _settings.ReadValue(Constants.LearnMoreUrlKey, string.Empty),
         SupportNumber = _settings.ReadValue(Constants.SupportNumberKey, string.Empty),
@@ -208,9 +208,9 @@ namespace Lorvovia.BankingCloud
         CompanyName = name,
         ZipCode = zipCode,
         UserID = userId,
-        StdIndustryCode = "null",
-        VatNumber = "null",
-        CrmID = "null"
+        StdIndustryCode = Constants.NullString,
+        VatNumber = Constants.NullString,
+        CrmID = Constants.NullString
       };
     }
 
@@ -550,7 +550,7 @@ namespace Lorvovia.BankingCloud
       };
 
       // When the status is pending, the result has no transactions and TransactionEof is true.
-      if (string.Equals(bankAccount.status, "pending", StringComparison.OrdinalIgnoreCase))
+      if (string.Equals(bankAccount.status, Constants.AccountPending, StringComparison.OrdinalIgnoreCase))
       {
         return result; // still processing on previous request
       }
@@ -567,7 +567,7 @@ namespace Lorvovia.BankingCloud
         }
         CacheAuthenticatedBankId(bankAccount.bankAccountId);
         // Refresh succeeded - mark the in-memory copy as active.
-        bankAccount.status = "active";
+        bankAccount.status = Constants.Active;
       }
 
       try
