@@ -325,13 +325,13 @@ Public Class UcDataGrid
                     Try
                         this_cell.Value = CDate(this_cell.Value).ToString("yyyy/MM/dd HH:mm:ss")
                     Catch ex As Exception
-                        this_cell.Value = CStr(Date.Today.ToString("yyyy/MM/dd HH:mm:ss"))
+                        this_cell.Value = Date.Today.ToString("yyyy/MM/dd HH:mm:ss")
                     End Try
                 Case ColumnDataType.TimeOnly
                     Try
                         this_cell.Value = CDate(this_cell.Value).ToString("HH:mm:ss")
                     Catch ex As Exception
-                        this_cell.Value = CStr(Date.Today.ToString("HH:mm:ss"))
+                        this_cell.Value = Date.Today.ToString("HH:mm:ss")
                     End Try
             End Select
             ' Only drop-downs set up with both a primary and a display key show "key - name" text.
@@ -406,13 +406,13 @@ Public Class UcDataGrid
                 Try
                     e.Value = CDate(e.Value).ToString("yyyy/MM/dd HH:mm:ss")
                 Catch ex As Exception
-                    e.Value = CStr(Date.Today.ToString("yyyy/MM/dd HH:mm:ss"))
+                    e.Value = Date.Today.ToString("yyyy/MM/dd HH:mm:ss")
                 End Try
             Case ColumnDataType.TimeOnly
                 Try
                     e.Value = CDate(e.Value).ToString("HH:mm:ss")
                 Catch ex As Exception
-                    e.Value = CStr(Date.Today.ToString("HH:mm:ss"))
+                    e.Value = Date.Today.ToString("HH:mm:ss")
                 End Try
         End Select
     End Sub
