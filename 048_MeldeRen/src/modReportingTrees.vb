@@ -61,9 +61,7 @@ Module modReportingTrees
     ''' default.
     ''' </summary>
     Public Function GetReportingTreesPath() As String
-        Dim strTreesPath As String
-        strTreesPath = GetMetaDataPath() & "ReportTrees\"
-        Return strTreesPath
+        Return GetMetaDataPath() & "ReportTrees\"
     End Function
 
     ''' <summary>
