@@ -20,8 +20,8 @@ Partial Public Class InputSelectFromDataTableList
         Get
             Return Me._CheckBoxes
         End Get
-        Set(ByVal obj As Boolean)
-            Me._CheckBoxes = obj
+        Set(ByVal value As Boolean)
+            Me._CheckBoxes = value
         End Set
     End Property
     Private _dt As DataTable
