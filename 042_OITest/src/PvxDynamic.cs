@@ -168,20 +168,20 @@ namespace OITest
         /// COM return values are wrapped so chained member access stays dynamic; null and plain
         /// .NET values pass through unchanged.
         /// </summary>
-        private static object WrapValue(object obj)
+        private static object WrapValue(object value)
         {
-            if (obj == null)
+            if (value == null)
                 return null;
-            else if (!Marshal.IsComObject(obj))
-                return obj;
+            else if (!Marshal.IsComObject(value))
+                return value;
             else
-                return new PvxDynamic(obj);
+                return new PvxDynamic(value);
         }
-        private static object UnwrapValue(object obj)
+        private static object UnwrapValue(object value)
         {
-            IPvxDynamic dynamic = obj as IPvxDynamic;
+            IPvxDynamic dynamic = value as IPvxDynamic;
             if (dynamic == null)
-                return obj;
+                return value;
             else
                 return dynamic.GetObject();
         }
