@@ -156,12 +156,12 @@ namespace prjBelraTorGIF {
                     // count is read before RemoveAt, so inside the loop it still holds the size
                     // from before the removal.
                     int count = m_aEventSinkHelpers.Count;
-                    int num = 0;
+                    int index = 0;
                     if (0 < count)
                     {
                         do
                         {
-                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[num];
+                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[index];
                             // Only the first sink whose delegate equals the handler is removed. A
                             // handler that was never added, or a null handler, leaves everything
                             // unchanged.
@@ -169,7 +169,7 @@ namespace prjBelraTorGIF {
                             {
                                 // The sink leaves the list before Unadvise. If Unadvise throws,
                                 // the sink is already gone from the list but may still be advised.
-                                m_aEventSinkHelpers.RemoveAt(num);
+                                m_aEventSinkHelpers.RemoveAt(index);
                                 m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                                 // A count of 1 means the list has just become empty. The
                                 // connection point is then released and both fields are cleared,
@@ -182,9 +182,9 @@ namespace prjBelraTorGIF {
                                 }
                                 break;
                             }
-                            num++;
+                            index++;
                         }
-                        while (num < count);
+                        while (index < count);
                     }
                 }
             }
@@ -234,15 +234,15 @@ namespace prjBelraTorGIF {
                     // count is the size before removal, so the check below tells whether this was
                     // the last sink.
                     int count = m_aEventSinkHelpers.Count;
-                    int num = 0;
+                    int index = 0;
                     if (0 < count)
                     {
                         do
                         {
-                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[num];
+                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[index];
                             if (sinkHelper.m_DblClickDelegate != null && sinkHelper.m_DblClickDelegate.Equals(handler))
                             {
-                                m_aEventSinkHelpers.RemoveAt(num);
+                                m_aEventSinkHelpers.RemoveAt(index);
                                 m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                                 // The last sink of any kind is gone, so the COM connection point
                                 // is released.
@@ -254,9 +254,9 @@ namespace prjBelraTorGIF {
                                 }
                                 break;
                             }
-                            num++;
+                            index++;
                         }
-                        while (num < count);
+                        while (index < count);
                     }
                 }
             }
@@ -306,15 +306,15 @@ namespace prjBelraTorGIF {
                     // count is the size before removal, so the check below tells whether this was
                     // the last sink.
                     int count = m_aEventSinkHelpers.Count;
-                    int num = 0;
+                    int index = 0;
                     if (0 < count)
                     {
                         do
                         {
-                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[num];
+                            __BelraTorGIF_SinkHelper sinkHelper = (__BelraTorGIF_SinkHelper)m_aEventSinkHelpers[index];
                             if (sinkHelper.m_KeyPressDelegate != null && sinkHelper.m_KeyPressDelegate.Equals(handler))
                             {
-                                m_aEventSinkHelpers.RemoveAt(num);
+                                m_aEventSinkHelpers.RemoveAt(index);
                                 m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
                                 // Release only after the final Unadvise. Releasing earlier would
                                 // leave later Unadvise calls nowhere to go.
@@ -326,9 +326,9 @@ namespace prjBelraTorGIF {
                                 }
                                 break;
                             }
-                            num++;
+                            index++;
                         }
-                        while (num < count);
+                        while (index < count);
                     }
                 }
             }
