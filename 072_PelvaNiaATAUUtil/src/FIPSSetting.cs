@@ -13,7 +13,7 @@ namespace PelvaNia.AT_AU.Util
         {
             string strsubkey = "";
             string strvalue = "";
-            bool flag = false;
+            bool enabled = false;
             // Before major version 6 the flag is a value named FipsAlgorithmPolicy under Lsa; from
             // 6 on it is the Enabled value inside a FipsAlgorithmPolicy subkey.
             if (Environment.OSVersion.Version.Major < 6)
@@ -30,14 +30,14 @@ namespace PelvaNia.AT_AU.Util
             // method never throws.
             try
             {
-                flag = ReadRegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, strsubkey, strvalue);
+                enabled = ReadRegistryValue(Microsoft.Win32.RegistryHive.LocalMachine, strsubkey, strvalue);
             }
             catch(Exception ex)
             {
                 MyOutput.LogException(ex, ReflectionUtil.get_current_method_name());
-                flag = false;
+                enabled = false;
             }
-            return flag;
+            return enabled;
         }
 
         private static bool ReadRegistryValue(Microsoft.Win32.RegistryHive reghive, string subkey, string value)
