@@ -111,32 +111,32 @@ namespace PelvaNia.AT_AU.Console
         /// Only ASCII digits pass, and an empty string fails, so the callers never call
         /// Convert.ToInt32 on an empty or signed string.
         /// </summary>
-        private static bool IsNumber(string num)
+        private static bool IsNumber(string text)
         {
             var regex = new Regex("^[0-9]+$");
-            return regex.IsMatch(num);
+            return regex.IsMatch(text);
         }
-        private static bool IsValidMinute(string num)
+        private static bool IsValidMinute(string text)
         {
-            if (IsNumber(num) == false)
+            if (IsNumber(text) == false)
             {
                 return false;
             }
             // The pattern is not anchored and can match an empty string, so any all-digit text
             // passes; the range checks in the TextChanged handlers cap the value.
             var regex = new Regex(@"(0?|[1-5]\d){1,2}");
-            return regex.IsMatch(num);
+            return regex.IsMatch(text);
         }
-        private static bool IsValidHour(string num)
+        private static bool IsValidHour(string text)
         {
-            if (IsNumber(num) == false)
+            if (IsNumber(text) == false)
             {
                 return false;
             }
             // Not anchored either, so any digit string passes; the value is limited to two digits
             // by MaxLength and to 0..23 by the TextChanged handler.
             var regex = new Regex("0?[0-9]|1[0-9]|2[0-3]");
-            return regex.IsMatch(num);
+            return regex.IsMatch(text);
         }
 
         /// <summary>
@@ -301,14 +301,14 @@ namespace PelvaNia.AT_AU.Console
                 if (HourBox.Text.Length > 1 && HourBox.Text.Length < 3 &&
                     TimePicker.IsValidHour(HourBox.Text))
                 {
-                    int num = Convert.ToInt32(HourBox.Text);
-                    // An hour above 23 resets to "00" rather than clamping; the num < 0 branch
+                    int hour = Convert.ToInt32(HourBox.Text);
+                    // An hour above 23 resets to "00" rather than clamping; the hour < 0 branch
                     // cannot be reached because IsNumber rejects a minus sign.
-                    if (num > 23)
+                    if (hour > 23)
                     {
                         HourBox.Text = "00";
                     }
-                    else if (num < 0)
+                    else if (hour < 0)
                     {
                         HourBox.Text = "00";
                     }
@@ -334,14 +334,14 @@ namespace PelvaNia.AT_AU.Console
                 if (MinuteBox.Text.Length > 1 && MinuteBox.Text.Length < 3 &&
                     TimePicker.IsValidMinute(MinuteBox.Text))
                 {
-                    int num = Convert.ToInt32(MinuteBox.Text);
+                    int minute = Convert.ToInt32(MinuteBox.Text);
                     // Unlike the hour box, an out-of-range minute clamps to "59", e.g. typing 75
                     // gives 59.
-                    if (num > 59)
+                    if (minute > 59)
                     {
                         MinuteBox.Text = "59";
                     }
-                    else if (num < 0)
+                    else if (minute < 0)
                     {
                         MinuteBox.Text = "00";
                     }
