@@ -542,9 +542,9 @@ namespace Sage.PEP.Environment
                 {
                     using (ManagementObjectSearcher objCol = new ManagementObjectSearcher("SELECT * FROM Win32_NetworkAdapterConfiguration WHERE IPEnabled = 'True'"))
                     {
-                        foreach (ManagementObject obj1 in objCol.Get())
+                        foreach (ManagementObject objConfig in objCol.Get())
                         {
-                            uint index = (uint)obj1["Index"];
+                            uint index = (uint)objConfig["Index"];
                             using (ManagementObjectSearcher objColAdapter = new ManagementObjectSearcher(@"SELECT * FROM Win32_NetworkAdapter WHERE Index = '" + index + "' AND NetConnectionStatus = 2"))
                             {
                                 foreach (ManagementObject objAdapter in objColAdapter.Get())
