@@ -155,8 +155,7 @@ namespace Sage.Lambda
                 return null;
             }
             var methodName = $"To{code}";
-            var method = typeof(Convert).GetMethod(methodName, new[] { typeFrom });
-            return method;
+            return typeof(Convert).GetMethod(methodName, new[] { typeFrom });
         }
 
         private static bool TryGetConstantType(Expression expression, out Type type)
@@ -189,8 +188,7 @@ namespace Sage.Lambda
 
         private Func<Expression, Type, UnaryExpression> GetConvert()
         {
-            var convert = _checked ? Expression.ConvertChecked : (Func<Expression, Type, UnaryExpression>)Expression.Convert;
-            return convert;
+            return _checked ? Expression.ConvertChecked : (Func<Expression, Type, UnaryExpression>)Expression.Convert;
         }
 
         private Dictionary<string, ParseOperatorMethod> GetOperatorMethods()
