@@ -53,8 +53,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "NumberOfLeftJoinsSupported", new object[] { NumberOfLeftJoinsSupported }, null, null);
                 // SQL is passed by reference with copy-back requested, but the local array is
                 // discarded, so the caller never sees any change to it.
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
@@ -100,8 +99,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "KeepWorkerDBAlive", new object[] { KeepWorkerDBAlive }, null, null);
                 NewLateBinding.LateSet(objExec, null, "ODBCStyleJoin", new object[] { ODBCJoinStyle }, null, null);
                 NewLateBinding.LateSet(objExec, null, "NumberOfLeftJoinsSupported", new object[] { NumberOfLeftJoinsSupported }, null, null);
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
@@ -156,8 +154,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "UseEncryption", new object[] { UseEncryption }, null, null);
                 NewLateBinding.LateSet(objExec, null, "EncryptionKey", new object[] { EncryptionKey }, null, null);
                 NewLateBinding.LateSet(objExec, null, "VIPCompanyNumber", new object[] { CompanyNumber }, null, null);
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
