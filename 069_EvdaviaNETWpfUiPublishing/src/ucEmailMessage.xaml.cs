@@ -337,8 +337,7 @@ namespace Evdavia.NET.WpfUi.Publishing
             MemoryStream ms = new MemoryStream();
             textRange.Save(ms, DataFormats.Xaml);
             // Decoded with Encoding.Default, the same encoding SetRTF uses to read it back.
-            var returnMe = System.Text.Encoding.Default.GetString(ms.ToArray());
-            return returnMe;
+            return System.Text.Encoding.Default.GetString(ms.ToArray());
         }
 
         private void AddOutlookRecipientsFromRedemption(TextBox targetTXT)

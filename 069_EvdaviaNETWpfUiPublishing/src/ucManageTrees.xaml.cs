@@ -38,8 +38,7 @@ namespace Evdavia.NET.WpfUi.Publishing
             {
                 // The XAML creates the back end as LayoutRoot's DataContext; "as" yields null if
                 // that DataContext is replaced with another type.
-                var vReturn = this.LayoutRoot.DataContext as ManageTreesBackEnd;
-                return vReturn;
+                return this.LayoutRoot.DataContext as ManageTreesBackEnd;
             }
         }
 

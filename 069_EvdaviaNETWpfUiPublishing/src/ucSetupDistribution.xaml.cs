@@ -256,8 +256,7 @@ namespace Evdavia.NET.WpfUi.Publishing
             StackPanel stackPanel = (StackPanel)VisualTreeHelper.GetParent(grid);
             ContentPresenter contentPresenter = (ContentPresenter)VisualTreeHelper.GetParent(stackPanel);
             Border border = (Border)VisualTreeHelper.GetParent(contentPresenter);
-            ListBoxItem listboxItem = (ListBoxItem)VisualTreeHelper.GetParent(border);
-            return listboxItem;
+            return (ListBoxItem)VisualTreeHelper.GetParent(border);
         }
 
         /// <summary>
