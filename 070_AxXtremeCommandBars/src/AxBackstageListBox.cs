@@ -154,8 +154,7 @@ namespace AxXtremeCommandBars
 		{
 			if (ocx == null)
 				throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("HitTest", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
-		XtremeCommandBars.CommandBarGalleryItem HitTest_r = ocx.HitTest(x, y);
-		return HitTest_r;
+		return ocx.HitTest(x, y);
 		}
 
 		public virtual void AboutBox()
