@@ -29,19 +29,19 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 // Worker database type 113 is the only value that passes false as the executer's
                 // second constructor argument. Every other type passes true.
                 if (WorkerDBTypeID == 113L)
                 {
-                    argseXX = new object[] { ConnectionString, false };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    argseXX = new object[] { ConnectionString, true };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 // All properties are set before Execute so the executer runs with this call's
@@ -81,17 +81,17 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 if (WorkerDBTypeID == 113L)
                 {
-                    argseXX = new object[] { ConnectionString, false };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    argseXX = new object[] { ConnectionString, true };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
@@ -125,23 +125,17 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 if (WorkerDBTypeID == 113L)
                 {
-                    {
-                        var withBlock = mobjParent;
-                        argseXX = new object[] { ConnectionString, false };
-                        objExec = withBlock.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
-                    }
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    {
-                        var withBlock = mobjParent;
-                        argseXX = new object[] { ConnectionString, true };
-                        objExec = withBlock.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
-                    }
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
@@ -178,8 +172,8 @@ namespace BRARARIO.NET4.COM
             {
                 // An empty connection string with false is enough here, because this executer is
                 // used only to read table names from APIDefinition.
-                object[] argseXX = new object[] { "", false };
-                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                object[] constructorArgs = new object[] { "", false };
+                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
                 // The result must be a string array, or the cast throws.
                 string[] TableNames = (string[])NewLateBinding.LateGet(objExec, null, "GetTableNames", new object[] { APIDefinition }, null, null, new bool[] { true });
@@ -207,8 +201,8 @@ namespace BRARARIO.NET4.COM
             {
                 // As in GetTableNames, no connection is given because this executer only writes a
                 // definition file.
-                object[] argseXX = new object[] { "", false };
-                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                object[] constructorArgs = new object[] { "", false };
+                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
                 object[] args = new object[] { filename, name, sql, dataServiceDescriberUri, excelWorkbookTemplate };
                 // Copy-back is requested for all five arguments, but the values written back into
