@@ -190,10 +190,9 @@ namespace BRARARIO.NET4.COM
                         // repeat calls do not load it again.
                         AssemblyRef = System.Reflection.Assembly.LoadFrom(AssemblyPath);
                     }
-                    catch (Exception ex1)
+                    catch (Exception ex)
                     {
-                        ProjectData.SetProjectError(ex1);
-                        Exception ex = ex1;
+                        ProjectData.SetProjectError(ex);
                         throw new Exception(string.Format("Could not load the assembly {0}. \\n\\l \\n\\l {1}", AssemblyPath, ex.Message));
                     }
 
@@ -219,12 +218,11 @@ namespace BRARARIO.NET4.COM
                             throw new Exception(string.Format("Failed to get an instance of the Class {0} from {1}", ClassID, AssemblyPath));
                         }
                         AssemblyRef = null;
-                        return oReturn ?? null;
+                        return oReturn;
                     }
-                    catch (Exception ex2)
+                    catch (Exception ex)
                     {
-                        ProjectData.SetProjectError(ex2);
-                        Exception ex = ex2;
+                        ProjectData.SetProjectError(ex);
                         throw new Exception(string.Format("Coluld not load the Class {0} from the the assembly {1}. \\n\\l \\n\\l  {2}", ClassID, AssemblyPath, ex.Message));
                     }
                 }
