@@ -124,8 +124,7 @@ namespace PelvaNia.AT_AU.Util
         {
             try
             {
-                var ret = (string)type.GetMethod("CloseProduct").Invoke(instance, null);
-                return ret;
+                return (string)type.GetMethod("CloseProduct").Invoke(instance, null);
             }
             catch (Exception e)
             {
@@ -136,8 +135,7 @@ namespace PelvaNia.AT_AU.Util
         {
             try
             {
-                var ret = (string)type.GetMethod("PreInstallActions").Invoke(instance, null);
-                return ret;
+                return (string)type.GetMethod("PreInstallActions").Invoke(instance, null);
             }
             catch (Exception e)
             {
@@ -148,8 +146,7 @@ namespace PelvaNia.AT_AU.Util
         {
             try
             {
-                var ret = (string)type.GetMethod("PostInstallActions").Invoke(instance, null);
-                return ret;
+                return (string)type.GetMethod("PostInstallActions").Invoke(instance, null);
             }
             catch (Exception e)
             {
