@@ -110,8 +110,7 @@ namespace PelvaNia.AT_AU.Console
             // The value looks like "\"C:\\path\\browser.exe\" args"; splitting on quotes gives the
             // unquoted path at index 1. A value without quotes throws here, and LaunchHelp catches
             // it.
-            string result = ((string)browserKey.GetValue(null, null)).Split('"')[1];
-            return result;
+            return ((string)browserKey.GetValue(null, null)).Split('"')[1];
         }
 
         /// <summary>
