@@ -64,7 +64,7 @@ namespace BRARARIO.NET4.COM
                     // Late-bound calls wrap the engine's exception in a TargetInvocationException,
                     // so the inner exception is rethrown to show the engine's own error. Only one
                     // level is unwrapped, and the rethrow resets the stack trace.
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -107,7 +107,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -156,7 +156,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -186,7 +186,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -217,7 +217,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
