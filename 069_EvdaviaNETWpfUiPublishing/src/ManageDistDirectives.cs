@@ -68,7 +68,7 @@ namespace Evdavia.NET.WpfUi.Publishing
             if (treePath != null && treePath != "")
                 rtManager = new Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(treePath);
             else
-                rtManager = new Evdavia.NET.ReportTreeInterfaces.ReportTreeManager((object)workbook);
+                rtManager = new Evdavia.NET.ReportTreeInterfaces.ReportTreeManager(workbook);
 
             string[] treeNames = rtManager.GetTreeList();
 
