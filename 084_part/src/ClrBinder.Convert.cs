@@ -27,7 +27,7 @@ public sealed partial class ClrBinder
         {
             if (actualType.Equals(typeof(int)))
                 return 2;
-            try { Module1.EnumParse(elementType, (string)arg); return 2; }
+            try { HostBridge.EnumParse(elementType, (string)arg); return 2; }
             catch (ArgumentException) { return 4; }
         }
         if (elementType.IsArray && !actualType.IsArray)

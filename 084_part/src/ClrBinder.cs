@@ -51,7 +51,7 @@ public sealed partial class ClrBinder : Binder
             if (formalType.IsEnum && (actualType.Equals(typeof(string)) ||
                     actualType.Equals(typeof(int))))
             {
-                args[index] = Module1.EnumParse(formalType, arg.ToString());
+                args[index] = HostBridge.EnumParse(formalType, arg.ToString());
                 continue;
             }
             // A single value given for an array parameter is wrapped in a one-element array; for

@@ -29,7 +29,7 @@ internal partial class ClrEvent
         }
         catch (Exception e)
         {
-            return Module1.ClrSetExceptionMessage(e);
+            return HostBridge.ClrSetExceptionMessage(e);
         }
         finally
         {

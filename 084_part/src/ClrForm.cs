@@ -58,8 +58,8 @@ public class ClrForm : Form
                 e.Cancel = true;
                 // The native window may already be destroyed by the time the form closes, so
                 // WM_CLOSE is posted only to a live handle.
-                if (Module1.IsWindow(m_Hwnd) != 0)
-                    Module1.PostMessageW(m_Hwnd, 0x0010 /* WM_CLOSE */, 0, 0);
+                if (HostBridge.IsWindow(m_Hwnd) != 0)
+                    HostBridge.PostMessageW(m_Hwnd, 0x0010 /* WM_CLOSE */, 0, 0);
                 // Keeps the form reachable until the posted close and the handle release above
                 // have finished.
                 GC.KeepAlive(this);
@@ -372,7 +372,7 @@ internal partial class ClrEvent : MarshalByRefObject, IDisposable
                     // same removal again.
                     m_Delegate = null; // NOTE: Already tried, will not retry.
 
-                    return Module1.ClrSetExceptionMessage(e);
+                    return HostBridge.ClrSetExceptionMessage(e);
                 }
                 finally
                 {

@@ -142,7 +142,7 @@ internal partial class ClrResolver
         }
         catch (Exception e2)
         {
-            Module1.ClrSetExceptionMessage(e2);
+            HostBridge.ClrSetExceptionMessage(e2);
             throw;
         }
         if (assembly == null && exception != null)
@@ -175,7 +175,7 @@ internal partial class ClrResolver
         }
         catch (Exception e)
         {
-            Module1.ClrSetExceptionMessage(e);
+            HostBridge.ClrSetExceptionMessage(e);
             assembly = null;
         }
         return assembly;
@@ -198,7 +198,7 @@ internal partial class ClrResolver
         }
         catch (Exception e)
         {
-            Module1.ClrSetExceptionMessage(e);
+            HostBridge.ClrSetExceptionMessage(e);
             assembly = null;
         }
         return assembly;

@@ -8,7 +8,7 @@ public struct HWND__
 }
 
 /// <summary>Helpers the host side of the bridge provides: window calls, error hand-off and enum parsing.</summary>
-internal static unsafe class Module1
+internal static unsafe class HostBridge
 {
     [DllImport("user32.dll")]
     public static extern int IsWindow(HWND__* hWnd);
