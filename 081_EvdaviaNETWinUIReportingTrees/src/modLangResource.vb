@@ -5,9 +5,9 @@ Module modLangResource
     ''' returns the default.
     ''' </summary>
     Public Function GetResValue(Key As String, DefaultValue As String) As String
-        Dim temp As Object = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
-        If temp IsNot Nothing Then
-            Return temp.GetResValue(Key, DefaultValue)
+        Dim resourceHandler As Object = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
+        If resourceHandler IsNot Nothing Then
+            Return resourceHandler.GetResValue(Key, DefaultValue)
         Else
             Return DefaultValue
         End If
