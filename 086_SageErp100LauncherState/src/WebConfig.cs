@@ -259,12 +259,12 @@ namespace Sage.Erp100.Launcher.State
         {
             // Placeholders are resolved and the text decoded, so entries match the decoded
             // addresses the lookups compare against.
-            var temp = WebUtility.UrlDecode(PathingUtils.ResolvePath(value));
-            if (!PathingUtils.IsDriveBased(temp))
+            var resolved = WebUtility.UrlDecode(PathingUtils.ResolvePath(value));
+            if (!PathingUtils.IsDriveBased(resolved))
             {
-                return temp;
+                return resolved;
             }
-            return @"file:///" + temp.Replace('\\', '/');
+            return @"file:///" + resolved.Replace('\\', '/');
         }
 
         /// <summary>
