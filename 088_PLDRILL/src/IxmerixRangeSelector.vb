@@ -138,8 +138,8 @@ Partial Public Class IxmerixRangeSelector
                 ' A non-zero InStr position means the name has a space, so it is quoted: sheet "My
                 ' Sheet" gives 'My Sheet'!$A$1.
                 bIncludeSheetname = InStr(mstrSheetName, " ")
-                strRangeAddress = CStr(CStr(IIf(bIncludeSheetname, "'" & mstrSheetName & "'", mstrSheetName)) & "!" & strRangeAddress)
-                strRangeAddressFriendly = CStr(CStr(IIf(bIncludeSheetname, "'" & mstrSheetName & "'", mstrSheetName)) & "!" & strRangeAddressFriendly)
+                strRangeAddress = CStr(IIf(bIncludeSheetname, "'" & mstrSheetName & "'", mstrSheetName)) & "!" & strRangeAddress
+                strRangeAddressFriendly = CStr(IIf(bIncludeSheetname, "'" & mstrSheetName & "'", mstrSheetName)) & "!" & strRangeAddressFriendly
             End If
 
             txtRange.Tag = strRangeAddress

@@ -513,9 +513,9 @@ Err_Renamed:
             ' Make the list view wider
             DrillColWidthMult = 2.0#
             ParamsColWidthMult = 1.5#
-            intDrillWidthInc = CInt((VB6.PixelsToTwipsX(CInt(lstDrill.Width))) * (DrillColWidthMult - 1))
-            lstDrill.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(CInt(lstDrill.Width))) * (DrillColWidthMult)))
-            lstParams.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(lstParams.Left)) + intDrillWidthInc)))
+            intDrillWidthInc = CInt((VB6.PixelsToTwipsX(lstDrill.Width)) * (DrillColWidthMult - 1))
+            lstDrill.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(lstDrill.Width)) * (DrillColWidthMult)))
+            lstParams.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(lstParams.Left) + intDrillWidthInc)))
 
             ' Add space for the extra column
             ' Set the width of the columns
@@ -526,18 +526,18 @@ Err_Renamed:
             lstDrill.Columns.Item(4).Width = CInt(VB6.TwipsToPixelsX(CInt(1000.063)))
             lstDrill.Columns.Item(5).Width = CInt(VB6.TwipsToPixelsX(CInt(1289.764)))
 
-            intExtraWidth = CInt(intDrillWidthInc + (ParamsColWidthMult - 1) * VB6.PixelsToTwipsX(CInt(lstParams.Width)))
-            Me.Width = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(CInt(Me.Width))) + intExtraWidth))
-            Me.Left = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(CInt(Me.Left))) - intExtraWidth / 2))
-            lstParams.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(CInt(lstParams.Width))) * ParamsColWidthMult))
+            intExtraWidth = CInt(intDrillWidthInc + (ParamsColWidthMult - 1) * VB6.PixelsToTwipsX(lstParams.Width))
+            Me.Width = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(Me.Width)) + intExtraWidth))
+            Me.Left = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(Me.Left)) - intExtraWidth / 2))
+            lstParams.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(lstParams.Width)) * ParamsColWidthMult))
             lstParams.Columns.Item(0).Width = CInt(VB6.TwipsToPixelsX(CInt(1000.063)))
             lstParams.Columns.Item(1).Width = CInt(VB6.TwipsToPixelsX(CInt(2640.189)))
 
-            cmdAdd.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdAdd.Left)) + intExtraWidth)))
-            cmdCancel.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdCancel.Left)) + intExtraWidth)))
-            cmdConfigure.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdConfigure.Left)) + intExtraWidth)))
-            cmdDelete.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdDelete.Left)) + intExtraWidth)))
-            cmdOk.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdOk.Left)) + intExtraWidth)))
+            cmdAdd.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdAdd.Left) + intExtraWidth)))
+            cmdCancel.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdCancel.Left) + intExtraWidth)))
+            cmdConfigure.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdConfigure.Left) + intExtraWidth)))
+            cmdDelete.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdDelete.Left) + intExtraWidth)))
+            cmdOk.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdOk.Left) + intExtraWidth)))
 
         End If
     End Sub

@@ -107,7 +107,7 @@ errhand:
 
   Private Sub frmZeroing_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
 
-    PutFormIntoExcel(CType(Me.Handle.ToInt32, Integer), moBook)
+    PutFormIntoExcel(Me.Handle.ToInt32, moBook)
     'assign all captions from rsources file
     With GRES
       Me.Text = .FORM_ZEROING_HEADER_TEXT
@@ -120,6 +120,6 @@ errhand:
 
   Private Sub frmZeroing_FormClosed(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
     ' Clears the window parent on close, pairing with PutFormIntoExcel in Load.
-    SetParent(CType(Me.Handle.ToInt32, Integer), CType(0, Integer))
+    SetParent(Me.Handle.ToInt32, 0)
   End Sub
 End Class
