@@ -89,11 +89,11 @@ Module modExcelMenus
 
     Public Function IsObjectInControlsCollection(ByRef Data As Object, Value As Object) As Boolean
         On Error Resume Next
-        Dim temp As Object
+        Dim control As Object
 
         ' Looking up a missing control raises an error, so True means only that the lookup raised
         ' none.
-        temp = Data.Controls(Value)
+        control = Data.Controls(Value)
         Return (Err.Number = 0)
     End Function
     Public Sub KillEvdaviaMenu(ByRef ExelApp As Microsoft.Office.Interop.Excel.Application)
