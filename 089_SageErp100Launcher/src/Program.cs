@@ -43,8 +43,7 @@ namespace Sage.Erp100.Launcher
             {
                 //Load the assembly and register it into DevExpress
                 var skinAssembly = Assembly.LoadFile(skinFile);
-                var skinRegistered = SkinManager.Default.RegisterAssembly(skinAssembly);
-                return skinRegistered;
+                return SkinManager.Default.RegisterAssembly(skinAssembly);
             }
             catch (Exception)
             {
