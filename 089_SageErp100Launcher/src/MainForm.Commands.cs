@@ -332,11 +332,11 @@ public partial class MainForm : RibbonForm, ILauncher
 
 	private int SortByRect(nint value1, nint value2)
 	{
-		NativeMethods.RECT lpRect = default, lpRect2 = default;
-		if (NativeMethods.GetWindowRect(value1, ref lpRect) && NativeMethods.GetWindowRect(value2, ref lpRect2))
+		NativeMethods.RECT rect1 = default, rect2 = default;
+		if (NativeMethods.GetWindowRect(value1, ref rect1) && NativeMethods.GetWindowRect(value2, ref rect2))
 		{
-			int num = lpRect.Bottom - lpRect.Top;
-			return lpRect2.Bottom - lpRect2.Top - num;
+			int height1 = rect1.Bottom - rect1.Top;
+			return rect2.Bottom - rect2.Top - height1;
 		}
 		return 0;
 	}
