@@ -5,10 +5,10 @@ Module modLangResource
 
         ' The host registers its resource provider under this AppDomain key; it must expose
         ' GetResValue(String, String).
-        Dim o = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
+        Dim resourceProvider = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
 
-        If Not o Is Nothing Then
-            Return o.GetResValue(Key, DefaultValue)
+        If Not resourceProvider Is Nothing Then
+            Return resourceProvider.GetResValue(Key, DefaultValue)
         Else
             ' Without a host provider, the English default is returned.
             Return DefaultValue

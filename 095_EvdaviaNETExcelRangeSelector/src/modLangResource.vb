@@ -11,12 +11,12 @@ Module modLangResource
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetResValue(ByVal Key As String, ByVal DefaultValue As String) As String
-        Dim obj
-        obj = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
-        If obj IsNot Nothing Then
+        Dim resourceProvider
+        resourceProvider = AppDomain.CurrentDomain.GetData("GlobalResourceForOtherDesignerDLLs")
+        If resourceProvider IsNot Nothing Then
             ' Late-bound call: the stored object needs a GetResValue(String, String) member, or
             ' this throws at run time.
-            Return obj.GetResValue(Key, DefaultValue)
+            Return resourceProvider.GetResValue(Key, DefaultValue)
         Else
             ' With no provider registered, the caller's default text is used unchanged.
             Return DefaultValue
