@@ -41,8 +41,7 @@ Public Class ReportManager
     Private Function GetFileFromPath(fileName As String) As String
         ' The index plus 2 starts just after the backslash, so C:\r\Sales.xlsx gives Sales.xlsx.
         ' With no backslash, the whole string comes back.
-        Dim strFile As String = Mid(fileName, fileName.LastIndexOf("\") + 2)
-        Return strFile
+        Return Mid(fileName, fileName.LastIndexOf("\") + 2)
     End Function
 
     ''' <summary>
