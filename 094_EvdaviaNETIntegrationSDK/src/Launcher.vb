@@ -422,8 +422,7 @@ Public Class Launcher
     Public Function LaunchSecurityManager(ByVal BypassSecurityAdmiPassword As Boolean, AllowAddUsers As Boolean, AllowChangePasswords As Boolean, AppCode As String) As Integer
         Me.AppCode = AppCode
         Try
-            Dim lng = LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, AllowChangePasswords)
-            Return lng
+            Return LaunchSecurityManager(BypassSecurityAdmiPassword, AllowAddUsers, AllowChangePasswords)
         Finally
             Me.AppCode = "BICORE"
         End Try
