@@ -82,22 +82,22 @@ namespace Crystal.Utility
                             if (!target.Name.Contains(Reports.Summary))
                                 continue;
 
-                            var array3 = new byte[target.Length];
+                            var streamBytes = new byte[target.Length];
                             using (CfbStream stream = compoundFile.OpenStream(target.Name))
-                                stream.Read(array3, 0, array3.Length);
-                            int num = Reports.ScanForPattern(array3, 0, Reports.Pattern1);
-                            // The second search starts at the first match. Requiring num2 > num
+                                stream.Read(streamBytes, 0, streamBytes.Length);
+                            int start = Reports.ScanForPattern(streamBytes, 0, Reports.Pattern1);
+                            // The second search starts at the first match. Requiring end > start
                             // rejects a hit at the same offset.
-                            int num2 = (num >= 0) ? Reports.ScanForPattern(array3, num, Reports.Pattern2) : -1;
-                            if (num >= 0 && num2 > num)
+                            int end = (start >= 0) ? Reports.ScanForPattern(streamBytes, start, Reports.Pattern2) : -1;
+                            if (start >= 0 && end > start)
                             {
-                                // num2 is moved one byte forward so the copied slice also keeps
-                                // the first byte of the Pattern2 match. The array length is num2 -
-                                // num after that increment.
-                                byte[] array4 = new byte[(num2 = (num2 + 1)) - num];
-                                Array.Copy(array3, num, array4, 0, num2 - num);
-                                string @string = Encoding.Unicode.GetString(array4);
-                                results.Add(new FileKeywords() { FileName = file, Keywords = @string });
+                                // end is moved one byte forward so the copied slice also keeps
+                                // the first byte of the Pattern2 match. The array length is end -
+                                // start after that increment.
+                                byte[] noteBytes = new byte[(end = (end + 1)) - start];
+                                Array.Copy(streamBytes, start, noteBytes, 0, end - start);
+                                string keywords = Encoding.Unicode.GetString(noteBytes);
+                                results.Add(new FileKeywords() { FileName = file, Keywords = keywords });
                                 Found = true;
                             }
 
