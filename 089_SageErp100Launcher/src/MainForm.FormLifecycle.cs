@@ -242,7 +242,7 @@ namespace Sage.Erp100.Launcher
                             }
 
                             BarButtonItem item = child.AttachUi(new BarButtonItem());
-                            BarItemLink link2;
+                            BarItemLink itemLink;
                             if (child.ElementType == ElementType.IdList)
                             {
                                 using (PidlObject pidlObject = new PidlObject(child.TaskCommand))
@@ -255,17 +255,17 @@ namespace Sage.Erp100.Launcher
                                 }
                             }
 
-                            if (child is FavoriteElement favorite2)
+                            if (child is FavoriteElement itemFavorite)
                             {
-                                item.SuperTip = ToolTipHelper.CreateToolTip(favorite2);
+                                item.SuperTip = ToolTipHelper.CreateToolTip(itemFavorite);
                             }
 
                             item.ItemClick += BarItemInvoke;
-                            link2 = sub.AddItem(item);
+                            itemLink = sub.AddItem(item);
 
                             if (subSeparator)
                             {
-                                link2.BeginGroup = true;
+                                itemLink.BeginGroup = true;
                             }
 
                             subSeparator = false;
@@ -278,16 +278,16 @@ namespace Sage.Erp100.Launcher
                         continue;
                     }
 
-                    BarButtonItem item2 = element.AttachUi(new BarButtonItem());
+                    BarButtonItem elementItem = element.AttachUi(new BarButtonItem());
 
-                    if (element is FavoriteElement favorite3)
+                    if (element is FavoriteElement elementFavorite)
                     {
-                        item2.SuperTip = ToolTipHelper.CreateToolTip(favorite3);
+                        elementItem.SuperTip = ToolTipHelper.CreateToolTip(elementFavorite);
                     }
 
-                    item2.RibbonStyle = RibbonItemStyles.SmallWithText;
-                    item2.ItemClick += BarItemInvoke;
-                    rpFavorites.Groups[index].ItemLinks.Add(item2);
+                    elementItem.RibbonStyle = RibbonItemStyles.SmallWithText;
+                    elementItem.ItemClick += BarItemInvoke;
+                    rpFavorites.Groups[index].ItemLinks.Add(elementItem);
                 }
             }
             catch (Exception e)
