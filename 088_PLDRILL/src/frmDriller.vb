@@ -18,7 +18,7 @@ Friend Class frmDriller
     End Sub
 
     Private Sub cmdConfigure_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdConfigure.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Dim frmC As frmConfigure
         Dim itm As System.Windows.Forms.ListViewItem
@@ -50,7 +50,7 @@ Friend Class frmDriller
         End If
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
     End Sub
@@ -97,7 +97,7 @@ Err_Renamed:
 
     Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOk.Click
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Hide()
         System.Windows.Forms.Application.DoEvents()
@@ -124,7 +124,7 @@ Err_Renamed:
         Me.Hide()
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
 
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
         TheBook = Nothing
@@ -281,7 +281,7 @@ Err_Renamed:
         Dim objSheet As Excel.Worksheet
         Dim intCurrSelectedRow As Integer
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sTag As String
         If Item IsNot Nothing Then
@@ -301,7 +301,7 @@ Err_Renamed:
                         lstParams.Items.Clear()
                         lblSelectedRow.Text = GRES.MISSING_SHEET
                         lblRow.Text = ""
-                        GoTo Exit_Renamed
+                        GoTo ExitHandler
                     End If
                 End If
                 Arr = Split(sTag, ";")
@@ -342,11 +342,11 @@ Err_Renamed:
             End If
         End If
 
-Exit_Renamed:
+ExitHandler:
 
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
 
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
@@ -368,7 +368,7 @@ Err_Renamed:
         Dim frmC As frmConfigure
         Dim strServer As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         frmC = New frmConfigure
 
@@ -409,7 +409,7 @@ Err_Renamed:
         Call lstDrill_ItemClick(itmHit)
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
     End Sub

@@ -189,7 +189,7 @@ LocalError:
     ' Procedure : RangeSelectStep
     ' Called by : WizardStep
     '================================================================================
-    Public Sub RangeSelectStep(ByVal Step_Renamed As Integer, ByVal Message As String, ByVal RangeSelectType As CRangeSelector.eRangeSelectType, Optional ByVal Title As String = "", Optional ByVal DefaultSheet As String = "", Optional ByVal LockSheetSelection As Boolean = False, Optional ByVal DefaultRange As String = "", Optional ByVal DefaultRangeFriendly As String = "", Optional ByVal OmitSheets As Object = Nothing, Optional ByRef AttemptSelectDefaultRanges As Boolean = False)
+    Public Sub RangeSelectStep(ByVal wizardStep As Integer, ByVal Message As String, ByVal RangeSelectType As CRangeSelector.eRangeSelectType, Optional ByVal Title As String = "", Optional ByVal DefaultSheet As String = "", Optional ByVal LockSheetSelection As Boolean = False, Optional ByVal DefaultRange As String = "", Optional ByVal DefaultRangeFriendly As String = "", Optional ByVal OmitSheets As Object = Nothing, Optional ByRef AttemptSelectDefaultRanges As Boolean = False)
 
         ' Standard housekeeping code. Turn off the relevant groupboxes, and
         ' also the message label (if any) and initialize for the specific step.
@@ -199,7 +199,7 @@ LocalError:
         Dim ctl As System.Windows.Forms.Control
         Dim strMessage As String
 
-        mlngStep = Step_Renamed
+        mlngStep = wizardStep
 
         For Each ctl In Me.Controls
             If TypeOf ctl Is System.Windows.Forms.GroupBox Then
@@ -237,7 +237,7 @@ LocalError:
         lblStep.Text = mlngStep & ". " & Title
         lblStep.Visible = True
         picQuestion.Visible = False
-        cmdBack.Visible = (Step_Renamed > 1)
+        cmdBack.Visible = (wizardStep > 1)
         cmdOk.Enabled = True
         cmdOk.Text = GRES.CMD_NEXT
         If Title > "" Then Me.Text = Title
