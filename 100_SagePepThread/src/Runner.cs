@@ -63,7 +63,7 @@ namespace Sage.Pep.Thread
         /// Shared counter. It is raised in InvokeMethod and lowered only when the client call
         /// itself ends, so a call that timed out still holds its slot until it returns.
         /// </summary>
-        static int _threadCap;
+        static int _pendingCalls;
 
         /// <summary>
         /// Invokes the PEP operation on a thread.
@@ -91,7 +91,7 @@ namespace Sage.Pep.Thread
                     } finally {
                         // Releases the slot taken in InvokeMethod whether the client call returns
                         // or throws, including after the caller has stopped waiting.
-                        Interlocked.Decrement(ref _threadCap);
+                        Interlocked.Decrement(ref _pendingCalls);
                     }
                 });
 
@@ -124,11 +124,11 @@ namespace Sage.Pep.Thread
 
             // Reserve a slot before starting the work. The result after incrementing is this
             // call's position, so the 33rd pending call is refused.
-            var threadCap = Interlocked.Increment(ref _threadCap); // Thread-safe increment
-            if (threadCap > ThreadCap) {
+            var pendingCalls = Interlocked.Increment(ref _pendingCalls); // Thread-safe increment
+            if (pendingCalls > ThreadCap) {
                 // Give back the slot that was just taken, so a refused call leaves the count
                 // unchanged.
-                Interlocked.Decrement(ref _threadCap); // Thread-safe decrement
+                Interlocked.Decrement(ref _pendingCalls); // Thread-safe decrement
                 throw new ApplicationException("Maximum number of uncompleted PEP client operations has been reached.");
             }
 
