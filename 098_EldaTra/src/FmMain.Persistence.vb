@@ -693,7 +693,7 @@ Partial Public Class FmMain
 
         Do While drD.Read()
             Dim userid = drD.GetValue(0)
-            Dim name1 = drD.GetValue(1)
+            Dim userName = drD.GetValue(1)
             Dim domain = drD.GetValue(2)
             Dim accessortype As Integer = CType(drD.GetValue(3), Integer)
 
@@ -702,9 +702,9 @@ Partial Public Class FmMain
             Dim convDomain As Long = 0
 
             'for a BI86 system only, do we sort the admin to the top
-            If IsAllaRixBI() And CStr(name1) = "ADMIN" Then
+            If IsAllaRixBI() And CStr(userName) = "ADMIN" Then
                 arrUsersIDs.Insert(0, CLng(userid))
-                arrUsersNames.Insert(0, CStr(name1))
+                arrUsersNames.Insert(0, CStr(userName))
                 If IsDBNull(domain) = False Then
                     convDomain = domain
                 End If
@@ -713,7 +713,7 @@ Partial Public Class FmMain
 
             Else
                 arrUsersIDs.Add(CLng(userid))
-                arrUsersNames.Add(CStr(name1))
+                arrUsersNames.Add(CStr(userName))
                 If IsDBNull(domain) = False Then
                     convDomain = domain
                 End If
