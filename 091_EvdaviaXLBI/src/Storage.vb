@@ -72,10 +72,10 @@ Friend Class Storage
 #End Region
 
     Public Shared Sub DeleteSetting(ByVal ID As String)
-        For row As Integer = 1 To 65000
-            If gStorageSheet.Cells(row, 1).Value = "" Then Exit Sub
+        For row As Integer = 1 To MAX_ROWS
+            If gStorageSheet.Cells(row, COL_SECTION).Value = "" Then Exit Sub
             ' Ids are matched across all sections, and only the first matching row is removed.
-            If gStorageSheet.cells(row, 2).Value = ID Then
+            If gStorageSheet.cells(row, COL_ID).Value = ID Then
                 RemoveRow(gBIWorkbook, STORAGESHEET, row)
                 Exit Sub
             End If
@@ -86,11 +86,11 @@ Friend Class Storage
                                     Optional ByVal value5 As String = "", Optional ByVal value6 As String = "", _
                                     Optional ByVal value7 As String = "", Optional ByVal value8 As String = "", _
                                     Optional ByVal value9 As String = "", Optional ByVal value10 As String = "")
-        For row As Integer = 1 To 65000
-            If gStorageSheet.cells(row, 1).Value = "" Then Exit Sub
+        For row As Integer = 1 To MAX_ROWS
+            If gStorageSheet.cells(row, COL_SECTION).Value = "" Then Exit Sub
             ' Only the id is compared, not the section, and only the first matching row is
             ' updated.
-            If gStorageSheet.cells(row, 2).Value = ID Then
+            If gStorageSheet.cells(row, COL_ID).Value = ID Then
                 ' Every value column is overwritten; values the caller leaves out become "".
                 gStorageSheet.cells(row, COL_V1).Value = value1
                 gStorageSheet.cells(row, COL_V2).Value = value2
@@ -121,26 +121,26 @@ Friend Class Storage
         Dim row As Long
 
         ' search for an existing setting
-        For row = 1 To 65000
+        For row = 1 To MAX_ROWS
             ' The first row with a blank section ends the scan. An empty cell compares equal to
             ' "", so rows must stay contiguous from row 1 with no header row, and a blank section
             ' hides every row below it.
-            If gStorageSheet.Cells(row, 1).Value = "" Then Exit For
+            If gStorageSheet.Cells(row, COL_SECTION).Value = "" Then Exit For
             ' Keys are matched within the section only, so one key can exist once in each section.
-            If gStorageSheet.Cells(row, 1).Value = section Then
-                If gStorageSheet.Cells(row, 3).Value = key Then
+            If gStorageSheet.Cells(row, COL_SECTION).Value = section Then
+                If gStorageSheet.Cells(row, COL_KEY).Value = key Then
                     ' All ten values are rewritten, so optional values left out clear whatever was
                     ' stored there before.
-                    gStorageSheet.Cells(row, 4).Value = value1
-                    gStorageSheet.Cells(row, 5).Value = value2
-                    gStorageSheet.Cells(row, 6).Value = value3
-                    gStorageSheet.Cells(row, 7).Value = value4
-                    gStorageSheet.Cells(row, 8).Value = value5
-                    gStorageSheet.Cells(row, 9).Value = value6
-                    gStorageSheet.Cells(row, 10).Value = value7
-                    gStorageSheet.Cells(row, 11).Value = value8
-                    gStorageSheet.Cells(row, 12).Value = value9
-                    gStorageSheet.Cells(row, 13).Value = value10
+                    gStorageSheet.Cells(row, COL_V1).Value = value1
+                    gStorageSheet.Cells(row, COL_V2).Value = value2
+                    gStorageSheet.Cells(row, COL_V3).Value = value3
+                    gStorageSheet.Cells(row, COL_V4).Value = value4
+                    gStorageSheet.Cells(row, COL_V5).Value = value5
+                    gStorageSheet.Cells(row, COL_V6).Value = value6
+                    gStorageSheet.Cells(row, COL_V7).Value = value7
+                    gStorageSheet.Cells(row, COL_V8).Value = value8
+                    gStorageSheet.Cells(row, COL_V9).Value = value9
+                    gStorageSheet.Cells(row, COL_V10).Value = value10
                     changed = True
                     Exit For
                 End If
@@ -152,19 +152,19 @@ Friend Class Storage
             ' Reached only when no row matched, so row is the first row whose section cell is
             ' blank and the new record goes there, keeping the rows contiguous. The id is a fresh
             ' GUID string; overwriting by key keeps the row's existing id.
-            gStorageSheet.Cells(row, 1).Value = section
-            gStorageSheet.Cells(row, 2).Value = System.Guid.NewGuid.ToString()
-            gStorageSheet.Cells(row, 3).Value = key
-            gStorageSheet.Cells(row, 4).Value = value1
-            gStorageSheet.Cells(row, 5).Value = value2
-            gStorageSheet.Cells(row, 6).Value = value3
-            gStorageSheet.Cells(row, 7).Value = value4
-            gStorageSheet.Cells(row, 8).Value = value5
-            gStorageSheet.Cells(row, 9).Value = value6
-            gStorageSheet.Cells(row, 10).Value = value7
-            gStorageSheet.Cells(row, 11).Value = value8
-            gStorageSheet.Cells(row, 12).Value = value9
-            gStorageSheet.Cells(row, 13).Value = value10
+            gStorageSheet.Cells(row, COL_SECTION).Value = section
+            gStorageSheet.Cells(row, COL_ID).Value = System.Guid.NewGuid.ToString()
+            gStorageSheet.Cells(row, COL_KEY).Value = key
+            gStorageSheet.Cells(row, COL_V1).Value = value1
+            gStorageSheet.Cells(row, COL_V2).Value = value2
+            gStorageSheet.Cells(row, COL_V3).Value = value3
+            gStorageSheet.Cells(row, COL_V4).Value = value4
+            gStorageSheet.Cells(row, COL_V5).Value = value5
+            gStorageSheet.Cells(row, COL_V6).Value = value6
+            gStorageSheet.Cells(row, COL_V7).Value = value7
+            gStorageSheet.Cells(row, COL_V8).Value = value8
+            gStorageSheet.Cells(row, COL_V9).Value = value9
+            gStorageSheet.Cells(row, COL_V10).Value = value10
         End If
     End Sub
     Public Shared Function GetSettingByID(ByVal section As String, ByVal ID As String) As StorageRec
@@ -189,9 +189,9 @@ Friend Class Storage
                                        Optional ByVal keyFilter As String = IGNORE_KEY_FILTER, _
                                        Optional ByVal idFilter As String = IGNORE_ID_FILTER) As List(Of StorageRec)
         Dim list As New List(Of StorageRec)
-        For row As Integer = 1 To 65000
-            If gStorageSheet.Cells(row, 1).Value = "" Then Exit For
-            If gStorageSheet.Cells(row, 1).Value = section Then
+        For row As Integer = 1 To MAX_ROWS
+            If gStorageSheet.Cells(row, COL_SECTION).Value = "" Then Exit For
+            If gStorageSheet.Cells(row, COL_SECTION).Value = section Then
                 Dim match As Boolean = False
                 ' The two sentinel strings mean "no filter". A real key or id equal to a sentinel
                 ' can't be searched for.
@@ -200,28 +200,28 @@ Friend Class Storage
                 Else
                     ' The key filter is tested before the id filter. If both are given, a row
                     ' matching either one is returned.
-                    If keyFilter <> IGNORE_KEY_FILTER And gStorageSheet.Cells(row, 3).Value = keyFilter Then
+                    If keyFilter <> IGNORE_KEY_FILTER And gStorageSheet.Cells(row, COL_KEY).Value = keyFilter Then
                         match = True
-                    ElseIf idFilter <> IGNORE_ID_FILTER And gStorageSheet.Cells(row, 2).Value = idFilter Then
+                    ElseIf idFilter <> IGNORE_ID_FILTER And gStorageSheet.Cells(row, COL_ID).Value = idFilter Then
                         match = True
                     End If
                 End If
 
                 If match Then
                     Dim storageRecord As New StorageRec
-                    storageRecord.Section = CStr(gStorageSheet.Cells(row, 1).Value)
-                    storageRecord.ID = CStr(gStorageSheet.Cells(row, 2).Value)
-                    storageRecord.Key = CStr(gStorageSheet.Cells(row, 3).Value)
-                    storageRecord.Value1 = CStr(gStorageSheet.Cells(row, 4).Value)
-                    storageRecord.Value2 = CStr(gStorageSheet.Cells(row, 5).Value)
-                    storageRecord.Value3 = CStr(gStorageSheet.Cells(row, 6).Value)
-                    storageRecord.Value4 = CStr(gStorageSheet.Cells(row, 7).Value)
-                    storageRecord.Value5 = CStr(gStorageSheet.Cells(row, 8).Value)
-                    storageRecord.Value6 = CStr(gStorageSheet.Cells(row, 9).Value)
-                    storageRecord.Value7 = CStr(gStorageSheet.Cells(row, 10).Value)
-                    storageRecord.Value8 = CStr(gStorageSheet.Cells(row, 11).Value)
-                    storageRecord.Value9 = CStr(gStorageSheet.Cells(row, 12).Value)
-                    storageRecord.Value10 = CStr(gStorageSheet.Cells(row, 13).Value)
+                    storageRecord.Section = CStr(gStorageSheet.Cells(row, COL_SECTION).Value)
+                    storageRecord.ID = CStr(gStorageSheet.Cells(row, COL_ID).Value)
+                    storageRecord.Key = CStr(gStorageSheet.Cells(row, COL_KEY).Value)
+                    storageRecord.Value1 = CStr(gStorageSheet.Cells(row, COL_V1).Value)
+                    storageRecord.Value2 = CStr(gStorageSheet.Cells(row, COL_V2).Value)
+                    storageRecord.Value3 = CStr(gStorageSheet.Cells(row, COL_V3).Value)
+                    storageRecord.Value4 = CStr(gStorageSheet.Cells(row, COL_V4).Value)
+                    storageRecord.Value5 = CStr(gStorageSheet.Cells(row, COL_V5).Value)
+                    storageRecord.Value6 = CStr(gStorageSheet.Cells(row, COL_V6).Value)
+                    storageRecord.Value7 = CStr(gStorageSheet.Cells(row, COL_V7).Value)
+                    storageRecord.Value8 = CStr(gStorageSheet.Cells(row, COL_V8).Value)
+                    storageRecord.Value9 = CStr(gStorageSheet.Cells(row, COL_V9).Value)
+                    storageRecord.Value10 = CStr(gStorageSheet.Cells(row, COL_V10).Value)
                     list.Add(storageRecord)
 
                     ' if we're looking for a specific key or id, then return just that record
