@@ -47,7 +47,7 @@ Module modOffiiceRegAddin
 			If sampleKey.GetValueNames().Length = 0 Then
 				sampleKey.SetValue("FriendlyName", PROGID)
 				sampleKey.SetValue("Description", DESCRIPTION)
-				sampleKey.SetValue("LoadBehavior", 3)
+				sampleKey.SetValue("LoadBehavior", LOADBEHAVIOR)
 				sampleKey.SetValue("CommandLineSafe", 0)
 			End If
 
