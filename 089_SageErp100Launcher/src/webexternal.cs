@@ -153,20 +153,20 @@ namespace Sage.Erp100.Launcher
 
             var payloads = new List<string>(2);
 
-            var ii = payload.IndexOf("<B>", StringComparison.OrdinalIgnoreCase);
+            var openIndex = payload.IndexOf("<B>", StringComparison.OrdinalIgnoreCase);
             try
             {
-                while (ii >= 0)
+                while (openIndex >= 0)
                 {
-                    var jj = payload.IndexOf("</B>", ii + 3, StringComparison.OrdinalIgnoreCase);
-                    if (jj < 0)
+                    var closeIndex = payload.IndexOf("</B>", openIndex + 3, StringComparison.OrdinalIgnoreCase);
+                    if (closeIndex < 0)
                     {
                         break;
                     }
 
-                    payloads.Add(payload.Substring(ii + 3, jj - ii - 3));
+                    payloads.Add(payload.Substring(openIndex + 3, closeIndex - openIndex - 3));
 
-                    ii = payload.IndexOf("<B>", jj + 4, StringComparison.OrdinalIgnoreCase);
+                    openIndex = payload.IndexOf("<B>", closeIndex + 4, StringComparison.OrdinalIgnoreCase);
                 }
             }
             catch (Exception)
