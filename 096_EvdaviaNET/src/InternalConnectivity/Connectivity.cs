@@ -42,11 +42,11 @@ namespace Evdavia.NET.InternalConnectivity
 
         internal static long GetLongScalarValue(string SQL, IEvdaviaObject caller)
         {
-            object o = null;
-            o = new CData(Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).ExecuteScalar(SQL);
-            if (o != null)
+            object scalar = null;
+            scalar = new CData(Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).ExecuteScalar(SQL);
+            if (scalar != null)
             {
-                return Convert.ToInt64(o);
+                return Convert.ToInt64(scalar);
             }
             return 0;
         }

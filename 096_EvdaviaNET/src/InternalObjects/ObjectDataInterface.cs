@@ -76,8 +76,8 @@ namespace Evdavia.NET.InternalObjects
             bool IsETLReport = false;
             bool AvailableViaSDK = false;
 
-            string t = "";
-            string s = "";
+            string reportType = "";
+            string reportSystemCode = "";
             int revision = 0;
 
             int type = 0;
@@ -98,8 +98,8 @@ namespace Evdavia.NET.InternalObjects
                 IsCubeReport = ((type == (Int32)enumReportTypes.eCubeReport) || (type == (Int32)enumReportTypes.eCubeDef));
                 IsETLReport = ((type == (Int32)enumReportTypes.eETLDataPump) || (type == (Int32)enumReportTypes.eETLDBCloner) || (type == (Int32)enumReportTypes.eETLPackage) || (type == (Int32)enumReportTypes.eETLScript));
 
-                s = (string)(ReportData[37] is System.DBNull ? "" : ReportData[37]);
-                t = (string)(ReportData[57] is System.DBNull ? "" : ReportData[57]);
+                reportSystemCode = (string)(ReportData[37] is System.DBNull ? "" : ReportData[37]);
+                reportType = (string)(ReportData[57] is System.DBNull ? "" : ReportData[57]);
                 revision = Convert.ToInt32(ReportData[56] is System.DBNull ? 0 : ReportData[56].ToString()=="" ? 0:ReportData[56]);
 
                 type = (int)(ReportData[12] is System.DBNull ? 0 : ReportData[12]);
@@ -118,9 +118,9 @@ namespace Evdavia.NET.InternalObjects
                     &&
                     ((ETLReports == true && IsETLReport != false) || (ETLReports == false && IsETLReport == false))
                     &&
-                    (SystemCode == s || SystemCode == "")
+                    (SystemCode == reportSystemCode || SystemCode == "")
                     &&
-                    (Type == t || Type == "")
+                    (Type == reportType || Type == "")
                     )
                 {
                     report = new Report();
@@ -129,10 +129,10 @@ namespace Evdavia.NET.InternalObjects
                     report.Description = (string)ReportData[2];
                     report.Parent = Parent;
                     report.MuduleCode = (string)(ReportData[36] is System.DBNull ? "" : ReportData[36]);
-                    report.SystemCode = s;
+                    report.SystemCode = reportSystemCode;
                     report.Code = (string)(ReportData[38] is System.DBNull ? "" : ReportData[38]);
                     report.Revision = revision;
-                    report.Type = t;
+                    report.Type = reportType;
                     report.ShowOnlyWhenNoRowMasking = Convert.ToBoolean((ReportData[49] is System.DBNull ? 0 : ReportData[49]));
                     report.Locked = reportLocked;
                     report.UnlockReportOnCopy = reportUnlockOnCopy;
@@ -234,13 +234,13 @@ namespace Evdavia.NET.InternalObjects
 
         internal static bool GetIsSecurityOn(IEvdaviaObject caller)
         {
-            object o = null;
-            o = new CData(Evdavia.NET.InternalConnectivity.Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).ExecuteScalar("SELECT TOP 1 security_on FROM master");
+            object scalar = null;
+            scalar = new CData(Evdavia.NET.InternalConnectivity.Connectivity.ConnectionString(RepositoryLocation.GetLocation(caller))).ExecuteScalar("SELECT TOP 1 security_on FROM master");
 
                 
-            if (o != null)
+            if (scalar != null)
             {
-                return Convert.ToBoolean(o);
+                return Convert.ToBoolean(scalar);
             }
             else
             {
