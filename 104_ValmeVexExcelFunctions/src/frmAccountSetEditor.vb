@@ -145,12 +145,12 @@ Friend Class frmAccountSetEditor
             Dim row As New DataGridViewRow()
             row.Cells.Add(New DataGridViewTextBoxCell())
             row.Cells.Add(New DataGridViewTextBoxCell())
-            Dim cell1 As New AccSetDetailCell()
-            Dim cell2 As New AccSetDetailCell()
-            AddHandler cell1.Browse, AddressOf HandleDetailBrowse
-            AddHandler cell2.Browse, AddressOf HandleDetailBrowse
-            row.Cells.Add(cell1)
-            row.Cells.Add(cell2)
+            Dim fromCell As New AccSetDetailCell()
+            Dim toCell As New AccSetDetailCell()
+            AddHandler fromCell.Browse, AddressOf HandleDetailBrowse
+            AddHandler toCell.Browse, AddressOf HandleDetailBrowse
+            row.Cells.Add(fromCell)
+            row.Cells.Add(toCell)
             ' Defaults are "+", "No" and an empty From. A row with an empty From is skipped when
             ' the formula is built, so untouched rows add nothing.
             row.SetValues(PLUSMINUS_PLUS, ACCSET_NO, "", "")
@@ -206,31 +206,31 @@ Friend Class frmAccountSetEditor
     ''' To cell is ignored for account-set rows.
     ''' </summary>
     Private Function GetGLLinkExpressionFromGrid() As String
-        Dim objIcon As New SimpleNonNestedGLExpressionStringBuilder()
+        Dim expressionBuilder As New SimpleNonNestedGLExpressionStringBuilder()
         For Each row As DataGridViewRow In dgvwLinks.Rows
             Dim plusMinus As Object = row.Cells(PLUSMINUS_COLUMN).Value
             Dim acset As Object = row.Cells(ACCOUNTSET_YN_COLUMN).Value
-            Dim field3 As Object = row.Cells(FROMACC_COLUMN).Value
-            Dim field4 As Object = row.Cells(TOACC_COLUMN).Value
+            Dim fromAccount As Object = row.Cells(FROMACC_COLUMN).Value
+            Dim toAccount As Object = row.Cells(TOACC_COLUMN).Value
             'if first 3 column not filled in, means not entered
-            If Not plusMinus Is Nothing AndAlso Not acset Is Nothing AndAlso Not field3 Is Nothing AndAlso Not String.IsNullOrEmpty(field3.ToString()) Then
+            If Not plusMinus Is Nothing AndAlso Not acset Is Nothing AndAlso Not fromAccount Is Nothing AndAlso Not String.IsNullOrEmpty(fromAccount.ToString()) Then
                 If IsGridRowAccountSet(row.Index) Then
                     ' Add acc sets
-                    objIcon.AddAccountSet(plusMinus.ToString() = PLUSMINUS_MINUS, (field3.ToString()))
+                    expressionBuilder.AddAccountSet(plusMinus.ToString() = PLUSMINUS_MINUS, (fromAccount.ToString()))
                 Else
                     'accset = no, field 3&4 has data
                     ' Add account numbers
-                    If String.IsNullOrEmpty(field4.ToString()) Then
+                    If String.IsNullOrEmpty(toAccount.ToString()) Then
                         ' Single account
-                        objIcon.AddPartOrFullAccount(plusMinus.ToString() = PLUSMINUS_MINUS, (field3.ToString()))
+                        expressionBuilder.AddPartOrFullAccount(plusMinus.ToString() = PLUSMINUS_MINUS, (fromAccount.ToString()))
                     Else
                         ' Range
-                        objIcon.AddRange(plusMinus.ToString() = PLUSMINUS_MINUS, (field3.ToString()), (field4.ToString()))
+                        expressionBuilder.AddRange(plusMinus.ToString() = PLUSMINUS_MINUS, (fromAccount.ToString()), (toAccount.ToString()))
                     End If
                 End If
             End If
         Next
-        Return objIcon.GetUsageExpressionText()
+        Return expressionBuilder.GetUsageExpressionText()
     End Function
     Private Sub RefreshGLLinkExpression()
         txtAccSetExpression.Text = Me.GetGLLinkExpressionFromGrid()
