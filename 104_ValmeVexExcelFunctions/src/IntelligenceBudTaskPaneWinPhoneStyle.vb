@@ -740,17 +740,17 @@ Partial Friend Class IntelligenceBudTaskPaneWinPhoneStyle
                 Dim objExistingTree As ReportTreeEntity
                 objExistingTree = objTreeManager.GetExistingReportingTree(treeName)
 
-                Dim reportTreeView2 As IntelligenceReportingTreeViewClassic
-                reportTreeView2 = New IntelligenceReportingTreeViewClassic
-                reportTreeView2.SetTree(treeName, objExistingTree)
+                Dim reportTreeView As IntelligenceReportingTreeViewClassic
+                reportTreeView = New IntelligenceReportingTreeViewClassic
+                reportTreeView.SetTree(treeName, objExistingTree)
                 ' Sized to the pane first; the anchor set below then keeps it following the pane.
-                reportTreeView2.Width = Me.Width
-                reportTreeView2.Height = Me.Height
-                AddHandler reportTreeView2.NavigateAwayFromReportingTreeView, AddressOf reptvw_NavigateAwayFromReportingTreeView
-                AddHandler reportTreeView2.TreeViewActivity, AddressOf reptvw_TreeViewActivity
-                Me.Controls.Add(reportTreeView2)
-                reportTreeView2.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right
-                reportTreeView2.BringToFront()
+                reportTreeView.Width = Me.Width
+                reportTreeView.Height = Me.Height
+                AddHandler reportTreeView.NavigateAwayFromReportingTreeView, AddressOf reptvw_NavigateAwayFromReportingTreeView
+                AddHandler reportTreeView.TreeViewActivity, AddressOf reptvw_TreeViewActivity
+                Me.Controls.Add(reportTreeView)
+                reportTreeView.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right
+                reportTreeView.BringToFront()
                 ' Set after the control is added, so the height rule can find the tree in
                 ' Controls. This overrides the Trees state set by RemoveReportTreeViewClassic.
                 _activeview = ActiveViews.TreeView
