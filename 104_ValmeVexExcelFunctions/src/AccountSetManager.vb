@@ -137,8 +137,7 @@ Class AccountSetManager
 
     Public Function GetAccountSetsPath(ByVal workbook As Object) As String
         ' The path always ends with a backslash, so a file name can be appended directly.
-        Dim strConfigDir As String = IOUtilities.WrapPath(mobjBIWorkbookInfo.MetaDataPath) & "AccountSets\"
-        Return strConfigDir
+        Return IOUtilities.WrapPath(mobjBIWorkbookInfo.MetaDataPath) & "AccountSets\"
     End Function
 
 End Class

@@ -88,15 +88,11 @@ Friend Class SDKInfo
     End Sub
 
     Private Function COMInteropBridge() As Object
-        Dim objCOMBridge As Object
-        objCOMBridge = CreateObject(CLSID_COM_BRIDGE)
-        Return objCOMBridge
+        Return CreateObject(CLSID_COM_BRIDGE)
     End Function
 
     Private Function COMInteropBridgeWrapper() As Object
-        Dim objCOMBridge As Object
-        objCOMBridge = CreateObject(CLSID_COM_BRIDGE_WRAPPER)
-        Return objCOMBridge
+        Return CreateObject(CLSID_COM_BRIDGE_WRAPPER)
     End Function
 
     Public ReadOnly Property MetadataPath As String

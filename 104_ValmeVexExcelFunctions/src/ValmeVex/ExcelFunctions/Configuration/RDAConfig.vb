@@ -603,9 +603,7 @@ Namespace ValmeVex.ExcelFunctions.Configuration
             sr = New System.IO.StringReader(xml)
             Dim x As System.Xml.Serialization.XmlSerializer
             x = New System.Xml.Serialization.XmlSerializer(GetType(RDAConfiguration))
-            Dim c As RDAConfiguration
-            c = CType(x.Deserialize(sr), RDAConfiguration)
-            Return c
+            Return CType(x.Deserialize(sr), RDAConfiguration)
         End Function
 
         Private _BudgetingConfig As BudgetingConfig
