@@ -30,10 +30,10 @@ Module modRender
 				objColor = CDbl(color)
 			ElseIf Left(Trim(color), 1) = "#" And Len(Trim(color)) = 7 Then
 				Dim clr As String = Right(Trim(color), 6)
-				Dim colr1 As String = CStr(clr(0)) & CStr(clr(1))
-				Dim colr2 As String = CStr(clr(2)) & CStr(clr(3))
-				Dim colr3 As String = CStr(clr(4)) & CStr(clr(5))
-				objColor = RGB(Short.Parse(colr1, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr2, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr3, System.Globalization.NumberStyles.AllowHexSpecifier))
+				Dim redHex As String = CStr(clr(0)) & CStr(clr(1))
+				Dim greenHex As String = CStr(clr(2)) & CStr(clr(3))
+				Dim blueHex As String = CStr(clr(4)) & CStr(clr(5))
+				objColor = RGB(Short.Parse(redHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(greenHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(blueHex, System.Globalization.NumberStyles.AllowHexSpecifier))
 			End If
 		End If
 		Return objColor
@@ -70,11 +70,11 @@ Module modRender
 				End If
 			ElseIf Left(Trim(displayStyle.Color), 1) = "#" And Len(Trim(displayStyle.Color)) = 7 Then
 				Dim clr As String = Right(Trim(displayStyle.Color), 6)
-				Dim colr1 As String = CStr(clr(0)) & CStr(clr(1))
-				Dim colr2 As String = CStr(clr(2)) & CStr(clr(3))
-				Dim colr3 As String = CStr(clr(4)) & CStr(clr(5))
-				backColor = RGB(Short.Parse(colr1, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr2, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr3, System.Globalization.NumberStyles.AllowHexSpecifier))
-				theBook.Parent.Selection.Font.Color = RGB(Short.Parse(colr1, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr2, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr3, System.Globalization.NumberStyles.AllowHexSpecifier))
+				Dim redHex As String = CStr(clr(0)) & CStr(clr(1))
+				Dim greenHex As String = CStr(clr(2)) & CStr(clr(3))
+				Dim blueHex As String = CStr(clr(4)) & CStr(clr(5))
+				backColor = RGB(Short.Parse(redHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(greenHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(blueHex, System.Globalization.NumberStyles.AllowHexSpecifier))
+				theBook.Parent.Selection.Font.Color = RGB(Short.Parse(redHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(greenHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(blueHex, System.Globalization.NumberStyles.AllowHexSpecifier))
 				If CLng(theBook.Application.Version.Replace(".", LanguageSpecifics.GetDecimalPoint())) >= 12 Then 'apply font.tintandshade method (only for excel 2007 & up)
 					theBook.Parent.Selection.Font.TintAndShade = 0
 				End If
@@ -85,12 +85,12 @@ Module modRender
 			If Not IsNumeric(displayStyle.BackColor) Then
 				If Left(Trim(displayStyle.BackColor), 1) = "#" And Len(Trim(displayStyle.BackColor)) = 7 Then
 					Dim clr As String = Right(Trim(displayStyle.BackColor), 6)
-					Dim colr1 As String = CStr(clr(0)) & CStr(clr(1))
-					Dim colr2 As String = CStr(clr(2)) & CStr(clr(3))
-					Dim colr3 As String = CStr(clr(4)) & CStr(clr(5))
+					Dim redHex As String = CStr(clr(0)) & CStr(clr(1))
+					Dim greenHex As String = CStr(clr(2)) & CStr(clr(3))
+					Dim blueHex As String = CStr(clr(4)) & CStr(clr(5))
 					' White is skipped, so the cells keep whatever fill they already have.
 					If displayStyle.BackColor <> "#FFFFFF" Then 'do not apply white as background color
-						theBook.Parent.Selection.Interior.Color = RGB(Short.Parse(colr1, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr2, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(colr3, System.Globalization.NumberStyles.AllowHexSpecifier))
+						theBook.Parent.Selection.Interior.Color = RGB(Short.Parse(redHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(greenHex, System.Globalization.NumberStyles.AllowHexSpecifier), Short.Parse(blueHex, System.Globalization.NumberStyles.AllowHexSpecifier))
 						If CLng(theBook.Application.Version.Replace(".", LanguageSpecifics.GetDecimalPoint())) >= 12 Then 'apply interior.tintandshade method (only for excel 2007 & up)
 							theBook.Parent.Selection.Interior.TintAndShade = 0
 						End If
