@@ -102,10 +102,10 @@ Partial Public Class RDAExcelReportRenderer
     ''' </summary>
     Private Function MINUSTOPLUS(fx As String) As String
         Dim tfx As String
-        Dim tfx1 As String
+        Dim firstChar As String
         tfx = Replace(fx, " ", "")
         ' The first character, in use the leading "=", is kept out of the replacements.
-        tfx1 = Mid(tfx, 1, 1)
+        firstChar = Mid(tfx, 1, 1)
         tfx = Mid(tfx, 2)
         ' A minus after "(", "+", "/" or "*" is unary, so it is parked in a marker that holds no
         ' "-". The next replace then turns only binary minus into plus, e.g. "=A-(-B)" becomes
@@ -120,7 +120,7 @@ Partial Public Class RDAExcelReportRenderer
         tfx = Replace(tfx, "<DIVMINUS>", "/-")
         tfx = Replace(tfx, "<MULTMINUS>", "*-")
 
-        MINUSTOPLUS = tfx1 & tfx
+        MINUSTOPLUS = firstChar & tfx
     End Function
 
     ''' <summary>

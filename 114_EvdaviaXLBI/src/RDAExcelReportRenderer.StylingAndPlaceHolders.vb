@@ -157,7 +157,7 @@ Partial Public Class RDAExcelReportRenderer
             If Not blnReplaced And Not IsNumeric(strOp) Then
                 Dim blnIsCalc As Boolean = False
                 Dim rstCalcRow As RowSetCalcRow = Nothing
-                Dim objExpression2 As New ExpressionProcessor(strCalc)
+                Dim objExpression As New ExpressionProcessor(strCalc)
 
                 For Each objRowSetRow As RowSetRowBase In mobjRST.Rows
                     If TypeOf objRowSetRow Is RowSetCalcRow Then
@@ -172,9 +172,9 @@ Partial Public Class RDAExcelReportRenderer
                 If blnIsCalc Then
                     ' The nested calculation is wrapped in brackets so its own order is kept, e.g.
                     ' GP = REV-COS used in GP/REV still subtracts before dividing.
-                    strCalc = objExpression2.ReplaceOperandWithValue(strOp, "(" & GetRowCalcWithCOLToken(rstCalcRow, columnToken, R1C1Format) & ")")
+                    strCalc = objExpression.ReplaceOperandWithValue(strOp, "(" & GetRowCalcWithCOLToken(rstCalcRow, columnToken, R1C1Format) & ")")
                 Else
-                    strCalc = objExpression2.ReplaceOperandWithValue(strOp, 0)
+                    strCalc = objExpression.ReplaceOperandWithValue(strOp, 0)
                 End If
             End If
         Next
