@@ -1181,8 +1181,8 @@ namespace SQL_Planner.SQL_Execution
                         {
                             TABLESPECIFIER tbl = fromtables[tblcounter];
 
-                            string table1 = string.IsNullOrEmpty(tbl.AliasName) ? "" : tbl.AliasName;
-                            if (table1.ToUpper() == fm.TableName.ToUpper() || tbl.TableName.ToUpper() == fm.TableName.ToUpper())
+                            string tableAlias = string.IsNullOrEmpty(tbl.AliasName) ? "" : tbl.AliasName;
+                            if (tableAlias.ToUpper() == fm.TableName.ToUpper() || tbl.TableName.ToUpper() == fm.TableName.ToUpper())
                             {
                                 tablesgoingtodatabit.Add(tbl);
                                 foreach (TABLEFIELDSPECIFIER tblfld in query.TableFieldsInvolved(string.IsNullOrEmpty(tbl.AliasName) ? tbl.TableName : tbl.AliasName))
