@@ -7,7 +7,7 @@ Imports ADOX
 Partial Public Class PLRepOut
 	
 	Private Function CreateReport(ByRef rstNewRep As ADOR.Recordset, ByVal TemplatesPath As String, ByVal TempFile As String, ByVal GroupID As Integer, Optional ByVal OverrideReportName As String = "", Optional ByRef blnUseAbsolutePathing As Boolean = False, Optional ByRef Unattended As Boolean = False, Optional ByRef DefaultCubeFilePath As String = "") As Integer
-		Dim rst2 As ADOR.Recordset
+		Dim rstReportTable As ADOR.Recordset
 		Dim fld As ADOR.Field
 		Dim strSQL As String
 		Dim strTemplatePath As String
@@ -18,13 +18,13 @@ Partial Public Class PLRepOut
 		Dim strNewCubeFilePath As String
 		
 		If Not GData.IsConnectionForSQLCE Then
-			rst2 = GData.GetUpdateableRecordset("[report]", "")
+			rstReportTable = GData.GetUpdateableRecordset("[report]", "")
 		Else
-			rst2 = GData.GetUpdateableRecordsetForWholeTable("report")
+			rstReportTable = GData.GetUpdateableRecordsetForWholeTable("report")
 		End If
-		rst2.AddNew()
+		rstReportTable.AddNew()
 		For Each fld In rstNewRep.Fields
-			If IsInCollectionII(rst2.Fields, fld.Name) Then
+			If IsInCollectionII(rstReportTable.Fields, fld.Name) Then
 				Select Case fld.Name
 					Case "output_template"
 						If Len(TempFile) > 0 Then
@@ -58,8 +58,8 @@ Partial Public Class PLRepOut
 											varStripped = InputBox(GRES.INPUTBOX_IMPORTREPORT_CREATEREPORT_TEMPLATEEXISTS, GRES.INPUTBOX_TITLE_IMPORTREPORT_CREATEREPORT_TEMPLATEEXISTS, varStripped)
 											If Len(Trim(varStripped)) = 0 Then
 												CreateReport = -1
-												rst2.CancelUpdate()
-												rst2.Close()
+												rstReportTable.CancelUpdate()
+												rstReportTable.Close()
 												Exit Function
 											Else
 												strTemplatePath = StripPathFromFile(strTemplatePath) & varStripped
@@ -74,7 +74,7 @@ Partial Public Class PLRepOut
 						End If
 						' When blnUseAbsolutePathing is set, only the file name is stored. With no
 						' TempFile, nothing is copied and strTemplatePath stays unset.
-						rst2.Fields(fld.Name).Value = IIf(blnUseAbsolutePathing, StripFileFromPath(strTemplatePath), strTemplatePath)
+						rstReportTable.Fields(fld.Name).Value = IIf(blnUseAbsolutePathing, StripFileFromPath(strTemplatePath), strTemplatePath)
 					Case "cube_file"
 						If rstNewRep.Fields("consolidator").Value = PLRepOut.enumReportTypes.eCubeDef Then
 							If OverrideReportName > "" Then
@@ -103,8 +103,8 @@ Partial Public Class PLRepOut
 											varStripped = InputBox(GRES.INPUTBOX_IMPORTREPORT_CREATEREPORT_CUBEFILEEXISTS, GRES.INPUTBOX_TITLE_IMPORTREPORT_CREATEREPORT_CUBEFILEEXISTS, varStripped)
 											If Len(Trim(varStripped)) = 0 Then
 												CreateReport = -1
-												rst2.CancelUpdate()
-												rst2.Close()
+												rstReportTable.CancelUpdate()
+												rstReportTable.Close()
 												Exit Function
 											Else
 												strHolder = StripPathFromFile(strHolder) & varStripped
@@ -114,24 +114,24 @@ Partial Public Class PLRepOut
 								Loop
 							End If
 
-							rst2.Fields(fld.Name).Value = strHolder
+							rstReportTable.Fields(fld.Name).Value = strHolder
 						Else
-							rst2.Fields(fld.Name).Value = fld.Value
+							rstReportTable.Fields(fld.Name).Value = fld.Value
 						End If
 					Case "add_dt_stamp"
-						rst2.Fields(fld.Name).Value = Now
+						rstReportTable.Fields(fld.Name).Value = Now
 					Case "name"
 						If OverrideReportName > "" Then
-							rst2.Fields(fld.Name).Value = OverrideReportName
+							rstReportTable.Fields(fld.Name).Value = OverrideReportName
 						Else
-							rst2.Fields(fld.Name).Value = fld.Value
+							rstReportTable.Fields(fld.Name).Value = fld.Value
 						End If
 					Case "pump_targ_conn_name"
-						rst2.Fields(fld.Name).Value = GetParseDataPumpConnection(MapNull(fld.Value, ""))
+						rstReportTable.Fields(fld.Name).Value = GetParseDataPumpConnection(MapNull(fld.Value, ""))
 					Case Else
 						' Source ids and these stamps are not copied onto the new row.
 						If Not IsIn(New Object() {"id", "mod_dt_stamp", "last_refresh_dt_stamp"}, fld.Name) Then
-							rst2.Fields(fld.Name).Value = fld.Value
+							rstReportTable.Fields(fld.Name).Value = fld.Value
 						End If
 				End Select
 			Else
@@ -145,13 +145,13 @@ Partial Public Class PLRepOut
 				End If
 			End If
 		Next fld
-		rst2.Update()
+		rstReportTable.Update()
 		' The ID is read after Update. member_type is 2 when consolidator is 5, otherwise 1.
-		strSQL = "INSERT INTO group_detail (group_id,member_id,member_type) VALUES (" & GroupID & ", " & rst2.Fields("ID").Value & "," & IIf(rst2.Fields("consolidator").Value = enumReportTypes.eCubeDef, 2, 1) & ")"
-		CreateReport = rst2.Fields("ID").Value
+		strSQL = "INSERT INTO group_detail (group_id,member_id,member_type) VALUES (" & GroupID & ", " & rstReportTable.Fields("ID").Value & "," & IIf(rstReportTable.Fields("consolidator").Value = enumReportTypes.eCubeDef, 2, 1) & ")"
+		CreateReport = rstReportTable.Fields("ID").Value
 		GData.GetDataRecordset(strSQL)
-		rst2.Close()
-		rst2 = Nothing
+		rstReportTable.Close()
+		rstReportTable = Nothing
 		
 	End Function
 	

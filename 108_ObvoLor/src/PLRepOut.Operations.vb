@@ -18,85 +18,85 @@ Partial Public Class PLRepOut
     ''' old ID, and a missing key raises an error.
     ''' </summary>
     Private Function CreateRptEntities(ByRef rstNewRptEntities As ADOR.Recordset, ByVal ReportID As Integer, ByRef ExprMap As Collection, ByVal ContainerID As Integer, Optional ByRef LevelMap As Collection = Nothing) As Object
-        Dim rstNewRptEntities2 As ADOR.Recordset
+        Dim rstRptEntitiesTable As ADOR.Recordset
         Dim objFld As ADOR.Field
         Dim mapping As Object
 
         'get an updateable recordset for the new entity records
         If Not GData.IsConnectionForSQLCE() Then
-            rstNewRptEntities2 = GData.GetUpdateableRecordset("[report_entity]", "")
+            rstRptEntitiesTable = GData.GetUpdateableRecordset("[report_entity]", "")
         Else
-            rstNewRptEntities2 = GData.GetUpdateableRecordsetForWholeTable("report_entity")
+            rstRptEntitiesTable = GData.GetUpdateableRecordsetForWholeTable("report_entity")
         End If
 
         While Not rstNewRptEntities.EOF
-            rstNewRptEntities2.AddNew()
+            rstRptEntitiesTable.AddNew()
             For Each objFld In rstNewRptEntities.Fields
                 Select Case objFld.Name
                     Case "report_id"
-                        rstNewRptEntities2.Fields(objFld.Name).Value = ReportID
+                        rstRptEntitiesTable.Fields(objFld.Name).Value = ReportID
                     Case "entity_id"
                         If rstNewRptEntities.Fields("report_entity_type_id").Value = enumRptEntityGroups.eSourceContainer Then
-                            rstNewRptEntities2.Fields(objFld.Name).Value = ContainerID
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = ContainerID
                         ElseIf rstNewRptEntities.Fields("report_entity_type_id").Value = enumRptEntityGroups.eUnionChildReport Then
                             ' Union child entity IDs are stored negated, so 42 becomes -42.
-                            rstNewRptEntities2.Fields(objFld.Name).Value = -1 * objFld.Value
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = -1 * objFld.Value
                         ElseIf rstNewRptEntities.Fields("report_entity_type_id").Value = enumRptEntityGroups.eCubeDefDimension Then
                             'do nothing!!
                         ElseIf IsIn(New Object() {enumRptEntityGroups.eCubeColDimension, enumRptEntityGroups.eCubeRowDimension, enumRptEntityGroups.eCubeMeasure, enumRptEntityGroups.eCubePageDimension}, rstNewRptEntities.Fields("report_entity_type_id").Value) Then
                             'cube dimensions and measures keep their own entity id
-                            rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                         Else
                             'look up in the expression map
-                            rstNewRptEntities2.Fields(objFld.Name).Value = ExprMap("id" & objFld.Value)
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = ExprMap("id" & objFld.Value)
                         End If
                     Case "comparator"
                         ' This reads the type from the new record, not the source row, so
                         ' report_entity_type_id must come before comparator in the field order or
                         ' the new value will still be empty here.
-                        If IsIn(New Object() {enumRptEntityGroups.eFilter, enumRptEntityGroups.eAggFilter}, rstNewRptEntities2.Fields("report_entity_type_id").Value) And _
+                        If IsIn(New Object() {enumRptEntityGroups.eFilter, enumRptEntityGroups.eAggFilter}, rstRptEntitiesTable.Fields("report_entity_type_id").Value) And _
                             IsIn(Split(OperatorsThatNeedSubQueries), rstNewRptEntities.Fields("operator_id").Value) Then
                             ' Filters whose operator is in OperatorsThatNeedSubQueries keep their
                             ' comparator negated, so 17 is stored as -17.
-                            rstNewRptEntities2.Fields(objFld.Name).Value = -1 * objFld.Value
-                        ElseIf rstNewRptEntities2.Fields("report_entity_type_id").Value = enumRptEntityGroups.eFilter Then
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = -1 * objFld.Value
+                        ElseIf rstRptEntitiesTable.Fields("report_entity_type_id").Value = enumRptEntityGroups.eFilter Then
                             If IsInCollectionII(rstNewRptEntities.Fields, "filt_type") Then
                                 If rstNewRptEntities.Fields("filt_type").Value = 1 Then
                                     'it's an aggregate filter, get the appropriate entity id
-                                    rstNewRptEntities2.Fields(objFld.Name).Value = ExprMap("id" & objFld.Value)
+                                    rstRptEntitiesTable.Fields(objFld.Name).Value = ExprMap("id" & objFld.Value)
                                 Else
-                                    rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                                    rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                                 End If
                             Else
-                                rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                                rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                             End If
                         Else
-                            rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                         End If
 
                     Case "sequence_id"
-                        rstNewRptEntities2.Fields(objFld.Name).Value = GetNewSqequence()
+                        rstRptEntitiesTable.Fields(objFld.Name).Value = GetNewSqequence()
                     Case "sequence_id"
-                        rstNewRptEntities2.Fields(objFld.Name).Value = GetNewSqequence()
+                        rstRptEntitiesTable.Fields(objFld.Name).Value = GetNewSqequence()
                     Case "add_dt_stamp"
-                        rstNewRptEntities2.Fields(objFld.Name).Value = Now
+                        rstRptEntitiesTable.Fields(objFld.Name).Value = Now
                     Case "dimension_id"
                         If rstNewRptEntities.Fields("report_entity_type_id").Value = enumRptEntityGroups.eCubeDefLevel Then
                             ' LevelMap must be passed when a source row has type eCubeDefLevel,
                             ' otherwise this lookup fails.
-                            rstNewRptEntities2.Fields(objFld.Name).Value = LevelMap("id" & objFld.Value)
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = LevelMap("id" & objFld.Value)
 
                         Else
-                            rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                         End If
                     Case Else
                         ' mod_dt_stamp is left unset on the copy.
                         If Not IsIn(New Object() {"id", "mod_dt_stamp"}, objFld.Name) Then
-                            rstNewRptEntities2.Fields(objFld.Name).Value = objFld.Value
+                            rstRptEntitiesTable.Fields(objFld.Name).Value = objFld.Value
                         End If
                 End Select
             Next
-            rstNewRptEntities2.Update()
+            rstRptEntitiesTable.Update()
             'store mapping info
             If Not IsArray(mapping) Then
                 ReDim mapping(2, 1)
@@ -109,7 +109,7 @@ Partial Public Class PLRepOut
             mapping(1, UBound(mapping, 2)) = rstNewRptEntities.Fields("ID").Value
             ' The new ID can only be read back after Update, which is why "id" is skipped in the
             ' field copy.
-            mapping(2, UBound(mapping, 2)) = rstNewRptEntities2.Fields("ID").Value
+            mapping(2, UBound(mapping, 2)) = rstRptEntitiesTable.Fields("ID").Value
             ' Moves on only while the current record is not the last, so the cursor is never
             ' pushed past the end. This relies on RecordCount being known for the source
             ' recordset.
@@ -122,10 +122,10 @@ Partial Public Class PLRepOut
         ' If the source recordset is empty, mapping is never set and the caller gets Nothing back
         ' rather than an array.
         CreateRptEntities = mapping
-        If rstNewRptEntities2.State = ADODB.ObjectStateEnum.adStateOpen Then
-            rstNewRptEntities2.Close()
+        If rstRptEntitiesTable.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rstRptEntitiesTable.Close()
         End If
-        rstNewRptEntities2 = Nothing
+        rstRptEntitiesTable = Nothing
 
     End Function
 
