@@ -68,19 +68,19 @@ namespace Sage.PaymentCenter.Merchant
             // One nonce is shared by every field of a single call, so the fields can be tied
             // together, while separate calls differ.
             string nonce = Guid.NewGuid().ToString("N");
-            foreach (var properties in modelFields)
+            foreach (var property in modelFields)
             {
                 // The attribute is read through typeof(T) but the value through the runtime type.
                 // A subclass property missing on T makes GetProperty return null here.
-                object[] modelField = typeof(T).GetProperty(properties.Name).GetCustomAttributes(typeof(ModelFieldAttribute), false);
+                object[] fieldAttributes = typeof(T).GetProperty(property.Name).GetCustomAttributes(typeof(ModelFieldAttribute), false);
                 // Every property must be a string, or the cast throws InvalidCastException.
-                var value = (string)model.GetType().GetProperty(properties.Name).GetValue((object)model, null);
-                if (modelField.Length != 1)
-                    throw new ApplicationException(string.Format("Model property {0} is not properly attributed.", properties.Name));
+                var value = (string)model.GetType().GetProperty(property.Name).GetValue((object)model, null);
+                if (fieldAttributes.Length != 1)
+                    throw new ApplicationException(string.Format("Model property {0} is not properly attributed.", property.Name));
 
-                var attribute = (ModelFieldAttribute)modelField[0];
+                var attribute = (ModelFieldAttribute)fieldAttributes[0];
                 if (attribute.Required && string.IsNullOrEmpty(value))
-                    throw new ApplicationException(string.Format("Model property {0} is a required field.", properties.Name));
+                    throw new ApplicationException(string.Format("Model property {0} is a required field.", property.Name));
 
                 // Empty optional fields are left out entirely, not sent as empty pairs.
                 if (!string.IsNullOrEmpty(value))
