@@ -74,7 +74,7 @@ namespace Sage.PaymentCenter.Merchant
                 // A subclass property missing on T makes GetProperty return null here.
                 object[] fieldAttributes = typeof(T).GetProperty(property.Name).GetCustomAttributes(typeof(ModelFieldAttribute), false);
                 // Every property must be a string, or the cast throws InvalidCastException.
-                var value = (string)model.GetType().GetProperty(property.Name).GetValue((object)model, null);
+                var value = (string)model.GetType().GetProperty(property.Name).GetValue(model, null);
                 if (fieldAttributes.Length != 1)
                     throw new ApplicationException(string.Format("Model property {0} is not properly attributed.", property.Name));
 
