@@ -32,23 +32,23 @@ Friend Class Scanner
         'Now specialised token creation for AccRange
         'we match any instance of consecutive tokens of type AccNrFullOrPartial, AccRangeSeperator, AccNrFullOrPartial and
         'replace those three sequntial tokens with AccRange tokens
-        Dim newtokens As New List(Of IToken)
+        Dim tokensWithRanges As New List(Of IToken)
         For i = 0 To scannedtokens.Count - 1
             If i + 2 < scannedtokens.Count AndAlso TypeOf scannedtokens(i) Is AccNrFullOrPartial AndAlso TypeOf scannedtokens(i + 1) Is AccRangeSeparator AndAlso TypeOf scannedtokens(i + 2) Is AccNrFullOrPartial Then
                 ' E.g. 100 TO 200 becomes one AccRange with the text "100 TO 200" and the from and
                 ' to accounts 100 and 200.
                 Dim rangetoken As New AccRange(scannedtokens(i).TokenStartPosition, scannedtokens(i + 2).TokenEndPosition, scannedtokens(i).TokenString + scannedtokens(i + 1).TokenString + scannedtokens(i + 2).TokenString, scannedtokens(i).TokenString, scannedtokens(i + 2).TokenString)
-                newtokens.Add(rangetoken)
+                tokensWithRanges.Add(rangetoken)
                 ' Together with Next this moves past all three merged tokens.
                 i += 2
             Else
-                newtokens.Add(scannedtokens(i))
+                tokensWithRanges.Add(scannedtokens(i))
             End If
         Next
 
-        scannedtokens = newtokens
+        scannedtokens = tokensWithRanges
 
-        Dim newtokens2 As New List(Of IToken)
+        Dim tokensWithSets As New List(Of IToken)
         'Note THis code bloc is very very similar to AccRange above
         'but accset does not support forced inline replacement in a list
         For i = 0 To scannedtokens.Count - 1
@@ -89,20 +89,20 @@ Friend Class Scanner
                     ' The token text is cut from the raw characters, so it is the input exactly as
                     ' typed from the SET token to the closing bracket.
                     Dim settoken As New AccSet(tokenStart.TokenStartPosition, tokenEnd.TokenEndPosition, New String(chars, tokenStart.TokenStartPosition, tokenEnd.TokenEndPosition - tokenStart.TokenStartPosition + 1), name)
-                    newtokens2.Add(settoken)
+                    tokensWithSets.Add(settoken)
 
                     ' skipleapon counts SET, the opening bracket, the inner tokens and the closing
                     ' bracket. With Next this moves past all of them.
                     i += skipleapon - 1
                 Else
-                    newtokens2.Add(scannedtokens(i))
+                    tokensWithSets.Add(scannedtokens(i))
                 End If
             Else
-                newtokens2.Add(scannedtokens(i))
+                tokensWithSets.Add(scannedtokens(i))
             End If
         Next
 
-        scannedtokens = newtokens2
+        scannedtokens = tokensWithSets
 
         Return scannedtokens
     End Function
