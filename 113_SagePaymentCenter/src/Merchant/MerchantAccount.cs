@@ -35,7 +35,7 @@ namespace Sage.PaymentCenter.Merchant
                 // A negative timeout means no cancellation deadline; otherwise the token cancels
                 // the HTTP call after timeout milliseconds.
                 var cancel = timeout >= 0 ? new CancellationTokenSource(timeout) : new CancellationTokenSource();
-                var t = Task.Run(async () =>
+                var requestTask = Task.Run(async () =>
                 {
                     using (var client = new HttpClient())
                     {
@@ -47,12 +47,12 @@ namespace Sage.PaymentCenter.Merchant
                         using (var response = await client.GetAsync(MerchantAccount.StatusUrlPath, cancel.Token))
                         {
                             result.StatusCode = (int)response.StatusCode;
-                            var v = await response.Content.ReadAsStringAsync();
+                            var body = await response.Content.ReadAsStringAsync();
                             // An empty body leaves MerchantStatus as the empty result created by
                             // the constructor, never null.
-                            if (!string.IsNullOrEmpty(v))
+                            if (!string.IsNullOrEmpty(body))
                             {
-                                result.MerchantStatus = Newtonsoft.Json.JsonConvert.DeserializeObject<global::Sage.PaymentCenter.MerchantStatusResult>(v);
+                                result.MerchantStatus = Newtonsoft.Json.JsonConvert.DeserializeObject<global::Sage.PaymentCenter.MerchantStatusResult>(body);
                             }
                             return result;
                         }
@@ -60,13 +60,13 @@ namespace Sage.PaymentCenter.Merchant
                 }, cancel.Token);
                 // Wait(-1) blocks until done; Wait(0) only checks, so a timeout of 0 returns
                 // whatever result holds, possibly only the token.
-                t.Wait(timeout);
-                if (t.IsFaulted)
+                requestTask.Wait(timeout);
+                if (requestTask.IsFaulted)
                 {
-                    throw t.Exception ?? new AggregateException("Unknown exception raised during InvokeGetStatus.");
+                    throw requestTask.Exception ?? new AggregateException("Unknown exception raised during InvokeGetStatus.");
                 }
                 // A zero timeout is excluded so that a non-blocking call does not throw.
-                if (!t.IsCompleted && timeout != 0)
+                if (!requestTask.IsCompleted && timeout != 0)
                 {
                     throw new TimeoutException("The operation did not complete within the specified time.");
                 }
@@ -84,14 +84,14 @@ namespace Sage.PaymentCenter.Merchant
         {
             // An empty token is rejected the same way as null.
             if (string.IsNullOrEmpty(apiToken)) throw new ArgumentNullException(nameof(apiToken));
-            var t = InvokeGetStatus(apiToken, timeout);
+            var statusTask = InvokeGetStatus(apiToken, timeout);
             // Pumps the dispatcher while waiting, so a UI thread stays responsive and is not
             // deadlocked.
-            t.WaitWithPumping();
+            statusTask.WaitWithPumping();
             // Callers see the innermost exception, such as TaskCanceledException or
             // TimeoutException, not an AggregateException.
-            if (t.IsFaulted) throw GetRootException(t.Exception, "Unknown exception in GetStatus.");
-            return t.Result;
+            if (statusTask.IsFaulted) throw GetRootException(statusTask.Exception, "Unknown exception in GetStatus.");
+            return statusTask.Result;
         }
     }
 }
