@@ -297,25 +297,25 @@ namespace Evdavia.NET.WPFUI.Metro
         {
             try
             {
-                var obj = e.OriginalSource;
-                if (obj is DataGridCell)
+                var source = e.OriginalSource;
+                if (source is DataGridCell)
                 {
                     if ((Keyboard.IsKeyDown(Key.LeftCtrl) || Keyboard.IsKeyDown(Key.RightCtrl)))
                     {
                         switch (e.Key)
                         {
                             case Key.C:
-                                copyCell((DataGridCell)obj);
+                                copyCell((DataGridCell)source);
                                 e.Handled = true;
                                 break;
 
                             case Key.V:
-                                pasteCell((DataGridCell)obj);
+                                pasteCell((DataGridCell)source);
                                 e.Handled = true;
                                 break;
 
                             case Key.X:
-                                cutCell((DataGridCell)obj);
+                                cutCell((DataGridCell)source);
                                 e.Handled = true;
                                 break;
                         }
@@ -325,12 +325,12 @@ namespace Evdavia.NET.WPFUI.Metro
                     // does not stop this check, so Ctrl+Delete also clears.
                     if (e.Key == Key.Delete)
                     {
-                        deleteCell((DataGridCell)obj);
+                        deleteCell((DataGridCell)source);
                         e.Handled = true;
                     }
                     else if (e.Key == Key.Insert)
                     {
-                        insertRow((DataGridCell)obj);
+                        insertRow((DataGridCell)source);
                         e.Handled = true;
                     }
                 }
