@@ -9,10 +9,10 @@ Partial Public Class Custom
     Inherits IAddInBaseClass
 
     Public Sub New()
-        Dim x = GetFinaliseRETINCAddIn()
+        Dim userProc = GetFinaliseRETINCAddIn()
 
         'Group all user procs in one Sub with parameter CUserProc type to minimize the items in Add In Property panel 
-        Call AddUserProcs(x)
+        Call AddUserProcs(userProc)
     End Sub
 
     ''' <summary>
@@ -20,22 +20,22 @@ Partial Public Class Custom
     ''' "AZ", 702 → "ZZ". 16384 is Excel's last column, and 0 gives "".
     ''' </summary>
     Public Function GetXLCol(Col As Integer) As String
-        Dim tmp As String, Col1 As Long, Col2 As Long
+        Dim letters As String, Col1 As Long, Col2 As Long
 
         If Col > 16384 Then
             Throw New Exception("Can't handle this many columns in Excel : " & Col)
         End If
 
-        tmp = ""
+        letters = ""
         Col1 = Col
         Col2 = 0
         Do While Col1 <> 0
             If Col1 = 26 Then
                 If Col = 26 Then
-                    tmp = tmp & "Z"
+                    letters = letters & "Z"
                     Exit Do
                 Else
-                    tmp = tmp & "A"
+                    letters = letters & "A"
                     Exit Do
                 End If
             End If
@@ -46,23 +46,23 @@ Partial Public Class Custom
                     ' A remainder of 0 means the last letter is Z and the prefix drops by one,
                     ' e.g. 52 = 2*26 + 0 gives "A" then "Z".
                     If Col2 = 0 Then
-                        tmp = tmp & GetXLCol(Col1 - 1) & "Z"
+                        letters = letters & GetXLCol(Col1 - 1) & "Z"
                     Else
-                        tmp = tmp & GetXLCol(Col1)
-                        tmp = tmp & Chr(65 + Col2 - 1)
+                        letters = letters & GetXLCol(Col1)
+                        letters = letters & Chr(65 + Col2 - 1)
                         Col1 = 0
                         Exit Do
                     End If
                 Else
                     If Col2 = 0 Then
-                        tmp = tmp & Chr(64 + Col1 - 1) & "Z"
+                        letters = letters & Chr(64 + Col1 - 1) & "Z"
                     Else
-                        tmp = tmp & Chr(64 + Col1)
+                        letters = letters & Chr(64 + Col1)
                     End If
                 End If
             End If
             If Col2 > 0 Then
-                tmp = tmp & Chr(65 + Col2 - 1)
+                letters = letters & Chr(65 + Col2 - 1)
             End If
             If Col2 > 26 Then
                 Col1 = Col2 Mod 26
@@ -71,7 +71,7 @@ Partial Public Class Custom
             End If
         Loop
 
-        GetXLCol = tmp
+        GetXLCol = letters
     End Function
     Private Sub ReleaseCOMObject(ByRef objCOM As Object)
         If Not objCOM Is Nothing Then
