@@ -36,13 +36,13 @@ Module modTenantViewer
         ' When switches are used, the first argument is always taken as the path, with or without
         ' -REPOS=, so the path must come first.
         gStrRepositoryPath = My.Application.CommandLineArgs(0).Replace(CONST_RepositoryPathSearch, "")
-        For Each tmpString As String In My.Application.CommandLineArgs
-            If tmpString.Contains(CONST_AppCore) Then
-                gStrAppCore = tmpString.Replace(CONST_AppCore, "")
+        For Each commandLineArg As String In My.Application.CommandLineArgs
+            If commandLineArg.Contains(CONST_AppCore) Then
+                gStrAppCore = commandLineArg.Replace(CONST_AppCore, "")
             End If
 
-            If tmpString.Contains(CONST_UICulture) Then
-                gStrUICulture = tmpString.Replace(CONST_UICulture, "")
+            If commandLineArg.Contains(CONST_UICulture) Then
+                gStrUICulture = commandLineArg.Replace(CONST_UICulture, "")
                 Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(gStrUICulture)
             End If
 
