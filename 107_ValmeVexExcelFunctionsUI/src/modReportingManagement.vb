@@ -318,36 +318,36 @@ Friend Module modReportingManagement
     ''' </summary>
     Private Function GetSelectFileObjectName(ByVal controller As ReportingTreeUIController, ByRef CreatNew As Boolean, ByVal ObjectType As eDesignerObjectType) As String
         Dim NewTreeName As String = ""
-        Dim tDirectoryLambda As String = ""
+        Dim directivesPath As String = ""
         Dim TempFileList() As String = {}
         ' Get the list of trees or publishing directives from file. 
         If ObjectType = eDesignerObjectType.eReportTree Then
             TempFileList = controller.ReportTreeManager.TreeList()
         ElseIf ObjectType = eDesignerObjectType.ePublishingDirect Then
-            tDirectoryLambda = controller.PublishingDirectivePath
-            TempFileList = (New Evdavia.NET.Publishing.PublishingDirectivesManager(tDirectoryLambda)).FileList()
+            directivesPath = controller.PublishingDirectivePath
+            TempFileList = (New Evdavia.NET.Publishing.PublishingDirectivesManager(directivesPath)).FileList()
         End If
 
         ' Remove the directory from file names. 
         Dim i As Long
         For i = 0 To TempFileList.Count - 1
-            If tDirectoryLambda.Length > 0 Then TempFileList(i) = TempFileList(i).Replace(tDirectoryLambda, "")
+            If directivesPath.Length > 0 Then TempFileList(i) = TempFileList(i).Replace(directivesPath, "")
         Next
 
         ' Open form to get new name. 
-        Dim tmpFrm As New frmTreeSelectWPF("", TempFileList)
-        tmpFrm.ShowDialog()
+        Dim frmSelect As New frmTreeSelectWPF("", TempFileList)
+        frmSelect.ShowDialog()
 
         ' Get the object
-        Dim createNewTree As Boolean = tmpFrm.CreateNew
+        Dim createNewTree As Boolean = frmSelect.CreateNew
         If createNewTree Then
-            NewTreeName = tmpFrm.NewTreeName
+            NewTreeName = frmSelect.NewTreeName
         Else
-            NewTreeName = tmpFrm.SelectedTree
+            NewTreeName = frmSelect.SelectedTree
         End If
         CreatNew = createNewTree
-        tmpFrm.Dispose()
-        tmpFrm = Nothing
+        frmSelect.Dispose()
+        frmSelect = Nothing
         Return NewTreeName
     End Function
 
