@@ -65,7 +65,7 @@ Public MustInherit Class FinancialReportingBase
         ' Null or empty text becomes the "*" wildcard before lookup, so it shares one cached
         ' expression and never reaches the dictionary as a null key.
         If String.IsNullOrEmpty(GLLinkExpressionText) Then
-            GLLinkExpressionText = "*"
+            GLLinkExpressionText = WILDCARD_ALL
         End If
         Static linkExpressions As Dictionary(Of String, GLLinkExpression)
         If linkExpressions Is Nothing Then
@@ -819,7 +819,7 @@ Public MustInherit Class FinancialReportingBase
         Dim link_match As Boolean = False
         ' An exact match ignoring case, or the bare "*" operand, matches the account even when
         ' only full account numbers are allowed.
-        If String.Compare(gllinkOperand.Text, accnr, True) = 0 Or gllinkOperand.Text = "*" Then
+        If String.Compare(gllinkOperand.Text, accnr, True) = 0 Or gllinkOperand.Text = WILDCARD_ALL Then
             ' Dont need to use a linkmatcher here as this is direct match on link
             link_match = True
         Else
