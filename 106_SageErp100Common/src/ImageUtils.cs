@@ -344,7 +344,7 @@ namespace Sage.Erp100.Common
         /// <summary>
         /// This must match DefaultSet, because the image folders below are built from this value.
         /// </summary>
-        private static string _imageSet = "Blue";
+        private static string _imageSet = DefaultSet;
 
         public static string ImageSet
         {
