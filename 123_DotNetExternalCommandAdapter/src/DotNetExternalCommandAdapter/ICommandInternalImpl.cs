@@ -35,7 +35,7 @@ namespace DotNetExternalCommandAdapter
         public IntPtr getBitmapHandle()
         {
             Bitmap bitmap = pCommand.getBitmap();
-            return (null == bitmap)?(IntPtr)0:bitmap.GetHbitmap();
+            return (null == bitmap)?IntPtr.Zero:bitmap.GetHbitmap();
         }
         /// <summary>
         /// Same rule as getBitmapHandle, for the large image.
@@ -43,7 +43,7 @@ namespace DotNetExternalCommandAdapter
         public IntPtr getLargeBitmapHandle()
         {
             Bitmap bitmap = pCommand.getLargeBitmap();
-            return (null == bitmap) ? (IntPtr)0 : bitmap.GetHbitmap();
+            return (null == bitmap) ? IntPtr.Zero : bitmap.GetHbitmap();
         }
         public String getDescription()
         {
