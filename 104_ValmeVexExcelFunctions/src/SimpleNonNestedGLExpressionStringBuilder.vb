@@ -48,9 +48,9 @@ Friend Class SimpleNonNestedGLExpressionStringBuilder
     Private Function GetUsageStringWrappedInRoundBracketsIfNecessary(ByVal operand As GLLinkOperand)
         If TypeOf operand Is GLAccountSet Then
             'No need to wrap in round brackets
-            Return CType(operand, GLLinkOperand).UsageString
+            Return operand.UsageString
         Else
-            Return "(" + CType(operand, GLLinkOperand).UsageString + ")"
+            Return "(" + operand.UsageString + ")"
         End If
     End Function
 End Class
