@@ -115,7 +115,7 @@ namespace PLINET
             // If the container has no connection point for this interface ID, the call fails and
             // no helper list is created.
             m_ConnectionPointContainer.FindConnectionPoint(ref interfaceId, out connectionPoint);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)connectionPoint;
+            m_ConnectionPoint = connectionPoint;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
