@@ -15,15 +15,15 @@ Class MemoryMonitor
     Friend Shared ReadOnly Property RAMAboveReclaimThreshold() As Boolean
         Get
             'As a MemoryReclaim is a complete sheet calculate it should only be used if it is absolutely necessary
-            Dim dblMemThreshold As Long = mobjExcelMemInfo.GetPercentageOfMaxRamUsed()
-            Return dblMemThreshold > MEMORYRECLAIM_THRESHOLD_PERCENTAGE
+            Dim lngPercentRamUsed As Long = mobjExcelMemInfo.GetPercentageOfMaxRamUsed()
+            Return lngPercentRamUsed > MEMORYRECLAIM_THRESHOLD_PERCENTAGE
         End Get
     End Property
 
     Friend Shared ReadOnly Property RAMAboveMaxReclaimThreshold() As Boolean
         Get
-            Dim dblMemThreshold As Long = mobjExcelMemInfo.GetPercentageOfMaxRamUsed
-            Return dblMemThreshold > MAXMEMORY_THRESHOLD_PERCENTAGE
+            Dim lngPercentRamUsed As Long = mobjExcelMemInfo.GetPercentageOfMaxRamUsed
+            Return lngPercentRamUsed > MAXMEMORY_THRESHOLD_PERCENTAGE
         End Get
     End Property
 
