@@ -693,12 +693,12 @@ Public Class RenderColumns
 
     Private Function GetRawNumberCalc(renderColumn As RenderColumn) As String
         Dim strCalc As String = ""
-        Dim strVersion As Long = GetExcelVersion()
+        Dim lngExcelVersion As Long = GetExcelVersion()
 
         ' The SUMIFS branch adds every row matching all identifier columns. The INDEX/MATCH
         ' branches return only the first row whose first identifier matches.
         If mobjColumnSet.IdentifierColumns.Length > 0 Then
-            If strVersion >= 13000 Then
+            If lngExcelVersion >= 13000 Then
                 strCalc = "(SUMIFS(" & mobjSheetSource.Name & "!" & renderColumn.NativeColumnSetColumn.Name
                 For Each objIDCol As StaticColumn In mobjColumnSet.IdentifierColumns
                     strCalc += ", " & mobjSheetSource.Name & "!" & objIDCol.Name & ", " & objIDCol.Name
@@ -713,7 +713,7 @@ Public Class RenderColumns
                 strCalc = strCalc & "))"
                 'scale the data by the sign control (XLG_Sc)
                 strCalc = "XLG_SC*" & strCalc
-            ElseIf strVersion >= 12 Then
+            ElseIf lngExcelVersion >= 12 Then
                 Dim STRMatchFormula As String = "INDEX({0},MATCH({1},{2},0),1)"
                 ' Passing "{0}" as the first argument keeps a placeholder for the value range, so
                 ' one INDEX/MATCH template serves the value, group and page columns. It matches on
