@@ -55,11 +55,11 @@ namespace Sage.Erp100.Launcher.Data.Elements {
             try {
                 // NaturalOrder follows file order, counting lines that later fail to parse too, so
                 // gaps are possible.
-                list.AddRange(LoadElementFile("mnubtn.txt", logger).Select(line => new ButtonElement(line, logger) { NaturalOrder = naturalOrder++ }));
+                list.AddRange(LoadElementFile(MenuFile.Button, logger).Select(line => new ButtonElement(line, logger) { NaturalOrder = naturalOrder++ }));
                 list.RemoveAll(element => element.ElementType == ElementType.Exception);
             } catch (Exception ex) {
                 if (logger != null) {
-                    logger.Error(String.Format("Exception in LoadElements({0})", "mnubtn.txt"), ex);
+                    logger.Error(String.Format("Exception in LoadElements({0})", MenuFile.Button), ex);
                 }
                 // Any failure leaves an empty list rather than a partial one.
                 list.Clear();

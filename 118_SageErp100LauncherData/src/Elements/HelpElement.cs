@@ -100,7 +100,7 @@ namespace Sage.Erp100.Launcher.Data.Elements {
             int naturalOrder = 0;
             try {
                 ILauncherElement parentMenu = null;
-                foreach (var line in LoadElementFile("mnuhlp.txt", logger)) {
+                foreach (var line in LoadElementFile(MenuFile.Help, logger)) {
                     if (line.Equals(ElementTag.MenuTerminator, StringComparison.OrdinalIgnoreCase)) {
                         parentMenu = null;
                         continue;
@@ -127,7 +127,7 @@ namespace Sage.Erp100.Launcher.Data.Elements {
                 }
             } catch (Exception ex) {
                 if (logger != null) {
-                    logger.Error(String.Format("Exception in LoadElements({0})", "mnuhlp.txt"), ex);
+                    logger.Error(String.Format("Exception in LoadElements({0})", MenuFile.Help), ex);
                 }
                 list.Clear();
             }

@@ -17,7 +17,7 @@ namespace Sage.Erp100.Launcher.Data.Elements {
             try {
                 // Path.Combine throws on a null folder, and the catch below turns that into an
                 // empty list.
-                var path = Path.Combine(PathingUtils.User, "recent.json");
+                var path = Path.Combine(PathingUtils.User, MenuFile.Recent);
                 if (!String.IsNullOrEmpty(path) && File.Exists(path)) {
                     using (var reader = new StreamReader(path)) {
                         var data = JsonConvert.DeserializeObject<List<FavoriteElement>>(reader.ReadToEnd(), new JsonSerializerSettings {
@@ -35,7 +35,7 @@ namespace Sage.Erp100.Launcher.Data.Elements {
                 }
             } catch (Exception ex) {
                 if (logger != null) {
-                    logger.Error(String.Format("Exception in LoadElements({0})", "recent.json"), ex);
+                    logger.Error(String.Format("Exception in LoadElements({0})", MenuFile.Recent), ex);
                 }
                 list.Clear();
             }
