@@ -22,7 +22,7 @@ namespace Sage.Erp100.Launcher.Data.Elements
             }
             // Only the kind "link" (any case) makes a Link; every other value is treated as a
             // Task.
-            ElementType = values[2].Equals("link", StringComparison.OrdinalIgnoreCase) ? ElementType.Link : ElementType.Task;
+            ElementType = values[2].Equals(ElementTag.Link, StringComparison.OrdinalIgnoreCase) ? ElementType.Link : ElementType.Task;
             ImageId = values[0];
             Description = values[1];
             // Filler characters are stripped from the command before it is stored or hashed.

@@ -76,7 +76,7 @@ namespace Sage.Erp100.Launcher.Data.Elements
             Id = String.Format("{0}{1}", Parent.Id, values[1]);
             TaskCommand = values[1];
             // Descriptions ending in " view" always use image "x", ignoring the third field.
-            ImageId = values[0].EndsWith(" view", StringComparison.OrdinalIgnoreCase) ? "x" : values[2];
+            ImageId = values[0].EndsWith(ElementTag.View, StringComparison.OrdinalIgnoreCase) ? "x" : values[2];
             Parent.Children.Add(this);
         }
 
@@ -112,11 +112,11 @@ namespace Sage.Erp100.Launcher.Data.Elements
                 }
                 Enabled = true;
                 // The 7 and 5 in Substring are the lengths of "module=" and "menu=".
-                if (value.StartsWith("module=", StringComparison.OrdinalIgnoreCase))
+                if (value.StartsWith(ElementTag.Module, StringComparison.OrdinalIgnoreCase))
                 {
                     ParseModule(value.Substring(7));
                 }
-                else if (value.StartsWith("menu=", StringComparison.OrdinalIgnoreCase))
+                else if (value.StartsWith(ElementTag.Menu, StringComparison.OrdinalIgnoreCase))
                 {
                     ParseMenu(value.Substring(5));
                 }
@@ -161,8 +161,8 @@ namespace Sage.Erp100.Launcher.Data.Elements
                 ILauncherElement module = null;
                 foreach (var value in BaseElement.LoadElementFile(MenuFile.Module, logger))
                 {
-                    var isModuleLine = value.StartsWith("module=", StringComparison.OrdinalIgnoreCase);
-                    var isMenuLine = value.StartsWith("menu=", StringComparison.OrdinalIgnoreCase);
+                    var isModuleLine = value.StartsWith(ElementTag.Module, StringComparison.OrdinalIgnoreCase);
+                    var isMenuLine = value.StartsWith(ElementTag.Menu, StringComparison.OrdinalIgnoreCase);
                     // A menu line hangs under the last module line, not under a menu that failed
                     // before it.
                     var element = new ModuleElement(isMenuLine ? module : parent);
