@@ -233,17 +233,17 @@ namespace Sage.Erp100.Launcher.Data.Elements {
             if (uiElement == null) {
                 return null;
             }
-            SetProperty(uiElement, "Caption", Description);
-            SetProperty(uiElement, "Enabled", Enabled);
-            SetProperty(uiElement, "Visible", Visible);
+            SetProperty(uiElement, ElementProperty.Caption, Description);
+            SetProperty(uiElement, ElementProperty.Enabled, Enabled);
+            SetProperty(uiElement, ElementProperty.Visible, Visible);
             // Components with either image property name get the small index.
-            SetProperty(uiElement, "ImageIndex", ImageUtils.SmallImageIndex(ImageId));
-            SetProperty(uiElement, "SmallImageIndex", ImageUtils.SmallImageIndex(ImageId));
-            SetProperty(uiElement, "LargeImageIndex", ImageUtils.LargeImageIndex(ImageId));
+            SetProperty(uiElement, ElementProperty.ImageIndex, ImageUtils.SmallImageIndex(ImageId));
+            SetProperty(uiElement, ElementProperty.SmallImageIndex, ImageUtils.SmallImageIndex(ImageId));
+            SetProperty(uiElement, ElementProperty.LargeImageIndex, ImageUtils.LargeImageIndex(ImageId));
             // Dragging is allowed only for modifiable elements.
-            SetProperty(uiElement, "CanDrag", CanModify);
+            SetProperty(uiElement, ElementProperty.CanDrag, CanModify);
             // Tag keeps a reference back to this element so UI events can find it.
-            SetProperty(uiElement, "Tag", this);
+            SetProperty(uiElement, ElementProperty.Tag, this);
             return uiElement;
         }
     }
