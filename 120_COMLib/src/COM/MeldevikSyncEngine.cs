@@ -11,13 +11,13 @@ namespace COMLib.COM
 			lVersion = 0;
 			switch (strType)
 			{
-				case "-21020":
-				case "-21019":
-				case "-21013":
-				case "-21012":
-				case "-21014":
-				case "-21015":
-				case "-21017":
+				case SyncDataTypes.DD_UPDATE_CLIENT_STATUS:
+				case SyncDataTypes.DD_UPDATE_STATUS:
+				case SyncDataTypes.DD_PRENOTE_STATUS:
+				case SyncDataTypes.DD_PRENOTES:
+				case SyncDataTypes.DD_PAYCHECKS:
+				case SyncDataTypes.DD_PAYCHECK_STATUS:
+				case SyncDataTypes.DD_FEES_IMPORT:
 					lVersion = 1;
 					break;
 				default:

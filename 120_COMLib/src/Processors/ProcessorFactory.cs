@@ -16,15 +16,15 @@ namespace COMLib.Processors
 		{
 			switch (strType)
 			{
-				case "-21020":
-				case "-21019":
+				case SyncDataTypes.DD_UPDATE_CLIENT_STATUS:
+				case SyncDataTypes.DD_UPDATE_STATUS:
 					return new StatusUpdateProcessor();
-				case "-21013":
-				case "-21012":
+				case SyncDataTypes.DD_PRENOTE_STATUS:
+				case SyncDataTypes.DD_PRENOTES:
 					return new PrenoteProcessor();
-				case "-21014":
+				case SyncDataTypes.DD_PAYCHECKS:
 					return new PaycheckProcessor();
-				case "-21017":
+				case SyncDataTypes.DD_FEES_IMPORT:
 					return new FeeProcessor();
 				default:
 					throw new ArgumentException(String.Format("Invalid Type [{0}]", strType), "strType");
