@@ -323,7 +323,7 @@ Public Class RefreshDataHandler
 
         repCoordToInsertAt = repNodeGroupToInsertAt.Value
         newCoordToInsertFrom = newNodeGroupToInsertFrom.Value
-        lngSignControlColumn = mobjRepSheet.Range("XLG_SC").Column
+        lngSignControlColumn = mobjRepSheet.Range(RenderColumns.SIGNCONTROL_NAMED_RANGE).Column
 
         Dim newNodes As List(Of RowGroupCoordinate) = mobjNewDataCoords.CoordInnerCoordinateList(newCoordToInsertFrom)
         Dim repNodes As List(Of RowGroupCoordinate) = mobjRepDataCoords.CoordInnerCoordinateList(repCoordToInsertAt)
@@ -492,7 +492,7 @@ Public Class RefreshDataHandler
         End While
         currentRow = theNode.Value
 
-        signControlValue = CLng(mobjRepSheet.Range("XLG_SC").Cells(currentRow.StartRow, 1).Value)
+        signControlValue = CLng(mobjRepSheet.Range(RenderColumns.SIGNCONTROL_NAMED_RANGE).Cells(currentRow.StartRow, 1).Value)
         Return signControlValue
     End Function
 
@@ -713,7 +713,7 @@ Public Class RefreshDataHandler
         ' Get the report id column
         ' Get the last filled row of the main report tab
         ' TFS 16591:
-        tst = mobjRepSheet.Names("XLGENIE_HIDDENID").RefersToRange
+        tst = mobjRepSheet.Names(RenderColumns.GENIEIDHIDDENCOL_NAMEDRANGE).RefersToRange
         lngNumRows = GetUsedRowsIncludingUnusedFirstRows(mobjRepSheet)
         lngttlcols = tst.Column
         mobjRng_DataStartRow = mobjRepSheet.Names("XLGENIE_DATASTART_ROW").RefersToRange

@@ -92,7 +92,7 @@ Public Class WhatIFAnalyzer
         Dim objDataStartRow As Object
 
         objFirstVisCol = mobjRepSheet.Range("XLGENIE_FIRST_VISIBLE_COL")
-        objSCRange = mobjRepSheet.Range("XLG_SC")
+        objSCRange = mobjRepSheet.Range(RenderColumns.SIGNCONTROL_NAMED_RANGE)
         objDataStartRow = mobjRepSheet.Range("XLGENIE_DATASTART_ROW")
 
         For iRow As Object = objDataStartRow.Row To GetUsedRowsIncludingUnusedFirstRows(mobjRepSheet)
@@ -134,7 +134,7 @@ Public Class WhatIFAnalyzer
         ' afterwards, not to the previous mode.
         mobjRepSheet.Application.Calculation = xlCalculationManual
 
-        objWIF_PRM = mobjRepSheet.Range("XLG_WIF_PRM")
+        objWIF_PRM = mobjRepSheet.Range(RenderColumns.WHATIF_PARAMS_NAMED_RANGE)
 
         For iRow = group.DataStartRow To group.DataEndRow
             ' Cells is relative to the top of XLG_WIF_PRM, so iRow addresses sheet row iRow only
@@ -173,7 +173,7 @@ Public Class WhatIFAnalyzer
         Dim strValue As String
         Dim astrValues() As String
 
-        objWIF_PRM = mobjRepSheet.Range("XLG_WIF_PRM")
+        objWIF_PRM = mobjRepSheet.Range(RenderColumns.WHATIF_PARAMS_NAMED_RANGE)
         mobjRepSheet.Application.Calculation = xlCalculationManual
 
         For iRow As Long = group.DataStartRow To group.DataEndRow
