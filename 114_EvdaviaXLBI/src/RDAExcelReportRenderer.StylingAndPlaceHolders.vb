@@ -326,8 +326,8 @@ Partial Public Class RDAExcelReportRenderer
                         ' split on commas into exactly two parts, parameter name then attribute
                         ' name. The parts are not trimmed, and brackets inside a name are
                         ' stripped.
-                        If currentPlaceHolderValue Like "IF_PARAMBLANK_AND_DETAILROW_USEACCOUNTATTRIB_ELSE_USE_PARAM(*" Then
-                            currentPlaceHolderValue = Replace(currentPlaceHolderValue, "IF_PARAMBLANK_AND_DETAILROW_USEACCOUNTATTRIB_ELSE_USE_PARAM", "")
+                        If currentPlaceHolderValue Like RDARenderColumns.PLACEHOLDER_IFPARAMBLANKANDDETAILROWUSEACCATTRIBELSEUSEPARAM & "(*" Then
+                            currentPlaceHolderValue = Replace(currentPlaceHolderValue, RDARenderColumns.PLACEHOLDER_IFPARAMBLANKANDDETAILROWUSEACCATTRIBELSEUSEPARAM, "")
                             currentPlaceHolderValue = Replace(currentPlaceHolderValue, "(", "")
                             currentPlaceHolderValue = Replace(currentPlaceHolderValue, ")", "")
                             Dim paramsArray As String() = Split(currentPlaceHolderValue, ",")
@@ -407,8 +407,8 @@ Partial Public Class RDAExcelReportRenderer
                 Dim charData = biExcelFunction(i + 1)
                 If CStr(charData) = "@" Then
                     If sCurentPlaceHolderText = True Then
-                        If currentPlaceHolderValue Like "IF_PARAMBLANK_AND_DETAILROW_USEACCOUNTATTRIB_ELSE_USE_PARAM(*" Then
-                            Dim paramsArray As String() = Split(Replace(Replace(Replace(currentPlaceHolderValue, "IF_PARAMBLANK_AND_DETAILROW_USEACCOUNTATTRIB_ELSE_USE_PARAM", ""), "(", ""), ")", ""), ",")
+                        If currentPlaceHolderValue Like RDARenderColumns.PLACEHOLDER_IFPARAMBLANKANDDETAILROWUSEACCATTRIBELSEUSEPARAM & "(*" Then
+                            Dim paramsArray As String() = Split(Replace(Replace(Replace(currentPlaceHolderValue, RDARenderColumns.PLACEHOLDER_IFPARAMBLANKANDDETAILROWUSEACCATTRIBELSEUSEPARAM, ""), "(", ""), ")", ""), ",")
                             If paramsArray.Length = 2 Then
                                 Dim sParamName As String = paramsArray(0)
                                 Dim sAccountAttribName As String = paramsArray(1)
