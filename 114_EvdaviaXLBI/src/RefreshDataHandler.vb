@@ -244,37 +244,36 @@ Public Class RefreshDataHandler
             ' framed as one box. Otherwise a continuous frame is drawn.
             strCurFormula = mobjRepSheet.Cells(coord.StartRow, x).Formula
 
-            ' Borders: 7 = xlEdgeLeft, 8 = xlEdgeTop, 9 = xlEdgeBottom, 10 = xlEdgeRight, 12 = xlInsideHorizontal; -4142 = xlLineStyleNone
-            If Not String.IsNullOrEmpty(strCurFormula) AndAlso (c.Borders(8).LineStyle <> -4142 Or
-                                                               c.Borders(9).LineStyle <> -4142 Or
-                                                               c.Borders(7).LineStyle <> -4142 Or
-                                                               c.Borders(10).LineStyle <> -4142) Then
+            If Not String.IsNullOrEmpty(strCurFormula) AndAlso (c.Borders(xlEdgeTop).LineStyle <> xlLineStyleNone Or
+                                                               c.Borders(xlEdgeBottom).LineStyle <> xlLineStyleNone Or
+                                                               c.Borders(xlEdgeLeft).LineStyle <> xlLineStyleNone Or
+                                                               c.Borders(xlEdgeRight).LineStyle <> xlLineStyleNone) Then
                 ' Apply the existing border of the range to all its edges
-                If c.Borders(8).LineStyle <> -4142 Then
-                    lngSubtotalBottomBorder = c.Borders(8).LineStyle
-                ElseIf c.Borders(9).LineStyle <> -4142 Then
-                    lngSubtotalBottomBorder = c.Borders(9).LineStyle
-                ElseIf c.Borders(10).LineStyle <> -4142 Then
-                    lngSubtotalBottomBorder = c.Borders(10).LineStyle
-                ElseIf c.Borders(7).LineStyle <> -4142 Then
-                    lngSubtotalBottomBorder = c.Borders(7).LineStyle
+                If c.Borders(xlEdgeTop).LineStyle <> xlLineStyleNone Then
+                    lngSubtotalBottomBorder = c.Borders(xlEdgeTop).LineStyle
+                ElseIf c.Borders(xlEdgeBottom).LineStyle <> xlLineStyleNone Then
+                    lngSubtotalBottomBorder = c.Borders(xlEdgeBottom).LineStyle
+                ElseIf c.Borders(xlEdgeRight).LineStyle <> xlLineStyleNone Then
+                    lngSubtotalBottomBorder = c.Borders(xlEdgeRight).LineStyle
+                ElseIf c.Borders(xlEdgeLeft).LineStyle <> xlLineStyleNone Then
+                    lngSubtotalBottomBorder = c.Borders(xlEdgeLeft).LineStyle
                 End If
 
                 With c
-                    .Borders(12).LineStyle = -4142
-                    .Borders(8).LineStyle = lngSubtotalBottomBorder
-                    .Borders(9).LineStyle = lngSubtotalBottomBorder
-                    .Borders(7).LineStyle = lngSubtotalBottomBorder
-                    .Borders(10).LineStyle = lngSubtotalBottomBorder
+                    .Borders(xlInsideHorizontal).LineStyle = xlLineStyleNone
+                    .Borders(xlEdgeTop).LineStyle = lngSubtotalBottomBorder
+                    .Borders(xlEdgeBottom).LineStyle = lngSubtotalBottomBorder
+                    .Borders(xlEdgeLeft).LineStyle = lngSubtotalBottomBorder
+                    .Borders(xlEdgeRight).LineStyle = lngSubtotalBottomBorder
                 End With
             ElseIf Not String.IsNullOrEmpty(strCurFormula) Then
                 'Put the default border (xlContinuous)
-                intDefaultBorder = 1
+                intDefaultBorder = xlContinuous
                 With c
-                    .Borders(8).LineStyle = intDefaultBorder
-                    .Borders(9).LineStyle = intDefaultBorder
-                    .Borders(7).LineStyle = intDefaultBorder
-                    .Borders(10).LineStyle = intDefaultBorder
+                    .Borders(xlEdgeTop).LineStyle = intDefaultBorder
+                    .Borders(xlEdgeBottom).LineStyle = intDefaultBorder
+                    .Borders(xlEdgeLeft).LineStyle = intDefaultBorder
+                    .Borders(xlEdgeRight).LineStyle = intDefaultBorder
                 End With
             End If
         Next x
@@ -768,7 +767,7 @@ Public Class RefreshDataHandler
                 ' Scan for the new groups in the new data
                 mobjNewDataCoords.RefreshCoordinates()
                 ' Set calculation off to speed up
-                mobjRepSheet.Application.Calculation = -4135
+                mobjRepSheet.Application.Calculation = xlCalculationManual
                 ' Insert the data rows and new groups
                 InsertDataRowsForExisting1stLevelGroups()
 
@@ -857,7 +856,7 @@ Public Class RefreshDataHandler
 
         ' -4105 is xlCalculationAutomatic, so the pasted template formulas and the added subtotals
         ' compute while staging. RefreshData switches to manual only after this returns.
-        mobjRepSheet.Application.Calculation = -4105
+        mobjRepSheet.Application.Calculation = xlCalculationAutomatic
 
         ' Previously, the data row was determined by the empty rows
         ' I changed it with this piece of code to go with the assumption
