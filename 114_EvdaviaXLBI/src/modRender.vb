@@ -217,14 +217,14 @@ Module modRender
 
 	Private Function GetXLBorderlineWeight(weightValue As String) As Long
 		' Any unrecognized weight falls back to thin.
-		Dim retVal As Long = 2 'xlThin
+		Dim retVal As Long = xlThin
 		Select Case weightValue.ToUpper
 			Case "THIN"
-				retVal = 2 'xlThin
+				retVal = xlThin
 			Case "THICK"
-				retVal = 4 'xlThick
+				retVal = xlThick
 			Case "MEDIUM"
-				retVal = -4138 'xlMedium
+				retVal = xlMedium
 		End Select
 
 		Return retVal
