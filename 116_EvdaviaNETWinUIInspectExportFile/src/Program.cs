@@ -28,12 +28,12 @@ namespace Evdavia.NET.WinUI.InspectExportFile
                 else
                 {
                     // prompt for file
-                    OpenFileDialog f = new OpenFileDialog();
+                    OpenFileDialog openFileDialog = new OpenFileDialog();
 
-                    f.InitialDirectory = @"C:\temp\";
+                    openFileDialog.InitialDirectory = @"C:\temp\";
 
-                    if (f.ShowDialog() == DialogResult.OK)
-                        fileName = f.FileName;
+                    if (openFileDialog.ShowDialog() == DialogResult.OK)
+                        fileName = openFileDialog.FileName;
                 }
 
                 // An empty name means the picker was cancelled; a missing file is likewise skipped
