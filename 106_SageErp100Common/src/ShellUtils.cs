@@ -184,10 +184,10 @@ namespace Sage.Erp100.Common
             if (data.GetDataPresent("UserActivityJsonArray"))
             {
                 var stream = (MemoryStream)data.GetData("UserActivityJsonArray");
-                var temp = new byte[stream.Length];
-                stream.Read(temp, 0, temp.Length);
+                var jsonBytes = new byte[stream.Length];
+                stream.Read(jsonBytes, 0, jsonBytes.Length);
                 // The JSON is decoded as UTF-8 and read as an array; the first activity is returned.
-                var activities = JsonConvert.DeserializeObject<List<JsonActivity>>(Encoding.UTF8.GetString(temp));
+                var activities = JsonConvert.DeserializeObject<List<JsonActivity>>(Encoding.UTF8.GetString(jsonBytes));
                 return activities != null ? activities.FirstOrDefault() : null;
             }
 
