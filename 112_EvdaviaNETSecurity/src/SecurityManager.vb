@@ -259,11 +259,11 @@ Public Class SecurityManager
                 End If
             Else
                 'We Will Need To Ensure We Have The Correct User Id By Got Through The Tenant Accesor Table
-                Dim lngTenantAccesors As ArrayList
-                lngTenantAccesors = GetTenantAccesorArray(lngTenantID)
+                Dim lstTenantAccesors As ArrayList
+                lstTenantAccesors = GetTenantAccesorArray(lngTenantID)
                 Dim blnUserFound As Boolean = False
                 For Each user As clsUser In lstUsers
-                    For Each accesor As cTenantAccesor In lngTenantAccesors
+                    For Each accesor As cTenantAccesor In lstTenantAccesors
                         If user.ID = accesor.AccesorId Then
                             blnUserExists = True
                             blnUserFound = True
@@ -467,11 +467,11 @@ Public Class SecurityManager
     ''' </summary>
     Private Sub LoadTenantAccesorFilter(ByRef TenantAccesors As ArrayList, ByRef NewFilter As CDataEntityFilter)
         If TenantAccesors.Count > 250 Then
-            Dim lngAccesorIDs As ArrayList = New ArrayList
+            Dim lstAccesorIDs As ArrayList = New ArrayList
             For Each accesor As clGeneral.cTenantAccesor In TenantAccesors
-                lngAccesorIDs.Add(accesor.AccesorId)
+                lstAccesorIDs.Add(accesor.AccesorId)
             Next
-            NewFilter.AddExpression(Nothing, New CDataEntityProperty("id"), New CDEExprOperator(CDEExprOperator.Types.IsInsideOfList), lngAccesorIDs)
+            NewFilter.AddExpression(Nothing, New CDataEntityProperty("id"), New CDEExprOperator(CDEExprOperator.Types.IsInsideOfList), lstAccesorIDs)
         Else
             For x As Integer = 0 To TenantAccesors.Count - 1
                 If x = 0 Then
