@@ -49,38 +49,38 @@ Partial Friend Class frmIxsaNixAdmin
             If txtFieldMulti.GetIndex(txt) > 0 Then properties.Add(txt)
         Next
 
-        For Each obj As Control In chkField
-            If chkField.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In chkField
+            If chkField.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        For Each obj As Control In cboField
-            If cboField.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In cboField
+            If cboField.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        For Each obj As Control In cmdField
-            If cmdField.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In cmdField
+            If cmdField.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        For Each obj As Control In picField
-            If picField.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In picField
+            If picField.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        For Each obj As Control In rtfField
-            If rtfField.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In rtfField
+            If rtfField.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        For Each obj As Control In rtfFieldMulti
-            If rtfFieldMulti.GetIndex(obj) > 0 Then properties.Add(obj)
+        For Each ctl As Control In rtfFieldMulti
+            If rtfFieldMulti.GetIndex(ctl) > 0 Then properties.Add(ctl)
         Next
-        Dim Property_Renamed As Object = Nothing
+        Dim targetField As Object = Nothing
         If previous Then
             ' With neighbours at tab indexes 3, 5 and 8 and a start of 5, previous gives 3 and
             ' next gives 8. Equal tab indexes are skipped, and if nothing is found, focus stays
             ' where it is.
-            Property_Renamed = properties.OrderBy(Function(c) c.TabIndex).Where(Function(c) c.TabIndex < tabindex).LastOrDefault()
+            targetField = properties.OrderBy(Function(c) c.TabIndex).Where(Function(c) c.TabIndex < tabindex).LastOrDefault()
         Else
-            Property_Renamed = properties.OrderBy(Function(c) c.TabIndex).Where(Function(c) c.TabIndex > tabindex).FirstOrDefault()
+            targetField = properties.OrderBy(Function(c) c.TabIndex).Where(Function(c) c.TabIndex > tabindex).FirstOrDefault()
         End If
 
 
-        If Not Property_Renamed Is Nothing Then
-            Property_Renamed.Select()
-            Property_Renamed.Focus()
+        If Not targetField Is Nothing Then
+            targetField.Select()
+            targetField.Focus()
         End If
     End Sub
 
