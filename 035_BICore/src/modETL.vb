@@ -325,19 +325,19 @@ NextPT:
         Dim varTemp
         Dim strTempSQL As String
         strTempSQL = Trim(SQL)
-        Dim x1 As Integer
-        Dim x2 As Integer
+        Dim tagStart As Integer
+        Dim tagEnd As Integer
         Dim strCustErr As String
         ' An optional "{CUSTERR:text}" sets the error message. Anything before it and the tag
         ' itself are dropped from the SQL.
-        x1 = InStr(strTempSQL, "{CUSTERR:")
-        x2 = InStr(x1 + 1, strTempSQL, "}")
+        tagStart = InStr(strTempSQL, "{CUSTERR:")
+        tagEnd = InStr(tagStart + 1, strTempSQL, "}")
 
-        If x1 > 0 And x2 > 0 Then
-            ' For "{CUSTERR:Missing %1}SELECT * FROM t", x1 = 1, so the text starts at 10 and the
+        If tagStart > 0 And tagEnd > 0 Then
+            ' For "{CUSTERR:Missing %1}SELECT * FROM t", tagStart = 1, so the text starts at 10 and the
             ' message is "Missing %1".
-            strCustErr = Mid(strTempSQL, x1 + Len("{CUSTERR:"), x2 - (x1 + Len("{CUSTERR:")))
-            SQL = Mid(strTempSQL, x2 + 1)
+            strCustErr = Mid(strTempSQL, tagStart + Len("{CUSTERR:"), tagEnd - (tagStart + Len("{CUSTERR:")))
+            SQL = Mid(strTempSQL, tagEnd + 1)
         Else
             ' %1 is replaced with each table name below.
             strCustErr = "The table %1 does not exist and is referenced in the SQL statement"
