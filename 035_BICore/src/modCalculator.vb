@@ -60,30 +60,30 @@ Module modCalculator
 	Private Function InfixToRPN(ByVal infixExpr As String) As String
 		' Operator stack uses slots 1 to 100, and rpnStackptr points at the next free slot.
 		Dim rpnStack(100) As Object
-		Dim temp As String
-		Dim optr As Object
+		Dim currentChar As String
+		Dim separator As Object
 		Dim exprptr As Object
 		Dim rpnStackptr As Short
 		Dim rpnExpr As String = ""
 		
-		optr = " "
+		separator = " "
 		exprptr = 1
 		rpnStackptr = 1
 		
 		While (exprptr <= Len(infixExpr))
-			temp = Mid(infixExpr, exprptr, 1)
+			currentChar = Mid(infixExpr, exprptr, 1)
 			' build string; only append to rpnExpr if checking a number or letter
-			Select Case temp
+			Select Case currentChar
 				Case "0" To "9", ".", "A" To "Z", "a" To "z"
-					rpnExpr = rpnExpr & temp
+					rpnExpr = rpnExpr & currentChar
 				Case "("
 					' open paren onto stack
-					rpnStack(rpnStackptr) = temp
+					rpnStack(rpnStackptr) = currentChar
 					rpnStackptr = rpnStackptr + 1
 				Case ")"
 					' pop all items down to first open paren
 					While rpnStackptr > 1 And rpnStack(rpnStackptr - 1) <> "("
-						rpnExpr = rpnExpr & optr & rpnStack(rpnStackptr - 1)
+						rpnExpr = rpnExpr & separator & rpnStack(rpnStackptr - 1)
 						rpnStackptr = rpnStackptr - 1
 					End While
 					' Drops the open paren itself without emitting it.
@@ -91,37 +91,37 @@ Module modCalculator
 				' + and - pop every operator down to the nearest open paren, so they bind loosest
 				' and group left to right.
 				Case "+", "-"
-					rpnExpr = rpnExpr & optr
+					rpnExpr = rpnExpr & separator
 					While rpnStackptr > 1 And rpnStack(rpnStackptr - 1) <> "("
-						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & optr
+						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & separator
 						rpnStackptr = rpnStackptr - 1
 					End While
-					rpnStack(rpnStackptr) = temp
+					rpnStack(rpnStackptr) = currentChar
 					rpnStackptr = rpnStackptr + 1
 				Case "*", "/"
-					rpnExpr = rpnExpr & optr
+					rpnExpr = rpnExpr & separator
 					' * and / pop only *, / and ^, so a pending + or - stays below them.
 					While rpnStackptr > 1 And (rpnStack(rpnStackptr - 1) = "*" Or rpnStack(rpnStackptr - 1) = "/" Or rpnStack(rpnStackptr - 1) = "^")
-						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & optr
+						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & separator
 						rpnStackptr = rpnStackptr - 1
 					End While
-					rpnStack(rpnStackptr) = temp
+					rpnStack(rpnStackptr) = currentChar
 					rpnStackptr = rpnStackptr + 1
 				Case "^"
-					rpnExpr = rpnExpr & optr
+					rpnExpr = rpnExpr & separator
 					' ^ pops an earlier ^, so "2^3^2" becomes "2 3 ^ 2 ^", which is (2^3)^2 = 64.
 					While rpnStackptr > 1 And rpnStack(rpnStackptr - 1) = "^"
-						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & optr
+						rpnExpr = rpnExpr & rpnStack(rpnStackptr - 1) & separator
 						rpnStackptr = rpnStackptr - 1
 					End While
-					rpnStack(rpnStackptr) = temp
+					rpnStack(rpnStackptr) = currentChar
 					rpnStackptr = rpnStackptr + 1
 			End Select
 			exprptr = exprptr + 1
 		End While
 		'concat all remaining stack items
 		While rpnStackptr > 1
-			rpnExpr = rpnExpr & optr & rpnStack(rpnStackptr - 1)
+			rpnExpr = rpnExpr & separator & rpnStack(rpnStackptr - 1)
 			rpnStackptr = rpnStackptr - 1
 		End While
 		
