@@ -1129,25 +1129,25 @@ Error_handler:
     Public Sub UpgradeReportSet(UpgradeFolder As String, UpgradeINIFile As String)
         On Error GoTo ErrorHandler
 
-        Dim obj As Object, optnsStyle As MsgBoxStyle, msg As String
+        Dim upgrader As Object, optnsStyle As MsgBoxStyle, msg As String
 
 
-        obj = CreateObject("PLBIUpdateSDK.UpgradeBIReports")
+        upgrader = CreateObject("PLBIUpdateSDK.UpgradeBIReports")
         If gblnTracing Then
             TraceLogMsg("Instantiated Report Upgrade Object", "CALL ROUTINE")
         End If
-        obj.ProductName = My.Application.Info.Title
-        obj.BIAppEXEName = My.Application.Info.AssemblyName
-        obj.UpgradeFolder = UpgradeFolder
-        obj.UpgradeFile = UpgradeINIFile
+        upgrader.ProductName = My.Application.Info.Title
+        upgrader.BIAppEXEName = My.Application.Info.AssemblyName
+        upgrader.UpgradeFolder = UpgradeFolder
+        upgrader.UpgradeFile = UpgradeINIFile
         If gblnTracing Then
             TraceLogMsg("Set properties of Report Upgrade Object", "CALL ROUTINE")
         End If
 
         ' Nothing is offered once upgrades are disabled, or when the installed set is not older
         ' than the one in the upgrade folder.
-        If obj.DisableUpgrades = False Then
-            If obj.UpgradeReportSetVersion > obj.ReportSetVersion Then
+        If upgrader.DisableUpgrades = False Then
+            If upgrader.UpgradeReportSetVersion > upgrader.ReportSetVersion Then
                 If gblnTracing Then
                     TraceLogMsg("Upgrade required to report set", "CALL ROUTINE")
                 End If
@@ -1158,7 +1158,7 @@ Error_handler:
                     ' From this point an error goes to the handler that offers to disable future
                     ' upgrades. Errors raised before it only show a message.
                     On Error GoTo ErrorHandlerToDisableUpgrader
-                    obj.RunUpgrade
+                    upgrader.RunUpgrade
 
                 End If
             Else
@@ -1168,7 +1168,7 @@ Error_handler:
             End If
         End If
 
-        obj = Nothing
+        upgrader = Nothing
 
 Exit_Sub:
         Exit Sub
@@ -1183,9 +1183,9 @@ ErrorHandlerToDisableUpgrader:
         optnsStyle = vbYesNo + vbInformation
 
         If MsgBox(msg, optnsStyle, "", "", 0) = vbYes Then
-            obj.DisableUpgrades = True
+            upgrader.DisableUpgrades = True
         End If
-        obj = Nothing
+        upgrader = Nothing
 
         Resume Exit_Sub
 
@@ -1193,11 +1193,11 @@ ErrorHandlerToDisableUpgrader:
 
     Public Sub DoEvolutionReportUpgrades()
         Dim rv As String
-        Dim obj As Object
+        Dim upgrader As Object
         If gblnTracing Then TraceLogMsg("In DoEvolutionReportUpgrades", "CALL ROUTINE")
 
-        obj = TryGetObject("PLBIUpdateSDK.UpgradeBIReports", True, "CANT_GET_OBJECT")
-        If Not (IsCompatableDLLVersion(obj, "PLBIUPDATESDK.DLL", False)) Then
+        upgrader = TryGetObject("PLBIUpdateSDK.UpgradeBIReports", True, "CANT_GET_OBJECT")
+        If Not (IsCompatableDLLVersion(upgrader, "PLBIUPDATESDK.DLL", False)) Then
             If gblnTracing Then TraceLogMsg("PLBIUpdateSDK Compatability Check failed", "CALL ROUTINE")
         Else
             If gblnTracing Then TraceLogMsg("PLBIUpdateSDK Compatability Check passed", "CALL ROUTINE")
