@@ -248,7 +248,7 @@ cmdOk_Click_Error:
 
     Private Function GetLookup(ByRef Index As Short, Optional ByVal JustReturnValues As Boolean = False) As Object
         Dim rs As ADODB.Recordset
-        Dim obj As Object
+        Dim selected As Object
         Dim str As String
         Dim enumDataType As ADODB.DataTypeEnum
         Dim enumOp As CXLentOperator.eOperators
@@ -277,30 +277,30 @@ cmdOk_Click_Error:
 
             ob = Nothing
             blnSorted = False
-            obj = UserSelectMultiple(ob, blnSorted, IIf(UseTimeControlWithDates, enumSelectMode.ePickDateTime, enumSelectMode.ePickDate), GLOB.AXLentAdmin.GetLabel("SELECT_DATE"), , , Me, CInt(ParentHWND))
+            selected = UserSelectMultiple(ob, blnSorted, IIf(UseTimeControlWithDates, enumSelectMode.ePickDateTime, enumSelectMode.ePickDate), GLOB.AXLentAdmin.GetLabel("SELECT_DATE"), , , Me, CInt(ParentHWND))
 
-            If IsArray(obj) Then
+            If IsArray(selected) Then
                 If UseTimeControlWithDates Then
-                    txtSelect(Index).Text = VB6.Format(obj(0), "dd mmmm yyyy hh:mm:ss")
+                    txtSelect(Index).Text = VB6.Format(selected(0), "dd mmmm yyyy hh:mm:ss")
                 Else
-                    txtSelect(Index).Text = VB6.Format(obj(0), "dd mmmm yyyy")
+                    txtSelect(Index).Text = VB6.Format(selected(0), "dd mmmm yyyy")
                 End If
 
                 txtSelect(Index).Focus()  ' the text will cover on the enter event
             End If
         Else
             If IsIn(New Object() {CXLentOperator.eOperators.eNotInSubQuery, CXLentOperator.eOperators.eInSubQuery, CXLentOperator.eOperators.eInParallelQuery, CXLentOperator.eOperators.eNotInParallelQuery}, enumOp) Then
-                obj = UserSelectReport(Me, CXLentGroup.enumReportTypes.eSubQueryReport, IsBIEngine())
+                selected = UserSelectReport(Me, CXLentGroup.enumReportTypes.eSubQueryReport, IsBIEngine())
 
-                If IsArray(obj) Then
+                If IsArray(selected) Then
                     ' Only the first element of the picker result is used. A cancelled pick clears
                     ' the box.
-                    obj = obj(LBound(obj)) 'Result is a single value, and so is the object that gets it.
+                    selected = selected(LBound(selected)) 'Result is a single value, and so is the object that gets it.
                 Else
-                    obj = ""
+                    selected = ""
                 End If
 
-                txtSelect(Index).Text = obj
+                txtSelect(Index).Text = selected
                 txtSelect(Index).Focus()
             Else
                 str = cmdSelect(Index).Tag
@@ -382,30 +382,30 @@ cmdOk_Click_Error:
                             blnSorted = False
                             ' Picker sizes are in twips: with a 25-pixel OK button at 96 DPI the
                             ' height is 3150 - 375 - 100 = 2675.
-                            obj = UserSelectMultiple(ArrayToIBrowsable(arr, New Object() {"Name", "Value"}), blnSorted, IIf(blnMulti, enumSelectMode.eSelectMultipleExtra, enumSelectMode.eSelectExtra), GLOB.AXLentAdmin.GetLabel("SELECT_OBJECT", New Object() {lblSelect(Index).Text}), New Object() {"Value"}, , Me, Me.Handle.ToInt32, "", New Object() {IIf(blnMulti, 4500, 3500), 3150 - VB6.PixelsToTwipsY(cmdOk.Height) - 100}, , , LookupButtonMode.eLookupCombo, , , GLOB.AXLentAdmin.GetLabel("CODE_ID_COMBO"), , IsBIEngine(), , , blnBookend)
+                            selected = UserSelectMultiple(ArrayToIBrowsable(arr, New Object() {"Name", "Value"}), blnSorted, IIf(blnMulti, enumSelectMode.eSelectMultipleExtra, enumSelectMode.eSelectExtra), GLOB.AXLentAdmin.GetLabel("SELECT_OBJECT", New Object() {lblSelect(Index).Text}), New Object() {"Value"}, , Me, Me.Handle.ToInt32, "", New Object() {IIf(blnMulti, 4500, 3500), 3150 - VB6.PixelsToTwipsY(cmdOk.Height) - 100}, , , LookupButtonMode.eLookupCombo, , , GLOB.AXLentAdmin.GetLabel("CODE_ID_COMBO"), , IsBIEngine(), , , blnBookend)
                         Else
                             blnSorted = False
-                            obj = UserSelectMultiple(ArrayToIBrowsable(arr, New Object() {"name"}), blnSorted, IIf(blnMulti, enumSelectMode.eMultiple, enumSelectMode.eSingle), GLOB.AXLentAdmin.GetLabel("SELECT_OBJECT", New Object() {lblSelect(Index).Text}), , , Me, Me.Handle.ToInt32, "", New Object() {IIf(blnMulti, 4500, 3500), 3150 - VB6.PixelsToTwipsY(cmdOk.Height) - 100, IIf(blnMulti, 4200, 3500)}, , , LookupButtonMode.eLookupCombo, , , GLOB.AXLentAdmin.GetLabel("CODE_ID_COMBO"), , IsBIEngine(), , , blnBookend)
+                            selected = UserSelectMultiple(ArrayToIBrowsable(arr, New Object() {"name"}), blnSorted, IIf(blnMulti, enumSelectMode.eMultiple, enumSelectMode.eSingle), GLOB.AXLentAdmin.GetLabel("SELECT_OBJECT", New Object() {lblSelect(Index).Text}), , , Me, Me.Handle.ToInt32, "", New Object() {IIf(blnMulti, 4500, 3500), 3150 - VB6.PixelsToTwipsY(cmdOk.Height) - 100, IIf(blnMulti, 4200, 3500)}, , , LookupButtonMode.eLookupCombo, , , GLOB.AXLentAdmin.GetLabel("CODE_ID_COMBO"), , IsBIEngine(), , , blnBookend)
                         End If
 
-                        If IsArray(obj) Then
+                        If IsArray(selected) Then
                             ' Several picks are joined with commas, which is the list form the In
                             ' operators accept in cmdOk_Click.
-                            obj = Array1DToString(obj, ",", , blnMulti)
-                            txtSelect(Index).Text = obj
+                            selected = Array1DToString(selected, ",", , blnMulti)
+                            txtSelect(Index).Text = selected
                             txtSelect(Index).Focus()
                         Else
                             ' A cancelled picker leaves the box as it was.
-                            obj = ""
+                            selected = ""
                         End If
 
                     Else
                         If blnTextCodeDescLookup Then
-                            obj = GetSelectedPopup(arr, True, lblSelect(Index).Text, Me, CInt(ParentHWND))
+                            selected = GetSelectedPopup(arr, True, lblSelect(Index).Text, Me, CInt(ParentHWND))
                         Else
-                            obj = GetSelectedPopup(arr, False, lblSelect(Index).Text, Me, CInt(ParentHWND))
+                            selected = GetSelectedPopup(arr, False, lblSelect(Index).Text, Me, CInt(ParentHWND))
                         End If
-                        txtSelect(Index).Text = obj(0)
+                        txtSelect(Index).Text = selected(0)
                         txtSelect(Index).Focus()
                     End If
                 Else
@@ -794,12 +794,12 @@ ErrHandler:
     ''' Any other format leaves the casing unchanged; the casing applies to text as it is typed or
     ''' pasted.
     ''' </summary>
-    Private Sub SetTextBoxEntryFormat(ByRef TheTextBox As System.Windows.Forms.TextBox, ByVal Format_Renamed As CXLentRptEntity.eParamEntryFormats)
-        If Format_Renamed = CXLentRptEntity.eParamEntryFormats.eLowerCase Then
+    Private Sub SetTextBoxEntryFormat(ByRef TheTextBox As System.Windows.Forms.TextBox, ByVal EntryFormat As CXLentRptEntity.eParamEntryFormats)
+        If EntryFormat = CXLentRptEntity.eParamEntryFormats.eLowerCase Then
             TheTextBox.CharacterCasing = System.Windows.Forms.CharacterCasing.Lower
-        ElseIf Format_Renamed = CXLentRptEntity.eParamEntryFormats.eUpperCase Then
+        ElseIf EntryFormat = CXLentRptEntity.eParamEntryFormats.eUpperCase Then
             TheTextBox.CharacterCasing = System.Windows.Forms.CharacterCasing.Upper
-        ElseIf Format_Renamed = CXLentRptEntity.eParamEntryFormats.eMixedCase Then
+        ElseIf EntryFormat = CXLentRptEntity.eParamEntryFormats.eMixedCase Then
             TheTextBox.CharacterCasing = System.Windows.Forms.CharacterCasing.Normal
         End If
     End Sub
