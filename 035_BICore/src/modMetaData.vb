@@ -178,9 +178,9 @@ Module modMetaData
         Else
             Dim arrFieldData
             ReDim arrFieldData(UBound(arrFieldsAsArray))
-            Dim i2 As Integer
-            For i2 = LBound(arrFieldsAsArray) To UBound(arrFieldsAsArray)
-                arrFieldData(i2) = rst.Fields(arrFieldsAsArray(i2)).Value
+            Dim fieldIndex As Integer
+            For fieldIndex = LBound(arrFieldsAsArray) To UBound(arrFieldsAsArray)
+                arrFieldData(fieldIndex) = rst.Fields(arrFieldsAsArray(fieldIndex)).Value
             Next
             rst.Close()
             GetReportExpressionData = arrFieldData
