@@ -489,7 +489,7 @@ hell:
         ShowStatus(GLOB.AXLentAdmin.Labels("DATA_RENDERED").value)
     End Sub
 
-    Private Sub moIxsaNixRender_Error_Renamed(ByVal Description As String, ByVal Number As Integer, ByVal Continue_Renamed As Boolean) Handles moIxsaNixRender.Error
+    Private Sub moIxsaNixRender_Error_Renamed(ByVal Description As String, ByVal Number As Integer, ByVal CanContinue As Boolean) Handles moIxsaNixRender.Error
 
         mblnErrorsOccurred = True
 
@@ -538,7 +538,7 @@ hell:
 
         ' When rendering cannot continue, an attended user gets a Close button and the log stays
         ' visible; unattended runs close at once.
-        If Continue_Renamed = False Then
+        If CanContinue = False Then
             'set window to closeable state
             If gblnUnattendedExec = False Then
                 cmdCancel(0).Text = "Close"
@@ -595,9 +595,9 @@ hell:
         ShowStatus(GLOB.AXLentAdmin.Labels("LINKS_REFRESHED").value)
     End Sub
 
-    Private Sub moIxsaNixRender_PostAddinsRun(ByVal Name_Renamed As String, ByVal Success As Boolean) Handles moIxsaNixRender.PostAddinsRun
+    Private Sub moIxsaNixRender_PostAddinsRun(ByVal AddinName As String, ByVal Success As Boolean) Handles moIxsaNixRender.PostAddinsRun
         ' A failed add-in gets the ERR icon, which ShowStatus keeps when the next step arrives.
-        ShowStatus(GLOB.AXLentAdmin.GetLabel("POST_ADDIN_STATUS", Name_Renamed, IIf(Success, MsgHeadCompleted(), MsgHeadFailed())), IIf(Success, "", "ERR"))
+        ShowStatus(GLOB.AXLentAdmin.GetLabel("POST_ADDIN_STATUS", AddinName, IIf(Success, MsgHeadCompleted(), MsgHeadFailed())), IIf(Success, "", "ERR"))
     End Sub
 
     Private Sub moIxsaNixRender_PostHookRan() Handles moIxsaNixRender.PostHookRan
@@ -608,8 +608,8 @@ hell:
         ShowStatus(GLOB.AXLentAdmin.Labels("POST_REPORT_RUN_COMPLETE").value)
     End Sub
 
-    Private Sub moIxsaNixRender_PostMacrosRun(ByVal Name_Renamed As String, ByVal Success As Boolean) Handles moIxsaNixRender.PostMacrosRun
-        ShowStatus(GLOB.AXLentAdmin.GetLabel("POST_MACRO_STATUS", Name_Renamed, IIf(Success, MsgHeadCompleted(), MsgHeadFailed())), IIf(Success, "", "ERR"))
+    Private Sub moIxsaNixRender_PostMacrosRun(ByVal MacroName As String, ByVal Success As Boolean) Handles moIxsaNixRender.PostMacrosRun
+        ShowStatus(GLOB.AXLentAdmin.GetLabel("POST_MACRO_STATUS", MacroName, IIf(Success, MsgHeadCompleted(), MsgHeadFailed())), IIf(Success, "", "ERR"))
     End Sub
 
     Private Sub moIxsaNixRender_RangesNamed() Handles moIxsaNixRender.RangesNamed
@@ -640,16 +640,16 @@ hell:
         ShowStatus(GLOB.AXLentAdmin.Labels("REPORT_SAVED").value)
     End Sub
 
-    Private Sub moIxsaNixRender_RunningPostAddins(ByVal Name_Renamed As String) Handles moIxsaNixRender.RunningPostAddins
-        ShowStatus(GLOB.AXLentAdmin.GetLabel("RUNNING_POST_ADDIN", Name_Renamed))
+    Private Sub moIxsaNixRender_RunningPostAddins(ByVal AddinName As String) Handles moIxsaNixRender.RunningPostAddins
+        ShowStatus(GLOB.AXLentAdmin.GetLabel("RUNNING_POST_ADDIN", AddinName))
     End Sub
 
     Private Sub moIxsaNixRender_RunningPostHook() Handles moIxsaNixRender.RunningPostHook
         ShowStatus(GLOB.AXLentAdmin.Labels("RUNNING_POST_HOOK").value)
     End Sub
 
-    Private Sub moIxsaNixRender_RunningPostMacros(ByVal Name_Renamed As String) Handles moIxsaNixRender.RunningPostMacros
-        ShowStatus(GLOB.AXLentAdmin.GetLabel("RUNNING_POST_MACROS", Name_Renamed))
+    Private Sub moIxsaNixRender_RunningPostMacros(ByVal MacroName As String) Handles moIxsaNixRender.RunningPostMacros
+        ShowStatus(GLOB.AXLentAdmin.GetLabel("RUNNING_POST_MACROS", MacroName))
     End Sub
 
     Private Sub moIxsaNixRender_RunningPostReportRun() Handles moIxsaNixRender.RunningPostReportRun

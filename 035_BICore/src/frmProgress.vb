@@ -107,13 +107,13 @@ Friend Class frmProgress
 
 	End Sub
 	
-	Private Sub parent_Renamed_Title(Name_Renamed As String, ProcListenGUID As String) Handles parent.Title
+	Private Sub parent_Renamed_Title(NewTitle As String, ProcListenGUID As String) Handles parent.Title
         'Update the window's Caption
 
         'exit the procedure immediately if this was fired from another process
         If (ListenGUID <> ProcListenGUID) And (ListenGUID <> "") Then Exit Sub
-        mstrTitle = Name_Renamed
-        Text = Name_Renamed
+        mstrTitle = NewTitle
+        Text = NewTitle
 
 	End Sub
 	
