@@ -2138,12 +2138,12 @@ Partial Module modMain
                 End If
 
             Case eRunMode.eMetabaseUpdate
-                UpdateMetabase(CStr(strCmdLineString))
+                UpdateMetabase(strCmdLineString)
 
 
             Case eRunMode.eRunBatchScript
 
-                UpdateMetabase(CStr(strCmdLineString), False, True)
+                UpdateMetabase(strCmdLineString, False, True)
 
             Case eRunMode.ePastelPartnerConfig
 
