@@ -422,15 +422,15 @@ Module modPLGUI
                 'Instantiate rs based on sql string and connection string passed in SelFrom.  i.esss.
                 Dim oListBox As CheckedListBox
                 oListBox = objPickerForm.List
-                For Each obj As [Object] In oListBox.CheckedItems
+                For Each checkedEntry As [Object] In oListBox.CheckedItems
 
                     Dim item As KeyValuePair(Of Object, Object)
                     ' A Nothing entry becomes an empty KeyValuePair, so its Key and Value come
                     ' back as Nothing.
-                    If obj Is Nothing Then
+                    If checkedEntry Is Nothing Then
                         item = New KeyValuePair(Of Object, Object)()
                     Else
-                        item = CType(obj, KeyValuePair(Of Object, Object))
+                        item = CType(checkedEntry, KeyValuePair(Of Object, Object))
                     End If
 
                     ' The result array starts at index 0 and grows by one per checked entry.
