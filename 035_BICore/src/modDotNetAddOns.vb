@@ -104,7 +104,7 @@ Module modDotNetAddOns
 
        If gblnTracing Then TraceLogMsg("In GetLatestDotNetFrameworkVersionOnClient", "CALL ROUTINE")
 
-       saUserAgent = GetRegKeyDataArray(-2147483646, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\5.0\User Agent\Post Platform", False)
+       saUserAgent = GetRegKeyDataArray(HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\5.0\User Agent\Post Platform", False)
 
        ' Entries run along the second dimension, and each entry is read from row 0.
        For I = LBound(saUserAgent, 2) To UBound(saUserAgent, 2)

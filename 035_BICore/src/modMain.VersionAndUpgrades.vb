@@ -200,7 +200,7 @@ ExpectedError:
             ' From here on, failures while checking or registering the Excel add-in are ignored.
             On Error Resume Next
             If Not ForceUpdate Then
-                If Not GetKeyValue(&H80000002, "SOFTWARE\Microsoft\Office\Excel\Addins\PLDRILL.Connect", "Description", strPath) Then
+                If Not GetKeyValue(HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Office\Excel\Addins\PLDRILL.Connect", "Description", strPath) Then
                     Call Shell("""" & WrapPath(My.Application.Info.DirectoryPath) & "PLMAINT.EXE"" REGADDIN")
                 End If
             End If
