@@ -142,7 +142,7 @@ Friend Class frmInsertScriptWizard
         Call modContentLinks.ActionKeyCode(KeyCode, Shift, Me, "")
         Exit Sub
 ErrorHandler:
-        If modErrorHandler.AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If modErrorHandler.AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             ' A handler result of 4 retries the line that failed.
             Resume
         End If

@@ -96,7 +96,7 @@ Partial Friend Class frmIxsaNixAdmin
 L0:
         ' When the handler returns 4, Resume runs the failing statement again; any other result
         ' clears the status and leaves the handler.
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         Status("", False, False, False)
@@ -146,7 +146,7 @@ L0:
         Exit Sub
 
 L0:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         Status("", False, False, False)
@@ -167,7 +167,7 @@ L0:
         Exit Sub
 
 L0:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         Status("", False, False, False)

@@ -154,7 +154,7 @@ Partial Friend Class frmIxsaNixAdmin
 ErrHandler:
 		' A result of 4 from the handler retries the statement that failed. Any other result
 		' clears the status and leaves.
-		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
 			Resume
 		End If
 		mdiMain.tmrRunning.Enabled = True
@@ -204,7 +204,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -216,7 +216,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -273,7 +273,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -291,7 +291,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -342,7 +342,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -371,7 +371,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)
@@ -402,7 +402,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
             Resume
         End If
         status("", False, False, False)

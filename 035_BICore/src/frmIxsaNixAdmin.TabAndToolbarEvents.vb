@@ -344,7 +344,7 @@ Err_Renamed:
   UnLockMe()
   ' A handler result of 4 retries the failing statement; any other result falls through and clears
   ' the status.
-  If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then Resume 'RESUME
+  If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then Resume 'RESUME
 
     status("", False, False, False)
 
@@ -382,7 +382,7 @@ Err_Renamed:
 
     Exit Sub
 Err_Renamed:
-   If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then Resume 'RESUME
+   If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then Resume 'RESUME
   End Sub
 
   Private Sub txtEditBig_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtEditBig.TextChanged

@@ -98,7 +98,7 @@ Friend Class frmPastelConfig
 
 cmdDDFFilePath_ERROR:
         ' A result of 4 retries the failing statement. Any other result ends the sub.
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = 4 Then Resume
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = MsgBoxResult.Retry Then Resume
 
 
     End Sub
@@ -163,7 +163,7 @@ cmdDDFFilePath_ERROR:
 cmdOK_Click_ERROR:
         ' Without this the form would stay disabled with a wait cursor after an error.
         status("")
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = 4 Then Resume
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = MsgBoxResult.Retry Then Resume
 
     End Sub
 
@@ -188,7 +188,7 @@ cmdOK_Click_ERROR:
         '****************************************************************************
 
 cmdOpenDATPath_ERROR:
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = 4 Then Resume
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = MsgBoxResult.Retry Then Resume
 
 
     End Sub
@@ -284,7 +284,7 @@ cmdOpenDATPath_ERROR:
 
 Form_Load_Error:
 
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = 4 Then Resume
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, Err.HelpContext, False) = MsgBoxResult.Retry Then Resume
     End Sub
 
     Private Sub lblMessage_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblMessage.Click

@@ -124,7 +124,7 @@ ErrHandler:
 		Exit Sub
 
 ErrHandler: 
-		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+		If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
 			Resume
 		End If
 	End Sub

@@ -252,7 +252,7 @@ ErrHandler:
 		Else
 			' A return value of 4 makes Resume re-run the statement that raised the error, which
 			' may repeat the callback. Any other value falls through and closes the form.
-			If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then
+			If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then
 				Resume
 			End If
 			
