@@ -95,12 +95,12 @@ Module modDotNetAddOns
        Dim sMajor As String
        Dim sMinor As String
        Dim sBuild As String
-       Dim s5 As String
+       Dim sRevision As String
 
        Dim sLatestMajor As String = ""
        Dim sLatestMinor As String = ""
        Dim sLatestBuild As String = ""
-       Dim s5Latest As String = ""
+       Dim sLatestRevision As String = ""
 
        If gblnTracing Then TraceLogMsg("In GetLatestDotNetFrameworkVersionOnClient", "CALL ROUTINE")
 
@@ -122,7 +122,7 @@ Module modDotNetAddOns
                    sMajor = ""
                    sMinor = ""
                    sBuild = ""
-                   s5 = ""
+                   sRevision = ""
                    'UPGRADE_WARNING: Couldn't resolve default property of object sSplitArray(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                    sMajor = sSplitArray(0) ' ex. "1"
                    ' A version with fewer parts, such as "2.0", leaves the missing parts empty,
@@ -137,7 +137,7 @@ Module modDotNetAddOns
                    End If
                    If UBound(CType(sSplitArray, Array)) >= 3 Then
                        'UPGRADE_WARNING: Couldn't resolve default property of object sSplitArray(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                       s5 = sSplitArray(3)
+                       sRevision = sSplitArray(3)
                    End If
 
                    ' Parts are compared as text, in the order major, minor, build, then the
@@ -145,11 +145,11 @@ Module modDotNetAddOns
                    If sMajor > sLatestMajor Or
      (sMajor = sLatestMajor And sMinor > sLatestMinor) Or
      (sMajor = sLatestMajor And sMinor = sLatestMinor And sBuild > sLatestBuild) Or
-     (sMajor = sLatestMajor And sMinor = sLatestMinor And sBuild = sLatestBuild And s5 > s5Latest) Then
+     (sMajor = sLatestMajor And sMinor = sLatestMinor And sBuild = sLatestBuild And sRevision > sLatestRevision) Then
                        sLatestMajor = sMajor
                        sLatestMinor = sMinor
                        sLatestBuild = sBuild
-                       s5Latest = s5
+                       sLatestRevision = sRevision
 
                        lc_LatestVersion = sUserAgent
                    End If
