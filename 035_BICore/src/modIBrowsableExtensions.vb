@@ -585,34 +585,34 @@ Err:
         If LHS = "" Then Return False
         If RHS = "" Then Return True
 
-        Dim v1 As Object, v2 As Object
+        Dim lhsParts As Object, rhsParts As Object
         Dim i As Integer
 
-        v1 = Split(LHS, ".")
+        lhsParts = Split(LHS, ".")
 
-        v2 = Split(RHS, ".")
+        rhsParts = Split(RHS, ".")
 
-        For i = LBound(v1) To UBound(v1)
-            v1(i) = CInt(v1(i))
+        For i = LBound(lhsParts) To UBound(lhsParts)
+            lhsParts(i) = CInt(lhsParts(i))
         Next i
 
-        For i = LBound(v2) To UBound(v2)
-            v2(i) = CInt(v2(i))
+        For i = LBound(rhsParts) To UBound(rhsParts)
+            rhsParts(i) = CInt(rhsParts(i))
         Next i
 
-        If CInt(v1(0)) > CInt(v2(0)) Then
+        If CInt(lhsParts(0)) > CInt(rhsParts(0)) Then
             Return True
-        ElseIf CInt(v1(0)) < CInt(v2(0)) Then
+        ElseIf CInt(lhsParts(0)) < CInt(rhsParts(0)) Then
             Return False
         Else ' Equal try the block number
-            If CInt(v1(1)) > CInt(v2(1)) Then
+            If CInt(lhsParts(1)) > CInt(rhsParts(1)) Then
                 Return True
-            ElseIf CInt(v1(1)) < CInt(v2(1)) Then
+            ElseIf CInt(lhsParts(1)) < CInt(rhsParts(1)) Then
                 Return False
             Else
-                If CInt(v1(2)) > CInt(v2(2)) Then '  We don't care about the build
+                If CInt(lhsParts(2)) > CInt(rhsParts(2)) Then '  We don't care about the build
                     Return True
-                ElseIf CInt(v1(2)) < CInt(v2(2)) Then
+                ElseIf CInt(lhsParts(2)) < CInt(rhsParts(2)) Then
                     Return False
                 Else
                     Return True
