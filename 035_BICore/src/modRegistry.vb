@@ -213,7 +213,7 @@ Module modRegistry
         Dim ptrSA As IntPtr
         Dim ErrMsg As String
 
-        Dim param1 As Integer
+        Dim dwordValue As Integer
         Dim param2 As Integer
         Dim ptrData As IntPtr
 
@@ -261,10 +261,10 @@ Module modRegistry
                 Case REG_DWORD
 
                     If VarType(KeyVal) = VariantType.Short Or VarType(KeyVal) = VariantType.Integer Then
-                        param1 = CInt(KeyVal)
+                        dwordValue = CInt(KeyVal)
                         dwDataType = REG_DWORD
                         ptrData = Marshal.AllocHGlobal(4)
-                        Marshal.WriteInt32(ptrData, param1)
+                        Marshal.WriteInt32(ptrData, dwordValue)
                         lResult = RegSetValueExLong(hKey, SubKey, 0, dwDataType, ptrData, 4)
                         Marshal.FreeHGlobal(ptrData)
                     End If
