@@ -751,7 +751,7 @@ ErrHandler:
     ''' </summary>
     Public Function IsInAdvanced(ByRef DataArray As Object, ByVal value As Object, ByVal DimensionToScroll As Integer, Optional ByVal IgnoreCase As Boolean = False, Optional ByVal DoTextualCompare As Boolean = True) As Boolean
         Dim intLoop As Short
-        Dim w As Boolean = False
+        Dim found As Boolean = False
         Dim looper As Object
 
         If IsNothing(DataArray) Then
@@ -779,13 +779,13 @@ ErrHandler:
             End If
 
             If looper = value Then
-                w = True
+                found = True
                 Exit For
             End If
 
         Next intLoop
 
-        Return w
+        Return found
 
     End Function
 
