@@ -440,7 +440,7 @@ ErrHandler:
     Private Sub scrProps_Change(ByVal newScrollValue As Integer)
         ' txtEditBig is laid over the txtField whose index is in its Tag, so it has to move by the
         ' same scroll offset. A field at Top 120 with scroll value 50 ends up at 70.
-        fraScroll.Top = -CInt(newScrollValue)
+        fraScroll.Top = -newScrollValue
         If txtEditBig.Visible = True Then
 
             txtEditBig.Top = txtField.Item(CShort(CInt(txtEditBig.Tag))).Top + fraScroll.Top

@@ -116,7 +116,7 @@ Module modIxsaNixContainer
     ''' one, numbered after the report's last. Returns the last new ID (0 when none).
     ''' </summary>
     Public Function CreateReportExpressions(ByVal oBrowse As PLLIB.IBrowsable, ByVal GroupType As modMetaData.enumRptEntityGroups, ByVal ReportID As Integer, ByVal OperatorID As Object, ByVal Comparator As Object, ByVal Aggregator As Object, ByVal Name As String) As Integer
-        Dim lngSeq As Integer = CInt(MapNull(GData.GetDataValue("SELECT MAX(sequence_id) FROM report_entity WHERE report_id = " & CStr(CInt(ReportID))), 0))
+        Dim lngSeq As Integer = CInt(MapNull(GData.GetDataValue("SELECT MAX(sequence_id) FROM report_entity WHERE report_id = " & CStr(ReportID)), 0))
         Dim strComparator As Object = IIf(IsArray(Comparator), Nothing, Comparator)
         If IsArray(Comparator) Then strComparator = Join(Comparator, ",")
         Do While Not oBrowse.EOF
