@@ -95,27 +95,27 @@ Partial Friend Class frmIxsaNixAdmin
     Private Sub RenameObject(Optional ByVal IsReport As Boolean = False)
 
         Dim sOrig As Object = mclnCurrentEdit.Item("name").value 'Store the original name
-        Dim hwnd As Object
+        Dim enteredName As Object
 
         ' The name field's length is passed to the dialog as its input limit.
-        Dim m As Int32 = mclnCurrentEdit.Item("name").Length
+        Dim nameMaxLength As Int32 = mclnCurrentEdit.Item("name").Length
 
 
         Dim o As PLLIB.IBrowsable = Nothing
         Dim DidCancel As Boolean = False
-        Dim s As String = GLL("USER_RENAME_OBJ", sOrig)
+        Dim renamePrompt As String = GLL("USER_RENAME_OBJ", sOrig)
 
-        hwnd = UserSelectMultiple( _
-           o, DidCancel, enumSelectMode.eUserLookup, s, Nothing, Nothing, Me, Me.Handle.ToInt32, _
+        enteredName = UserSelectMultiple( _
+           o, DidCancel, enumSelectMode.eUserLookup, renamePrompt, Nothing, Nothing, Me, Me.Handle.ToInt32, _
            sOrig, Nothing, "[Null]", "", LookupButtonMode.eLookupCombo, -1, -1, "Name", _
-           False, False, Nothing, Nothing, False, m, Nothing _
+           False, False, Nothing, Nothing, False, nameMaxLength, Nothing _
             )
         ' The name is updated only when the dialog returns an array. Only its first element is
         ' used, and an unchanged name causes no save.
-        If IsArray(hwnd) Then
-            hwnd = hwnd(LBound(hwnd))
-            If hwnd <> sOrig Then
-                mclnCurrentEdit.Item("name").value = hwnd 'dialog rules
+        If IsArray(enteredName) Then
+            enteredName = enteredName(LBound(enteredName))
+            If enteredName <> sOrig Then
+                mclnCurrentEdit.Item("name").value = enteredName 'dialog rules
                 cmdUpdate_Click(cmdUpdate, New System.EventArgs()) 'force an update
                 mnuRefresh_Click(mnuRefresh, New System.EventArgs())   'as a work round to prevent sorting problems
             End If
