@@ -223,7 +223,7 @@ Friend Class frmTimer
 					' More than ten parameters are refused. The raised error goes to ErrHandler
 					' like any failure from the callback itself.
 					Case Else
-						Err.Raise(-2147221504, , "Too many arguments for CallBack Timer. Maximum of 10 arguments supported.")
+						Err.Raise(vbObjectError, , "Too many arguments for CallBack Timer. Maximum of 10 arguments supported.")
 				End Select
 				
 				' The form is single use and closes after a successful dispatch. If the callback

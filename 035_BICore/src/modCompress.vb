@@ -53,7 +53,7 @@ Module modCompress
             Uncompress = False
             ' Failure raises vbObjectError with the full command line in the description, so
             ' callers see True or an error, never a returned False.
-            Err.Raise(-2147221504, "EXPAND", ExitCodeDescription)
+            Err.Raise(vbObjectError, "EXPAND", ExitCodeDescription)
         Else
             Uncompress = True
         End If
@@ -71,7 +71,7 @@ Module modCompress
 
 
         If Not DoesFileExist(CompressEXE, False) Then _
-            Err.Raise(-2147221504, "Compress", "The file [" & CompressEXE & "] does not exist.")
+            Err.Raise(vbObjectError, "Compress", "The file [" & CompressEXE & "] does not exist.")
 
         'CommandLine
         Dim CMDLine As String
@@ -124,7 +124,7 @@ Module modCompress
             ExitCodeDescription = IIf(CABMethod, "CabArc.exe", "Compress.exe") & " Error: " & ExitCodeDescription & vbCrLf &
                                   "  The command specified was " & CMDLine
             Compress = False
-            Err.Raise(-2147221504, "COMPRESS", ExitCodeDescription)
+            Err.Raise(vbObjectError, "COMPRESS", ExitCodeDescription)
 
         Else
             Compress = True
@@ -166,7 +166,7 @@ Module modCompress
             ' Expand.exe handle th code
             ExitCodeDescription = "Expand.exe Error: " & ExitCodeDescription & vbCrLf & "  The command specified was " &
                                   CMDLine
-            Err.Raise(-2147221504, "EXPAND", ExitCodeDescription)
+            Err.Raise(vbObjectError, "EXPAND", ExitCodeDescription)
         End If
 
 

@@ -413,7 +413,7 @@ End Function
 Function GetContainerDescription(ByRef Data As ADODB.Recordset, SQLStandardID As Integer, ContainerType As CXLentContainer.eContainerTypes, Optional ContainerName As String = "") As ADODB.Recordset
     ' Negative container types are rejected before any work is done.
     If ContainerType < 0 Then
-        Err.Raise(-2147221504, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
+        Err.Raise(vbObjectError, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
     End If
     Dim Result As ADODB.Recordset, objField As ADODB.Field, strFieldSource As String, idx As Integer
     
