@@ -53,18 +53,18 @@ Module modExcelTemplateLinking
     Private Sub ClearRange(ByRef Range As Object, Optional ActivateSheetBeforeClear As Boolean = True, Optional ReturnToOriginalActiveSheet As Boolean = False)
         Dim prevState As Integer
         Dim rClear
-        Dim s As Object = Range.Worksheet
+        Dim rangeSheet As Object = Range.Worksheet
         Dim originalActiveSheet As Microsoft.Office.Interop.Excel.Worksheet
         ' The original active sheet is captured only when the sheet will be activated and a return
         ' is requested.
-        If ReturnToOriginalActiveSheet And ActivateSheetBeforeClear Then originalActiveSheet = s.Workbook.ActiveSheet
-        prevState = s.Visible
-        If Not s.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible Then s.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible
+        If ReturnToOriginalActiveSheet And ActivateSheetBeforeClear Then originalActiveSheet = rangeSheet.Workbook.ActiveSheet
+        prevState = rangeSheet.Visible
+        If Not rangeSheet.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible Then rangeSheet.Visible = Microsoft.Office.Interop.Excel.XlSheetVisibility.xlSheetVisible
 
-        If ActivateSheetBeforeClear Then s.Activate()
-        If s.AutoFilterMode = True Then s.AutoFilter.Range.AutoFilter
+        If ActivateSheetBeforeClear Then rangeSheet.Activate()
+        If rangeSheet.AutoFilterMode = True Then rangeSheet.AutoFilter.Range.AutoFilter
         Range.ClearContents()
-        s.Visible = prevState
+        rangeSheet.Visible = prevState
         If ReturnToOriginalActiveSheet And ActivateSheetBeforeClear Then
             If originalActiveSheet IsNot Nothing Then
                 ' A hidden original sheet is not reactivated.
