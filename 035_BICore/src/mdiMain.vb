@@ -91,7 +91,7 @@ ErrorHandler:
     End Sub
 
     Public Sub AddProcess(ByVal ProcID As Integer, ByVal ProcessName As String, ByVal ProcHandle As Integer, Optional ByVal OpenWindoHandleSpace As Boolean = True)
-        Dim tmp As System.Windows.Forms.ListViewItem
+        Dim processItem As System.Windows.Forms.ListViewItem
         ' The tick hides these panels again once the list is empty.
         picProcessMonitor.Visible = True ' AND Add Things to It
         If OpenWindoHandleSpace Then
@@ -99,20 +99,20 @@ ErrorHandler:
         End If
 
 
-        tmp = Me.lstExplore.Items.Add(CStr(ProcID))
+        processItem = Me.lstExplore.Items.Add(CStr(ProcID))
         ' Sub-items must follow the column order set in Load: name, launch time, run time, handle.
         ' The tick writes indices 3 and 4, and the kill menu reads index 1.
-        tmp.SubItems.Add((ProcessName))
+        processItem.SubItems.Add((ProcessName))
         ' Column 2 is read back with CDate on every tick to work out the run time, so it has to
         ' stay a date string in the current culture's format.
-        tmp.SubItems.Add(CStr(Now()))
-        tmp.SubItems.Add(("0:00"))
-        tmp.SubItems.Add(CStr(ProcHandle)) 'Shell Windows Process Handle
-        tmp.ImageKey = "ProcA"
+        processItem.SubItems.Add(CStr(Now()))
+        processItem.SubItems.Add(("0:00"))
+        processItem.SubItems.Add(CStr(ProcHandle)) 'Shell Windows Process Handle
+        processItem.ImageKey = "ProcA"
         ' Tag carries the process ID that the tick and the kill menu use. Item.Text holds the same
         ' ID for AppActivate.
-        tmp.Tag = CStr(ProcID)
-        tmp.EnsureVisible()
+        processItem.Tag = CStr(ProcID)
+        processItem.EnsureVisible()
     End Sub
     Private Sub InitialiseImages()
         With Me

@@ -172,7 +172,7 @@ Module modCompress
 
         Dim strDir As String
         Dim pos, startpos, endpos As Integer
-        Dim tmp As String
+        Dim entryName As String
         Dim CabContents As Object
 
         strDir = GetFileAsString(TempFile)
@@ -194,9 +194,9 @@ Module modCompress
             ' An entry runs up to the next carriage return.
             endpos = InStr(pos, strDir, vbCr, vbBinaryCompare)
 
-            tmp = Mid(strDir, startpos, endpos - startpos)
+            entryName = Mid(strDir, startpos, endpos - startpos)
 
-            tmp = LTrim(tmp)
+            entryName = LTrim(entryName)
 
             ' The array grows by one per entry; if nothing matches, CabContents stays Nothing and
             ' that is returned.
@@ -206,7 +206,7 @@ Module modCompress
                 ReDim Preserve CabContents(UBound(CabContents) + 1)
             End If
 
-            CabContents(UBound(CabContents)) = tmp
+            CabContents(UBound(CabContents)) = entryName
 
             pos = InStr(endpos + 1, strDir, CABFile & ":", vbTextCompare)
         Loop
