@@ -824,10 +824,10 @@ L0:
         TogglePanes(False)
     End Sub
 
-    Private Sub oRender_Error_Renamed(ByVal Description As String, ByVal Number As Integer, ByVal Continue_Renamed As Boolean) Handles oRender.Error
-        Dim sTmp As String
-        sTmp = GLOB.AXLentAdmin.GetLabel("DATA_RENDER_ENG", Nothing)
-        modErrorHandler.AppEventErrorHandler(Number, sTmp, Description, "", "", False)
+    Private Sub oRender_Error_Renamed(ByVal Description As String, ByVal Number As Integer, ByVal CanContinue As Boolean) Handles oRender.Error
+        Dim errorSource As String
+        errorSource = GLOB.AXLentAdmin.GetLabel("DATA_RENDER_ENG", Nothing)
+        modErrorHandler.AppEventErrorHandler(Number, errorSource, Description, "", "", False)
     End Sub
 
     Private Sub rtfSQL_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles rtfSQL.TextChanged

@@ -67,13 +67,13 @@ Friend Class frmTerminalDebug
 		
 	End Sub
 	
-	Private Sub Parent_Renamed_Error_Renamed(ByVal Name_Renamed As String, ByVal ProcListenGUID As String) Handles Parent.Error_Renamed
+	Private Sub Parent_Renamed_Error_Renamed(ByVal ErrorText As String, ByVal ProcListenGUID As String) Handles Parent.Error_Renamed
 		
 		If (ListenGUID <> ProcListenGUID) And ListenGUID <> "" Then
 			Exit Sub
 		End If
 		
-		Call modGUI.AppendToRTFBox(txtDebug, Name_Renamed, System.Drawing.Color.Red)
+		Call modGUI.AppendToRTFBox(txtDebug, ErrorText, System.Drawing.Color.Red)
 		
 	End Sub
 	
@@ -89,13 +89,13 @@ Friend Class frmTerminalDebug
 		
 	End Sub
 	
-	Private Sub Parent_Renamed_Title(ByVal Name_Renamed As String, ByVal ProcListenGUID As String) Handles Parent.Title
+	Private Sub Parent_Renamed_Title(ByVal NewTitle As String, ByVal ProcListenGUID As String) Handles Parent.Title
 		
 		If (ListenGUID <> ProcListenGUID) And ListenGUID <> "" Then
 			Exit Sub
 		End If
 		
-		Me.Text = Name_Renamed
+		Me.Text = NewTitle
 		
 	End Sub
 	
