@@ -389,7 +389,7 @@ CleanUp:
 		Dim Ini As CControl
 		Dim IniName As String
 		Dim MetaData As Object
-		Dim Field_Renamed As Short
+		Dim entryIndex As Short
 		Dim MetaName As String
 		
 		Ini = New CControl
@@ -407,18 +407,18 @@ CleanUp:
 		
 		' Any non-empty seed enters the loop.
 		MetaName = "test"
-		Field_Renamed = 0
+		entryIndex = 0
 		' INI entries are numbered from 1, and reading stops at the first empty Name, so a gap
 		' ends the list. Entry 1 gets ID 0.
 		Do While MetaName <> ""
-			MetaName = Ini("Name", Field_Renamed + 1)
+			MetaName = Ini("Name", entryIndex + 1)
 			If MetaName <> "" Then
-				ReDim Preserve MetaData(3, Field_Renamed)
-				MetaData(0, Field_Renamed) = Field_Renamed
-				MetaData(1, Field_Renamed) = MetaName
-				MetaData(2, Field_Renamed) = Ini("SVD", Field_Renamed + 1)
-				MetaData(3, Field_Renamed) = Ini("XLT", Field_Renamed + 1)
-				Field_Renamed = Field_Renamed + 1
+				ReDim Preserve MetaData(3, entryIndex)
+				MetaData(0, entryIndex) = entryIndex
+				MetaData(1, entryIndex) = MetaName
+				MetaData(2, entryIndex) = Ini("SVD", entryIndex + 1)
+				MetaData(3, entryIndex) = Ini("XLT", entryIndex + 1)
+				entryIndex = entryIndex + 1
 			End If
 		Loop 
 		

@@ -741,11 +741,11 @@ ErrProcError:
 
     End Function
 
-    Public Function UserInputBox(ByVal Caption As String, Optional ByRef Default_Renamed As String = "") As String
+    Public Function UserInputBox(ByVal Caption As String, Optional ByRef DefaultText As String = "") As String
         Dim objO As Object
         Dim vntOrig As Object
         ' The seventeenth argument is CentreOnScreen.
-        vntOrig = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, Default_Renamed, , , , , , , , True)
+        vntOrig = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, DefaultText, , , , , , , , True)
         ' Cancel returns False, not an array, so it comes back as "", the same as an empty entry.
         If IsArray(vntOrig) Then
             objO = vntOrig(LBound(vntOrig))

@@ -150,7 +150,7 @@ Module modRequest
         End If
 
     End Function
-    Public Sub CreateRequest(Name As String, ReportID As Integer, Params As String, status As eRequestStatus, Format_Renamed As CXLentRender.eSupportedOutputFormats,
+    Public Sub CreateRequest(Name As String, ReportID As Integer, Params As String, status As eRequestStatus, OutputFormat As CXLentRender.eSupportedOutputFormats,
                              SysApp As String, SysUser As String, SysMachine As String, ScheduledFor As DateTime, DeliveryMethod As Integer)
         ' Numeric and enum values are inserted unquoted, and strings are quoted with doubled
         ' quotes. ScheduledFor and Now go through CStr, so their text follows the current culture.
@@ -174,7 +174,7 @@ Module modRequest
         SQL = SQL & CStr(ReportID) & ","
         SQL = SQL & "'" & Replace(Params, "'", "''") & "',"
         SQL = SQL & CStr(status) & ", "
-        SQL = SQL & CStr(Format_Renamed) & ","
+        SQL = SQL & CStr(OutputFormat) & ","
         SQL = SQL & "'" & Replace(SysApp, "'", "''") & "',"
         SQL = SQL & "'" & Replace(SysUser, "'", "''") & "',"
         SQL = SQL & "'" & Replace(SysMachine, "'", "''") & "',"

@@ -642,16 +642,16 @@ Dim rs As ADODB.Recordset, cpUse As ADODB.CursorTypeEnum
 
     OpenWithMaximumFacilities = rs
 End Function
-Public Function DoesContainWhereClause(Join_Renamed As String) As Boolean
+Public Function DoesContainWhereClause(SQLText As String) As Boolean
 '----
 'DESC: Return True if the Expression contains a WHERE clause
 'NB getcontainerdefinition
 '----
 
-    Join_Renamed = UCase(Join_Renamed)
+    SQLText = UCase(SQLText)
     ' WHERE counts only when bounded by spaces or line breaks. ")WHERE" or a tab-separated WHERE
     ' is missed, while a WHERE inside a subquery or literal still counts.
-    DoesContainWhereClause = (InStr(Join_Renamed, " WHERE ") > 0) Or (InStr(Join_Renamed, vbNewLine & "WHERE ") > 0) Or (InStr(Join_Renamed, " WHERE" & vbNewLine) > 0) Or (InStr(Join_Renamed, vbNewLine & "WHERE" & vbNewLine) > 0)
+    DoesContainWhereClause = (InStr(SQLText, " WHERE ") > 0) Or (InStr(SQLText, vbNewLine & "WHERE ") > 0) Or (InStr(SQLText, " WHERE" & vbNewLine) > 0) Or (InStr(SQLText, vbNewLine & "WHERE" & vbNewLine) > 0)
     
 End Function
 
