@@ -644,7 +644,7 @@ EventExceptionHandler:
 
     Public Sub mnuDeleteJoin_Click(ByVal eventSender As System.Object, ByVal eventArgs As EventArgs) Handles mnuDeleteJoin.Click
         'OK, Get index of table in the array of joins !!!!
-        RemoveJoin(CInt(mcmdCurrJoinButtonIndex))
+        RemoveJoin(mcmdCurrJoinButtonIndex)
         DrawJoins()
         ShowSQL()
     End Sub
@@ -749,11 +749,11 @@ EventExceptionHandler:
                 Next lngCurrTableIndex
             End With
 
-            If VB6.PixelsToTwipsX(lvwTable(CInt(NewIndex)).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width) > VB6.PixelsToTwipsX(picERs.Width) Then
-                picERs.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lvwTable(CInt(NewIndex)).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width))
+            If VB6.PixelsToTwipsX(lvwTable(NewIndex).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width) > VB6.PixelsToTwipsX(picERs.Width) Then
+                picERs.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(lvwTable(NewIndex).Left) + VB6.PixelsToTwipsX(lvwTable(0).Width))
             End If
-            If VB6.PixelsToTwipsY(lvwTable(CInt(NewIndex)).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height) > VB6.PixelsToTwipsY(picERs.Height) Then
-                picERs.Height = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(lvwTable(CInt(NewIndex)).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height)))
+            If VB6.PixelsToTwipsY(lvwTable(NewIndex).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height) > VB6.PixelsToTwipsY(picERs.Height) Then
+                picERs.Height = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(lvwTable(NewIndex).Top) + VB6.PixelsToTwipsY(lvwTable(0).Height)))
             End If
             '****This is for hooking so as to stop tables and the moveGridlines from flickering****
             If mlngHookCount = 0 Then
@@ -762,12 +762,12 @@ EventExceptionHandler:
                 ReDim Preserve mlgCurrListViewHWND(UBound(mlgCurrListViewHWND) + 1)
             End If
             mlngHookCount = (UBound(mlgCurrListViewHWND) - 1) + 1
-            mlgCurrListViewHWND(UBound(mlgCurrListViewHWND)) = CInt(lvwTable(CInt(NewIndex)).Handle.ToInt32())
+            mlgCurrListViewHWND(UBound(mlgCurrListViewHWND)) = lvwTable(NewIndex).Handle.ToInt32()
 
-            lvwTable.Item(CInt(NewIndex)).BringToFront()
+            lvwTable.Item(NewIndex).BringToFront()
             ' Scrolling a table's list moves its field anchors, so joins are redrawn on every
             ' scroll.
-            Dim csl As ControlScrollListener = New ControlScrollListener(lvwTable(CInt(NewIndex)))
+            Dim csl As ControlScrollListener = New ControlScrollListener(lvwTable(NewIndex))
             AddHandler csl.ControlScrolled, AddressOf lvwTable_ControlScrolled
         Else
             MsgBox("There is already a table [" & TableName & "] in the join.", MsgBoxStyle.Exclamation, "Duplicate table specified")
@@ -1100,8 +1100,8 @@ EventExceptionHandler:
         Dim strLeftField As String
         Dim strRightField As String
         Dim Entry As Integer
-        Dim lngtemp As Object
-        Dim elems_Renamed() As String
+        Dim JoinTables As Object
+        Dim JoinParts() As String
         Dim lngLeftPos As Integer
         Dim lngTopPos As Integer
         Dim JoinType As CJoin.eJoinType
@@ -1110,33 +1110,33 @@ EventExceptionHandler:
         Dim lngLeftTableHeight As Integer
         Dim lngRightTableHeight As Integer
 
-        lngtemp = GetJoinTables(PersistString)
+        JoinTables = GetJoinTables(PersistString)
 
-        Call Progress(LBound(lngtemp), (UBound(lngtemp) - LBound(lngtemp)) + 2, (LBound(lngtemp)), "")
-        For Entry = LBound(lngtemp) To UBound(lngtemp)
-            status("Adding Table " & lngtemp(Entry))
-            AddTable(lngtemp(Entry))
-            Call Progress(Entry + 1, (UBound(lngtemp) - LBound(lngtemp)) + 2, (LBound(lngtemp)), "")
+        Call Progress(LBound(JoinTables), (UBound(JoinTables) - LBound(JoinTables)) + 2, (LBound(JoinTables)), "")
+        For Entry = LBound(JoinTables) To UBound(JoinTables)
+            status("Adding Table " & JoinTables(Entry))
+            AddTable(JoinTables(Entry))
+            Call Progress(Entry + 1, (UBound(JoinTables) - LBound(JoinTables)) + 2, (LBound(JoinTables)), "")
         Next Entry
         Call Progress(-1, -1, -1, "")
 
         Arr = Split(PersistString, vbCrLf)
         For Entry = LBound(Arr) To UBound(Arr)
             Call Progress(Entry, (UBound(Arr)), (LBound(Arr)), "", False)
-            elems_Renamed = Split(Arr(Entry), ":<:>:")
-            strLeftTable = elems_Renamed(LBound(elems_Renamed) + 1)
-            strLeftField = elems_Renamed(LBound(elems_Renamed) + 2)
-            strRightTable = elems_Renamed(LBound(elems_Renamed) + 3)
-            strRightField = elems_Renamed(LBound(elems_Renamed) + 4)
-            lngLeftPos = CInt(elems_Renamed(LBound(elems_Renamed) + 5))
-            lngTopPos = CInt(elems_Renamed(LBound(elems_Renamed) + 6))
-            JoinType = CInt(elems_Renamed(LBound(elems_Renamed) + 7))
+            JoinParts = Split(Arr(Entry), ":<:>:")
+            strLeftTable = JoinParts(LBound(JoinParts) + 1)
+            strLeftField = JoinParts(LBound(JoinParts) + 2)
+            strRightTable = JoinParts(LBound(JoinParts) + 3)
+            strRightField = JoinParts(LBound(JoinParts) + 4)
+            lngLeftPos = CInt(JoinParts(LBound(JoinParts) + 5))
+            lngTopPos = CInt(JoinParts(LBound(JoinParts) + 6))
+            JoinType = CInt(JoinParts(LBound(JoinParts) + 7))
             ' Fields 8 and 9 hold the right table's Left and Top, whatever the variable names say.
             ' MoveTable for strRightTable below reads them.
-            lngLeftTableLeft = elems_Renamed(LBound(elems_Renamed) + 8)
-            lngLeftTableTop = elems_Renamed(LBound(elems_Renamed) + 9)
-            lngLeftTableHeight = CInt(elems_Renamed(LBound(elems_Renamed) + 10))
-            lngRightTableHeight = CInt(elems_Renamed(LBound(elems_Renamed) + 11))
+            lngLeftTableLeft = JoinParts(LBound(JoinParts) + 8)
+            lngLeftTableTop = JoinParts(LBound(JoinParts) + 9)
+            lngLeftTableHeight = CInt(JoinParts(LBound(JoinParts) + 10))
+            lngRightTableHeight = CInt(JoinParts(LBound(JoinParts) + 11))
 
             status("Adding Table " & strLeftTable)
             MoveTable(strLeftTable, lngLeftPos, lngTopPos, lngLeftTableHeight)
@@ -1283,7 +1283,7 @@ EventExceptionHandler:
     End Sub
 
     Public Sub mnuToggleJoin_Click(ByVal eventSender As System.Object, ByVal eventArgs As EventArgs) Handles mnuToggleJoin.Click
-        ToggleJoin(CInt(mcmdCurrJoinButtonIndex))
+        ToggleJoin(mcmdCurrJoinButtonIndex)
         DrawJoins()
         ShowSQL()
     End Sub

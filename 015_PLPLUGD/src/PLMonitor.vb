@@ -46,7 +46,7 @@ Public Class PLMonitor
     Private Sub Class_Terminate_Renamed()
         On Error Resume Next
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADOR.ObjectStateEnum.adStateOpen Then rstData.Close()
         End If
         rstData = Nothing
     End Sub
@@ -187,7 +187,7 @@ Public Class PLMonitor
 
         ' The old recordset is closed before it is replaced so it is not left open.
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADOR.ObjectStateEnum.adStateOpen Then rstData.Close()
         End If
 
         rstData = New ADOR.Recordset
@@ -199,8 +199,6 @@ Public Class PLMonitor
             .Fields.Append("name", ADOR.DataTypeEnum.adVarChar, 100)
 
             .Open()
-
-            Dim strDescription As String
 
             ' The title reads the mode flag at refresh time, so a change of mode shows only after
             ' the next Refresh.
@@ -386,7 +384,6 @@ Public Class PLMonitor
     Private ReadOnly Property IEditFields() As Collection Implements IEditable.EditFields
         Get
             IEditFields = New Collection
-            Dim o As cField
             With IEditFields
 
             End With

@@ -958,8 +958,7 @@ CSErr:
         Get
             Dim UseDateTimeFmtSupport As Boolean = FeatureSupported(17)
             If UseDateTimeFmtSupport Then
-                Dim val As Object = MapNull(RawData.Fields("use_date_time_format").Value, False)
-                Return val
+                Return MapNull(RawData.Fields("use_date_time_format").Value, False)
 
             Else
                 Return False
@@ -1666,10 +1665,10 @@ ErrHandler:
     ''' "DSN=x;PWD=secret;UID=u" becomes "DSN=x;PWD=*******;UID=u".
     ''' </summary>
     Public Sub ConnectionProperties()
-        Dim obj As Object, rst As ADODB.Recordset
+        Dim oConnectionExt As Object, rst As ADODB.Recordset
         Dim i As Integer, Prefix As String, Sfx As String
-        obj = CreateObject("PLPLUGA.PLConnectionExt")
-        rst = obj.ConnectionProps(ConnectionString)
+        oConnectionExt = CreateObject("PLPLUGA.PLConnectionExt")
+        rst = oConnectionExt.ConnectionProps(ConnectionString)
         rst.Sort = "name"
         With rst
             .Find("Name = 'Extended Properties'")

@@ -53,7 +53,7 @@ Module modCompress
             Uncompress = False
             ' Failure raises vbObjectError with the full command line in the description, so
             ' callers see True or an error, never a returned False.
-            Err.Raise(-2147221504, "EXPAND", ExitCodeDescription)
+            Err.Raise(vbObjectError, "EXPAND", ExitCodeDescription)
         Else
             Uncompress = True
         End If
@@ -71,7 +71,7 @@ Module modCompress
 
 
         If Not DoesFileExist(CompressEXE, False) Then _
-            Err.Raise(-2147221504, "Compress", "The file [" & CompressEXE & "] does not exist.")
+            Err.Raise(vbObjectError, "Compress", "The file [" & CompressEXE & "] does not exist.")
 
         'CommandLine
         Dim CMDLine As String
@@ -124,7 +124,7 @@ Module modCompress
             ExitCodeDescription = IIf(CABMethod, "CabArc.exe", "Compress.exe") & " Error: " & ExitCodeDescription & vbCrLf &
                                   "  The command specified was " & CMDLine
             Compress = False
-            Err.Raise(-2147221504, "COMPRESS", ExitCodeDescription)
+            Err.Raise(vbObjectError, "COMPRESS", ExitCodeDescription)
 
         Else
             Compress = True
@@ -166,13 +166,13 @@ Module modCompress
             ' Expand.exe handle th code
             ExitCodeDescription = "Expand.exe Error: " & ExitCodeDescription & vbCrLf & "  The command specified was " &
                                   CMDLine
-            Err.Raise(-2147221504, "EXPAND", ExitCodeDescription)
+            Err.Raise(vbObjectError, "EXPAND", ExitCodeDescription)
         End If
 
 
         Dim strDir As String
         Dim pos, startpos, endpos As Integer
-        Dim tmp As String
+        Dim entryName As String
         Dim CabContents As Object
 
         strDir = GetFileAsString(TempFile)
@@ -194,9 +194,9 @@ Module modCompress
             ' An entry runs up to the next carriage return.
             endpos = InStr(pos, strDir, vbCr, vbBinaryCompare)
 
-            tmp = Mid(strDir, startpos, endpos - startpos)
+            entryName = Mid(strDir, startpos, endpos - startpos)
 
-            tmp = LTrim(tmp)
+            entryName = LTrim(entryName)
 
             ' The array grows by one per entry; if nothing matches, CabContents stays Nothing and
             ' that is returned.
@@ -206,7 +206,7 @@ Module modCompress
                 ReDim Preserve CabContents(UBound(CabContents) + 1)
             End If
 
-            CabContents(UBound(CabContents)) = tmp
+            CabContents(UBound(CabContents)) = entryName
 
             pos = InStr(endpos + 1, strDir, CABFile & ":", vbTextCompare)
         Loop

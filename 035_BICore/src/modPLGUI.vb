@@ -422,15 +422,15 @@ Module modPLGUI
                 'Instantiate rs based on sql string and connection string passed in SelFrom.  i.esss.
                 Dim oListBox As CheckedListBox
                 oListBox = objPickerForm.List
-                For Each obj As [Object] In oListBox.CheckedItems
+                For Each checkedEntry As [Object] In oListBox.CheckedItems
 
                     Dim item As KeyValuePair(Of Object, Object)
                     ' A Nothing entry becomes an empty KeyValuePair, so its Key and Value come
                     ' back as Nothing.
-                    If obj Is Nothing Then
+                    If checkedEntry Is Nothing Then
                         item = New KeyValuePair(Of Object, Object)()
                     Else
-                        item = CType(obj, KeyValuePair(Of Object, Object))
+                        item = CType(checkedEntry, KeyValuePair(Of Object, Object))
                     End If
 
                     ' The result array starts at index 0 and grows by one per checked entry.
@@ -741,11 +741,11 @@ ErrProcError:
 
     End Function
 
-    Public Function UserInputBox(ByVal Caption As String, Optional ByRef Default_Renamed As String = "") As String
+    Public Function UserInputBox(ByVal Caption As String, Optional ByRef DefaultText As String = "") As String
         Dim objO As Object
         Dim vntOrig As Object
         ' The seventeenth argument is CentreOnScreen.
-        vntOrig = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, Default_Renamed, , , , , , , , True)
+        vntOrig = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, DefaultText, , , , , , , , True)
         ' Cancel returns False, not an array, so it comes back as "", the same as an empty entry.
         If IsArray(vntOrig) Then
             objO = vntOrig(LBound(vntOrig))

@@ -413,7 +413,7 @@ End Function
 Function GetContainerDescription(ByRef Data As ADODB.Recordset, SQLStandardID As Integer, ContainerType As CXLentContainer.eContainerTypes, Optional ContainerName As String = "") As ADODB.Recordset
     ' Negative container types are rejected before any work is done.
     If ContainerType < 0 Then
-        Err.Raise(-2147221504, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
+        Err.Raise(vbObjectError, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
     End If
     Dim Result As ADODB.Recordset, objField As ADODB.Field, strFieldSource As String, idx As Integer
     
@@ -642,16 +642,16 @@ Dim rs As ADODB.Recordset, cpUse As ADODB.CursorTypeEnum
 
     OpenWithMaximumFacilities = rs
 End Function
-Public Function DoesContainWhereClause(Join_Renamed As String) As Boolean
+Public Function DoesContainWhereClause(SQLText As String) As Boolean
 '----
 'DESC: Return True if the Expression contains a WHERE clause
 'NB getcontainerdefinition
 '----
 
-    Join_Renamed = UCase(Join_Renamed)
+    SQLText = UCase(SQLText)
     ' WHERE counts only when bounded by spaces or line breaks. ")WHERE" or a tab-separated WHERE
     ' is missed, while a WHERE inside a subquery or literal still counts.
-    DoesContainWhereClause = (InStr(Join_Renamed, " WHERE ") > 0) Or (InStr(Join_Renamed, vbNewLine & "WHERE ") > 0) Or (InStr(Join_Renamed, " WHERE" & vbNewLine) > 0) Or (InStr(Join_Renamed, vbNewLine & "WHERE" & vbNewLine) > 0)
+    DoesContainWhereClause = (InStr(SQLText, " WHERE ") > 0) Or (InStr(SQLText, vbNewLine & "WHERE ") > 0) Or (InStr(SQLText, " WHERE" & vbNewLine) > 0) Or (InStr(SQLText, vbNewLine & "WHERE" & vbNewLine) > 0)
     
 End Function
 

@@ -29,19 +29,19 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 // Worker database type 113 is the only value that passes false as the executer's
                 // second constructor argument. Every other type passes true.
                 if (WorkerDBTypeID == 113L)
                 {
-                    argseXX = new object[] { ConnectionString, false };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    argseXX = new object[] { ConnectionString, true };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 // All properties are set before Execute so the executer runs with this call's
@@ -53,8 +53,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "NumberOfLeftJoinsSupported", new object[] { NumberOfLeftJoinsSupported }, null, null);
                 // SQL is passed by reference with copy-back requested, but the local array is
                 // discarded, so the caller never sees any change to it.
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
@@ -65,7 +64,7 @@ namespace BRARARIO.NET4.COM
                     // Late-bound calls wrap the engine's exception in a TargetInvocationException,
                     // so the inner exception is rethrown to show the engine's own error. Only one
                     // level is unwrapped, and the rethrow resets the stack trace.
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -82,17 +81,17 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 if (WorkerDBTypeID == 113L)
                 {
-                    argseXX = new object[] { ConnectionString, false };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    argseXX = new object[] { ConnectionString, true };
-                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
@@ -100,8 +99,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "KeepWorkerDBAlive", new object[] { KeepWorkerDBAlive }, null, null);
                 NewLateBinding.LateSet(objExec, null, "ODBCStyleJoin", new object[] { ODBCJoinStyle }, null, null);
                 NewLateBinding.LateSet(objExec, null, "NumberOfLeftJoinsSupported", new object[] { NumberOfLeftJoinsSupported }, null, null);
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
@@ -109,7 +107,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -127,23 +125,17 @@ namespace BRARARIO.NET4.COM
         {
             try
             {
-                object[] argseXX = default;
+                object[] constructorArgs = default;
 
                 if (WorkerDBTypeID == 113L)
                 {
-                    {
-                        var withBlock = mobjParent;
-                        argseXX = new object[] { ConnectionString, false };
-                        objExec = withBlock.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
-                    }
+                    constructorArgs = new object[] { ConnectionString, false };
+                    objExec = mobjParent.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
                 else
                 {
-                    {
-                        var withBlock = mobjParent;
-                        argseXX = new object[] { ConnectionString, true };
-                        objExec = withBlock.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
-                    }
+                    constructorArgs = new object[] { ConnectionString, true };
+                    objExec = mobjParent.GetObject(mstrPath + "ALVIPSQL.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 }
 
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
@@ -156,8 +148,7 @@ namespace BRARARIO.NET4.COM
                 NewLateBinding.LateSet(objExec, null, "UseEncryption", new object[] { UseEncryption }, null, null);
                 NewLateBinding.LateSet(objExec, null, "EncryptionKey", new object[] { EncryptionKey }, null, null);
                 NewLateBinding.LateSet(objExec, null, "VIPCompanyNumber", new object[] { CompanyNumber }, null, null);
-                object ExecuteRet = NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
-                return ExecuteRet;
+                return NewLateBinding.LateGet(objExec, null, "Execute", new object[] { SQL }, null, null, new bool[] { true });
             }
             catch (Exception exception)
             {
@@ -165,7 +156,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -181,8 +172,8 @@ namespace BRARARIO.NET4.COM
             {
                 // An empty connection string with false is enough here, because this executer is
                 // used only to read table names from APIDefinition.
-                object[] argseXX = new object[] { "", false };
-                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                object[] constructorArgs = new object[] { "", false };
+                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
                 // The result must be a string array, or the cast throws.
                 string[] TableNames = (string[])NewLateBinding.LateGet(objExec, null, "GetTableNames", new object[] { APIDefinition }, null, null, new bool[] { true });
@@ -195,7 +186,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;
@@ -210,8 +201,8 @@ namespace BRARARIO.NET4.COM
             {
                 // As in GetTableNames, no connection is given because this executer only writes a
                 // definition file.
-                object[] argseXX = new object[] { "", false };
-                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", argseXX);
+                object[] constructorArgs = new object[] { "", false };
+                objExec = mobjParent.GetObject(mstrPath + "ALUNISQLREST.dll", "SQL_Planner.SQL_Execution.SQLExecuter", constructorArgs);
                 NewLateBinding.LateSet(objExec, null, "Interactive", new object[] { true }, null, null);
                 object[] args = new object[] { filename, name, sql, dataServiceDescriberUri, excelWorkbookTemplate };
                 // Copy-back is requested for all five arguments, but the values written back into
@@ -226,7 +217,7 @@ namespace BRARARIO.NET4.COM
                 {
                     var ex = exception;
                     Exception ExToThrow = new Exception();
-                    if ((object)ex.InnerException != null)
+                    if (ex.InnerException != null)
                         ExToThrow = ex.InnerException;
                     else
                         ExToThrow = ex;

@@ -18,7 +18,7 @@ Friend Class frmDriller
     End Sub
 
     Private Sub cmdConfigure_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdConfigure.Click
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Dim frmC As frmConfigure
         Dim itm As System.Windows.Forms.ListViewItem
@@ -50,7 +50,7 @@ Friend Class frmDriller
         End If
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
     End Sub
@@ -97,7 +97,7 @@ Err_Renamed:
 
     Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOk.Click
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Hide()
         System.Windows.Forms.Application.DoEvents()
@@ -124,7 +124,7 @@ Err_Renamed:
         Me.Hide()
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
 
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
         TheBook = Nothing
@@ -281,7 +281,7 @@ Err_Renamed:
         Dim objSheet As Excel.Worksheet
         Dim intCurrSelectedRow As Integer
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         Dim sTag As String
         If Item IsNot Nothing Then
@@ -301,7 +301,7 @@ Err_Renamed:
                         lstParams.Items.Clear()
                         lblSelectedRow.Text = GRES.MISSING_SHEET
                         lblRow.Text = ""
-                        GoTo Exit_Renamed
+                        GoTo ExitHandler
                     End If
                 End If
                 Arr = Split(sTag, ";")
@@ -342,11 +342,11 @@ Err_Renamed:
             End If
         End If
 
-Exit_Renamed:
+ExitHandler:
 
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
 
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
@@ -368,7 +368,7 @@ Err_Renamed:
         Dim frmC As frmConfigure
         Dim strServer As String
 
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrorHandler
 
         frmC = New frmConfigure
 
@@ -409,7 +409,7 @@ Err_Renamed:
         Call lstDrill_ItemClick(itmHit)
         Exit Sub
 
-Err_Renamed:
+ErrorHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Report Tools Add-in")
 
     End Sub
@@ -513,9 +513,9 @@ Err_Renamed:
             ' Make the list view wider
             DrillColWidthMult = 2.0#
             ParamsColWidthMult = 1.5#
-            intDrillWidthInc = CInt((VB6.PixelsToTwipsX(CInt(lstDrill.Width))) * (DrillColWidthMult - 1))
-            lstDrill.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(CInt(lstDrill.Width))) * (DrillColWidthMult)))
-            lstParams.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(lstParams.Left)) + intDrillWidthInc)))
+            intDrillWidthInc = CInt((VB6.PixelsToTwipsX(lstDrill.Width)) * (DrillColWidthMult - 1))
+            lstDrill.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(lstDrill.Width)) * (DrillColWidthMult)))
+            lstParams.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(lstParams.Left) + intDrillWidthInc)))
 
             ' Add space for the extra column
             ' Set the width of the columns
@@ -526,18 +526,18 @@ Err_Renamed:
             lstDrill.Columns.Item(4).Width = CInt(VB6.TwipsToPixelsX(CInt(1000.063)))
             lstDrill.Columns.Item(5).Width = CInt(VB6.TwipsToPixelsX(CInt(1289.764)))
 
-            intExtraWidth = CInt(intDrillWidthInc + (ParamsColWidthMult - 1) * VB6.PixelsToTwipsX(CInt(lstParams.Width)))
-            Me.Width = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(CInt(Me.Width))) + intExtraWidth))
-            Me.Left = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(CInt(Me.Left))) - intExtraWidth / 2))
-            lstParams.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(CInt(lstParams.Width))) * ParamsColWidthMult))
+            intExtraWidth = CInt(intDrillWidthInc + (ParamsColWidthMult - 1) * VB6.PixelsToTwipsX(lstParams.Width))
+            Me.Width = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(Me.Width)) + intExtraWidth))
+            Me.Left = CInt(VB6.TwipsToPixelsX(CDbl(VB6.PixelsToTwipsX(Me.Left)) - intExtraWidth / 2))
+            lstParams.Width = CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(lstParams.Width)) * ParamsColWidthMult))
             lstParams.Columns.Item(0).Width = CInt(VB6.TwipsToPixelsX(CInt(1000.063)))
             lstParams.Columns.Item(1).Width = CInt(VB6.TwipsToPixelsX(CInt(2640.189)))
 
-            cmdAdd.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdAdd.Left)) + intExtraWidth)))
-            cmdCancel.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdCancel.Left)) + intExtraWidth)))
-            cmdConfigure.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdConfigure.Left)) + intExtraWidth)))
-            cmdDelete.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdDelete.Left)) + intExtraWidth)))
-            cmdOk.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(CInt(cmdOk.Left)) + intExtraWidth)))
+            cmdAdd.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdAdd.Left) + intExtraWidth)))
+            cmdCancel.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdCancel.Left) + intExtraWidth)))
+            cmdConfigure.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdConfigure.Left) + intExtraWidth)))
+            cmdDelete.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdDelete.Left) + intExtraWidth)))
+            cmdOk.Left = CInt(VB6.TwipsToPixelsX(CInt(VB6.PixelsToTwipsX(cmdOk.Left) + intExtraWidth)))
 
         End If
     End Sub
