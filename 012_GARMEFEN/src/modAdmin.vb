@@ -260,7 +260,7 @@ Failed:
         If Err.Number = 429 Then
             Return False
         Else
-            Err.Raise(-2147221504, "IsComponentRegistered", "Unexpected Error trying to check library registration.")
+            Err.Raise(vbObjectError, "IsComponentRegistered", "Unexpected Error trying to check library registration.")
         End If
     End Function
 

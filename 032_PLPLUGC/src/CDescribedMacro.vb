@@ -555,7 +555,7 @@ Public Class CDescribedMacro
             ' vbObjectError with a readable message.
             Case 429
                 On Error GoTo 0
-                Err.Raise(-2147221504, Description:="The specified Add-In [" & DLLName & "] does not exist or support the required Evdavia Add-Ins interface.")
+                Err.Raise(vbObjectError, Description:="The specified Add-In [" & DLLName & "] does not exist or support the required Evdavia Add-Ins interface.")
             ' Any other failure is passed on through PushError and PopError.
             Case Else
                 Call PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext))
@@ -571,7 +571,7 @@ Public Class CDescribedMacro
             ' Error 438 means the object lacks List or ListDescs.
             Case 438
                 On Error GoTo 0
-                Err.Raise(-2147221504, Description:="The specified Add-In [" & DLLName & "] does not support the required Evdavia Add-Ins interface.")
+                Err.Raise(vbObjectError, Description:="The specified Add-In [" & DLLName & "] does not support the required Evdavia Add-Ins interface.")
             Case Else
                 Call PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext))
                 On Error GoTo 0
@@ -620,7 +620,7 @@ Public Class CDescribedMacro
                 On Error GoTo 0
             Case 429
                 On Error GoTo 0
-                Err.Raise(-2147221504, Description:="The specified Add-In [" & PlugInCLSID & "] does not exist or is not correctly registered.")
+                Err.Raise(vbObjectError, Description:="The specified Add-In [" & PlugInCLSID & "] does not exist or is not correctly registered.")
             Case Else
                 Call PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext))
                 On Error GoTo 0
@@ -635,7 +635,7 @@ Public Class CDescribedMacro
                 On Error GoTo 0
             Case 438
                 On Error GoTo 0
-                Err.Raise(-2147221504, Description:="The specified Add-In [" & PlugInCLSID & "] does not support the required Evdavia Add-Ins interface.")
+                Err.Raise(vbObjectError, Description:="The specified Add-In [" & PlugInCLSID & "] does not support the required Evdavia Add-Ins interface.")
             Case Else
                 Call PushError(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext))
                 On Error GoTo 0
@@ -742,7 +742,7 @@ TypeError:
             IsPropertyGetSupported = False
             Err.Clear()
         Else
-            Err.Raise(-2147221504, "IsPropertyGetSupported", "Unexpected Error trying to check for the existence of object property.")
+            Err.Raise(vbObjectError, "IsPropertyGetSupported", "Unexpected Error trying to check for the existence of object property.")
         End If
     End Function
 End Class

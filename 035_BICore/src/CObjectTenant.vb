@@ -41,7 +41,7 @@ Friend Class CObjectTenant
 
             ' Raises before any tenant table is queried when the metabase has no tenancy support.
             Case Not FeatureSupported(eFeatureIDs.efTenancy)
-                Err.Raise(-2147221504, "CObjectTenant", "Metabase requires update to use tenanting")
+                Err.Raise(vbObjectError, "CObjectTenant", "Metabase requires update to use tenanting")
 
         End Select
 

@@ -1169,7 +1169,7 @@ PLLIB.IDisplay, PLLIB.IPasteInto, PLLIB.ICustomMethods, PLLIB.ISignalUI, PLLIB.I
                 ImportReport()
 
             Case Else
-                Err.Raise(-2147221504, "", "Unsupported method " & Name & " was called.")
+                Err.Raise(vbObjectError, "", "Unsupported method " & Name & " was called.")
         End Select
     End Sub
 

@@ -103,8 +103,7 @@ Partial Friend Class CXLentRender
 
         If Err.Number <> 0 And ThrowErrorOnFail Then
           On Error GoTo 0
-          ' -2147221504 is vbObjectError, the base for application-defined COM errors.
-          Err.Raise(-2147221504, "CXLentRender", "Error trying to set the Excel Property : " & Me.marrExcelPropNames(lngLoop) & " to : " & Me.marrOriginalExcelPropValues(lngLoop))
+          Err.Raise(vbObjectError, "CXLentRender", "Error trying to set the Excel Property : " & Me.marrExcelPropNames(lngLoop) & " to : " & Me.marrOriginalExcelPropValues(lngLoop))
         End If
         On Error GoTo 0
       Next lngLoop
@@ -201,7 +200,7 @@ Partial Friend Class CXLentRender
 
         If Err.Number <> 0 And ThrowErrorOnFail Then
           On Error GoTo 0
-          Err.Raise(-2147221504, "CXLentRender", "Error trying to set the WorkBook Property : " & Me.marrWorkBookPropNames(lngLoop) & " to : " & Me.marrOriginalWorkBookPropValues(lngLoop))
+          Err.Raise(vbObjectError, "CXLentRender", "Error trying to set the WorkBook Property : " & Me.marrWorkBookPropNames(lngLoop) & " to : " & Me.marrOriginalWorkBookPropValues(lngLoop))
         End If
         On Error GoTo 0
       Next lngLoop

@@ -396,7 +396,7 @@ Friend Class CXLentSchema
         ElseIf meSchemaType = eSchemaType.eField Then
             '   920a addition - Get RESTAPI to override it...
 
-            If ContainerType < 0 Then If ContainerType < 0 Then Err.Raise(-2147221504, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
+            If ContainerType < 0 Then If ContainerType < 0 Then Err.Raise(vbObjectError, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
             ' A negative ContainerType raises above before any fields are fetched.
             blnIsUsed = True
 
@@ -430,7 +430,7 @@ Friend Class CXLentSchema
         Else
 
             ' Any schema type not handled above raises here, leaving rstData closed or empty.
-            Err.Raise(-2147221504, "CXLentSchema", "Invalid Schema Type specified.")
+            Err.Raise(vbObjectError, "CXLentSchema", "Invalid Schema Type specified.")
 
         End If
 

@@ -197,7 +197,7 @@ Select_Results:
         ' Any nonzero code converts to True.
         If lngErrFrom1& Then
 
-            Err.Raise(-2147221504, "GetUNCPath", strErrText)
+            Err.Raise(vbObjectError, "GetUNCPath", strErrText)
             Exit Function
 
         Else

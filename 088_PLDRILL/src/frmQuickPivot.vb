@@ -400,7 +400,7 @@ Friend Class frmQuickPivot
 ErrHand:
         Me.Cursor = oCurr
         Me.Enabled = True
-        MsgBox(Err.Description, IIf(Err.Number = (-2147221504), MsgBoxStyle.Information, MsgBoxStyle.Exclamation), "Error Occurred")
+        MsgBox(Err.Description, IIf(Err.Number = vbObjectError, MsgBoxStyle.Information, MsgBoxStyle.Exclamation), "Error Occurred")
     End Sub
 
     Private Sub cmdQuickLayout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdQuickLayout.Click
@@ -522,7 +522,7 @@ ErrHand:
 ErrHand:
         Me.Cursor = oCurr
         Me.Enabled = True
-        MsgBox(Err.Description, IIf(Err.Number = (-2147221504), MsgBoxStyle.Information, MsgBoxStyle.Exclamation), "Error Occurred")
+        MsgBox(Err.Description, IIf(Err.Number = vbObjectError, MsgBoxStyle.Information, MsgBoxStyle.Exclamation), "Error Occurred")
     End Sub
 
     Private Sub cmdRemoveCol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRemoveCol.Click
@@ -730,12 +730,12 @@ ErrHand:
         If cboSourceSheet.SelectedIndex < 0 Then
         End If
         If lstColTarget.Item(3).Items.Count <= 0 Then
-            Err.Raise(-2147221504, , "No Data Fields Selected.")
+            Err.Raise(vbObjectError, , "No Data Fields Selected.")
         End If
         ' A string compares less than or equal to "" only when it is empty, so this is a blank
         ' test after trimming.
         If Trim(cboRange.Text) <= "" Then
-            Err.Raise(-2147221504, , "No Source Data Range Selected.")
+            Err.Raise(vbObjectError, , "No Source Data Range Selected.")
         End If
     End Sub
 

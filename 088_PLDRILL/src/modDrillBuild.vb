@@ -446,7 +446,7 @@ Module modDrillBuild
 LinkBookToReport_Error:
         If Err.Number = -2147220997 Then Exit Sub
 
-        Err.Raise(-2147221504, "LinkBook", Err.Description)
+        Err.Raise(vbObjectError, "LinkBook", Err.Description)
     End Sub
 
     Public Sub AboutEvdavia()

@@ -436,7 +436,7 @@ Else
 DoesNameExist = False
 If ThrowError = True Then
 On Error GoTo 0
-Err.Raise(-2147221504, "", "The named range [" & Name & "] already exists.")
+Err.Raise(vbObjectError, "", "The named range [" & Name & "] already exists.")
 End If
 End If
 End Function
@@ -454,7 +454,7 @@ Else
 DoesRangeExist = False
 If ThrowError = True Then
 On Error GoTo 0
-Err.Raise(-2147221504, "", "The range [" & Name & "] does not exist.")
+Err.Raise(vbObjectError, "", "The range [" & Name & "] does not exist.")
 End If
 End If
 End Function
@@ -1085,7 +1085,7 @@ Dim sErrDesc As String = Err.Description
 TheBook.Application.DisplayAlerts = BkDisp
 Err.Clear()
 On Error GoTo 0
-Err.Raise(-2147221504, , "Error attempting to delete sheet " & SheetName & ". Error returned was " & vbCrLf & vbCrLf & sErrDesc)
+Err.Raise(vbObjectError, , "Error attempting to delete sheet " & SheetName & ". Error returned was " & vbCrLf & vbCrLf & sErrDesc)
 End Sub
 ''' <summary>
 ''' A sheet can be selected only in the active workbook, so its workbook is activated first when

@@ -996,8 +996,7 @@ Partial Public Class Custom
             DoesNameExist = False
             If ThrowError Then
                 On Error GoTo 0
-                ' -2147221504 is vbObjectError, the base for user-defined error numbers.
-                Err.Raise(-2147221504, , String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM_DOESNAMEEXIST_RANGE_ALREADY_EXISTS", "The named range [{0}] already exists."), Name))
+                Err.Raise(vbObjectError, , String.Format(LangResource.GetResValue("EXCELGENIEEVDAVIAADDIN_CUSTOM_DOESNAMEEXIST_RANGE_ALREADY_EXISTS", "The named range [{0}] already exists."), Name))
             End If
         End If
 
