@@ -17,7 +17,7 @@ Private mlngExplorerLevel As Integer 'UPGRADE_NOTE: Level was upgraded to mlngEx
 		'Tidy up any objects being held from previous spawnings
 		If Not rstData Is Nothing Then
 			' State 1 means open. Closing a recordset that is not open would raise an error.
-			If rstData.State = 1 Then rstData.Close()
+			If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then rstData.Close()
 		End If
         rstData = Nothing
 	End Sub
@@ -166,7 +166,7 @@ Private mlngExplorerLevel As Integer 'UPGRADE_NOTE: Level was upgraded to mlngEx
 		End If
 		If Not rstData Is Nothing Then
 			' Close the previous recordset before replacing it so it is not left open.
-			If rstData.State = 1 Then rstData.Close()
+			If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then rstData.Close()
 		End If
 		'Instantiate the list of members
 		strSQL = "SELECT co.* " & vbNewLine & "FROM company co" & vbNewLine

@@ -39,7 +39,7 @@ Class CXLentPickEntry
            ' Errors are ignored so that teardown still completes when the slot was never opened.
            On Error Resume Next
 		If Not rstData(Parent.ID) Is Nothing Then
-			If rstData(Parent.ID).State = 1 Then rstData(Parent.ID).Close()
+			If rstData(Parent.ID).State = ADODB.ObjectStateEnum.adStateOpen Then rstData(Parent.ID).Close()
 		End If				
 		rstData(Parent.ID) = Nothing
 	End Sub

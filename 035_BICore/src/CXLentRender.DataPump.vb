@@ -273,7 +273,7 @@ Partial Friend Class CXLentRender
             RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_RECORDS_UPDATED", New Object() {nTotalUpdated}))
             On Error Resume Next 'this has to be here because for some reason it takes exception to closing a Recordset
             RaiseEvent ETLStatus(GLOB.AXLentAdmin.GetLabel("STAT_ETL_CLOSING_TARGET"))
-            If targetData.State = 1 Then targetData.Close()
+            If targetData.State = ADODB.ObjectStateEnum.adStateOpen Then targetData.Close()
             targetData = Nothing
 
         End If
@@ -311,7 +311,7 @@ goHandler:
     Private Sub ReleasePumpTarget(ByRef TargetData As ADODB.Recordset, ByRef DataFetched As CData)
         On Error Resume Next
         If TargetData IsNot Nothing Then
-            If TargetData.State = 1 Then TargetData.Close()
+            If TargetData.State = ADODB.ObjectStateEnum.adStateOpen Then TargetData.Close()
         End If
         If DataFetched IsNot Nothing Then DataFetched.DisConnect()
     End Sub
@@ -424,7 +424,7 @@ goHandler:
             End With
 
             ' State 1 means the recordset is open. A table that failed to open is not closed.
-            If Source.State = 1 Then Source.Close()
+            If Source.State = ADODB.ObjectStateEnum.adStateOpen Then Source.Close()
             Source = Nothing
             Dim endTime As Date
             endTime = Now

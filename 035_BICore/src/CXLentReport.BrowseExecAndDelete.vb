@@ -32,7 +32,7 @@ Partial Friend Class CXLentReport
 
         ' An open recordset is closed before it is replaced. State 1 is adStateOpen.
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rstData.Close()
             End If
         End If

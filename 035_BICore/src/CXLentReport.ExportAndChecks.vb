@@ -285,7 +285,7 @@ L0:
     Public Sub Deallocate()
 
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then rstData.Close()
             rstData = Nothing
         End If
         moParent = Nothing

@@ -289,7 +289,7 @@ Friend Class CXLentSchema
 
         If (Not rstData Is Nothing) Then
             ' A State of 1 means the recordset is open. Only an open recordset is closed.
-            If rstData.State = 1 Then
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rstData.Close()
             End If
         End If
@@ -348,7 +348,7 @@ Friend Class CXLentSchema
         ' The previous recordset is closed before it is replaced, so a repeated Refresh leaves
         ' no open recordset behind.
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rstData.Close()
             End If
         End If

@@ -171,7 +171,7 @@ Friend Class frmSQLDebug
                 ' Cleanup errors are ignored so they cannot replace the saved description. The
                 ' error is then re-raised with that text, which L1 shows.
                 On Error Resume Next
-                If oRS.State = 1 Then oRS.Close()
+                If oRS.State = ADODB.ObjectStateEnum.adStateOpen Then oRS.Close()
                 oRS = Nothing
                 moExec = Nothing
                 stsInfo.Items("ROWS").Text = ""
@@ -189,7 +189,7 @@ Friend Class frmSQLDebug
                     End If
                     ' From here to Exit Sub, later errors are ignored rather than reported.
                     On Error Resume Next
-                    If oRS.State = 1 Then oRS.Close()
+                    If oRS.State = ADODB.ObjectStateEnum.adStateOpen Then oRS.Close()
                     oRS = Nothing
                     moExec = Nothing
                     If Not ShowResults Then

@@ -284,7 +284,7 @@ Module modMetaData
 HandleError:
 
         If (Not rstData Is Nothing) Then
-            If (rstData.State = 1) Then
+            If (rstData.State = ADODB.ObjectStateEnum.adStateOpen) Then
                 rstData.MoveFirst()
             End If
         End If

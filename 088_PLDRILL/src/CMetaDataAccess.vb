@@ -106,7 +106,7 @@ Class CMetaDataAccess
     ''' </summary>
     Private Sub Class_Terminate_Renamed()
         If Not (Connection Is Nothing) Then
-            If Connection.State = 1 Then
+            If Connection.State = ADODB.ObjectStateEnum.adStateOpen Then
                 Connection.Close()
                 Connection = Nothing
             End If

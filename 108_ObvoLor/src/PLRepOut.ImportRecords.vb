@@ -215,7 +215,7 @@ Partial Public Class PLRepOut
 		Else
 			mblnNewContainerCreated = False
 		End If
-		If rstContainer.State = 1 Then
+		If rstContainer.State = ADOR.ObjectStateEnum.adStateOpen Then
 			rstContainer.Close()
 		End If
 		rstContainer = Nothing
