@@ -188,6 +188,6 @@ GetKeyError: ' Cleanup After An Error Has Occured...
 ErrorHandler:
         ' The failed statement is retried only when the handler returns 4. Otherwise the text
         ' stays as before.
-        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = 4 Then Resume
+        If AppEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), False) = MsgBoxResult.Retry Then Resume
     End Sub
 End Class

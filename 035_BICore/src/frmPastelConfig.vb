@@ -19,7 +19,7 @@ Friend Class frmPastelConfig
         Dim bChecked As Boolean
 
         ' Only Checked (1) counts. Indeterminate is treated as unchecked.
-        bChecked = (chkPervasiveServer.CheckState = 1)
+        bChecked = (chkPervasiveServer.CheckState = CheckState.Checked)
 
         With txtxPVSServer
             ' When unchecked the server box is cleared, and cmdOk_Click passes an empty server
@@ -57,7 +57,7 @@ Friend Class frmPastelConfig
     End Sub
 
     Private Sub chkShowDetails_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkShowDetails.CheckStateChanged
-        If chkShowDetails.CheckState = 1 Then
+        If chkShowDetails.CheckState = CheckState.Checked Then
             'Show details
             Me.Height = VB6.TwipsToPixelsY(FORM_HEIGHT_LARGE)
         Else
@@ -118,7 +118,7 @@ cmdDDFFilePath_ERROR:
         On Error Resume Next
         ' fraPastel.Tag holds the database name set in Load. The server name is sent only in
         ' client/server mode.
-        Call CreatePVDBNameForDATPAth(fraPastel.Tag, IIf(chkPervasiveServer.CheckState = 1, txtxPVSServer.Text, ""), txtDDFPath.Text, txtOpenDATPath.Text, txtUSer.Text, txtPswd.Text, False)
+        Call CreatePVDBNameForDATPAth(fraPastel.Tag, IIf(chkPervasiveServer.CheckState = CheckState.Checked, txtxPVSServer.Text, ""), txtDDFPath.Text, txtOpenDATPath.Text, txtUSer.Text, txtPswd.Text, False)
 
         If Err.Number <> 0 Then
 

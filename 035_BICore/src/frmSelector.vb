@@ -39,7 +39,7 @@ Friend Class frmSelector
 ErrHandler: 
 		ShowReady(Me)
 		' When the handler returns 4, Resume reruns the line that raised the error.
-		If CommonEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), True) = 4 Then
+		If CommonEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), True) = MsgBoxResult.Retry Then
 			Resume
 			ShowBusy(Me)
 		End If
@@ -74,7 +74,7 @@ ErrHandler:
 
 ErrHandler: 
 		ShowReady(Me)
-		If CommonEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), True) = 4 Then
+		If CommonEventErrorHandler(Err.Number, Err.Source, Err.Description, Err.HelpFile, CStr(Err.HelpContext), True) = MsgBoxResult.Retry Then
 			Resume
 			ShowBusy(Me)
 		End If
