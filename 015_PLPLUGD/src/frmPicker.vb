@@ -492,7 +492,7 @@ Friend Class frmPicker
         End If
     End Sub
 
-    Private Sub BuildDays(Optional ByVal Year_Renamed As Integer = 2000, Optional ByVal Month_Renamed As String = "January")
+    Private Sub BuildDays(Optional ByVal TheYear As Integer = 2000, Optional ByVal TheMonth As String = "January")
         Dim lblX As System.Windows.Forms.Label
         Dim intX As Integer
         Dim intY As Integer
@@ -512,7 +512,7 @@ Friend Class frmPicker
         lngColourB = &H80000005
 
         '// Get the last number of days in the month
-        intMaxDay = MonthUpperDay(CStr(Year_Renamed), Month_Renamed)
+        intMaxDay = MonthUpperDay(CStr(TheYear), TheMonth)
 
         intHPos = VB6.PixelsToTwipsX(Me.lblDay(0).Left)
         intVPos = VB6.PixelsToTwipsY(Me.lblDay(0).Top)
@@ -521,7 +521,7 @@ Friend Class frmPicker
 
         '// Work out which column to begin at
         '// if the first day is not a Sunday
-        intY = GetFirstMonthDay(Year_Renamed, Month_Renamed) - 1
+        intY = GetFirstMonthDay(TheYear, TheMonth) - 1
         ' intY is the column (0 for Sunday, since GetFirstMonthDay counts from Sunday) and intX
         ' the row. A month starting on a Wednesday gets 4 - 1, column 3.
         intX = 0
@@ -562,7 +562,7 @@ Friend Class frmPicker
         Next lngCount
 
         '//do we need to end up at 1st august cause console off was timing out
-        DefaultDate(CDate("01-" & Month_Renamed & "-" & CStr(Year_Renamed)))
+        DefaultDate(CDate("01-" & TheMonth & "-" & CStr(TheYear)))
     End Sub
 
     ''' <summary>
@@ -722,7 +722,7 @@ Friend Class frmPicker
         Next intDay
     End Sub
 
-    Private Function MonthUpperDay(ByVal Year_Renamed As String, ByVal Month_Renamed As String) As Integer
+    Private Function MonthUpperDay(ByVal TheYear As String, ByVal TheMonth As String) As Integer
         '// This function retreives the maximum
         '// number of days in the month
         Dim intX As Integer
@@ -733,7 +733,7 @@ Friend Class frmPicker
         ' the month's last day: 29 for February 2024. If none parses, the result stays 0 and no
         ' day labels are built.
         For intX = 31 To 27 Step -1
-            strDate = CStr(intX) & "-" & Month_Renamed & "-" & Year_Renamed
+            strDate = CStr(intX) & "-" & TheMonth & "-" & TheYear
             If IsDate(strDate) Then
                 intDay = intX
                 Exit For
@@ -755,9 +755,9 @@ Friend Class frmPicker
         Me.lblSelector.Visible = False
     End Sub
 
-    Private Function GetFirstMonthDay(ByVal Year_Renamed As Integer, ByVal Month_Renamed As String) As String
+    Private Function GetFirstMonthDay(ByVal TheYear As Integer, ByVal TheMonth As String) As String
         '// Out of the selected month find what day of the week the first day lays
-        GetFirstMonthDay = Weekday(CDate("01-" & Month_Renamed & "-" & CStr(Year_Renamed)), FirstDayOfWeek.Sunday)
+        GetFirstMonthDay = Weekday(CDate("01-" & TheMonth & "-" & CStr(TheYear)), FirstDayOfWeek.Sunday)
     End Function
 
     ''' <summary>
@@ -924,14 +924,14 @@ Friend Class frmPicker
     ''' The result must match the cboMonth item text, or FindItem returns -1 and the month selection
     ''' is cleared.
     ''' </summary>
-    Private Function SafeMonthName(ByVal Month_Renamed As Integer) As String
+    Private Function SafeMonthName(ByVal TheMonth As Integer) As String
         '// [#13655|01/10/04] Added to prevent error when populating
         '// combo box with month names while using double-byte character sets
         '// Also, comments added here
         If Me.mblnSystemLocalDoubleByteChars = True Then
-            SafeMonthName = GetMonthNames()(Month_Renamed - 1)
+            SafeMonthName = GetMonthNames()(TheMonth - 1)
         Else
-            SafeMonthName = MonthName(Month_Renamed)
+            SafeMonthName = MonthName(TheMonth)
         End If
     End Function
 

@@ -691,11 +691,11 @@ Err_Handler:
 
     ''' <summary>
     ''' A cancelled dialog returns False rather than an array, and that becomes "" here. Otherwise
-    ''' the typed text is returned, with Default_Renamed shown pre-filled.
+    ''' the typed text is returned, with DefaultText shown pre-filled.
     ''' </summary>
-    Public Function UserInputBox(ByVal Caption As String, Optional ByRef Default_Renamed As String = "") As String
+    Public Function UserInputBox(ByVal Caption As String, Optional ByRef DefaultText As String = "") As String
 
-        Dim o As Object = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, Default_Renamed, CentreOnScreen:=True)
+        Dim o As Object = UserSelectMultiple(Nothing, False, modPLGUI.enumSelectMode.eInputSingle, Caption, , , Nothing, 0, DefaultText, CentreOnScreen:=True)
 
         If IsArray(o) Then
             o = CStr(o(LBound(o)))

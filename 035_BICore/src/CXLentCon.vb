@@ -2052,12 +2052,12 @@ ErrHandler:
     ''' <summary>
     ''' The first filter is set as is. Later ones are ANDed on in parentheses.
     ''' </summary>
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
         If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-            rstData.Filter = Filter_Renamed
+            rstData.Filter = NewFilter
         Else
             ' UPGRADE_WARNING: Couldn't resolve default property of object rstData.Filter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+            rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
         End If
     End Sub
 

@@ -884,13 +884,13 @@ WHMQCL:
         PermissionCheck = (Err.Number = 0)
     End Function
 	
-	Public Sub AddToFilter(ByVal Filter_Renamed As String)
+	Public Sub AddToFilter(ByVal NewFilter As String)
 		' The new condition is ANDed and bracketed after the existing filter. For example, "a=1"
 		' followed by "b=2" gives "a=1 AND (b=2)".
 		If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-			rstData.Filter = Filter_Renamed
+			rstData.Filter = NewFilter
 		Else
-			rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+			rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
 		End If
 	End Sub
 	

@@ -993,17 +993,17 @@ Friend Class CXLentExpr
         Next lngIdx
         DistributeFilter = strResult
     End Function
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
         '== This sub is used to support the TreeFilter
         '== feature. It is also public to all descendants.
         If IsNumeric(rstData.Filter) Then
             If rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
-                rstData.Filter = Filter_Renamed
+                rstData.Filter = NewFilter
             Else
-                rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+                rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
             End If
         Else
-            rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+            rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
         End If
     End Sub
 

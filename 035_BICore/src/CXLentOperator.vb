@@ -336,13 +336,13 @@ Friend Class CXLentOperator
 
     End Function
 
-    Function SeekOp(ByVal Alias_Renamed As String) As Boolean
+    Function SeekOp(ByVal OperatorAlias As String) As Boolean
         'seek the name - if the seek fails
         '(ie can't find it) then put the recordset to EOF
         rstData.MoveFirst()
         ' The name column holds the display label, not the operator text, so a label must be
         ' passed. Any Filter left in place also limits which rows are searched.
-        rstData.Find(" name = '" & Replace(Alias_Renamed, "'", "''") & "'")
+        rstData.Find(" name = '" & Replace(OperatorAlias, "'", "''") & "'")
 
         SeekOp = rstData.EOF = False
     End Function

@@ -260,16 +260,16 @@ err_:
             Next
         Next
     End Sub
-    Private Function IsCompressedFormat(Format_Renamed As eSupportedOutputFormats)
+    Private Function IsCompressedFormat(OutputFormat As eSupportedOutputFormats)
         ' These are the same three formats that MapFormatToXLFormat maps to -1.
-        Return IsIn(New Object() {eSupportedOutputFormats.eCAB, eSupportedOutputFormats.eGZIP, eSupportedOutputFormats.eXLSOnlyCAB}, Format_Renamed)
+        Return IsIn(New Object() {eSupportedOutputFormats.eCAB, eSupportedOutputFormats.eGZIP, eSupportedOutputFormats.eXLSOnlyCAB}, OutputFormat)
     End Function
-    Private Function GetCompressedFormatExtension(Format_Renamed As eSupportedOutputFormats)
-        If Format_Renamed = eSupportedOutputFormats.eCAB Then
+    Private Function GetCompressedFormatExtension(OutputFormat As eSupportedOutputFormats)
+        If OutputFormat = eSupportedOutputFormats.eCAB Then
             GetCompressedFormatExtension = "cab"
-        ElseIf Format_Renamed = eSupportedOutputFormats.eXLSOnlyCAB Then
+        ElseIf OutputFormat = eSupportedOutputFormats.eXLSOnlyCAB Then
             GetCompressedFormatExtension = "cab"
-        ElseIf Format_Renamed = eSupportedOutputFormats.eGZIP Then
+        ElseIf OutputFormat = eSupportedOutputFormats.eGZIP Then
             GetCompressedFormatExtension = "gz"
         End If
     End Function

@@ -418,12 +418,12 @@ L0:
 
     End Sub
 
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
 
         If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-            rstData.Filter() = Filter_Renamed
+            rstData.Filter() = NewFilter
         Else
-            rstData.Filter() = rstData.Filter() & " AND (" & Filter_Renamed & ")"
+            rstData.Filter() = rstData.Filter() & " AND (" & NewFilter & ")"
         End If
 
     End Sub

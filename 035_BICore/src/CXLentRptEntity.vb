@@ -1291,13 +1291,13 @@ ErrorHandler:
         End If
     End Sub
 
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
         ' ADO reports an unset Filter as the number adFilterNone and a set filter as a string.
         ' New criteria are ANDed onto an existing filter, wrapped in parentheses.
         If Not TypeOf rstData.Filter Is String AndAlso rstData.Filter = ADODB.FilterGroupEnum.adFilterNone Then
-            rstData.Filter = Filter_Renamed
+            rstData.Filter = NewFilter
         Else
-            rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+            rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
         End If
     End Sub
 

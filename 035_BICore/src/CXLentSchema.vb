@@ -479,14 +479,14 @@ Friend Class CXLentSchema
 
     End Sub
 
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
 
         ' The first filter is set as given. Later ones are ANDed: "A = 1" plus "B = 2" gives
         ' "A = 1 AND (B = 2)".
         If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-            rstData.Filter = Filter_Renamed
+            rstData.Filter = NewFilter
         Else
-            rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+            rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
         End If
 
     End Sub
