@@ -285,7 +285,7 @@ L0:
     Public Sub Deallocate()
 
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then rstData.Close()
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then rstData.Close()
             rstData = Nothing
         End If
         moParent = Nothing
@@ -418,12 +418,12 @@ L0:
 
     End Sub
 
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
 
         If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-            rstData.Filter() = Filter_Renamed
+            rstData.Filter() = NewFilter
         Else
-            rstData.Filter() = rstData.Filter() & " AND (" & Filter_Renamed & ")"
+            rstData.Filter() = rstData.Filter() & " AND (" & NewFilter & ")"
         End If
 
     End Sub

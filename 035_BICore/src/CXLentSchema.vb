@@ -289,7 +289,7 @@ Friend Class CXLentSchema
 
         If (Not rstData Is Nothing) Then
             ' A State of 1 means the recordset is open. Only an open recordset is closed.
-            If rstData.State = 1 Then
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rstData.Close()
             End If
         End If
@@ -348,7 +348,7 @@ Friend Class CXLentSchema
         ' The previous recordset is closed before it is replaced, so a repeated Refresh leaves
         ' no open recordset behind.
         If Not rstData Is Nothing Then
-            If rstData.State = 1 Then
+            If rstData.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rstData.Close()
             End If
         End If
@@ -396,7 +396,7 @@ Friend Class CXLentSchema
         ElseIf meSchemaType = eSchemaType.eField Then
             '   920a addition - Get RESTAPI to override it...
 
-            If ContainerType < 0 Then If ContainerType < 0 Then Err.Raise(-2147221504, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
+            If ContainerType < 0 Then If ContainerType < 0 Then Err.Raise(vbObjectError, "", "Program Logic Error: Invalid Container Type supplied to Schema Enquiry")
             ' A negative ContainerType raises above before any fields are fetched.
             blnIsUsed = True
 
@@ -430,7 +430,7 @@ Friend Class CXLentSchema
         Else
 
             ' Any schema type not handled above raises here, leaving rstData closed or empty.
-            Err.Raise(-2147221504, "CXLentSchema", "Invalid Schema Type specified.")
+            Err.Raise(vbObjectError, "CXLentSchema", "Invalid Schema Type specified.")
 
         End If
 
@@ -479,14 +479,14 @@ Friend Class CXLentSchema
 
     End Sub
 
-    Public Sub AddToFilter(ByVal Filter_Renamed As String)
+    Public Sub AddToFilter(ByVal NewFilter As String)
 
         ' The first filter is set as given. Later ones are ANDed: "A = 1" plus "B = 2" gives
         ' "A = 1 AND (B = 2)".
         If CStr(rstData.Filter) = CStr(ADODB.FilterGroupEnum.adFilterNone) Then
-            rstData.Filter = Filter_Renamed
+            rstData.Filter = NewFilter
         Else
-            rstData.Filter = rstData.Filter & " AND (" & Filter_Renamed & ")"
+            rstData.Filter = rstData.Filter & " AND (" & NewFilter & ")"
         End If
 
     End Sub
