@@ -164,7 +164,7 @@ Friend Class CCon
         ' GConfig is created only by the first instance; later instances reuse it even if
         ' their connection string differs.
         If IsNothing(GConfig) Then
-            GConfig = New CConfiguration(Me.ConnectionString)
+            GConfig = New CConfiguration(MyBase.ConnectionString)
         End If
 
     End Sub
