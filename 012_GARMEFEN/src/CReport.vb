@@ -1085,8 +1085,8 @@ Friend Class CReport
                         If IsArray(ParamVals) Then
 
                             If Not IsArray(arrParamOps) Then
-                                'Not yet set: Create empty matrix
-                                ReDim arrParamOps(LBound(ParamVals, 2), UBound(ParamVals, 2))
+                                'Not yet set: Create empty list
+                                ReDim arrParamOps(UBound(ParamVals, 2))
                                 arrParamOpsCnt = LBound(ParamVals, 2)
                             End If
                             If arrParamOpsCnt <= UBound(arrParamOps, 1) Then arrParamOps(arrParamOpsCnt) = lngOpId
