@@ -105,6 +105,13 @@ public class SQLExecuterTests
         Assert.Equal(sql.Split(' ').Last().Split('>').Last(), words.Last().Split(':')[1]);
     }
 
+    [Theory]
+    [InlineData("SELECT Emp.Name FROM Emp WHERE Emp.Name <> NULL", 0)]
+    public void Execute_NullAtTheEnd_IsReadAsNull(string sql, int rows)
+    {
+        Assert.Equal(rows, ((DataTable)new SQLExecuter(MakeSource(), false).Execute(sql)).Rows.Count);
+    }
+
     [Fact]
     public void Execute_JoinGroupByHaving_KeepsGroupsOverTheLimit()
     {

@@ -385,7 +385,7 @@ namespace Evdavia.UNISQL
 									if (lstTokens[z].Value.TokenID == TOKEN_DATATYPE)
 									{
 										//up till here, still dont know if it has matched full data type token
-										if (toscan.Length <= i + 1 || (!IsWhiteSpace(toscan[i + 1]) && toscan[i + 1] != Convert.ToChar(")")))
+										if (toscan.Length > i + 1 && !IsWhiteSpace(toscan[i + 1]) && toscan[i + 1] != Convert.ToChar(")"))
 										{
 											//probably part of a function/field name..numeric(...
 											//important to include the bracking otherwise we will break aggregate functions like SUM, COUNT...and NUMERIC()
