@@ -371,9 +371,6 @@ namespace Evdavia.NET.WpfUi.Publishing
             catch (Exception ex)
             {
                 modCommon.AppErrorHandler(ex);
-                // Rethrown after logging, unlike most other handlers in this control, so failures
-                // also reach the caller.
-                throw;
             }
         }
 
@@ -386,7 +383,6 @@ namespace Evdavia.NET.WpfUi.Publishing
             catch (Exception ex)
             {
                 modCommon.AppErrorHandler(ex);
-                throw;
             }
         }
 
@@ -399,7 +395,6 @@ namespace Evdavia.NET.WpfUi.Publishing
             catch (Exception ex)
             {
                 modCommon.AppErrorHandler(ex);
-                throw;
             }
         }
     }
