@@ -441,7 +441,11 @@ namespace Evdavia.NET.WpfUi.Publishing
 				System.Drawing.Font selectionFont = this._rtfMain.SelectionFont;
 				if (selectionFont != null)
 				{
+					// Showing the caret's font must not run the combo handler, which would rewrite the
+					// text with the toggles' previous style.
+					this.comboFont.SelectionChanged -= new SelectionChangedEventHandler(this.comboFont_SelectionChanged);
 					this.SetComboFont(selectionFont);
+					this.comboFont.SelectionChanged += new SelectionChangedEventHandler(this.comboFont_SelectionChanged);
 					this.btnBold.IsChecked = new bool?(selectionFont.Bold);
 					this.btnItalic.IsChecked = new bool?(selectionFont.Italic);
 					this.btnUnderline.IsChecked = new bool?(selectionFont.Underline);
