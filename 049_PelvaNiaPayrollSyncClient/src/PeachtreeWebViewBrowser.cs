@@ -46,8 +46,8 @@ namespace PelvaNia.Payroll.SyncClient
 		public event Action<string> NavigationError;
 
 		/// <summary>
-		/// Set to false by a Backspace key press so that the next navigation, a back navigation, is
-		/// cancelled once.
+		/// Set to false by a Backspace key press so that the next navigation is cancelled once if it
+		/// is a back navigation.
 		/// </summary>
 		private bool AllowNavigation { get; set; } = true;
 
@@ -412,11 +412,15 @@ namespace PelvaNia.Payroll.SyncClient
         {
             if (!AllowNavigation)
             {
-                // The flag is reset so that only the single navigation triggered by Backspace is
-                // blocked.
-                e.Cancel = true;
+                // The flag is reset by whatever navigation comes next, and only a back navigation
+                // is blocked: Backspace in a text field does not navigate, so the submit or link
+                // that follows it goes ahead.
                 AllowNavigation = true;
-                return;
+                if (e.NavigationKind == CoreWebView2NavigationKind.BackOrForward)
+                {
+                    e.Cancel = true;
+                    return;
+                }
             }
 
             Uri navUri = new Uri(e.Uri);
