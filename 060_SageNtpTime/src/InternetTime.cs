@@ -186,8 +186,18 @@ namespace Sage.Ntp.Time
                     else
                     {
                         // Host names are resolved synchronously here, so a slow lookup delays
-                        // starting the remaining queries and is not bound by the timeout.
-                        IPAddress[] addresses = Dns.GetHostEntry(server).AddressList;
+                        // starting the remaining queries and is not bound by the timeout. An
+                        // address is taken as it is, without a reverse lookup, and a server that
+                        // cannot be resolved is skipped so the others are still queried.
+                        IPAddress[] addresses;
+                        try
+                        {
+                            addresses = Dns.GetHostAddresses(server);
+                        }
+                        catch (SocketException)
+                        {
+                            continue;
+                        }
                         if (addresses.Length >= 1)
                         {
                             // Only the first resolved address is queried, on the NTP port 123.

@@ -62,6 +62,27 @@ namespace Sage.Ntp.Time.Tests
         }
 
         [Fact]
+        public void GetDateTime_UnresolvableServer_AsksTheOthers()
+        {
+            using (var server = new UdpClient(new IPEndPoint(IPAddress.Loopback, 123)))
+            {
+                Task.Run(() =>
+                {
+                    var from = new IPEndPoint(IPAddress.Any, 0);
+                    server.Receive(ref from);
+                    var reply = new byte[48];
+                    reply[43] = 1; // one second after 1900-01-01
+                    server.Send(reply, reply.Length, from);
+                });
+                InternetTime.GovernmentTime = "nosuchhost.invalid";
+                InternetTime.WindowsTime = "127.0.0.1";
+
+                var time = new InternetTime { UseDnsServers = false };
+                Assert.Equal(new DateTime(1900, 1, 1, 0, 0, 1), time.GetDateTime(5000));
+            }
+        }
+
+        [Fact]
         public void GetDateString_UsesHttpDateHeader()
         {
             string url = $"http://127.0.0.1:{FreePort()}/";
