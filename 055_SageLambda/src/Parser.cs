@@ -1036,7 +1036,7 @@ namespace Sage.Lambda
             }
             if (curr.TokType != TokenType.Identifier)
             {
-                var expression = curr.Value.Equals("{") ? ParseStatementBlock(store.GetUntilOperatorClose(), parseInfo, false) : ParseNextExpression(store, Operator.SystemOperators[";"], parseInfo);
+                var expression = curr.Value?.Equals("{") == true ? ParseStatementBlock(store.GetUntilOperatorClose(), parseInfo, false) : ParseNextExpression(store, Operator.SystemOperators[";"], parseInfo);
                 store.Skip(";");
                 return expression;
             }

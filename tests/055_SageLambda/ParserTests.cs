@@ -120,5 +120,11 @@ namespace Sage.Lambda.Tests
         {
             Assert.Equal(5, new Parser().Run("() => { Func<int, bool> f = ((int x) => x > 3); var l = new List<int> { 1, 5 }; return l.Find(f); }"));
         }
+
+        [Fact]
+        public void Run_LambdaBodyOfNullGivesNull()
+        {
+            Assert.Null(new Parser().Run("() => null;"));
+        }
     }
 }
