@@ -126,5 +126,12 @@ namespace Sage.Lambda.Tests
         {
             Assert.Null(new Parser().Run("() => null;"));
         }
+
+        [Fact]
+        public void Run_KeywordOrHexLiteralEndingTheExpression()
+        {
+            Assert.Equal(true, new Parser().Run("() => 1 == 1 && true"));
+            Assert.Equal(17, new Parser().Run("(int x) => x + 0x10", 1));
+        }
     }
 }

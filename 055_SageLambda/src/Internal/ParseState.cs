@@ -144,11 +144,15 @@ namespace Sage.Lambda.Internal
                     throw new ApplicationException("Unexpected end of the expression.");
 
                 // The last token has no trailing character to end it, so it is emitted here from
-                // StartPos to the end of the text.
+                // StartPos to the end of the text. An identifier or integer is ended by its own
+                // handler, which reads the end as '\0', so keywords and hex or binary literals
+                // are taken as they are anywhere else.
                 if (_tokenType != TokenType.None && _tokenType != TokenType.Comment)
                 {
                     if (_tokenType == TokenType.Operator)
                         ParseOperatorTokens(StartPos, _expression.Substring(StartPos, _length - StartPos), ref _tokenList, ref _declaredList);
+                    else if (_tokenType == TokenType.Identifier || _tokenType == TokenType.Int)
+                        _parseTokenActions[(int)_tokenType]();
                     else
                         _tokenList.Add(new Token(StartPos, _tokenType, null, _expression.Substring(StartPos, _length - StartPos)));
                 }
