@@ -20,9 +20,6 @@ namespace pvxdax
         public string FileName => _data.FullName;
         public string Name => System.IO.Path.GetFileName(_data.FullName);
         public string Path => System.IO.Path.GetDirectoryName(_data.FullName);
-        /// <summary>
-        /// Length is a long. The cast keeps only the low 32 bits.
-        /// </summary>
-        public int Size => (int)_data.Length;
+        public long Size => _data.Length;
     }
 }

@@ -89,6 +89,16 @@ public class FileSystemObjectTests : IDisposable
     }
 
     [Fact]
+    public void SizeOfFileOver4GiB()
+    {
+        using (var fs = File.Create(Path.Combine(_dir, "big.bin")))
+            fs.SetLength(5L << 30);
+        var fso = new FileSystemObject();
+        Assert.Equal(1, fso.Query(_dir, "*.bin", false, 1));
+        Assert.Equal(5L << 30, fso.Item(0).Size);
+    }
+
+    [Fact]
     public void MissingClassFileFindsNothing()
     {
         using (var cls = new PvxClass(_dir))
