@@ -99,5 +99,21 @@ namespace ALScopeManager.Tests
                 Assert.Equal(new[] { 1L, 2L }, TenantsOf(repo, 102, report));
             }
         }
+
+        [Fact]
+        public void ARightClickedNodeGetsTheTenantItShows()
+        {
+            using (var repo = NewRepository())
+            using (var form = new frmScopeManager())
+            {
+                var manager = Manager(form);
+                var node = manager.tvwObjects.Nodes.Find("R102", true).Single();
+                typeof(ucALScopeManager).GetMethod("tvwObjects_NodeMouseClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(manager, new object[] { manager.tvwObjects, new TreeNodeMouseClickEventArgs(node, MouseButtons.Right, 1, 0, 0) });
+                manager.lstObjectScope.Items["T2"].Checked = true;
+                Assert.Equal(new[] { 2L }, TenantsOf(repo, 102, ALTenanAssignment.eMetaDataObjectType.Report));
+                Assert.Empty(TenantsOf(repo, 10, ALTenanAssignment.eMetaDataObjectType.Folder));
+            }
+        }
     }
 }
