@@ -79,6 +79,7 @@ Friend Class frmSelectCombo
 			End If
             lstItem = lstSelect.Items.Add(maIDs(lCount).ToString())
 			With lstItem
+				.Tag = lCount
 				' A new item holds only its own text as subitem 0, so code and name are inserted
 				' at 1 and 2.
 				If .SubItems.Count > 1 Then
@@ -115,9 +116,10 @@ Friend Class frmSelectCombo
             Dim lListCount As Integer
 
             lListCount = 0
-            ' List rows from 0 are matched to array slots from LBound by position.
+            ' Each list row goes to the array slot kept in its Tag, so a sorted list still reports
+            ' against the right IDs.
             For lCount = LBound(mvntMultiOutputSelects) To UBound(mvntMultiOutputSelects)
-                mvntMultiOutputSelects(lCount) = lstSelect.Items(lListCount).Checked
+                mvntMultiOutputSelects(lstSelect.Items(lListCount).Tag) = lstSelect.Items(lListCount).Checked
                 lListCount = lListCount + 1
             Next
 
