@@ -32,6 +32,11 @@ namespace PelvaNia.AT_AU.Util
         /// True only while UpdateManagedProducts rebuilds the dictionary.
         /// </summary>
         private bool inventoryInProcess;
+        /// <summary>
+        /// Held while the inventory is rebuilt, read from storage, saved, or changed by a watcher
+        /// event, which run on pool threads and would otherwise change the dictionary together.
+        /// </summary>
+        private readonly object inventoryLock = new object();
         private readonly SynchronizationContext creationContext;
         /// <summary>
         /// Changed only by StoreMe after a full rescan and by ReadMe from the stored file;
@@ -660,7 +665,7 @@ namespace PelvaNia.AT_AU.Util
         public bool RefreshInventory()
         {
             // Returns false while a scan is still pending. The callback clears the timer before it
-            // scans, so a call made during the scan starts a second one that can overlap it.
+            // scans, so a call made during the scan starts a second one, which waits for it.
             bool requested = false;
             if (this.startupTimer == null)
             {
@@ -854,23 +859,29 @@ namespace PelvaNia.AT_AU.Util
             // Runs on a thread-pool thread, possibly while a scan is running. A deleted product
             // folder removes its product, and a changed one reloads it. Only Changed, Created and
             // Deleted are subscribed, so the default case is Created, which rebuilds the whole
-            // inventory.
+            // inventory. Each case waits for a running scan to end before it touches the inventory.
             string productId = "";
             switch (args.ChangeType)
             {
                 // One of the plugins has been deleted.
                 case WatcherChangeTypes.Deleted:
-                    // Returns an empty id when no product lives in that folder;
-                    // RemovePluginFromManagedProducts ignores empty ids.
-                    productId = this.FindManagedProduct(args.FullPath);
-                    RemovePluginFromManagedProducts(productId);
+                    lock (this.inventoryLock)
+                    {
+                        // Returns an empty id when no product lives in that folder;
+                        // RemovePluginFromManagedProducts ignores empty ids.
+                        productId = this.FindManagedProduct(args.FullPath);
+                        RemovePluginFromManagedProducts(productId);
+                    }
                     break;
                 // One of the plugins has changed.
                 case WatcherChangeTypes.Changed:
-                    productId = this.FindManagedProduct(args.FullPath);
-                    if (!string.IsNullOrEmpty(productId) && managedProducts.ContainsKey(productId))
+                    lock (this.inventoryLock)
                     {
-                        RefreshProductInfo(productId);
+                        productId = this.FindManagedProduct(args.FullPath);
+                        if (!string.IsNullOrEmpty(productId) && managedProducts.ContainsKey(productId))
+                        {
+                            RefreshProductInfo(productId);
+                        }
                     }
                     break;
 
@@ -994,50 +1005,53 @@ namespace PelvaNia.AT_AU.Util
         private void UpdateManagedProducts()
         {
             MyOutput.LogBegin(ReflectionUtil.get_current_method_name(), "");
-            // Clearing first is what drops products whose plugins have been removed from disk.
-            this.managedProducts.Clear();
-
-            DateTime startTime = DateTime.Now;
-            #region New! Flag inventoryInProcess determines if product need to be ignoring product overrides and subsequential data binding updates
-            // While this is set, UpdatePluginInfoCache raises no ProductUpdated; the single
-            // RefreshInventoryComplete at the end stands in for them.
-            this.inventoryInProcess = true;
-
-            #endregion
-
-            if (!string.IsNullOrEmpty(this.PluginFolder))
+            lock (this.inventoryLock)
             {
-                // The text-file product is registered before the DLL scan. If a DLL later reports
-                // the same ProductId, the existing entry is updated in place, and its FileInfo
-                // then points at that DLL.
-                UpdatePluginInfoCacheFromProductsFile(this.PluginFolder);
-                // Identify the product/update list of plugins.
-                var folders = Directory.Exists(PluginFolder) ? Directory.GetDirectories(PluginFolder) : new string[0];
-                logger.Debug("UpdateManagedProducts: {0} plugin folder(s) found.", folders.GetLength(0));
-                foreach (var folder in folders)
+                // Clearing first is what drops products whose plugins have been removed from disk.
+                this.managedProducts.Clear();
+
+                DateTime startTime = DateTime.Now;
+                #region New! Flag inventoryInProcess determines if product need to be ignoring product overrides and subsequential data binding updates
+                // While this is set, UpdatePluginInfoCache raises no ProductUpdated; the single
+                // RefreshInventoryComplete at the end stands in for them.
+                this.inventoryInProcess = true;
+
+                #endregion
+
+                if (!string.IsNullOrEmpty(this.PluginFolder))
                 {
-                    // Only DLLs directly inside each first-level subfolder are scanned; DLLs in
-                    // the root or deeper folders are not. Every DLL there, plugin or not, costs
-                    // one sandbox domain.
-                    var plugins = Directory.GetFiles(folder, "*.dll");
-                    foreach (string plugin in plugins)
-                        if (!plugin.Contains("PelvaNia.AT_AU.Util"))
-                            UpdatePluginInfoCache(plugin);
+                    // The text-file product is registered before the DLL scan. If a DLL later reports
+                    // the same ProductId, the existing entry is updated in place, and its FileInfo
+                    // then points at that DLL.
+                    UpdatePluginInfoCacheFromProductsFile(this.PluginFolder);
+                    // Identify the product/update list of plugins.
+                    var folders = Directory.Exists(PluginFolder) ? Directory.GetDirectories(PluginFolder) : new string[0];
+                    logger.Debug("UpdateManagedProducts: {0} plugin folder(s) found.", folders.GetLength(0));
+                    foreach (var folder in folders)
+                    {
+                        // Only DLLs directly inside each first-level subfolder are scanned; DLLs in
+                        // the root or deeper folders are not. Every DLL there, plugin or not, costs
+                        // one sandbox domain.
+                        var plugins = Directory.GetFiles(folder, "*.dll");
+                        foreach (string plugin in plugins)
+                            if (!plugin.Contains("PelvaNia.AT_AU.Util"))
+                                UpdatePluginInfoCache(plugin);
+                    }
                 }
+
+                TimeSpan ts = DateTime.Now - startTime;
+                tsUpdateDuration = ts.Milliseconds;
+                // Tells the next StoreMe to record the scan duration and set a new last-update time.
+                bUpdateDuration = true;
+
+                // Store the product/update list in application storage.
+
+                StoreMe();
+
+                // Runs after the save, so subscription threads start from an inventory that is already
+                // stored.
+                UpdateSubscription();
             }
-
-            TimeSpan ts = DateTime.Now - startTime;
-            tsUpdateDuration = ts.Milliseconds;
-            // Tells the next StoreMe to record the scan duration and set a new last-update time.
-            bUpdateDuration = true;
-
-            // Store the product/update list in application storage.
-
-            StoreMe();
-
-            // Runs after the save, so subscription threads start from an inventory that is already
-            // stored.
-            UpdateSubscription();
 
             
             if (RefreshInventoryComplete != null)
@@ -1593,21 +1607,24 @@ namespace PelvaNia.AT_AU.Util
 
             ProductActions pa = new ProductActions(false);
             ProductOverrides po = new ProductOverrides(false);
-            foreach (string productId in this.managedProducts.Keys)
+            lock (this.inventoryLock)
             {
-                wrapper.tempdataitems.Add(new ProductStorage(productId, this.managedProducts[productId]));
-                pa.AddProductAction(
-                    productId,
-                    this.managedProducts[productId].ManagedProductInfo.DownloadAction,
-                    this.managedProducts[productId].ManagedProductInfo.ProductLineName);
+                foreach (string productId in this.managedProducts.Keys)
+                {
+                    wrapper.tempdataitems.Add(new ProductStorage(productId, this.managedProducts[productId]));
+                    pa.AddProductAction(
+                        productId,
+                        this.managedProducts[productId].ManagedProductInfo.DownloadAction,
+                        this.managedProducts[productId].ManagedProductInfo.ProductLineName);
 
-                po.AddProductOverride(productId, String.Empty,
-                    this.managedProducts[productId].ManagedProductInfo.ProductLineName,
-                    this.managedProducts[productId].ManagedProductInfo.ExpiryStatus,
-                    this.managedProducts[productId].ManagedProductInfo.ExpiryDate,
-                    this.managedProducts[productId].ManagedProductInfo.linkBusCare,
-                    this.managedProducts[productId].ManagedProductInfo.linkChat,
-                    this.managedProducts[productId].ManagedProductInfo.linkInvoice);
+                    po.AddProductOverride(productId, String.Empty,
+                        this.managedProducts[productId].ManagedProductInfo.ProductLineName,
+                        this.managedProducts[productId].ManagedProductInfo.ExpiryStatus,
+                        this.managedProducts[productId].ManagedProductInfo.ExpiryDate,
+                        this.managedProducts[productId].ManagedProductInfo.linkBusCare,
+                        this.managedProducts[productId].ManagedProductInfo.linkChat,
+                        this.managedProducts[productId].ManagedProductInfo.linkInvoice);
+                }
             }
 
             if (bUpdateDuration)
@@ -1671,28 +1688,31 @@ namespace PelvaNia.AT_AU.Util
                     XmlSerializer serializer = new XmlSerializer(typeof(StorageWrapper));
                     streamReader = new StreamReader(iPath);
                     var wrapper = (StorageWrapper)serializer.Deserialize(streamReader);
-                    foreach (var product in wrapper.tempdataitems)
+                    lock (this.inventoryLock)
                     {
-                        // Products whose stored file no longer exists are skipped, and the file is
-                        // rewritten afterwards.
-                        if (File.Exists(product.Value.FileInfo.ToString()))
+                        foreach (var product in wrapper.tempdataitems)
                         {
-                            // The download action and override code come from their own stores,
-                            // not from the XML.
-                            product.Value.ManagedProductInfo.DownloadAction = pa.GetProductAction(product.Key);
-                            product.Value.ManagedProductInfo.OverrideCode = po.GetProductOverride(product.Key);
+                            // Products whose stored file no longer exists are skipped, and the file is
+                            // rewritten afterwards.
+                            if (File.Exists(product.Value.FileInfo.ToString()))
+                            {
+                                // The download action and override code come from their own stores,
+                                // not from the XML.
+                                product.Value.ManagedProductInfo.DownloadAction = pa.GetProductAction(product.Key);
+                                product.Value.ManagedProductInfo.OverrideCode = po.GetProductOverride(product.Key);
 
-                            try
-                            {
-                                this.managedProducts.Add(product.Key, product.Value);
+                                try
+                                {
+                                    this.managedProducts.Add(product.Key, product.Value);
+                                }
+                                catch
+                                {
+                                }
                             }
-                            catch
+                            else
                             {
+                                updateProductActions = true;
                             }
-                        }
-                        else
-                        {
-                            updateProductActions = true;
                         }
                     }
 

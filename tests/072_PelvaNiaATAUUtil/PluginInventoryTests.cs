@@ -107,6 +107,35 @@ namespace PelvaNia.AT_AU.Util.Tests
         }
 
         [Fact]
+        public void FolderAddedDuringATimerRescanIsScannedAfterIt()
+        {
+            service.Answer = request => "<CheckForUpdatesResponse xmlns=\"urn:update-service\" />";
+            Plugin("A", "ProdA", true);
+            int inside = 0, overlapped = 0, completed = 0;
+            var paused = new ManualResetEventSlim();
+            var release = new ManualResetEventSlim();
+            using (var pm = new PluginManager(Path.Combine(root, "PlugIns")))
+            {
+                pm.PluginStatus += (s, e) =>
+                {
+                    if (Interlocked.Increment(ref inside) > 1) Interlocked.Increment(ref overlapped);
+                    paused.Set();
+                    release.Wait(30000);
+                    Interlocked.Decrement(ref inside);
+                };
+                pm.RefreshInventoryComplete += (s, e) => Interlocked.Increment(ref completed);
+                Assert.True(pm.RefreshInventory());
+                Assert.True(paused.Wait(60000));
+                Directory.CreateDirectory(Path.Combine(root, "PlugIns", "D"));
+                Thread.Sleep(3000);
+                release.Set();
+                Assert.True(SpinWait.SpinUntil(() => Volatile.Read(ref completed) >= 3, 60000));
+                Assert.Equal(0, overlapped);
+                Assert.Equal("ProdA", pm.GetManagedProduct("proda").ProductId);
+            }
+        }
+
+        [Fact]
         public void RemovedPluginFolderReadsAsNoUpdates()
         {
             Directory.CreateDirectory(Path.Combine(root, "PlugIns"));
