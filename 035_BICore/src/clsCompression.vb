@@ -242,17 +242,21 @@ Friend Class clsCompression
     Public Function CompactString(sourceString As String) As String
         Dim bytes() As Byte
         Dim destBytes() As Byte
-        ' The compressed bytes come back as a UTF-16 string. UncompactString must decode with the
-        ' same Unicode encoding to get them back.
+        ' The compressed bytes come back two to a character, copied as they are rather than
+        ' decoded, so that no byte pair is replaced. An odd count gets a zero byte after the end
+        ' marker. UncompactString copies the characters back to bytes the same way.
         bytes = System.Text.Encoding.Unicode.GetBytes(sourceString)
         destBytes = Compact(bytes)
-        CompactString = System.Text.Encoding.Unicode.GetString(destBytes)
+        Dim destChars((destBytes.Length + 1) \ 2 - 1) As Char
+        System.Buffer.BlockCopy(destBytes, 0, destChars, 0, destBytes.Length)
+        CompactString = New String(destChars)
     End Function
 
     Public Function UncompactString(sourceString As String) As String
         Dim bytes() As Byte
         Dim destBytes() As Byte
-        bytes = System.Text.Encoding.Unicode.GetBytes(sourceString)
+        ReDim bytes(Len(sourceString) * 2 - 1)
+        System.Buffer.BlockCopy(sourceString.ToCharArray(), 0, bytes, 0, bytes.Length)
         destBytes = UnCompact(bytes)
         UncompactString = System.Text.Encoding.Unicode.GetString(destBytes)
     End Function

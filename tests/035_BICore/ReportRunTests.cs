@@ -325,6 +325,14 @@ public class ReportRunTests
         Directory.Delete(dir, true);
     }
 
+    // A text compressed to a string reads back as it was.
+    [Fact]
+    public void CompressedTextReadsBackAsItWas()
+    {
+        var lz = new clsCompression();
+        Assert.Equal("Sales by region", lz.UncompactString(lz.CompactString("Sales by region")));
+    }
+
     // Only a waiting or shelled request runs, and only one that exists.
     [Theory]
     [InlineData(11, 2, "REQUEST_STATUS_NOT_SHELLED")]
