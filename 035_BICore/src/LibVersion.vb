@@ -57,7 +57,9 @@ Friend Class LibVersion
         ' "1.0".
         StrucVer = Support.Format(VerBuf.dwStrucVersionh) & "." & Support.Format(VerBuf.dwStrucVersionl)
         FileVer = Support.Format(VerBuf.dwFileVersionMSh) & "." & Support.Format(VerBuf.dwFileVersionMSl) & "." & Support.Format(VerBuf.dwFileVersionLSh) & "." & Support.Format(VerBuf.dwFileVersionLSl)
-        FileVerInt = CInt(Support.Format(VerBuf.dwFileVersionMSh) & Support.Format(VerBuf.dwFileVersionMSl) & Support.Format(VerBuf.dwFileVersionLSh) & Support.Format(VerBuf.dwFileVersionLSl))
+        ' FileVerInt holds the four file version words 16 bits each, highest first, so it orders
+        ' like the version.
+        FileVerInt = (CLng(VerBuf.dwFileVersionMSh And &HFFFF) << 48) Or (CLng(VerBuf.dwFileVersionMSl And &HFFFF) << 32) Or (CLng(VerBuf.dwFileVersionLSh And &HFFFF) << 16) Or CLng(VerBuf.dwFileVersionLSl And &HFFFF)
         ProdVer = Support.Format(VerBuf.dwProductVersionMSh) & "." & Support.Format(VerBuf.dwProductVersionMSl) & "." & Support.Format(VerBuf.dwProductVersionLSh) & "." & Support.Format(VerBuf.dwProductVersionLSl)
         ' Major through Rev2 come from the product version, which can differ from FileVer.
         Me.Major = CInt(VerBuf.dwProductVersionMSh)
@@ -170,7 +172,7 @@ Friend Class LibVersion
     Public FileOS As String
     Public FileType As String
     Public FileSubType As String
-    Public FileVerInt As Integer
+    Public FileVerInt As Long
     Public Major As Integer
     Public Minor As Integer
     Public Rev1 As Integer
