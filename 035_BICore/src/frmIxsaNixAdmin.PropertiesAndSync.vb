@@ -253,10 +253,10 @@ Partial Friend Class frmIxsaNixAdmin
                                 Optional ByVal IgnoreThese As Object = Nothing)
         Dim blnIgnored As Boolean
 
-        ' With an array, only items whose names are in it change; every other item keeps its
-        ' state. Without an array every item changes.
+        ' With an array, items whose names are in it keep their state; every other item changes.
+        ' Without an array every item changes.
         If IsArray(IgnoreThese) Then
-            If Not IsIn(IgnoreThese, MenuItem.Name) Then
+            If IsIn(IgnoreThese, MenuItem.Name) Then
                 blnIgnored = True
             End If
         End If

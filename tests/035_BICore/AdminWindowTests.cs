@@ -164,4 +164,24 @@ public class AdminWindowTests
             frm.Dispose();
         }
     }
+
+    // A connection type's property window hides its menus but keeps the Window menu and its
+    // Cascade item.
+    [Fact]
+    public void PropertyWindowKeepsTheWindowMenu()
+    {
+        using (var repo = CoreStart.Start())
+        {
+            var frm = ExplorerTests.Open(repo, true);
+            ExplorerTests.ExpandAll(frm, 1);
+            ExplorerTests.Click(frm, "ODBC Data Source");
+            frm.mnuProperties_Click(null, EventArgs.Empty);
+            Application.DoEvents();
+            var prop = Application.OpenForms.OfType<frmIxsaNixAdmin>().Single(f => f.Mode == frmIxsaNixAdmin.enumModes.ePropertyView);
+            Assert.True(prop.mnuWindow.Available && prop.mnuWCascade.Available);
+            Assert.False(prop.mnuFile.Available);
+            prop.Dispose();
+            frm.Dispose();
+        }
+    }
 }
