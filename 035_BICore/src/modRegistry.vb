@@ -108,7 +108,7 @@ Module modRegistry
     Private Function RegEnumKeyEx(<[In]()> ByVal hKey As IntPtr, ByVal dwIndex As UInteger, <Out()> <MarshalAs(UnmanagedType.LPWStr)> ByVal lpName As StringBuilder, ByRef lpcchName As UInteger, ByVal lpReserved As IntPtr, ByVal lpClass As IntPtr, ByVal lpcchClass As IntPtr, ByVal lpftLastWriteTime As IntPtr) As Integer
     End Function
     <DllImport("advapi32.dll", EntryPoint:="RegEnumValueW")>
-    Private Function RegEnumValue(<[In]()> ByVal hKey As IntPtr, ByVal dwIndex As UInteger, <Out()> <MarshalAs(UnmanagedType.LPWStr)> ByVal lpValueName As StringBuilder, ByRef lpcchValueName As UInteger, ByVal lpReserved As IntPtr, ByVal lpType As IntPtr, ByVal lpData As IntPtr, ByVal lpcbData As IntPtr) As Integer
+    Private Function RegEnumValue(<[In]()> ByVal hKey As IntPtr, ByVal dwIndex As UInteger, <Out()> <MarshalAs(UnmanagedType.LPWStr)> ByVal lpValueName As StringBuilder, ByRef lpcchValueName As UInteger, ByVal lpReserved As IntPtr, ByRef lpType As UInteger, ByRef lpData As Byte, ByRef lpcbData As UInteger) As Integer
     End Function
     <DllImport("advapi32.dll", EntryPoint:="RegQueryValueW")>
     Private Function RegQueryValue(<[In]()> ByVal hKey As IntPtr, <[In]()> <MarshalAs(UnmanagedType.LPWStr)> ByVal lpSubKey As String, ByVal lpData As IntPtr, ByVal lpcbData As IntPtr) As Integer
@@ -519,8 +519,10 @@ Module modRegistry
                         lsDataValue = "[resource requirements list]"
                     Case REG_SZ
                         lsDataValue = ""
-                        For x As Short = 1 To lDataBufSize - 1
-                            lsDataValue = lsDataValue & Chr(ArrData(x))
+                        ' The wide call returns UTF-16 data, two bytes a character, ending in a
+                        ' two-byte null.
+                        For x As Short = 1 To lDataBufSize - 3 Step 2
+                            lsDataValue = lsDataValue & ChrW(ArrData(x) + ArrData(x + 1) * 256)
                         Next
                 End Select
 
@@ -532,7 +534,7 @@ Module modRegistry
                     'UPGRADE_WARNING: Couldn't resolve default property of object a.
                     ReDim Preserve a(1, UBound(a, 2) + 1)
                 End If
-                a(0, UBound(a, 2)) = sBuffer
+                a(0, UBound(a, 2)) = sString
                 a(1, UBound(a, 2)) = lsDataValue
                 i = i + 1
             Loop
