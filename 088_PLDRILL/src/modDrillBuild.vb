@@ -242,8 +242,8 @@ Module modDrillBuild
             colSVReports = objEngApp.Reports
             objEngApp = Nothing
 
-            ReDim varReportReturn(colSVReports.Count)
-            lngItem = 1
+            ReDim varReportReturn(colSVReports.Count - 1)
+            lngItem = 0
 
             For Each objReport In colSVReports
 
