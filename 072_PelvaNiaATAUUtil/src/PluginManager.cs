@@ -1040,7 +1040,7 @@ namespace PelvaNia.AT_AU.Util
                 }
 
                 TimeSpan ts = DateTime.Now - startTime;
-                tsUpdateDuration = ts.Milliseconds;
+                tsUpdateDuration = (int)ts.TotalMilliseconds;
                 // Tells the next StoreMe to record the scan duration and set a new last-update time.
                 bUpdateDuration = true;
 
