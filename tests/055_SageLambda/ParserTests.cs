@@ -120,5 +120,18 @@ namespace Sage.Lambda.Tests
         {
             Assert.Equal(5, new Parser().Run("() => { Func<int, bool> f = ((int x) => x > 3); var l = new List<int> { 1, 5 }; return l.Find(f); }"));
         }
+
+        [Fact]
+        public void Run_LambdaBodyOfNullGivesNull()
+        {
+            Assert.Null(new Parser().Run("() => null;"));
+        }
+
+        [Fact]
+        public void Run_KeywordOrHexLiteralEndingTheExpression()
+        {
+            Assert.Equal(true, new Parser().Run("() => 1 == 1 && true"));
+            Assert.Equal(17, new Parser().Run("(int x) => x + 0x10", 1));
+        }
     }
 }
