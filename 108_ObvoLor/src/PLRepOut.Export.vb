@@ -114,15 +114,16 @@ Partial Public Class PLRepOut
                 If UBound(strVers) > LBound(strVers) Then ' There are some versions to choose from.
                     If PromptExportMetabaseVersion Then
                         intIndex = UserSelectOption(GetIndexArray(strVers.Length), strVers, GRES.TITLE_OBVOLOR_EXPORTREPORT_MBASEVER, GRES.LABEL_OBVOLOR_EXPORTREPORT_MBASEVER, "article.asp?CODE=REP_EXP_MB&SOLID=" & mlngSolutionID, "OK", GRES.LAB_BUTTON_CANCEL)
-                        mstrExportMetabaseVersion = strVers(intIndex)
+                        If intIndex = -1 Then mstrExportMetabaseVersion = "-1" Else mstrExportMetabaseVersion = strVers(intIndex)
                     Else
                         mstrExportMetabaseVersion = strCompatableMBVersion
                     End If
                 Else
                     mstrExportMetabaseVersion = strCompatableMBVersion
                 End If
-                ' "-1" counts as cancelling the version choice.
+                ' "-1" counts as cancelling the version choice; the next export asks again.
                 If mstrExportMetabaseVersion = "-1" Then
+                    mstrExportMetabaseVersion = vbNullString
                     GLOB.ObvoLor.Errors("EXPORT_CANCELLED").RaiseMe()
                 End If
             Else

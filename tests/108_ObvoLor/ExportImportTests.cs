@@ -99,6 +99,42 @@ namespace ObvoLor.Tests
         }
 
         [Fact]
+        public void ACancelledVersionChoiceCancelsTheExportAndTheNextExportAsksAgain()
+        {
+            using (var a = new Repository())
+            {
+                Seed(a);
+                string file = Path.Combine(Path.GetTempPath(), "rep-" + Guid.NewGuid().ToString("N") + ".alx");
+                var exp = new PLRepOut();
+                exp.Connection = Open(a);
+                exp.PromptExportSucceed = false;
+                exp.RequestedExportWithReportProtection = false;
+                exp.ExporterCompanyIdentifier = "Acme Ltd";
+                exp.MetabaseVersionOptions = new[] { "7.1.6", "7.0.0" };
+                int asked = 0;
+                EventHandler answer = (s, e) =>
+                {
+                    foreach (System.Windows.Forms.Form f in System.Windows.Forms.Application.OpenForms)
+                        if (f.Visible && f.Text.StartsWith("Choose"))
+                        {
+                            f.DialogResult = ++asked == 1 ? System.Windows.Forms.DialogResult.Cancel : System.Windows.Forms.DialogResult.OK;
+                            return;
+                        }
+                };
+                System.Windows.Forms.Application.Idle += answer;
+                try
+                {
+                    var cancelled = Assert.ThrowsAny<Exception>(() => exp.ExportReport(20, 5, "Customer list", "Sales DB", "SQL Server", "", file, false, 1, false, ""));
+                    Assert.Contains("cancelled", cancelled.Message);
+                    exp.ExportReport(20, 5, "Customer list", "Sales DB", "SQL Server", "", file, false, 1, false, "");
+                    Assert.Equal(2, asked);
+                    Assert.True(File.Exists(file));
+                }
+                finally { System.Windows.Forms.Application.Idle -= answer; File.Delete(file); }
+            }
+        }
+
+        [Fact]
         public void AReportExportedToAFileImportsIntoAnotherMetabaseWithItsContainerAndExpressionsRemapped()
         {
             using (var a = new Repository())
