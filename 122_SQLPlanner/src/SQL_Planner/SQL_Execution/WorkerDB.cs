@@ -164,10 +164,10 @@ namespace SQL_Planner.SQL_Execution
 		/// <param name="selectedFields"></param>
 		public void CreateTablesFromDataTable(System.Data.DataTable dataTable, List<TABLEFIELDSPECIFIER> selectedFields)
 		{
-			OdbcConnection conn = new OdbcConnection(_workerADODBConnStr); 
-			try
+			// The tables go into the worker database through its own connection, opened when the
+			// worker was made and closed by Delete.
+			System.Data.Common.DbConnection conn = _conn; 
 			{
-			conn.Open(); 
 
 			// Create a table for each unique table in selectedFields
 			List<string> uniqueTableNames = new List<string>();
@@ -225,7 +225,7 @@ namespace SQL_Planner.SQL_Execution
 				}
 				sql += fields + ")"; 
 
-				OdbcCommand cmd = conn.CreateCommand(); 
+				System.Data.Common.DbCommand cmd = conn.CreateCommand(); 
 				cmd.CommandText = sql; 
 				cmd.ExecuteNonQuery();
 				cmd.Dispose();
@@ -285,17 +285,13 @@ namespace SQL_Planner.SQL_Execution
 
 					insertStatement += "(" + fieldClause + ") VALUES(" + values + ")";
 					 
-					OdbcCommand cmd = conn.CreateCommand(); 
+					System.Data.Common.DbCommand cmd = conn.CreateCommand(); 
 					cmd.CommandText = insertStatement; 
 					cmd.ExecuteNonQuery(); 
 					cmd.Dispose();
 				}
 
 			}
-			}
-			finally
-			{
-				conn.Dispose();
 			}
 
 		}
