@@ -1051,8 +1051,9 @@ Public Class RefreshDataHandler
         Next NewID
 
         ' Each pass sorts only the staged block, on one group-by column, keyed on that column's
-        ' first staged row.
-        For Each lngCol In mlstGroupByCols
+        ' first staged row. The columns go last to first and the sort keeps the order of equal
+        ' rows, so the first group-by column ends up the outer order the subtotaller needs.
+        For Each lngCol In Enumerable.Reverse(mlstGroupByCols)
             'Sort the table based on the values to make it visually appealing
             mobjRepSheet.Range(mobjRepSheet.Cells(lngFirstInsRow, 1), mobjRepSheet.Cells(lngCurInsRow - 1, mobjRepSheet.UsedRange.Columns.Count)).Sort( _
                 Key1:=mobjRepSheet.Range(GetXLCol(CInt(lngCol)) & CStr(lngFirstInsRow)) _
