@@ -141,8 +141,8 @@ Imports System.Text.RegularExpressions
 	End Function
 
 	''' <summary>
-	''' The row is found by ID, and an exception is thrown if it is not in the set. The check for
-	''' use in other calculations is applied only when the row to delete is a calc row.
+	''' The row is found by ID, and an exception is thrown if it is not in the set. A data or calc
+	''' row used in a calculation is not removed; text rows are not checked.
 	''' </summary>
 	Public Sub DeleteRow(ByVal rowToDelete As RowSetRowBase)
 		Dim objExistingRowInSet As RowSetRowBase = Nothing
@@ -156,7 +156,7 @@ Imports System.Text.RegularExpressions
 			Throw New Exception(LangResource.GetResValue("DALBENO_ROWSET_DELETEROW_ROW_NOT_FOUND", "Row to delete not found"))
 		Else
 			'See if the row is used in a calc in the row set
-			If TypeOf rowToDelete Is RowSetCalcRow AndAlso Me.IsRowUsedInAnyCalc(rowToDelete) Then
+			If (TypeOf rowToDelete Is RowSetCalcRow OrElse TypeOf rowToDelete Is RowSetDataRow) AndAlso Me.IsRowUsedInAnyCalc(rowToDelete) Then
 				Throw New Exception(LangResource.GetResValue("DALBENO_ROWSET_DELETECALCROW_CANT_REMOVE_CALCROW_USEDIN_OTHER_CALC", "Can't remove this row as it is used in a calculation"))
 			Else
 				mlstRows.Remove(objExistingRowInSet)

@@ -36,6 +36,16 @@ public class RowSetCalcTests
     }
 
     [Fact]
+    public void DataRowUsedInACalcIsNotDeleted()
+    {
+        var set = new RowSet();
+        var rows = Rows();
+        rows.ForEach(set.AddRow);
+        Assert.Throws<System.Exception>(() => set.DeleteRow(rows[0]));
+        Assert.Equal(3, set.Rows.Length);
+    }
+
+    [Fact]
     public void CalcColumnsThatNameEachOtherStillGiveTheirDataColumns()
     {
         var cs = new ColumnSet();
