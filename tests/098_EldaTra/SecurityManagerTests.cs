@@ -179,6 +179,18 @@ namespace EldaTra.Tests
             Assert.True(form.chkSecurityOn.Checked);
         }
 
+        // A role given the first report's Use and Edit entries, but no Edit Template entry.
+        [Fact]
+        public void AReportWithOnlyOneEditEntryLoadsChecked()
+        {
+            Loaded();
+            data.ExecTransaction("insert into ace (acl_id, role_id) select acl.id, role.id from acl, role where acl.object_id = 1 and acl.object_type_id = 6 and acl.function_id in (10107, 10103) and role.name = 'Users'");
+            Select("Users");
+
+            Assert.Empty(boxes);
+            Assert.Equal(new[] { 0 }, form.lstReports.CheckedIndices.Cast<int>());
+        }
+
         [Theory]
         [InlineData("rbSortName", "Alpha|Mid|Zeta", 1, 0)]
         [InlineData("rbSortDesc", "[3] Mid|[2] Alpha|[1] Zeta", 0, 1)]
