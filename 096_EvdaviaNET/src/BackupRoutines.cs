@@ -167,7 +167,7 @@ namespace Evdavia.NET
                 strBackupFile = BackupFile;
 
                 // With PromptOverwrite false, an existing repository folder is emptied without
-                // asking before the archive is checked.
+                // asking, once the backup file has been found below.
                 if (Directory.Exists(RepositoryPath) == true)
                 {
                     bool bOverwrite = false;
@@ -180,11 +180,7 @@ namespace Evdavia.NET
                         bOverwrite = true;
                     }
 
-                    if (bOverwrite == true)
-                    {
-                        CommonRoutines.DeleteDirectoryContents(RepositoryPath);
-                    }
-                    else
+                    if (bOverwrite == false)
                     {
                         return false;
                     }
@@ -211,8 +207,8 @@ namespace Evdavia.NET
                     throw new Exception(WrapPath(GlobalSessionState.ExecutingPath()) + "UR folder does not exist");
                 }
 
-                // The folder was kept (only its contents deleted) above, so this passes unless it
-                // never existed.
+                // An existing folder is kept (only its contents are deleted below), so this fails
+                // only for one that never existed.
                 if (Directory.Exists(RepositoryPath) == false)
                 {
                     throw new Exception(RepositoryPath + " folder does not exist.");
@@ -225,7 +221,12 @@ namespace Evdavia.NET
                 {
                     throw new Exception("The specified backup folder " + strRestoreFolder + " does not exist.");
                 }
+                if (File.Exists(strBackupFile) == false)
+                {
+                    throw new Exception("The specified backup file " + strBackupFile + " does not exist.");
+                }
 
+                CommonRoutines.DeleteDirectoryContents(RepositoryPath);
 
                 cmd = WrapPath(strEvdaviaPath) + "cabarc.exe";
                 // -o overwrites without prompting and X extracts the cabinet into the target

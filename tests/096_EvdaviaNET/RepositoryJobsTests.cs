@@ -80,5 +80,20 @@ namespace Evdavia.NET.Tests
             }
             finally { Directory.Delete(root, true); }
         }
+
+        // A restore from a backup file that is not there leaves the repository as it was.
+        [Fact]
+        public void ARestoreFromAMissingBackupKeepsTheRepository()
+        {
+            string repository = Path.Combine(Path.GetTempPath(), "restore-" + Guid.NewGuid().ToString("N")).Replace('/', '\\') + "\\";
+            Directory.CreateDirectory(repository);
+            File.WriteAllText(repository + "evdavia.svd", "metadata");
+            try
+            {
+                Assert.Throws<Exception>(() => new Application().RestoreRepository(repository + "gone.cab", repository));
+                Assert.Equal("metadata", File.ReadAllText(repository + "evdavia.svd"));
+            }
+            finally { Directory.Delete(repository, true); }
+        }
     }
 }
