@@ -21,11 +21,11 @@ namespace Evdavia.NET
         }
 
         /// <summary>
-        /// The argument is ignored; this constructor always makes the tenant keep its own code.
+        /// True makes the tenant keep its own code; false keeps it in shared session state.
         /// </summary>
         public Tenant(bool dbNative)
         {
-            _dbNative = true;
+            _dbNative = dbNative;
             _tenantdbconn = null;
         }
 

@@ -41,6 +41,15 @@ namespace Evdavia.NET.Tests
             Assert.Equal(count, Open(tenant).PublishedReports.Count);
         }
 
+        // A tenant made with false keeps its code in the session, where the repository reads it.
+        [Fact]
+        public void ATenantMadeWithFalseSharesTheSessionsTenantCode()
+        {
+            Repository repo = Open();
+            new Tenant(false).Code = "BR1";
+            Assert.Equal("BR1", repo.TenantCode);
+        }
+
         [Fact]
         public void ChangeRequestStatusUpdatesTheQueue()
         {
