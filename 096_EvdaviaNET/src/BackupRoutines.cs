@@ -238,9 +238,8 @@ namespace Evdavia.NET
                 strActionDirectory = strActionDirectory.Replace("\\", "\\\\");
                 Compress(cmd, strActionDirectory, strBackupFile, cmdArgs);
 
-                // strmdbPath is not passed through WrapPath here, so a path without a trailing
-                // backslash looks for the file in the parent folder under a joined name.
-                if (File.Exists(strmdbPath + "evdavia.svd") == true)
+                // Success is judged by the restored metadata file existing in the target folder.
+                if (File.Exists(WrapPath(strmdbPath) + "evdavia.svd") == true)
                 {
                     return true;
                 }

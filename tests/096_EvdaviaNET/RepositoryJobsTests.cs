@@ -95,5 +95,20 @@ namespace Evdavia.NET.Tests
             }
             finally { Directory.Delete(repository, true); }
         }
+
+        // A restore into a folder named without a closing backslash reports its success.
+        [Fact]
+        public void ARestoreIntoAFolderWithoutAClosingBackslashSucceeds()
+        {
+            string repository = Path.Combine(Path.GetTempPath(), "restore-" + Guid.NewGuid().ToString("N")).Replace('/', '\\');
+            Directory.CreateDirectory(repository + "\\Templates");
+            File.Copy(Path.Combine(SampleRepository.Folder, "evdavia.svd"), repository + "\\evdavia.svd");
+            try
+            {
+                new Application().BackupRepository(repository, repository + ".cab");
+                new Application().RestoreRepository(repository + ".cab", repository);
+            }
+            finally { Directory.Delete(repository, true); File.Delete(repository + ".cab"); }
+        }
     }
 }
