@@ -106,11 +106,16 @@ Friend Class AccountQueryUtilities
             Dim accountsTable As String = accountsDataObjectConfig.LoadQuery.FROM.TableName
 
             ' Company and account key are filtered as two separate IN lists. A row passes when
-            ' its company is in one set and its key is in the other, whether or not that exact
-            ' pair was requested. DISTINCT drops repeated rows.
+            ' its company is in one set and its key is in the other, so the rows whose pair was
+            ' not requested are then removed, ignoring case as the IN lists do. DISTINCT drops
+            ' repeated rows.
             resultSet = reportDB.SELECT.DISTINCT.COLUMNS(allColNames.ToArray()).FROM(accountsTable).
                                 WHERE.COLUMN(companyColName).IN(companyValuesPredicate.ToArray()).
                                         AND.COLUMN(accountKeyColName).IN(accountKeyValuesPredicate.ToArray()).Execute()
+            Dim companyIndex As Integer = allColNames.IndexOf(companyColName), accountKeyIndex As Integer = allColNames.IndexOf(accountKeyColName)
+            resultSet.Rows.RemoveAll(Function(row) Not accountKeysForWhichToGetData.Exists(Function(id) _
+                String.Compare(Convert.ToString(row.Values(companyIndex)), If(id.Company, ""), True) = 0 AndAlso _
+                String.Compare(Convert.ToString(row.Values(accountKeyIndex)), If(id.AccountKey, ""), True) = 0))
         End If
 
         Return resultSet

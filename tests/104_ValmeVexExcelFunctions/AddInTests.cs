@@ -7,6 +7,7 @@ using System.Reflection;
 using ExcelDna.Integration;
 using Microsoft.Office.Interop.Excel;
 using ValmeVex.ExcelFunctions;
+using ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Configuration;
 using Xunit;
 
 public class AddInTests
@@ -212,5 +213,25 @@ public class AddInTests
         var enabled = infoType.GetMethod("IsReportingTreesEnabled", BindingFlags.NonPublic | BindingFlags.Instance);
         Assert.Equal(true, enabled.Invoke(info, new object[] { sdk }));
         Directory.Delete(sdk, true);
+    }
+
+    class FixedMemory : ValmeVex.Diagnostics.IMemoryInfo { public long GetPercentageOfMaxRamUsed() => 0; }
+
+    [Fact]
+    public void AccountDetailsHoldOnlyTheRequestedCompanyAndKeyPairs()
+    {
+        var db = new ValmeVex.Data.MemoryDB.Database(new FixedMemory());
+        var acc = db.AddTable("Accounts", new[] { "CompanyCode", "AccountKey", "Account" }, new[] { typeof(string), typeof(string), typeof(string) });
+        acc.AddRow(new object[] { "01", "K1", "1000-00" });
+        acc.AddRow(new object[] { "01", "K2", "4000-00" });
+        acc.AddRow(new object[] { "02", "K1", "1000-00" });
+        acc.AddRow(new object[] { "02", "K2", "4000-00" });
+        var config = new RDAConfiguration { ReportingDomainModel = new ReportingDomainConfig { DomainObjects = new[] { new ReportingDomainObjectConfig {
+            Name = "Accounts",
+            Properties = new[] { new ReportingDomainObjectProperty { Name = "Company", DataSourceName = "CompanyCode" }, new ReportingDomainObjectProperty { Name = "AccountKey", DataSourceName = "AccountKey" } },
+            LoadQuery = new ConfigQuery { SELECTColumns = new[] { "CompanyCode", "AccountKey", "Account" }.Select(c => new ConfigSELECTColumn { Name = c, AliasName = c }).ToArray(), FROM = new ConfigFROM { TableName = "Accounts" } } } } } };
+        var rs = new AccountQueryUtilities(null, config).GetAccountDetails(db, new List<UniqueAccountId> {
+            new UniqueAccountId { Company = "01", AccountKey = "K1" }, new UniqueAccountId { Company = "02", AccountKey = "k2" } });
+        Assert.Equal(new[] { "01|K1", "02|K2" }, rs.Rows.Select(r => r.Values[0] + "|" + r.Values[1]).OrderBy(x => x).ToArray());
     }
 }
