@@ -45,9 +45,9 @@ Friend Module AttributeUtilities
     End Function
 
     ''' <summary>
-    ''' This scans every type in every loaded assembly. It keeps only public static methods declared
-    ''' directly on types whose immediate base type is FinancialReportingBase, so deeper subclasses
-    ''' are skipped.
+    ''' This scans every type that can be loaded in every loaded assembly. It keeps only public
+    ''' static methods declared directly on types whose immediate base type is
+    ''' FinancialReportingBase, so deeper subclasses are skipped.
     ''' </summary>
     Private Function GetAttributeFormulaName(ByVal paramType As Type) As List(Of String)
         Dim lstReturn As New List(Of String)
@@ -55,7 +55,7 @@ Friend Module AttributeUtilities
 
         For Each ass In assembles
 
-            For Each typ In ass.GetTypes()
+            For Each typ In GetLoadableTypes(ass)
                 If Not typ.BaseType Is Nothing AndAlso typ.BaseType Is GetType(FinancialReportingBase) Then
                     For Each method In typ.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
                         Dim attributes As Object()
@@ -78,6 +78,18 @@ Friend Module AttributeUtilities
         ' Distinct removes repeated names, such as overloads or the same method name in several
         ' classes.
         Return lstReturn.Distinct.ToList
+    End Function
+
+    ''' <summary>
+    ''' The types of the assembly that can be loaded. A type whose dependency cannot be loaded is
+    ''' left out, so one such type does not stop a scan of every loaded assembly.
+    ''' </summary>
+    Friend Function GetLoadableTypes(ByVal ass As Reflection.Assembly) As IEnumerable(Of Type)
+        Try
+            Return ass.GetTypes()
+        Catch ex As Reflection.ReflectionTypeLoadException
+            Return ex.Types.Where(Function(typ) typ IsNot Nothing)
+        End Try
     End Function
 
 

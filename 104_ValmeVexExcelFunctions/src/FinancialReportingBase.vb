@@ -317,7 +317,7 @@ Public MustInherit Class FinancialReportingBase
                 mlstDrillDownToBalancesFunctions = New List(Of String)
                 ' Step thru methods throug all assemblies, looking for Excel functions that can support drilldown to Account Balances
                 For Each assemblyref In AppDomain.CurrentDomain.GetAssemblies()
-                    For Each typ In assemblyref.GetTypes
+                    For Each typ In AttributeUtilities.GetLoadableTypes(assemblyref)
                         Dim baseType As Type = typ.BaseType
                         If baseType IsNot Nothing AndAlso baseType Is GetType(FinancialReportingBase) Then
                             For Each methodinfo In typ.GetMethods(Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public)
@@ -348,7 +348,7 @@ Public MustInherit Class FinancialReportingBase
                 mlstDrillDownToTransactionsFunctions = New List(Of String)
                 ' Step thru methods throug all assemblies, looking for Excel functions that can support drilldown to Account TransactionsForFinancialReporting
                 For Each assemblyref In AppDomain.CurrentDomain.GetAssemblies()
-                    For Each typ In assemblyref.GetTypes
+                    For Each typ In AttributeUtilities.GetLoadableTypes(assemblyref)
                         Dim baseType As Type = typ.BaseType
                         If baseType IsNot Nothing AndAlso baseType Is GetType(FinancialReportingBase) Then
                             For Each methodinfo In typ.GetMethods(Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public)

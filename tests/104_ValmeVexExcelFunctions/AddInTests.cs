@@ -172,11 +172,11 @@ public class AddInTests
     [Fact]
     public void DrillDownCountsEachGLFunctionCallOnceBesideANameThatStartsLikeIt()
     {
-        // Mono cannot list the WPF types of every loaded assembly, so the list of drillable functions is
-        // taken from the reporting functions' own class, as the add-in's scan finds it there.
-        var names = typeof(Lorvovia.ExcelFunctions.LorvoviaFunctions).GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.DeclaredOnly)
-            .Where(m => m.IsDefined(typeof(CanDrillDownToBalanceAttribute), false)).Select(m => m.Name).ToList();
-        typeof(FinancialReportingBase).GetField("mlstDrillDownToBalancesFunctions", AnyStatic).SetValue(null, names);
+        // The scans run over every loaded assembly, the reporting functions' one included; on Mono
+        // the add-in's own WPF types cannot load and are passed over.
+        Assert.True(typeof(Lorvovia.ExcelFunctions.LorvoviaFunctions).IsSubclassOf(typeof(FinancialReportingBase)));
+        typeof(FinancialReportingBase).GetField("mlstDrillDownToBalancesFunctions", AnyStatic).SetValue(null, null);
+        Assert.Empty(AttributeUtilities.GetReEvaluateFormulaNames());
         var count = typeof(FinancialReportingBase).GetMethod("GetFormulaDrillDownToBalanceSupportedGLFunctionCount", AnyStatic);
         Assert.Equal(1, count.Invoke(null, new object[] { "=GLActualPrior*2+GLActual(\"4000\",\"2024\",\"1\",\"01\")" }));
         Assert.Equal(2, count.Invoke(null, new object[] { "=GLBudgetYTD(\"4000\")-GLBudget(\"4000\")" }));
