@@ -21,7 +21,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
     ' Substrings of keys 
     ' Cache usage is tracked using a LRU queue.
     ' Protected entries are entries that cannot be automatically culled by the LRU.
-    Private mhsetUsageQueue As HashSet(Of TKey) 'Hash set used as queue to track usage
+    Private mhsetUsageQueue As List(Of TKey) 'List used as queue to track usage, least recently used first
     ''' <summary>
     ''' Keys in this set stay out of the usage queue, so ClearLRU never picks them;
     ''' ClearNonProtected keeps their entries.
@@ -33,7 +33,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
     ''' All three collections start empty, so a new cache has a Count of 0.
     ''' </summary>
     Protected Sub New()
-        mhsetUsageQueue = New HashSet(Of TKey)
+        mhsetUsageQueue = New List(Of TKey)
         mhsetProtectedKeys = New HashSet(Of TKey)
         mdictCacheEntries = New Dictionary(Of TKey, TValue)
     End Sub
@@ -49,7 +49,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
         ' be deleted first. Because the throw comes before the queue update, a failed add
         ' leaves the queue unchanged.
         mdictCacheEntries.Add(key, entry)
-        If Not mhsetProtectedKeys.Contains(key) Then mhsetUsageQueue.Add(key)
+        If Not mhsetProtectedKeys.Contains(key) AndAlso Not mhsetUsageQueue.Contains(key) Then mhsetUsageQueue.Add(key)
     End Sub
 
     ''' <summary>
@@ -110,7 +110,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
         Dim bDeletedEntry As Boolean = False
 
         If mhsetUsageQueue.Count > 0 Then
-            ' The first key the set enumerates is taken as the least recently used one.
+            ' The first key in the queue is the least recently used one.
             Dim deleteKey As TKey
             'Delete LRU
             deleteKey = mhsetUsageQueue(0)
@@ -123,7 +123,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
             If mhsetUsageQueue.Count = 0 AndAlso mhsetProtectedKeys.Count = 0 Then
                 mhsetUsageQueue.Clear()
                 mhsetUsageQueue = Nothing
-                mhsetUsageQueue = New HashSet(Of TKey)
+                mhsetUsageQueue = New List(Of TKey)
                 mdictCacheEntries.Clear()
                 mdictCacheEntries = Nothing
                 mdictCacheEntries = New Dictionary(Of TKey, TValue)
@@ -156,7 +156,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
         If mhsetUsageQueue.Count > 0 Then
             mhsetUsageQueue.Clear()
             mhsetUsageQueue = Nothing
-            mhsetUsageQueue = New HashSet(Of TKey)
+            mhsetUsageQueue = New List(Of TKey)
         End If
     End Sub
 
@@ -196,7 +196,7 @@ Friend MustInherit Class FinancialCacheBase(Of TKey, TValue)
         If mhsetUsageQueue.Count > 0 Then
             mhsetUsageQueue.Clear()
             mhsetUsageQueue = Nothing
-            mhsetUsageQueue = New HashSet(Of TKey)
+            mhsetUsageQueue = New List(Of TKey)
         End If
 
         ' Add the protected entries back into the cache

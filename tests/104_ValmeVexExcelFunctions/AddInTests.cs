@@ -234,4 +234,21 @@ public class AddInTests
             new UniqueAccountId { Company = "01", AccountKey = "K1" }, new UniqueAccountId { Company = "02", AccountKey = "k2" } });
         Assert.Equal(new[] { "01|K1", "02|K2" }, rs.Rows.Select(r => r.Values[0] + "|" + r.Values[1]).OrderBy(x => x).ToArray());
     }
+
+    [Fact]
+    public void CacheEvictsTheLeastRecentlyReadEntry()
+    {
+        var cache = new GLLinkAccountsCache();
+        var entry = new Dictionary<string, Account>();
+        cache.AddEntry("A", ref entry);
+        cache.AddEntry("B", ref entry);
+        cache.AddEntry("C", ref entry);
+        cache.GetEntry("A", ref entry);
+        cache.GetEntry("B", ref entry);
+        Assert.True(cache.ClearLRU());
+        Assert.False(cache.GetEntry("C", ref entry));
+        Assert.True(cache.ClearLRU());
+        Assert.True(cache.GetEntry("B", ref entry));
+        Assert.False(cache.GetEntry("A", ref entry));
+    }
 }
