@@ -15,7 +15,9 @@ Friend Class IntelligenceReportingTreeView
 
         ' Keep the treename
         mstrTreeName = treeName
-        ' Only the root's children become nodes, so the root itself is never shown.
+        ' Only the root's children become nodes, so the root itself is never shown. The nodes of
+        ' an earlier tree go first.
+        mettvwReportingTree.Nodes.Clear()
         BuildNodes(Nothing, treeRoot.Children)
         mettvwReportingTree.RefreshTreeView()
     End Sub

@@ -251,4 +251,17 @@ public class AddInTests
         Assert.True(cache.GetEntry("B", ref entry));
         Assert.False(cache.GetEntry("A", ref entry));
     }
+
+    [Fact]
+    public void ReportingTreeViewShowsOnlyTheLastTreeSet()
+    {
+        var view = new IntelligenceReportingTreeView();
+        foreach (var unit in new[] { "Europe", "Asia" })
+        {
+            var root = new Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity("R", "Root");
+            root.AddChild(new Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(unit, unit));
+            view.SetTree(unit + " tree", root);
+        }
+        Assert.Equal(new[] { "Asia" }, view.mettvwReportingTree.Nodes.Select(n => n.NodeText));
+    }
 }
