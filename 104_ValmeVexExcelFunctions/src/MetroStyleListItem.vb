@@ -11,6 +11,7 @@ Friend Class MetroStyleListItem
     Private mclrTextColor As Color
     Private mstrDragData As String
     Private mclrRowMouseHoverColor As Color
+    Private mptMouseDown As Point
 #End Region
 
 #Region " Constructors"
@@ -36,7 +37,9 @@ Friend Class MetroStyleListItem
         ' Add any initialization after the InitializeComponent() call.
         AddHandler Me.MouseDown, AddressOf itm_MouseDown
         AddHandler Me.MouseUp, AddressOf itm_MouseUp
+        AddHandler Me.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.lblItemText.MouseUp, AddressOf itm_MouseUp
+        AddHandler Me.lblItemText.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.lblItemText.MouseDown, AddressOf lbl_MouseDown
         AddHandler Me.lblItemText.MouseHover, AddressOf lbl_MouseHover
         AddHandler Me.lblItemText.MouseLeave, AddressOf lbl_MouseLeave
@@ -44,6 +47,7 @@ Friend Class MetroStyleListItem
         AddHandler Me.lblItemText.Click, AddressOf lbl_Click
         AddHandler Me.pbArrow.MouseUp, AddressOf itm_MouseUp
         AddHandler Me.pbArrow.MouseDown, AddressOf lbl_MouseDown
+        AddHandler Me.pbArrow.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.pbArrow.MouseLeave, AddressOf lbl_MouseLeave
         AddHandler Me.pbArrow.MouseEnter, AddressOf lbl_MouseEnter
         AddHandler Me.pbArrow.Click, AddressOf lbl_Click
@@ -66,7 +70,9 @@ Friend Class MetroStyleListItem
         ' Add any initialization after the InitializeComponent() call.
         AddHandler Me.MouseDown, AddressOf itm_MouseDown
         AddHandler Me.MouseUp, AddressOf itm_MouseUp
+        AddHandler Me.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.lblItemText.MouseUp, AddressOf itm_MouseUp
+        AddHandler Me.lblItemText.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.lblItemText.MouseDown, AddressOf lbl_MouseDown
         AddHandler Me.lblItemText.MouseHover, AddressOf lbl_MouseHover
         AddHandler Me.lblItemText.MouseLeave, AddressOf lbl_MouseLeave
@@ -74,6 +80,7 @@ Friend Class MetroStyleListItem
         AddHandler Me.lblItemText.Click, AddressOf lbl_Click
         AddHandler Me.pbArrow.MouseUp, AddressOf itm_MouseUp
         AddHandler Me.pbArrow.MouseDown, AddressOf lbl_MouseDown
+        AddHandler Me.pbArrow.MouseMove, AddressOf itm_MouseMove
         AddHandler Me.pbArrow.MouseLeave, AddressOf lbl_MouseLeave
         AddHandler Me.pbArrow.MouseEnter, AddressOf lbl_MouseEnter
         AddHandler Me.pbArrow.Click, AddressOf lbl_Click
@@ -120,11 +127,21 @@ Friend Class MetroStyleListItem
 
         Dim sender1 As MetroStyleListItem = DirectCast(sender, MetroStyleListItem)
 
-        ' A drag starts on any mouse button whenever DragData is non-empty. DoDragDrop does not
-        ' return until the drop ends. With DragData Nothing or empty, a press does nothing here.
-        If Not String.IsNullOrEmpty(Me.DragData) Then
+        ' The press is only noted here, in screen coordinates so that the label and arrow serve
+        ' as well; the drag starts in itm_MouseMove, so a press and release without moving stays
+        ' a Click.
+        mptMouseDown = Control.MousePosition
+
+    End Sub
+    Public Sub itm_MouseMove(sender As Object, e As MouseEventArgs)
+
+        ' A drag starts on any mouse button held down, once the pointer has moved past the system
+        ' drag size, whenever DragData is non-empty. DoDragDrop does not return until the drop
+        ' ends, and the release it takes raises no Click.
+        If e.Button <> MouseButtons.None AndAlso Not String.IsNullOrEmpty(Me.DragData) AndAlso
+            (Math.Abs(Control.MousePosition.X - mptMouseDown.X) > SystemInformation.DragSize.Width \ 2 OrElse
+             Math.Abs(Control.MousePosition.Y - mptMouseDown.Y) > SystemInformation.DragSize.Height \ 2) Then
             DoDragDrop(Me.DragData, DragDropEffects.Copy)
-            Return
         End If
 
     End Sub
@@ -143,8 +160,8 @@ Friend Class MetroStyleListItem
     End Sub
     Public Sub lbl_MouseDown(sender As Object, e As MouseEventArgs)
 
-        ' Raising MouseDown on the item lets a press on the label or arrow also start the drag in
-        ' itm_MouseDown.
+        ' Raising MouseDown on the item lets a press on the label or arrow also be noted in
+        ' itm_MouseDown as where a drag may start.
         Me.OnMouseDown(e)
 
     End Sub
