@@ -7,6 +7,7 @@ using System.Reflection;
 using ExcelDna.Integration;
 using Microsoft.Office.Interop.Excel;
 using ValmeVex.ExcelFunctions;
+using ValmeVex.ExcelFunctions.ValmeVex.ExcelFunctions.Configuration;
 using Xunit;
 
 public class AddInTests
@@ -171,11 +172,11 @@ public class AddInTests
     [Fact]
     public void DrillDownCountsEachGLFunctionCallOnceBesideANameThatStartsLikeIt()
     {
-        // Mono cannot list the WPF types of every loaded assembly, so the list of drillable functions is
-        // taken from the reporting functions' own class, as the add-in's scan finds it there.
-        var names = typeof(Lorvovia.ExcelFunctions.LorvoviaFunctions).GetMethods(BindingFlags.Public | BindingFlags.Static | BindingFlags.DeclaredOnly)
-            .Where(m => m.IsDefined(typeof(CanDrillDownToBalanceAttribute), false)).Select(m => m.Name).ToList();
-        typeof(FinancialReportingBase).GetField("mlstDrillDownToBalancesFunctions", AnyStatic).SetValue(null, names);
+        // The scans run over every loaded assembly, the reporting functions' one included; on Mono
+        // the add-in's own WPF types cannot load and are passed over.
+        Assert.True(typeof(Lorvovia.ExcelFunctions.LorvoviaFunctions).IsSubclassOf(typeof(FinancialReportingBase)));
+        typeof(FinancialReportingBase).GetField("mlstDrillDownToBalancesFunctions", AnyStatic).SetValue(null, null);
+        Assert.Empty(AttributeUtilities.GetReEvaluateFormulaNames());
         var count = typeof(FinancialReportingBase).GetMethod("GetFormulaDrillDownToBalanceSupportedGLFunctionCount", AnyStatic);
         Assert.Equal(1, count.Invoke(null, new object[] { "=GLActualPrior*2+GLActual(\"4000\",\"2024\",\"1\",\"01\")" }));
         Assert.Equal(2, count.Invoke(null, new object[] { "=GLBudgetYTD(\"4000\")-GLBudget(\"4000\")" }));
@@ -212,5 +213,55 @@ public class AddInTests
         var enabled = infoType.GetMethod("IsReportingTreesEnabled", BindingFlags.NonPublic | BindingFlags.Instance);
         Assert.Equal(true, enabled.Invoke(info, new object[] { sdk }));
         Directory.Delete(sdk, true);
+    }
+
+    class FixedMemory : ValmeVex.Diagnostics.IMemoryInfo { public long GetPercentageOfMaxRamUsed() => 0; }
+
+    [Fact]
+    public void AccountDetailsHoldOnlyTheRequestedCompanyAndKeyPairs()
+    {
+        var db = new ValmeVex.Data.MemoryDB.Database(new FixedMemory());
+        var acc = db.AddTable("Accounts", new[] { "CompanyCode", "AccountKey", "Account" }, new[] { typeof(string), typeof(string), typeof(string) });
+        acc.AddRow(new object[] { "01", "K1", "1000-00" });
+        acc.AddRow(new object[] { "01", "K2", "4000-00" });
+        acc.AddRow(new object[] { "02", "K1", "1000-00" });
+        acc.AddRow(new object[] { "02", "K2", "4000-00" });
+        var config = new RDAConfiguration { ReportingDomainModel = new ReportingDomainConfig { DomainObjects = new[] { new ReportingDomainObjectConfig {
+            Name = "Accounts",
+            Properties = new[] { new ReportingDomainObjectProperty { Name = "Company", DataSourceName = "CompanyCode" }, new ReportingDomainObjectProperty { Name = "AccountKey", DataSourceName = "AccountKey" } },
+            LoadQuery = new ConfigQuery { SELECTColumns = new[] { "CompanyCode", "AccountKey", "Account" }.Select(c => new ConfigSELECTColumn { Name = c, AliasName = c }).ToArray(), FROM = new ConfigFROM { TableName = "Accounts" } } } } } };
+        var rs = new AccountQueryUtilities(null, config).GetAccountDetails(db, new List<UniqueAccountId> {
+            new UniqueAccountId { Company = "01", AccountKey = "K1" }, new UniqueAccountId { Company = "02", AccountKey = "k2" } });
+        Assert.Equal(new[] { "01|K1", "02|K2" }, rs.Rows.Select(r => r.Values[0] + "|" + r.Values[1]).OrderBy(x => x).ToArray());
+    }
+
+    [Fact]
+    public void CacheEvictsTheLeastRecentlyReadEntry()
+    {
+        var cache = new GLLinkAccountsCache();
+        var entry = new Dictionary<string, Account>();
+        cache.AddEntry("A", ref entry);
+        cache.AddEntry("B", ref entry);
+        cache.AddEntry("C", ref entry);
+        cache.GetEntry("A", ref entry);
+        cache.GetEntry("B", ref entry);
+        Assert.True(cache.ClearLRU());
+        Assert.False(cache.GetEntry("C", ref entry));
+        Assert.True(cache.ClearLRU());
+        Assert.True(cache.GetEntry("B", ref entry));
+        Assert.False(cache.GetEntry("A", ref entry));
+    }
+
+    [Fact]
+    public void ReportingTreeViewShowsOnlyTheLastTreeSet()
+    {
+        var view = new IntelligenceReportingTreeView();
+        foreach (var unit in new[] { "Europe", "Asia" })
+        {
+            var root = new Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity("R", "Root");
+            root.AddChild(new Evdavia.NET.ReportTreeInterfaces.ReportTreeEntity(unit, unit));
+            view.SetTree(unit + " tree", root);
+        }
+        Assert.Equal(new[] { "Asia" }, view.mettvwReportingTree.Nodes.Select(n => n.NodeText));
     }
 }
