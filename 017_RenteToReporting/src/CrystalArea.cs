@@ -242,11 +242,9 @@ namespace RenteTo.Reporting
       {
         Report.Trace(this, value);
 
-        // The rename is sent using the old name. _areaName is updated only afterwards, because
-        // AreaObject looks the area up by _areaName.
+        // _areaName stays the area code that AreaObject looks the area up by; the new name goes to the
+        // area itself.
         this._reportClientDocument.ReportDefController.ReportAreaController.SetProperty(this.AreaObject, CrystalDecisions.ReportAppServer.Controllers.CrReportAreaPropertyEnum.crReportAreaPropertyName, value);
-
-        this._areaName = value;
       }
     }
 

@@ -146,6 +146,15 @@ public class ReportTests : IDisposable
         Assert.Contains("ERP Company Database", error.Message);
     }
 
+    [Fact]
+    public void RenamedAreaKeepsItsSettings()
+    {
+        CrystalArea header = _report.GetArea("RH");
+        header.Name = "Title area";
+        header.EnableNewPageAfter = -1;
+        Assert.Equal(-1, header.EnableNewPageAfter);
+    }
+
     [Theory]
     [InlineData("GHa", "\"GHa\" is not a valid area or section name.")]
     [InlineData("Xa", "\"Xa\" is not a valid area or section name.")]
