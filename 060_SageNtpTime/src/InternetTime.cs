@@ -139,8 +139,7 @@ namespace Sage.Ntp.Time
                 IPAddressCollection dnses = properties.DnsAddresses;
                 if (dnses.Count > 0)
                 {
-                    // Only IPv4 DNS addresses are used because the NTP socket is always created
-                    // for InterNetwork.
+                    // Only IPv4 DNS addresses are used.
                     IEnumerable<string> servers = from dns in dnses
                                                   where dns.AddressFamily.Equals(AddressFamily.InterNetwork)
                                                   select dns.ToString();
@@ -203,7 +202,7 @@ namespace Sage.Ntp.Time
                             // Only the first resolved address is queried, on the NTP port 123.
                             IPEndPoint ipEndPoint = new IPEndPoint(addresses[0], 123);
 
-                            var socket = new Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp);
+                            var socket = new Socket(ipEndPoint.AddressFamily, SocketType.Dgram, ProtocolType.Udp);
                             sockets.Add(socket);
 
                             tasks.Add(Task.Run(() =>

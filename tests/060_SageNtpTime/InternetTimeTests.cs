@@ -83,6 +83,26 @@ namespace Sage.Ntp.Time.Tests
         }
 
         [Fact]
+        public void GetDateTime_AsksAServerAtAnIPv6Address()
+        {
+            using (var server = new UdpClient(new IPEndPoint(IPAddress.IPv6Loopback, 123)))
+            {
+                Task.Run(() =>
+                {
+                    var from = new IPEndPoint(IPAddress.IPv6Any, 0);
+                    server.Receive(ref from);
+                    var reply = new byte[48];
+                    reply[43] = 1;
+                    server.Send(reply, reply.Length, from);
+                });
+                UseSources("::1");
+
+                var time = new InternetTime { UseDnsServers = false };
+                Assert.Equal(new DateTime(1900, 1, 1, 0, 0, 1), time.GetDateTime(5000));
+            }
+        }
+
+        [Fact]
         public void GetDateString_UsesHttpDateHeader()
         {
             string url = $"http://127.0.0.1:{FreePort()}/";
