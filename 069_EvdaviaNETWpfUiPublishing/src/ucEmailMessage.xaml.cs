@@ -315,10 +315,9 @@ namespace Evdavia.NET.WpfUi.Publishing
         {
             if (!(text == null) && text.Length > 0)
             {
-                // Encoding.Default (the ANSI code page) must match
-                // ConvertRichTextBoxContentsToString, or non-ASCII attachment text will not
-                // round-trip.
-                MemoryStream stream = new MemoryStream(System.Text.Encoding.Default.GetBytes(text));
+                // UTF-8, the encoding of the XAML that ConvertRichTextBoxContentsToString stores, so
+                // non-ASCII attachment text round-trips.
+                MemoryStream stream = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(text));
                 // Loads into the current selection, so calling this twice inserts the content
                 // again instead of replacing it. Null or empty text leaves the box as it is.
                 rtb.Selection.Load(stream, DataFormats.Xaml);
@@ -336,8 +335,8 @@ namespace Evdavia.NET.WpfUi.Publishing
             );
             MemoryStream ms = new MemoryStream();
             textRange.Save(ms, DataFormats.Xaml);
-            // Decoded with Encoding.Default, the same encoding SetRTF uses to read it back.
-            return System.Text.Encoding.Default.GetString(ms.ToArray());
+            // TextRange.Save writes the XAML as UTF-8; SetRTF encodes it the same way to read it back.
+            return System.Text.Encoding.UTF8.GetString(ms.ToArray());
         }
 
         private void AddOutlookRecipientsFromRedemption(TextBox targetTXT)
