@@ -29,7 +29,8 @@ Module modAddAccounts
 
         'OVERA BS AND LIABILITY/ REV AND EXP FLAG
         If AccountType > 0 Then
-            If DoesRangeExist("Type", oSSheet, False) = True Then TTypeCol = oSSheet.Range("Type").Column
+            ' Without a Type column the wizard hides its type choice, so no type filter applies.
+            If DoesRangeExist("Type", oSSheet, False) = True Then TTypeCol = oSSheet.Range("Type").Column Else AccountType = 0
         End If
         For TARow = UserInput To UsedRangeRows
             tMatchString = (oSSheet.Cells(TARow, SourceCol)).Value
