@@ -1087,7 +1087,7 @@ namespace Sage.Lambda
                         return Expression.Constant(double.Parse(token.Value, System.Globalization.CultureInfo.InvariantCulture));
                     case TokenType.Decimal:
                         return Expression.Constant(token.Value.Contains("e") || token.Value.Contains("E")
-                            ? decimal.Parse(token.Value, System.Globalization.NumberStyles.AllowExponent, System.Globalization.CultureInfo.InvariantCulture)
+                            ? decimal.Parse(token.Value, System.Globalization.NumberStyles.AllowExponent | System.Globalization.NumberStyles.AllowDecimalPoint, System.Globalization.CultureInfo.InvariantCulture)
                             : decimal.Parse(token.Value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture));
                     case TokenType.Bool:
                         return Expression.Constant(bool.Parse(token.Value));

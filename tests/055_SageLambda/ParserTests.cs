@@ -99,6 +99,13 @@ namespace Sage.Lambda.Tests
         }
 
         [Fact]
+        public void Run_DecimalPointNumberWithExponent()
+        {
+            Assert.Equal(0.25, new Parser().Run("return 2.5e-1;"));
+            Assert.Equal(1500m, new Parser().Run("return 1.5e3m;"));
+        }
+
+        [Fact]
         public void Run_IndexAssignmentAndNullConditionalAccess()
         {
             Assert.Equal(5, new Parser().Run(@"var d = new Dictionary<string, int>(); d[""a""] = 5; return d[""a""];"));

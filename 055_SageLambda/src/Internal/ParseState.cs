@@ -610,6 +610,14 @@ namespace Sage.Lambda.Internal
                 return;
             }
 
+            // An 'e' or 'E' after a digit starts the exponent, as in 1.5e3, and keeps the number
+            // going.
+            if ((charPre == 'e' || charPre == 'E') && IsDigitChar(_expression[_index - 1]))
+            {
+                _isExponent = true;
+                return;
+            }
+
             try
             {
                 // A dot followed by an identifier character ends the number here and is then
