@@ -15,6 +15,7 @@ namespace Sage.Lambda.Tests
         [InlineData("int a = 5; a += 2; a *= 3; a++; --a; return a;", 21)]
         [InlineData("return 7 > 3 && !(2 == 3) ? 1 : 0;", 1)]
         [InlineData("return 5L > int.MaxValue ? 1 : 2;", 2)]
+        [InlineData("return 2e3-1;", 1999)]
         public void Run_Arithmetic(string script, long expected)
         {
             Assert.Equal(expected, Convert.ToInt64(new Parser().Run(script)));

@@ -607,6 +607,7 @@ namespace Sage.Lambda.Internal
             // the number.
             if (IsDigitChar(charPre) || ((charPre == '-' || charPre == '+') && _isExponent))
             {
+                _isExponent = false;
                 return;
             }
 
