@@ -106,6 +106,20 @@ namespace Sage.Lambda.Tests
             Assert.Equal(1500m, new Parser().Run("return 1.5e3m;"));
         }
 
+        public class Overloads
+        {
+            public string Of(int value) => "int";
+            public string Of(DateTime value, int days = 0) => "date";
+        }
+
+        [Fact]
+        public void Run_StructArgumentTakesTheOverloadOfItsType()
+        {
+            var parser = new Parser();
+            parser.Parameters.Add("o", new Overloads());
+            Assert.Equal("date", parser.Run("return o.Of(DateTime.Today);"));
+        }
+
         [Fact]
         public void Run_IndexAssignmentAndNullConditionalAccess()
         {

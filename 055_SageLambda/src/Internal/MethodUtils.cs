@@ -34,6 +34,13 @@ namespace Sage.Lambda.Internal
             return true;
         }        
 
+        private static bool CanConvert(Type source, Type dest)
+        {
+            // The same conversion that MakeCompatible later applies to the argument.
+            try { Expression.Convert(Expression.Default(source), dest); return true; }
+            catch (InvalidOperationException) { return false; }
+        }
+
         private static LambdaExpression AsLambda(Expression expression, Type inputType)
         {
             if (expression is LambdaExpression lambda) return lambda;
@@ -116,11 +123,13 @@ namespace Sage.Lambda.Internal
                     if (!parameterType.IsAssignableFrom(argType))
                     {
                         // Two value types count as matching when the parameter's base type accepts
-                        // the argument's base type. For two enums, both bases are Enum, so any
-                        // enum fits any enum parameter here.
+                        // the argument's base type and the argument converts to the parameter, as
+                        // numbers, enums and nullables do. For two enums, both bases are Enum, so
+                        // any enum fits any enum parameter here; a date never fits an int.
                         if (parameterType.IsValueType && argument.IsValueType)
                         {
-                            if (parameterType?.BaseType?.IsAssignableFrom(argument?.BaseType) == true)
+                            if (parameterType?.BaseType?.IsAssignableFrom(argument?.BaseType) == true &&
+                                (parameter.ParameterType.ContainsGenericParameters || CanConvert(argument, parameter.ParameterType)))
                             {
                                 compatible = true;
                                 continue;
