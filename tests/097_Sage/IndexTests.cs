@@ -59,12 +59,9 @@ public class IndexTests
     [Fact]
     public void EncryptedIndexReopensWithItsPassword()
     {
-        string folder;
-        using (var index = Index.OpenTempEncryptedIndex("s3cret"))
-        {
-            folder = index.Folder;
+        string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+        using (var index = Index.OpenEncryptedIndex(folder, "s3cret"))
             Fill(index.Document);
-        }
         try
         {
             Assert.True(Index.IsEncryptedIndex(folder));
@@ -75,6 +72,19 @@ public class IndexTests
             Assert.Throws<ArgumentNullException>(() => Index.OpenEncryptedIndex(folder, " "));
         }
         finally { Directory.Delete(folder, true); }
+    }
+
+    [Fact]
+    public void TempEncryptedIndexFolderGoesOnDispose()
+    {
+        string folder;
+        using (var index = Index.OpenTempEncryptedIndex("s3cret"))
+        {
+            folder = index.Folder;
+            Fill(index.Document);
+            Assert.True(Index.IsValidEncryptedIndex(folder));
+        }
+        Assert.False(Directory.Exists(folder));
     }
 
     [Fact]

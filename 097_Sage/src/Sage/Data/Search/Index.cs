@@ -290,7 +290,7 @@ namespace Sage.Data.Search
                 throw new ArgumentNullException("password");
             }
 
-            return new Index(new AesFSDirectory(new DirectoryInfo(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())), password));
+            return new Index(new AesFSDirectory(new DirectoryInfo(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())), password), true);
         }
 
         /// <summary>Creates a temporary index in the tempoary files directory.</summary>
