@@ -8,7 +8,7 @@ Module modPVDB
     End Function
 
     ''' <summary>
-    ''' Errors from CreateDBName are discarded, so DisConnect runs after a successful Connect.
+    ''' Errors from CreateDBName reach the caller, and DisConnect runs after a successful Connect either way.
     ''' </summary>
     Public Sub TryCreateSAASPVDB(ByVal DDFPath As String, ByVal DATPath As String, ByVal PVSDBName As String)
         Dim MyVar As Object = CreateObject("ALPVSSRV.CPVSServer")
@@ -17,10 +17,9 @@ Module modPVDB
 
             Call MyVar.CreateDBName(PVSDBName, DDFPath, DATPath)
 
-        Catch ex As Exception
-
+        Finally
+            MyVar.DisConnect()
         End Try
-        MyVar.DisConnect()
         MyVar = Nothing
     End Sub
 
