@@ -492,7 +492,7 @@ Partial Public Class SIRibbon
             Globals.ThisAddIn.clientPipe = New FenlaVan.X3AddInIPCClient(Globals.ThisAddIn.PipeName)
             Globals.ThisAddIn.clientPipe.SaveToX3()
         Catch ex As Exception
-
+            Call AppErrorHandler2(ex, GetResValue("ERROR_OCCURRED_BTNSAVETOX3_CLICK", "Error Occurred"))
         End Try
     End Sub
 

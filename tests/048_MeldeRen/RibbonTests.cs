@@ -133,6 +133,13 @@ namespace MeldeRen.Tests
         }
 
         [Fact]
+        public void Save_to_x3_that_fails_is_reported()
+        {
+            ribbon.btnSaveToX3.PerformClick();
+            Assert.StartsWith("Error Occurred|", Assert.Single(dialogs));
+        }
+
+        [Fact]
         public void Send_now_without_distribution_instructions_is_cancelled()
         {
             OpenReport();
