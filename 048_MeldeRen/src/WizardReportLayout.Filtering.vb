@@ -119,14 +119,14 @@ Partial Public Class WizardReportLayout
             ' 86 is the open height of the values border; 0 collapses it.
             animation = New DoubleAnimation(86, System.TimeSpan.FromSeconds(seconds))
 
-            borderFilter.Tag = "X"
+            borderValues.Tag = "X"
         Else
             animation = New DoubleAnimation(0, System.TimeSpan.FromSeconds(seconds))
 
-            borderFilter.Tag = Nothing
+            borderValues.Tag = Nothing
         End If
 
-        borderFilter.BeginAnimation(Border.HeightProperty, animation)
+        borderValues.BeginAnimation(Border.HeightProperty, animation)
     End Sub
 
     ''' <summary>

@@ -31,12 +31,12 @@ Partial Public Class WizardReportLayoutMetro
         If Open Then
             ' The values border opens to a fixed 86 over 0.3 seconds and closes to 0.
             daValues = New System.Windows.Media.Animation.DoubleAnimation(86, TimeSpan.FromSeconds(duration))
-            borderFilter.Tag = "X"
+            borderValues.Tag = "X"
         Else
             daValues = New System.Windows.Media.Animation.DoubleAnimation(0, TimeSpan.FromSeconds(duration))
-            borderFilter.Tag = Nothing
+            borderValues.Tag = Nothing
         End If
-        borderFilter.BeginAnimation(HeightProperty, daValues)
+        borderValues.BeginAnimation(HeightProperty, daValues)
     End Sub
     Private Sub btnAddValue_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnAddValue.Click
         ' Focusing the box lets typing go straight in, and Enter commits through PreviewKeyDown.
