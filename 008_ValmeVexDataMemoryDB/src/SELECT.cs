@@ -537,7 +537,8 @@ namespace ValmeVex.Data.MemoryDB
             ResolveGROUPBYColumnTableNames();
 
             //if we have Group by columns then we have to check if there are columns that need aggregating which have not been computed.
-            if (_GROUPBYcolumnNames.Count > 0)
+            //SUM columns without GROUP BY make one group of all rows, as in SQL.
+            if (_GROUPBYcolumnNames.Count > 0 || _selectcolumnAggregates.Contains(AggregateTypes.SUM))
             {
                 List<string> UNAGGRegGROUPBYCols = new List<string>();
                 List<string> AGGRegNONGROUPBYCols = new List<string>();
@@ -730,7 +731,7 @@ namespace ValmeVex.Data.MemoryDB
 
             /* GROUP-BY START */
 
-            if (_GROUPBYcolumnNames.Count > 0)
+            if (_GROUPBYcolumnNames.Count > 0 || _selectcolumnAggregates.Contains(AggregateTypes.SUM))
             {
                 List<object> rowvalues = new List<object>();
                 Dictionary<string, KeyValuePair<List<object>, List<int> > > groups = new Dictionary<string, KeyValuePair<List<object>, List<int> > >();
@@ -984,8 +985,8 @@ namespace ValmeVex.Data.MemoryDB
         {
             //This blocks and deals with multiple tables in the FROM and works with JOINs
             //NOTE: GROUP BY handling is also within this method as well as WHERE handling. WHERE happens before the JOINs and GROUP BY after them,
-            //so NULLs returned in left joins are handled correctly
-            if (_JOINTableNames.Count > 0)
+            //so NULLs returned in left joins are handled correctly. A single-table query with GROUP BY, or with a SUM beside other columns, is grouped there too
+            if (_JOINTableNames.Count > 0 || _GROUPBYcolumnNames.Count > 0 || (_selectcolumnNames.Length > 1 && _selectcolumnAggregates.Contains(AggregateTypes.SUM)))
             {
                 return ExecuteJOINMultipleWithGROUPBY();
             }

@@ -124,6 +124,13 @@ public class DatabaseTests
         Assert.Equal(15.0, Convert.ToDouble(rs.Rows.Single().Values[1]));
     }
 
+    [Fact]
+    public void SingleTableGroupBySumsPerPeriod()
+    {
+        var rs = NewLedger().SELECT.COLUMN("Period").SUM("Amount").AS("Total").FROM("Balances").GROUPBY.COLUMN("Period").Execute();
+        Assert.Equal(new[] { "1:96", "2:5" }, rs.Rows.Select(r => r.Values[0] + ":" + Convert.ToDouble(r.Values[1])).OrderBy(v => v));
+    }
+
     // A column named without its table after an alias still lines up with its own table.
     [Fact]
     public void ColumnAfterAnAliasKeepsItsTable()
