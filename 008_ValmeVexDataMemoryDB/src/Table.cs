@@ -31,6 +31,8 @@ namespace ValmeVex.Data.MemoryDB
         /// "DEPT^SEX".
         /// </summary>
         private Dictionary<string, IndexTree> _indexes = new Dictionary<string, IndexTree>();
+        // The column names each cached index was built on, in its tree order, under the same key.
+        private Dictionary<string, string[]> _indexcolumnnames = new Dictionary<string, string[]>();
 		private Dictionary<string, DateTime> _timestampedIndexes = new Dictionary<string, DateTime>();
         private Dictionary<string, Dictionary<string, List<int>>> _lookupindexes = new Dictionary<string, Dictionary<string, List<int>>>();
 
@@ -108,13 +110,17 @@ namespace ValmeVex.Data.MemoryDB
 
         /// <summary>
         /// Values are positional and must follow the order given to SetColumns. The row count grows
-        /// by one per call.
+        /// by one per call, and every cached index takes the new row.
         /// </summary>
         public void AddRow(object[] columnValues)
         {
             for (int i = 0; i <= columnValues.Length - 1; i++)
             {
                 _columnsbyindex[i].Add(columnValues[i]);
+            }
+            foreach (KeyValuePair<string, IndexTree> ix in _indexes)
+            {
+                ix.Value.AddEntry(_indexcolumnnames[ix.Key].Select(n => _columns[n][_rowcount] == null ? "" : _columns[n][_rowcount].ToString()).ToArray(), _rowcount);
             }
             _rowcount++;
         }
@@ -253,6 +259,7 @@ namespace ValmeVex.Data.MemoryDB
             // Added after the build completes, so a cached index always covers every row present
             // at build time.
             _indexes.Add(key, fi);
+            _indexcolumnnames[key] = columnNames;
 
             // Create post-event
             if (IndexAfterCreate != null) IndexAfterCreate(_name, key);

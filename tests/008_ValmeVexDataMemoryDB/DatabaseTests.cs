@@ -104,6 +104,15 @@ public class DatabaseTests
     }
 
     [Fact]
+    public void RowAddedAfterAFilteredSumIsSummedToo()
+    {
+        var bal = NewLedger().GetTable("Balances");
+        Assert.Equal(15.0, bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute());
+        bal.AddRow(new object[] { "1", "3", 2.0 });
+        Assert.Equal(17.0, bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute());
+    }
+
+    [Fact]
     public void WhereInTakesWholeNumberValues()
     {
         var rs = NewWholeNumberLedger().SELECT.COLUMN("AccountKey").COLUMN("Amount").FROM("Balances").
