@@ -192,7 +192,7 @@ Partial Public Class FmMain
             ' literal.
             Dim sql As String = "SELECT role.id, role.name, role.access_mode, role.object_access_mode, role.admint_access_mode, role.admint_object_access_mode FROM role INNER JOIN (tenant INNER JOIN tenant_roles ON tenant.id = tenant_roles.tenant_id) ON role.id = tenant_roles.role_id WHERE (((tenant.code)='" & gStrTenantCode.Replace("'", "''") & "')) ORDER BY role.name"
 
-            Using objReader As IDataReader = data.GetDataReader(sql)
+            Using objConnection As IDbConnection = data.Connection, objReader As IDataReader = data.GetDataReader(sql)
             Dim roleCanBeAdded As Boolean
             While objReader.Read
                 Dim strId As String = CStr(objReader.GetValue(0))

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
 using EldaTra;
@@ -223,6 +224,30 @@ namespace EldaTra.Tests
 
             Assert.Equal(new[] { "[1] Zeta", "[2] Alpha", "[3] Mid" }, Reports());
             Assert.Equal(0, My.MySettings.Default.ReportSortField + My.MySettings.Default.ReportSortDesc);
+        }
+
+        [DllImport("libc")] static extern int readlink(string path, byte[] buf, int size);
+
+        // The files this process holds open on the repository, as the system lists them.
+        int OpenOnRepository() => System.IO.Directory.GetFiles("/proc/self/fd").Count(fd =>
+        {
+            var buf = new byte[4096];
+            int n = readlink(fd, buf, buf.Length);
+            return n > 0 && System.Text.Encoding.UTF8.GetString(buf, 0, n) == repo.File;
+        });
+
+        [Fact]
+        public void LoadingTheTenantsRoleTreeLeavesNoConnectionOpen()
+        {
+            data.ExecTransaction("insert into tenant (id, code) values (1, 'DEFAULT')");
+            data.ExecTransaction("insert into role (id, name, access_mode, object_access_mode, admint_access_mode, admint_object_access_mode) values (5, 'Sales', 0, 0, 0, 0)");
+            data.ExecTransaction("insert into tenant_roles (tenant_id, role_id) values (1, 5)");
+            form = new FmMain();
+            int open = OpenOnRepository();
+            typeof(FmMain).GetMethod("LoadRoleTree", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
+
+            Assert.Equal(new[] { "Sales" }, form.treeRoles.Nodes.Cast<TreeNode>().Select(n => n.Text));
+            Assert.Equal(open, OpenOnRepository());
         }
 
         // Outside the AllaRixBI editions the container and folder rights are named with Jet's
