@@ -104,6 +104,15 @@ public class DatabaseTests
     }
 
     [Fact]
+    public void RowAddedAfterAFilteredSumIsSummedToo()
+    {
+        var bal = NewLedger().GetTable("Balances");
+        Assert.Equal(15.0, bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute());
+        bal.AddRow(new object[] { "1", "3", 2.0 });
+        Assert.Equal(17.0, bal.SUM("Amount").WHERE().IsEqual("AccountKey", "1").Execute());
+    }
+
+    [Fact]
     public void WhereInTakesWholeNumberValues()
     {
         var rs = NewWholeNumberLedger().SELECT.COLUMN("AccountKey").COLUMN("Amount").FROM("Balances").
@@ -122,6 +131,13 @@ public class DatabaseTests
             WHERE.COLUMN("Balances", "AccountKey").IN(new object[] { "1", "2" }).
             GROUPBY.COLUMN("Accounts", "Category").Execute();
         Assert.Equal(15.0, Convert.ToDouble(rs.Rows.Single().Values[1]));
+    }
+
+    [Fact]
+    public void SingleTableGroupBySumsPerPeriod()
+    {
+        var rs = NewLedger().SELECT.COLUMN("Period").SUM("Amount").AS("Total").FROM("Balances").GROUPBY.COLUMN("Period").Execute();
+        Assert.Equal(new[] { "1:96", "2:5" }, rs.Rows.Select(r => r.Values[0] + ":" + Convert.ToDouble(r.Values[1])).OrderBy(v => v));
     }
 
     // A column named without its table after an alias still lines up with its own table.

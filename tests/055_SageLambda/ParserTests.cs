@@ -15,6 +15,7 @@ namespace Sage.Lambda.Tests
         [InlineData("int a = 5; a += 2; a *= 3; a++; --a; return a;", 21)]
         [InlineData("return 7 > 3 && !(2 == 3) ? 1 : 0;", 1)]
         [InlineData("return 5L > int.MaxValue ? 1 : 2;", 2)]
+        [InlineData("return 2e3-1;", 1999)]
         public void Run_Arithmetic(string script, long expected)
         {
             Assert.Equal(expected, Convert.ToInt64(new Parser().Run(script)));
@@ -96,6 +97,27 @@ namespace Sage.Lambda.Tests
             {
                 System.Threading.Thread.CurrentThread.CurrentCulture = culture;
             }
+        }
+
+        [Fact]
+        public void Run_DecimalPointNumberWithExponent()
+        {
+            Assert.Equal(0.25, new Parser().Run("return 2.5e-1;"));
+            Assert.Equal(1500m, new Parser().Run("return 1.5e3m;"));
+        }
+
+        public class Overloads
+        {
+            public string Of(int value) => "int";
+            public string Of(DateTime value, int days = 0) => "date";
+        }
+
+        [Fact]
+        public void Run_StructArgumentTakesTheOverloadOfItsType()
+        {
+            var parser = new Parser();
+            parser.Parameters.Add("o", new Overloads());
+            Assert.Equal("date", parser.Run("return o.Of(DateTime.Today);"));
         }
 
         [Fact]

@@ -607,6 +607,15 @@ namespace Sage.Lambda.Internal
             // the number.
             if (IsDigitChar(charPre) || ((charPre == '-' || charPre == '+') && _isExponent))
             {
+                _isExponent = false;
+                return;
+            }
+
+            // An 'e' or 'E' after a digit starts the exponent, as in 1.5e3, and keeps the number
+            // going.
+            if ((charPre == 'e' || charPre == 'E') && IsDigitChar(_expression[_index - 1]))
+            {
+                _isExponent = true;
                 return;
             }
 
